@@ -1,0 +1,346 @@
+Imports System.Drawing.Drawing2D
+Imports System.Drawing.Printing
+Imports System.Globalization
+
+Partial Class PrintPreviewForm
+    Inherits System.Windows.Forms.Form
+
+    Friend Sub HandleMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HostControl.MouseMove
+        If Not _isVisible Then
+            OnMouseMoveCursor(e.Button, e.X, e.Y)
+        End If
+        If _isVisible Then
+            ResizeOnMouse(e.Button, e.X, e.Y)
+        End If
+    End Sub
+
+    Friend Sub CountTargetControls()
+        Dim layer As Integer
+        _targetCount = 0
+        For index As Integer = 1 To LanguageSettings.ItemCount
+            If StorageTable.ItemKinds(index) = 5 Then
+                layer = ItemTable.LayerIndexes(index)
+                If LayerTable.Layers(layer).Kind = 4 Then
+                    _targetCount += 1
+                    If layer = GameBoard.SelectedLayer Then
+                        _rowStart = _targetCount
+                    End If
+                End If
+            End If
+        Next
+    End Sub
+
+    Friend Sub HandleExitClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfirmButton.Click
+        Close()
+    End Sub
+
+    Friend Sub RefreshLayout()
+        UpdatePreview()
+    End Sub
+
+    Friend Sub RestartTimer()
+        RefreshTimer.Enabled = False
+        RedrawPreview(True)
+        If Not _pressedButton.Enabled Then
+            EndRepeat()
+            Return
+        End If
+        RefreshTimer.Interval = RowHeight
+        RefreshTimer.Enabled = True
+    End Sub
+
+    Friend Sub StopTimer()
+        If Document IsNot Nothing Then
+            Document.Dispose()
+            Document = Nothing
+        End If
+    End Sub
+
+    Friend Sub HandleFormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Enabled = False
+        Cursor.Current = Cursors.WaitCursor
+        IsPreviewInitialized = True
+        FormContext.CurrentForm = Me
+        LoadingScreen.Advance(5)
+        FormContext.CurrentForm = Nothing
+        WidthLabelPrefix = DetailsGroupBox.Text
+        HeightLabelPrefix = HoverGroup.Text
+        _versionText = SecondaryButton.Text
+        StateMap.SettingsWindow = New SettingsDialog()
+        StateMap.SettingsWindow.Show()
+        Dim cancel As Boolean = False
+        StateMap.SettingsWindow.AttachOwner(Me)
+        LoadSettings()
+        ReplaceButton(CloseButton2, "ButtonSpostaASinistra", BrowseButton)
+        ReplaceButton(ZoomButton, "ButtonSpostaInAlto", CancelButton)
+        ReplaceButton(PreviousButton, "ButtonSpostaADestra", OkButton)
+        ReplaceButton(PrintButton, "ButtonSpostaInBasso", CloseButton)
+        ReplaceButton(SettingsButton, "ButtonMettiAlCentro", CloseButton3)
+        ReplaceButton(NextButton, "ButtonDimensioniMeno", HelpButton)
+        ReplaceButton(FitButton, "ButtonDimensioniPiù", ApplyButton)
+        InitializeLayout(cancel)
+        If cancel Then
+            StopTimer()
+            Close()
+            Return
+        End If
+        _isLoaded = True
+        HandleSizeChanged(Nothing, New EventArgs())
+    End Sub
+
+    Friend Sub ResizeOnMouse(ByVal button As System.Windows.Forms.MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        If Form.ActiveForm Is Me AndAlso _isVisible Then
+            Dim maxBox As Integer = Math.Max(HostControl.Width, HostControl.Height)
+            Dim maxCtl As Integer = Math.Max(Bounds.Width, Bounds.Height)
+            Dim deltaWidth As Integer = maxCtl * (x - _dragOriginX) \ maxBox
+            Dim deltaHeight As Integer = maxCtl * (y - _x) \ maxBox
+            UpdateMarginOffsets(deltaWidth, deltaHeight)
+        End If
+    End Sub
+
+    Friend Sub UpdateStatusText()
+        Dim suffix As String = Nothing
+        If _pageCount = 0 Then
+            suffix = ""
+        End If
+        If _pageCount = 1 Then
+            suffix = _singlePageText
+        End If
+        If _pageCount > 1 Then
+            suffix = TextFormatter.ReplacePlaceholder(_errorText, _pageCount.ToString(), False)
+        End If
+        SecondaryButton.Text = _versionText & suffix
+    End Sub
+
+    Friend Sub SetControlState(ByVal ctl As System.Windows.Forms.Control)
+        Dim code As Integer = 0
+        If ctl Is PrinterCombo Then
+            code = 0
+        ElseIf ctl Is PrimaryComboBox Then
+            code = 2
+        ElseIf ctl Is FourthComboBox Then
+            code = 4
+        ElseIf ctl Is SecondaryComboBox Then
+            code = 6
+        ElseIf ctl Is ThirdRadioButton Then
+            code = 8
+        ElseIf ctl Is FourthRadioButton Then
+            code = 10
+        ElseIf ctl Is FirstRadioButton Then
+            code = FirstRadioStateCode
+        ElseIf ctl Is SecondRadioButton Then
+            code = SecondRadioStateCode
+        ElseIf ctl Is WarningLabel Then
+            code = 16
+        ElseIf ctl Is NoteLabel Then
+            code = Padding
+        ElseIf ctl Is InfoLabel Then
+            code = InfoLabelStateCode
+        ElseIf ctl Is ErrorLabel Then
+            code = ErrorLabelStateCode
+        ElseIf ctl Is CloseButton2 Then
+            code = CloseButtonStateCode
+        ElseIf ctl Is ZoomButton Then
+            code = ZoomStateCode
+        ElseIf ctl Is PreviousButton Then
+            code = PreviousStateCode
+        ElseIf ctl Is PrintButton Then
+            code = RowHeight
+        ElseIf ctl Is SettingsButton Then
+            code = SettingsStateCode
+        ElseIf ctl Is HintLabel Then
+            code = HintStateCode
+        ElseIf ctl Is NextButton Then
+            code = NextStateCode
+        ElseIf ctl Is FitButton Then
+            code = FitStateCode
+        ElseIf ctl Is ModeComboBox Then
+            code = ModeStateCode
+        ElseIf ctl Is FirstPanel Then
+            code = GridSpacing
+        ElseIf ctl Is MarginPanel Then
+            code = MarginPanelStateCode
+        ElseIf ctl Is HostControl Then
+            code = HostStateCode
+        ElseIf ctl Is ConfirmButton Then
+            code = ConfirmStateCode
+        ElseIf ctl Is SecondaryButton Then
+            code = SecondaryStateCode
+        ElseIf ctl Is ActionButton Then
+            code = ActionStateCode
+        End If
+        If Not ctl.Enabled Then
+            code += 1
+        End If
+        SkinRenderer.Instance.ApplyImage(ctl, 1, False, 47, code)
+    End Sub
+
+    Friend Sub HandlePrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Document.EndPrint
+    End Sub
+
+    Friend Sub HandleButtonMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviousButton.MouseDown, CloseButton2.MouseDown, ZoomButton.MouseDown, PrintButton.MouseDown
+        _pageButton = CType(sender, Button)
+        _pressedButton = CType(sender, Button)
+        _pageButton.Invalidate()
+        _pageButton.Update()
+        RepeatPageAction()
+    End Sub
+
+    Friend Sub ClampBounds()
+        Dim minX As Integer = _handledCount
+        Dim minY As Integer = _startIndex
+        Dim maxWidth As Integer = _lastIndex
+        Dim maxHeight As Integer = _pendingCount
+        If LeftMargin < minX Then
+            LeftMargin = minX
+        End If
+        If ScaledOffsetY < minY Then
+            ScaledOffsetY = minY
+        End If
+        If LeftMargin + RightMargin > minX + maxWidth Then
+            LeftMargin = minX + maxWidth - RightMargin
+        End If
+        If ScaledOffsetY + BottomMargin > minY + maxHeight Then
+            ScaledOffsetY = minY + maxHeight - BottomMargin
+        End If
+    End Sub
+
+    Friend Sub InitializeLayout(ByRef cancel As Boolean)
+        BackColor = ThemeColors.FormBackground
+        ThirdRadioButton.Top += 2
+        FourthRadioButton.Top += 1
+        FirstRadioButton.Top += 2
+        SecondRadioButton.Top += 1
+        CloseButton2.Left += -2
+        ZoomButton.Top += -2
+        PreviousButton.Left += 2
+        PrintButton.Top += 2
+        WarningLabel.Top += 3
+        InfoLabel.Top += 3
+        FooterPanel.Left += 3
+        ConfirmButton.Left += 3
+        SecondaryButton.Left += 3
+        ConfirmButton.Left += 3
+        SecondaryButton.Left += 3
+        ConfirmButton.Left += -1
+        ConfirmButton.BackColor = AppState.ButtonColor
+        FormHelper.ApplyBorder(2, 2, Me, BorderStyles.Current)
+        _zoomLevel = 1
+        _isCompleted = RegionInfo.CurrentRegion.IsMetric
+        _isReadOnly = True
+        _isEnabled = True
+        _isSelected = True
+        IsReady = True
+        _selectionStart = FirstPanel.Width
+        _heightLimit = MarginPanel.Height
+        _yOffset = HostControl.Width
+        _totalLines = HostControl.Height
+        _isPrinting = False
+        CountTargetControls()
+        PrepareDocument(cancel)
+        If cancel Then
+            Return
+        End If
+        If AppState.CurrentFile = "" Then
+            LoadDefaultDocument(cancel)
+        Else
+            LoadDocumentFile(cancel)
+        End If
+        If cancel Then
+            Return
+        End If
+        UpdateUnits()
+    End Sub
+
+    Friend Sub ComputeScaledBounds()
+        Dim boxWidth As Integer = Bounds.Width
+        Dim boxHeight As Integer = Bounds.Height
+        Dim clientRect As Rectangle = HostControl.ClientRectangle
+        Dim clientWidth As Integer = clientRect.Width
+        Dim clientHeight As Integer = clientRect.Height
+        If _selectionEnd = 0 OrElse _remainingCount = 0 Then
+            _copiesRemaining = 0
+            _retries = 0
+            _endIndex = 0
+            _selectedIndex = 0
+            _columnWidth = 0
+            _visibleCount = 0
+        Else
+            _copiesRemaining = CInt(_dpi * clientWidth / boxWidth)
+            _retries = CInt(_totalCount * clientHeight / boxHeight)
+            _endIndex = CInt(_pageWidth * clientWidth / boxWidth)
+            _selectedIndex = CInt(ColumnSpacing * clientHeight / boxHeight)
+            _columnWidth = clientWidth - _copiesRemaining - _endIndex
+            _visibleCount = clientHeight - _retries - _selectedIndex
+        End If
+        _offsetX = CInt(_handledCount * clientWidth / boxWidth)
+        _totalPages = CInt(_startIndex * clientHeight / boxHeight)
+        _scrollPosition = CInt(_width * clientWidth / boxWidth)
+        _scaledItemsHeight = CInt(_itemsPerPage * clientHeight / boxHeight)
+        _height = clientWidth - _offsetX - _scrollPosition
+        _rowEnd = clientHeight - _totalPages - _scaledItemsHeight
+    End Sub
+
+    Friend Sub CreateBackBuffer()
+        With HostControl
+            _backBuffer = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, .CreateGraphics())
+        End With
+        _canvas = Graphics.FromImage(_backBuffer)
+        With _canvas
+            .CompositingMode = CompositingMode.SourceCopy
+            .InterpolationMode = InterpolationMode.NearestNeighbor
+            .PageUnit = GraphicsUnit.Display
+            .PixelOffsetMode = PixelOffsetMode.None
+        End With
+    End Sub
+
+    Friend Sub HandleTimerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshTimer.Tick
+        RestartTimer()
+    End Sub
+
+    Friend Sub HitTestRegion(ByVal x As Integer, ByVal y As Integer, ByRef hit As Boolean)
+        If Not _isLoaded Then
+            hit = False
+            Return
+        End If
+        Dim region As Rectangle = New Rectangle(_pixelHeight, _marginTop, _bottomMargin, MarginPercentLabel)
+        hit = region.Contains(x, y)
+    End Sub
+
+    Friend Sub HandlePaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+        DrawControlHighlight(e.Graphics, CType(sender, Control))
+    End Sub
+
+    Friend Sub HandleShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles SettingsButton.Click
+        CenterPage()
+        CalculateMargins()
+        ShowPage(1)
+    End Sub
+
+    Friend Sub DrawControlHighlight(ByVal g As System.Drawing.Graphics, ByVal container As System.Windows.Forms.Control)
+        If _activeControl IsNot Nothing AndAlso _activeControl.Parent Is container Then
+            HighlightPainter.Draw(1, g, _activeControl, _activeControl)
+        End If
+        If SelectedControl IsNot Nothing AndAlso SelectedControl.Parent Is container Then
+            HighlightPainter.Draw(2, g, SelectedControl, _activeControl)
+        End If
+    End Sub
+
+    Friend Sub FormatMeasure(ByVal value As Single, ByRef text As String)
+        If Not _isCompleted Then
+            text = Format(value / 100.0, "##0.00")
+        Else
+            text = Format(value * 0.0254, "##0.0")
+        End If
+    End Sub
+
+    Friend Sub HandleButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeComboBox.MouseEnter, ActionButton.MouseEnter, SecondaryButton.MouseEnter, ConfirmButton.MouseEnter, PrimaryComboBox.MouseEnter, SecondaryComboBox.MouseEnter, FirstRadioButton.MouseEnter, SecondRadioButton.MouseEnter, ThirdRadioButton.MouseEnter, FourthRadioButton.MouseEnter, PrinterCombo.MouseEnter, FourthComboBox.MouseEnter, PreviousButton.MouseEnter, NextButton.MouseEnter, CloseButton2.MouseEnter, ZoomButton.MouseEnter, FitButton.MouseEnter, PrintButton.MouseEnter, SettingsButton.MouseEnter
+        Dim ctl As Control
+        ctl = CType(sender, Control)
+        SelectedControl = ctl
+        FocusAnimator.Start(3, ctl, SelectedControl, _activeControl)
+        MediaUtilities.ProcessFrame(False)
+        UiFeedback.Notify()
+    End Sub
+
+End Class

@@ -1,0 +1,363 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.ComponentModel
+Imports System.Drawing.Printing
+Imports System.Globalization
+
+Partial Friend Class PrintPreviewForm
+    Inherits System.Windows.Forms.Form
+
+    Friend SetPreviewScale As Integer
+    Friend _selectionEnd As Integer
+    Friend _totalCount As Integer
+    Friend RightMargin2 As Single
+    Friend InchLabel As String
+    Friend _pageWidth As Integer
+    Friend TopMargin As Single
+
+    Friend Sub ReadPrinterMetrics()
+        Dim g As Graphics
+        Dim dpiY As Integer
+        g = Document.PrinterSettings.CreateMeasurementGraphics()
+        Dim hdc As IntPtr
+        Dim dpiX As Integer = CInt(g.DpiX)
+        dpiY = CInt(g.DpiY)
+        hdc = g.GetHdc()
+        LeftMarginPixels = GetDeviceCaps(hdc, PhysicalWidthIndex)
+        PhysicalHeight = GetDeviceCaps(hdc, MaxLength)
+        PageOffsetX = GetDeviceCaps(hdc, PhysicalOffsetXIndex)
+        PhysicalOffsetY = GetDeviceCaps(hdc, PhysicalOffsetYIndex)
+        HorizontalResolution = GetDeviceCaps(hdc, 8)
+        VerticalResolution = GetDeviceCaps(hdc, 10)
+        PageOffsetY = LeftMarginPixels - HorizontalResolution - PageOffsetX
+        PrintableHeight = PhysicalHeight - VerticalResolution - PhysicalOffsetY
+        LeftMargin2 = CSng(PageOffsetX * PercentScale / dpiX)
+        TopMargin = CSng(PhysicalOffsetY * PercentScale / dpiY)
+        RightMargin2 = CSng(PageOffsetY * PercentScale / dpiX)
+        BottomMargin2 = CSng(PrintableHeight * PercentScale / dpiY)
+        HardMarginX = CInt(Fix(LeftMargin2)) + 6
+        HardMarginY = CInt(Fix(TopMargin)) + 6
+        RightMarginRounded = CInt(Fix(RightMargin2)) + 6
+        BottomMarginRounded = CInt(Fix(BottomMargin2)) + 6
+        g.ReleaseHdc(hdc)
+        g.Dispose()
+        g = Nothing
+    End Sub
+
+    Friend Sub OnPrinterChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PrinterCombo.SelectedIndexChanged
+        Dim abort As Boolean
+        If IsPreviewInitialized AndAlso _isReadOnly Then
+            If sender Is PrinterCombo Then
+                Document.PrinterSettings.PrinterName = PrinterCombo.Items(PrinterCombo.SelectedIndex).ToString()
+            End If
+            SetProgressStage(1)
+            RebuildPreview(False, True, True, abort)
+            If abort Then
+                StopTimer()
+                Close()
+                Return
+            End If
+            RenderPreview(False, abort)
+            If abort Then
+                StopTimer()
+                Close()
+                Return
+            End If
+            SetProgressStage(2)
+        End If
+    End Sub
+
+    Friend Sub SelectCurrentPrinter(ByVal sender As Object, ByVal e As EventArgs) Handles PrinterCombo.DropDown
+        Dim index As Integer
+        Dim printerName As String
+        PrinterCombo.BeginUpdate()
+        Dim abort As Boolean
+        FillPrinterList(abort)
+        If abort Then
+            StopTimer()
+            Close()
+            Return
+        End If
+        _isReadOnly = False
+        printerName = Document.PrinterSettings.PrinterName
+        index = 0
+        For i As Integer = 0 To PrinterCombo.Items.Count - 1
+            If PrinterCombo.Items(i).ToString() = printerName Then
+                index = i
+                Exit For
+            End If
+        Next
+        PrinterCombo.SelectedIndex = index
+        If printerName <> PrinterCombo.Items(index).ToString() Then
+            Document.PrinterSettings.PrinterName = PrinterCombo.Items(index).ToString()
+        End If
+        _isReadOnly = True
+        PrinterCombo.EndUpdate()
+    End Sub
+
+    Friend Sub OnFormClosing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
+        SessionTracker.EndSession()
+        ResetControlState()
+        MediaUtilities.ProcessFrame(False)
+        ShutdownHelper.ReleaseAll()
+        Me.Visible = False
+        Menu.Dispose()
+        Menu = Nothing
+        StateMap.Resource.Dispose()
+        StateMap.Resource = Nothing
+        SavePrinterSettings()
+        StopTimer()
+    End Sub
+
+    Friend Sub OnPreviewMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseUp
+        EndDrag()
+    End Sub
+
+    Friend Sub UpdateMarginOffsets(ByVal offsetX As Integer, ByVal offsetY As Integer)
+        LeftMargin = _printCopies + offsetX
+        ScaledOffsetY = _tabOrder + offsetY
+        ClampBounds()
+        CalculateMargins()
+        RedrawPreview(1)
+    End Sub
+
+    Friend Sub SavePrinterSettings()
+        If Document Is Nothing Then
+            Return
+        End If
+        If Not IsReady Then
+            Return
+        End If
+        With Document
+            PrinterNameStore.PrinterName = .PrinterSettings.PrinterName
+            TextResources.PaperSizeName = .DefaultPageSettings.PaperSize.ToString()
+            PaperSourceStore.PaperSourceName = .DefaultPageSettings.PaperSource.ToString()
+            LayoutConfig.ResolutionName = .DefaultPageSettings.PrinterResolution.ToString()
+            ColorModeStore.UseColor = .DefaultPageSettings.Color
+            OrientationStore.Landscape = .DefaultPageSettings.Landscape
+            RegionPainter.PreviewScale = SetPreviewScale
+            RefreshMetrics()
+            HardMarginStore.LeftOffset = LeftMargin2
+            EncodingOptions.TopOffset = TopMargin
+            RightMarginStore.RightOffset = RightMargin2
+            RefreshOverlay.BottomOffset = BottomMargin2
+            CryptoSettings2.HardMarginX = HardMarginX
+            VerticalMarginStore.HardMarginY = HardMarginY
+            RightMarginStore.RightMarginRounded = RightMarginRounded
+            TitleColumns.BottomMarginRounded = BottomMarginRounded
+            LeftOffsetStore.LeftMargin = LeftMargin
+            TopOffsetStore.ScaledOffsetY = ScaledOffsetY
+            RightOffsetStore.RightMargin = RightMargin
+            VerticalMarginStore.BottomMargin = BottomMargin
+        End With
+    End Sub
+
+    Friend Sub OnPrintPage(ByVal sender As Object, ByVal e As PrintEventArgs) Handles Document.BeginPrint
+    End Sub
+
+    Friend Sub OnMouseMoveCursor(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        Dim hit As Boolean
+        If Form.ActiveForm Is Me Then
+            HitTestRegion(x, y, hit)
+            With HostControl
+                If Not hit Then
+                    .Cursor = Cursors.Default
+                End If
+                If hit Then
+                    .Cursor = Cursors.SizeAll
+                End If
+            End With
+        End If
+    End Sub
+
+    Friend Sub CalculateMargins()
+        Dim clientWidth, boundsWidth As Integer
+        Dim clientHeight As Integer
+        boundsWidth = Bounds.Width
+        Dim boundsHeight As Integer = Bounds.Height
+        Dim client As Rectangle = HostControl.ClientRectangle
+        clientWidth = client.Width
+        clientHeight = client.Height
+        _pixelHeight = CInt(LeftMargin * clientWidth / boundsWidth)
+        _marginTop = CInt(ScaledOffsetY * clientHeight / boundsHeight)
+        _bottomMargin = CInt(RightMargin * clientWidth / boundsWidth)
+        MarginPercentLabel = CInt(BottomMargin * clientHeight / boundsHeight)
+    End Sub
+
+    Friend Sub OnActionButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles ActionButton.Click
+        Dim abort As Boolean
+        PrintAllPages(abort)
+        If abort Then
+            StopTimer()
+            Close()
+            Return
+        End If
+    End Sub
+
+    Friend Sub UpdateUnits()
+        _isCompleted = RegionInfo.CurrentRegion.IsMetric
+        Dim unitLabel As String
+        If Not _isCompleted Then
+            unitLabel = InchLabel
+        Else
+            unitLabel = CmLabel
+        End If
+        DetailsGroupBox.Text = WidthLabelPrefix & unitLabel
+        HoverGroup.Text = HeightLabelPrefix & unitLabel
+        UpdatePageText()
+        FirstPanel.Invalidate()
+        FirstPanel.Update()
+        MarginPanel.Invalidate()
+        MarginPanel.Update()
+        UpdateMarginTexts()
+    End Sub
+
+    Friend Sub OnPreviewShown(ByVal sender As Object, ByVal e As EventArgs) Handles OptionControl1.MouseLeave, _
+        ActionButton.MouseLeave, OptionControl2.MouseLeave, OptionControl3.MouseLeave, OptionControl4.MouseLeave, _
+        OptionControl5.MouseLeave, OptionControl6.MouseLeave, OptionControl7.MouseLeave, OptionControl8.MouseLeave, _
+        OptionControl9.MouseLeave, PrinterCombo.MouseLeave, OptionControl10.MouseLeave, OptionControl11.MouseLeave, _
+        OptionControl12.MouseLeave, OptionControl13.MouseLeave, OptionControl14.MouseLeave, OptionControl15.MouseLeave, _
+        OptionControl16.MouseLeave, OptionControl17.MouseLeave
+        Dim ctl As Control
+        ctl = CType(sender, Control)
+        SelectedControl = Nothing
+        FocusAnimator.Animate(4, ctl, SelectedControl, _activeControl)
+        HintDisplay.Refresh()
+    End Sub
+
+    Friend Sub DisposeImages()
+        If _backgroundCanvas IsNot Nothing Then
+            _backgroundCanvas.Dispose()
+            _backgroundCanvas = Nothing
+            GameBoard.BoardGraphics = Nothing
+        End If
+        If PreviewImage IsNot Nothing Then
+            PreviewImage.Dispose()
+            PreviewImage = Nothing
+            GameBoard.BoardImage = Nothing
+        End If
+    End Sub
+
+    Friend Sub LayoutPageMargins()
+        Dim areaWidth As Integer
+        Dim large As Boolean
+        areaWidth = Bounds.Width
+        Dim landscape As Boolean
+        Dim areaHeight As Integer = Bounds.Height
+        large = areaWidth >= 787 And areaHeight >= 787
+        landscape = Document.DefaultPageSettings.Landscape
+        If Not large Then
+            _dpi = 0
+            _totalCount = 0
+            _pageWidth = 0
+            _elapsed = 0
+            _selectionEnd = 0
+            _remainingCount = 0
+            _handledCount = HardMarginX
+            _startIndex = HardMarginY
+            _width = RightMarginRounded
+            _itemsPerPage = BottomMarginRounded
+            _lastIndex = areaWidth - _handledCount - _width
+            _pendingCount = areaHeight - _startIndex - _itemsPerPage
+        End If
+        If large And Not landscape Then
+            _dpi = HardMarginX
+            _pageWidth = RightMarginRounded
+            _elapsed = BottomMarginRounded
+            _selectionEnd = areaWidth - _dpi - _pageWidth
+            _remainingCount = CInt(areaHeight * 0.08F)
+            _totalCount = areaHeight - BottomMarginRounded - _remainingCount
+            _handledCount = HardMarginX
+            _startIndex = HardMarginY
+            _width = RightMarginRounded
+            _itemsPerPage = BottomMarginRounded + _remainingCount
+            _lastIndex = areaWidth - _handledCount - _width
+            _pendingCount = areaHeight - _startIndex - _itemsPerPage
+        End If
+        If large And landscape Then
+            _totalCount = HardMarginY
+            _pageWidth = RightMarginRounded
+            _elapsed = BottomMarginRounded
+            _selectionEnd = CInt(areaWidth * 0.08F)
+            _dpi = areaWidth - RightMarginRounded - _selectionEnd
+            _remainingCount = areaHeight - _totalCount - _elapsed
+            _handledCount = HardMarginX
+            _startIndex = HardMarginY
+            _width = RightMarginRounded + _selectionEnd
+            _itemsPerPage = BottomMarginRounded
+            _lastIndex = areaWidth - _handledCount - _width
+            _pendingCount = areaHeight - _startIndex - _itemsPerPage
+        End If
+    End Sub
+
+    Friend Sub OnActiveControlChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionControl1.GotFocus, _
+        ActionButton.GotFocus, OptionControl2.GotFocus, OptionControl3.GotFocus, OptionControl4.GotFocus, _
+        OptionControl5.GotFocus, OptionControl6.GotFocus, OptionControl7.GotFocus, OptionControl8.GotFocus, _
+        OptionControl9.GotFocus, PrinterCombo.GotFocus, OptionControl10.GotFocus, OptionControl11.GotFocus, _
+        OptionControl12.GotFocus, OptionControl13.GotFocus, OptionControl14.GotFocus, OptionControl15.GotFocus, _
+        OptionControl16.GotFocus, OptionControl17.GotFocus
+        Dim ctl As Control
+        ctl = CType(sender, Control)
+        _activeControl = ctl
+        FocusAnimator.Animate(1, ctl, SelectedControl, _activeControl)
+        MediaUtilities.ProcessFrame(False)
+        HelpTracker.ShowTopic(Me.Name & "-" & ctl.Name)
+    End Sub
+
+    Friend Sub LoadPrinterSettings()
+        With Document
+            .PrinterSettings.PrinterName = PrinterNameStore.PrinterName
+            If .PrinterSettings.IsValid Then
+                For Each size As PaperSize In .PrinterSettings.PaperSizes
+                    If size.ToString() = TextResources.PaperSizeName Then
+                        .DefaultPageSettings.PaperSize = size
+                        Exit For
+                    End If
+                Next
+                For Each source As PaperSource In .PrinterSettings.PaperSources
+                    If source.ToString() = PaperSourceStore.PaperSourceName Then
+                        .DefaultPageSettings.PaperSource = source
+                        Exit For
+                    End If
+                Next
+                For Each resolution As PrinterResolution In .PrinterSettings.PrinterResolutions
+                    If resolution.ToString() = LayoutConfig.ResolutionName Then
+                        .DefaultPageSettings.PrinterResolution = resolution
+                        Exit For
+                    End If
+                Next
+                .DefaultPageSettings.Color = .PrinterSettings.SupportsColor And ColorModeStore.UseColor
+                .DefaultPageSettings.Landscape = OrientationStore.Landscape
+                SetPreviewScale = RegionPainter.PreviewScale
+                RefreshMetrics()
+                LeftMargin2 = HardMarginStore.LeftOffset
+                TopMargin = EncodingOptions.TopOffset
+                RightMargin2 = RightMarginStore.RightOffset
+                BottomMargin2 = RefreshOverlay.BottomOffset
+                HardMarginX = CryptoSettings2.HardMarginX
+                HardMarginY = VerticalMarginStore.HardMarginY
+                RightMarginRounded = RightMarginStore.RightMarginRounded
+                BottomMarginRounded = TitleColumns.BottomMarginRounded
+                LeftMargin = LeftOffsetStore.LeftMargin
+                ScaledOffsetY = TopOffsetStore.ScaledOffsetY
+                RightMargin = RightOffsetStore.RightMargin
+                BottomMargin = VerticalMarginStore.BottomMargin
+                Return
+            End If
+        End With
+        RefreshMetrics()
+    End Sub
+
+    Friend Sub HitTestControls(ByVal controlList As Control.ControlCollection, ByVal x As Integer, ByVal y As Integer)
+        For Each ctl As Control In controlList
+            If ctl.Visible Then
+                If ctl.Bounds.Contains(x, y) Then
+                    SetControlState(ctl)
+                    Return
+                End If
+            End If
+        Next
+        ResetControlState()
+    End Sub
+End Class
