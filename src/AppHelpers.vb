@@ -164,7 +164,7 @@ Module AppHelpers
 
 		' CInt overflows for files longer than Integer.MaxValue bytes, and that error goes to the
 		' handler.
-		TextFormatter.ReadContent(oFStream, br, False, False, 0L, CInt(oFStream.Length), 0L, 0, 0, 0, 0, 0, 2, success, resultText)
+		TextFormatter.ProcessDataFromByteRange(oFStream, br, False, False, 0L, CInt(oFStream.Length), 0L, 0, 0, 0, 0, 0, 2, success, resultText)
 
 		br.Close()
 		oFStream.Close()
@@ -179,11 +179,11 @@ error_exit:
 ' resultText.
 error_resume_next:
 		On Error Resume Next
-		MediaTools.CloseStreams(oFStream, br)
+		MediaTools.CloseReader(oFStream, br)
 		GoTo error_exit
 
 error_handler:
-		LineBuffer.Flush()
+		LineBuffer.Report()
 		Resume error_resume_next
 
 	End Sub

@@ -29,8 +29,8 @@ Module AppRoutines
             AudioPlayer.StopChannel(2)
         End If
 
-        If Not VideoState.IsEmbedded AndAlso Not VideoHost.Player.Visible Then
-            OpenForms.PlayerWindow.RestoreView()
+        If Not VideoState.IsEmbedded AndAlso Not FormRegistry.PlayerForm.Visible Then
+            FormRegistry.PlayerForm.RestoreView()
         End If
 
         RefreshView.Apply(False, True, True)
@@ -56,7 +56,7 @@ Module AppRoutines
 
         WarningCheck.Evaluate(errorCode, showWarning)
         If showWarning Then
-            message = Messages.WarningText
+            message = DrawOptions.Messages.WarningText
             MsgBox(message, MsgBoxStyle.Exclamation)
         End If
 
@@ -71,8 +71,8 @@ Module AppRoutines
         Dim status As Integer
         Dim index As Integer
         For index = 1 To 5
-            If RangeStart.Entries(index) <> Integer.MinValue Then
-                EntryList.GetStatus(RangeStart.Entries(index), status)
+            If ChannelTable.ChannelIds(index) <> Integer.MinValue Then
+                ChannelStatus.GetStatus(ChannelTable.ChannelIds(index), status)
                 If status = 526 Then
                     isValid = False
                     Exit Sub
@@ -165,7 +165,7 @@ Module AppRoutines
     Friend Sub OnFormActivated(ByVal sender As Object, ByVal e As System.EventArgs)
         If GameBoard.NeedsRefresh Then
             GameBoard.NeedsRefresh = False
-            If Form.ActiveForm Is OpenForms.PlayerWindow OrElse Form.ActiveForm Is EditorForms.EditorWindow OrElse Form.ActiveForm Is PreviewForms.PreviewWindow Then
+            If Form.ActiveForm Is FormRegistry.PlayerForm OrElse Form.ActiveForm Is EditorForms.EditorWindow OrElse Form.ActiveForm Is DialogHost.Preview Then
                 If RenderFlags.TimelineDirty Then
                     TrackTimeline.UpdateSelection()
                 End If
@@ -222,11 +222,11 @@ Module AppRoutines
     Friend Sub RestorePlayback()
         Dim state As WMPPlayState
         Dim position As Double
-        With OpenForms.PlayerWindow.MediaPlayer
+        With FormRegistry.PlayerForm.MediaPlayer
             state = .playState
             .Ctlcontrols.pause()
             position = .Ctlcontrols.currentPosition
-            .settings.rate = PlayerOptions.Rate
+            .settings.rate = PlaybackSettings.Rate
             .Ctlcontrols.currentPosition = position
             If state = WMPPlayState.wmppsPlaying OrElse state = WMPPlayState.wmppsScanForward OrElse state = WMPPlayState.wmppsTransitioning Then
                 PlayerControl.ContinuePlay()

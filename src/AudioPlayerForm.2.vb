@@ -3,20 +3,11 @@ Partial Friend Class AudioPlayerForm
 
 #Region " Cursor "
 
-    Friend Sub Player_PlayStateChange(ByVal sender As Object, ByVal e As AxWMPLib._WMPOCXEvents_PlayStateChangeEvent)
-    End Sub
-
     Friend Sub ToolButtonRight_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolButtonRight.Click
         If IsBusy() Then
             Return
         End If
         AudioTrimmer.Run()
-    End Sub
-
-    Friend Sub RestoreCursor(ByVal resetAll As Boolean)
-        If Me.Cursor Is Cursors.Hand Then
-            Me.Cursor = HoverCursor
-        End If
     End Sub
 
 #End Region
@@ -31,7 +22,7 @@ Partial Friend Class AudioPlayerForm
         Dim newLocation As Point
 
         If ViewSettings.LayoutMode = 1 OrElse ViewSettings.LayoutMode = 2 OrElse (ViewSettings.LayoutMode = 3 AndAlso ViewOptions.CompactView) Then
-            Geometry.CenterIn(ClientSize, ViewHost.Size, newLocation)
+            CenterHelper.GetOffset(ClientSize, ViewHost.Size, newLocation)
             ViewHost.Location = newLocation
             If rememberLocation Then
                 SoundAssets.SavedLocation = newLocation
@@ -40,7 +31,7 @@ Partial Friend Class AudioPlayerForm
         End If
 
         If ViewSettings.LayoutMode = 3 AndAlso Not ViewOptions.CompactView Then
-            Geometry.CenterIn(ClientSize, ViewHost.Size, newLocation)
+            CenterHelper.GetOffset(ClientSize, ViewHost.Size, newLocation)
             ViewHost.Location = newLocation
             If rememberLocation Then
                 SoundAssets.SavedLocation = newLocation
@@ -137,9 +128,9 @@ Partial Friend Class AudioPlayerForm
         Dim newIndex As Integer
         Dim oldIndex As Integer
 
-        LineBuffer.HitTest(FlipDirection, TargetPage, oldIndex)
-        ApplyMousePosition(x, y)
-        LineBuffer.HitTest(FlipDirection, TargetPage, newIndex)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, oldIndex)
+        HandleClick(x, y)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, newIndex)
 
         If oldIndex = -1 AndAlso newIndex = -1 Then
             Return
@@ -169,7 +160,7 @@ Partial Friend Class AudioPlayerForm
         ApplyPageLinkStyles(newIndex, x, y)
         GameBoard.PageHovered(newIndex) = True
         Effects.Play(11, 3)
-        ToolbarState.Current.Refresh(False, 0, False, False)
+        MainHost.Main.RefreshList(False, 0, False, False)
     End Sub
 
     Friend Sub HandlePagePress(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
@@ -184,9 +175,9 @@ Partial Friend Class AudioPlayerForm
             End If
         End If
 
-        LineBuffer.HitTest(FlipDirection, TargetPage, oldIndex)
-        ApplyMousePosition(x, y)
-        LineBuffer.HitTest(FlipDirection, TargetPage, newIndex)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, oldIndex)
+        HandleClick(x, y)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, newIndex)
 
         If oldIndex = -1 AndAlso newIndex = -1 Then
             ResetPointer(x, y)
@@ -216,7 +207,7 @@ Partial Friend Class AudioPlayerForm
         Dim newIndex As Integer
 
         RegionState.HitTest(FlipDirection, TargetPage, oldIndex)
-        ApplyMousePosition(x, y)
+        HandleClick(x, y)
         RegionState.HitTest(FlipDirection, TargetPage, newIndex)
 
         If oldIndex = -1 AndAlso newIndex = -1 Then
@@ -264,7 +255,7 @@ Partial Friend Class AudioPlayerForm
             Return
         End If
         ClearPageHighlight(True)
-        ToolbarState.Current.Refresh(False, 0, False, False)
+        MainHost.Main.RefreshList(False, 0, False, False)
     End Sub
 
 #End Region
@@ -282,9 +273,9 @@ Partial Friend Class AudioPlayerForm
         Players(index).Ctlcontrols.play()
         PlayerPaused(index) = False
         If rewind Then
-            PlayerTracks(index).Rewind()
+            Viewers(index).Rewind()
         End If
-        PlayerTracks(index).SetActive(True)
+        Viewers(index).SetActive(True)
     End Sub
 
     Friend Sub ShowNamePanel(ByVal mode As Integer)
@@ -320,28 +311,28 @@ Partial Friend Class AudioPlayerForm
         Dim elapsed As Long
         Dim progress As Single
 
-        If DisplayConfig.Overlay.Visible Then
+        If RefreshOverlay.Instance.Visible Then
             Return
         End If
 
-        RefreshView.Prepare(True, True, False)
-        DisplayConfig.Overlay.ResetFade()
-        HighResClock.GetTicks(start)
+        RefreshView.Apply(True, True, False)
+        RefreshOverlay.Instance.PrepareFade()
+        HighResTimer.QueryCounter(start)
 
         Do
-            HighResClock.GetTicks(now)
+            HighResTimer.QueryCounter(now)
             elapsed = now - start
             progress = CSng(elapsed / 250.0)
             If progress > 1.0F Then
                 progress = 1.0F
             End If
-            DisplayConfig.Overlay.ApplyFade(Me, progress)
-            If Not DisplayConfig.Overlay.Visible Then
-                DisplayConfig.Overlay.Visible = True
+            RefreshOverlay.Instance.SetFade(Me, progress)
+            If Not RefreshOverlay.Instance.Visible Then
+                RefreshOverlay.Instance.Visible = True
             End If
-            DisplayConfig.Overlay.Update()
+            RefreshOverlay.Instance.Update()
             If renderMode = 1 Then
-                OverlayRenderer.Render(DisplayConfig.Overlay.Surface)
+                OverlayRenderer.Render(RefreshOverlay.Instance.Surface)
             End If
         Loop While progress < 1.0F
 

@@ -60,7 +60,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub GetPageIndex(ByRef pageIndex As Integer)
         Dim result As Integer
-        LineBuffer.FindPage(FlipDirection, TargetPage, result)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, result)
         pageIndex = result
     End Sub
 
@@ -174,7 +174,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub OnControlMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles InfoBox.MouseEnter, SplitBar.MouseEnter
         If Not RegionPainter.IsBusy Then
-            RefreshView.UpdateMenus(True, True, True)
+            RefreshView.Apply(True, True, True)
         End If
         HighlightControl(CType(sender, Control))
     End Sub
@@ -235,7 +235,7 @@ Partial Friend Class AudioPlayerForm
         If formHeight > workArea.Height Then
             formHeight = workArea.Height
         End If
-        If ViewSettings.Mode = 3 Then
+        If ViewSettings.LayoutMode = 3 Then
             AdjustHeight(formHeight)
         End If
         borderWidth = Me.Width - Me.ClientRectangle.Width
@@ -252,12 +252,12 @@ Partial Friend Class AudioPlayerForm
         Do
             clientWidth = formWidth - borderWidth
             clientHeight = formHeight - borderHeight
-            SizeCalculator.FitClient(clientWidth, clientHeight, fitSize)
-            LayoutCache.ClientSize = fitSize
+            SizeHelper.MakeSize(clientWidth, clientHeight, fitSize)
+            LayoutState.ClientSize = fitSize
             ModelReader.GetFormSize(borderWidth, borderHeight, fitSize, outerSize)
             origin = SoundAssets.Origin
             innerSize = New Size(outerSize.Width - borderWidth, outerSize.Height - borderHeight)
-            ClientOffset.Compute(innerSize, fitSize, offset)
+            CenterHelper.GetOffset(innerSize, fitSize, offset)
             offsetX = offset.X - origin.X
             offsetY = offset.Y - origin.Y
             newLocation = DisplayDefaults.SavedBounds.Location
@@ -275,10 +275,10 @@ Partial Friend Class AudioPlayerForm
                 newLocation.Y = workArea.Bottom - outerSize.Height
             End If
             newBounds = New Rectangle(newLocation, outerSize)
-            If ViewSettings.Mode = 3 Then
+            If ViewSettings.LayoutMode = 3 Then
                 AdjustBounds(newBounds)
             End If
-            FormSizing.GetMinimumSize(Me, minSize)
+            MinSizeHelper.GetMinimum(Me, minSize)
             MinimumSize = minSize
             DesktopBounds = newBounds
             newBorderHeight = Me.Height - Me.ClientRectangle.Height
@@ -341,7 +341,7 @@ Partial Friend Class AudioPlayerForm
         ready = True
         Dim nowTicks As Long
         For index As Integer = 1 To 4
-            If GameBoard.TrackIds(index) <> -1 AndAlso TrackEnabled(index) Then
+            If GameBoard.VideoSlots(index) <> -1 AndAlso TrackEnabled(index) Then
                 ready = ready And IsRepeating(index)
             End If
         Next
@@ -377,7 +377,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub PauseMedia(ByVal index As Integer)
         Players(index).Ctlcontrols.pause()
-        PausedFlags(index) = True
+        PlayerPaused(index) = True
         Viewers(index).StopAnimation()
         Viewers(index).SetActive(True)
     End Sub
@@ -473,11 +473,11 @@ Partial Friend Class AudioPlayerForm
     Friend Sub ShowPage(ByVal fileName As String, ByVal page As Integer)
         Dim result As Integer
         Dim found As Boolean
-        FormHelpers.TryExtract(fileName, found, TempFiles.CurrentPath)
+        CanvasHelpers.ReadFileContents(fileName, 1, found, TempFiles.CurrentPath)
         If found Then
-            SampleLoader.Open(TempFiles.CurrentPath, 1, LookupTables.ChecksumSeed)
+            AudioLoader.Load(TempFiles.CurrentPath, 1, LookupTables.ChecksumSeed)
             If LookupTables.ChecksumSeed <> Integer.MinValue Then
-                SamplePlayer.Play(LookupTables.ChecksumSeed, page, -1, result)
+                AudioPlayer.Play(LookupTables.ChecksumSeed, page, -1, result)
                 If result = 0 Then
                     Return
                 End If

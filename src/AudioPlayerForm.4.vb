@@ -122,7 +122,7 @@ Partial Friend Class AudioPlayerForm
         Dim page As Integer = CurrentPage
         row = CurrentRow
         HitTest(page, row)
-        LineBuffer.FindEntry(FlipDirection, TargetPage, lineIndex)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, lineIndex)
         Dim title As String = Nothing
         If lineIndex = -1 Then
             title = ""
@@ -185,7 +185,7 @@ Partial Friend Class AudioPlayerForm
             If mode = 4 AndAlso GameBoard.DragIndex = -1 AndAlso GameBoard.EditMode Then
                 CheckDragDistance(x, y)
             End If
-            ClearSplitter(True, True, False, False)
+            CreateSplitter(True, True, False, False)
         ElseIf before <> -1 AndAlso after = -1 Then
             If before = 0 OrElse before > 0 AndAlso Not locked Then
                 CreateSplitter(True, True, False, False)
@@ -222,7 +222,7 @@ Partial Friend Class AudioPlayerForm
                     End If
                 End If
             End If
-            ClearSplitter(True, True, False, False)
+            CreateSplitter(True, True, False, False)
         End If
     End Sub
 
@@ -327,26 +327,26 @@ Partial Friend Class AudioPlayerForm
         Dim nowTicks, flipStart As Long
         Dim elapsed As Long
         Dim alpha As Single
-        If FormRegistry.OverlayForm.Visible Then
+        If RefreshOverlay.Instance.Visible Then
             Return
         End If
         RefreshView.Apply(False, True, True)
-        FormRegistry.OverlayForm.PrepareFade()
+        RefreshOverlay.Instance.PrepareFade()
         HighResTimer.QueryCounter(flipStart)
         Do
             HighResTimer.QueryCounter(nowTicks)
             elapsed = nowTicks - flipStart
             alpha = elapsed / 250
             If alpha > 1 Then alpha = 1
-            FormRegistry.OverlayForm.SetFade(Me, alpha)
+            RefreshOverlay.Instance.SetFade(Me, alpha)
 
             Dim pt As Point
-            pt = FormRegistry.OverlayForm.ContentPanel.AutoScrollPosition
-            If Not FormRegistry.OverlayForm.Visible Then FormRegistry.OverlayForm.Visible = True
-            FormRegistry.OverlayForm.ContentPanel.AutoScrollPosition = New Point(-pt.X, -pt.Y)
-            FormRegistry.OverlayForm.Update()
+            pt = RefreshOverlay.Instance.ContentPanel.AutoScrollPosition
+            If Not RefreshOverlay.Instance.Visible Then RefreshOverlay.Instance.Visible = True
+            RefreshOverlay.Instance.ContentPanel.AutoScrollPosition = New Point(-pt.X, -pt.Y)
+            RefreshOverlay.Instance.Update()
             If playSound = 1 Then
-                SoundModule.Play(FormRegistry.OverlayForm.FlipSound)
+                SoundModule.Play(RefreshOverlay.Instance.FlipSound)
             End If
         Loop Until alpha >= 1
         If finishAfter = 1 Then
@@ -366,7 +366,7 @@ Partial Friend Class AudioPlayerForm
     Friend Sub OnFlipTimerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EntryBox.LostFocus
         FocusedControl = Nothing
         Me.Invalidate()
-        ResetFormLayout.Run()
+        ResetFormLayout.Apply()
     End Sub
 
     Friend Sub SetPageStates(ByVal pageIndex As Integer, ByVal state As Integer)
@@ -396,7 +396,7 @@ Partial Friend Class AudioPlayerForm
         End If
 
         If before = -1 AndAlso after <> -1 Then
-            ClearSplitter(True, True, False, False)
+            CreateSplitter(True, True, False, False)
         ElseIf before <> -1 AndAlso after = -1 Then
             If before = 0 OrElse before <> 0 AndAlso status = 1 Then
                 CreateSplitter(True, True, False, False)
@@ -431,7 +431,7 @@ Partial Friend Class AudioPlayerForm
                     End If
                 End If
             End If
-            ClearSplitter(True, True, False, False)
+            CreateSplitter(True, True, False, False)
         End If
     End Sub
 

@@ -40,8 +40,8 @@ Partial Friend Class AudioPlayerForm
         Dim loadCount As Integer = LoadCounter.Loads
         Dim page As Integer = CurrentPage
         row = CurrentRow
-        HighlightCell(page, row)
-        LineBuffer.FindEntry(FlipDirection, TargetPage, entry)
+        HandleClick(page, row)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, entry)
         ' An entry of -1 means no playlist entry at this cell, so the highlight is cleared and
         ' nothing toggles.
         If entry = -1 Then
@@ -53,8 +53,8 @@ Partial Friend Class AudioPlayerForm
         Else
             GameBoard.EntrySelected(entry) = False
         End If
-        StatusTracker.Mark(11, 3)
-        OverlayHost.Current.Redraw(False, 0, False, False)
+        Effects.Play(11, 3)
+        ListForms.PagedList.UpdateStatus(False, 0, False, False)
         ' Link styles are applied only when the entry becomes selected. Deselecting marks the form
         ' dirty and updates the marker instead.
         If GameBoard.EntrySelected(entry) Then ApplyPageLinkStyles(entry, page, row)
@@ -79,7 +79,7 @@ Partial Friend Class AudioPlayerForm
         Dim cellState As Integer
         Dim cell As Integer
         Dim record As PieceTypes.TrackRecord
-        RecordStore.Copy(record, TrackTable.Records(GameBoard.RecordIndex))
+        RecordStore.Copy(record, ViewGlobals.Tracks(GameBoard.RecordIndex))
         PrepareEdit()
         cell = GameBoard.SelectedCell
         box = PageBoxes(cell)
@@ -92,13 +92,13 @@ Partial Friend Class AudioPlayerForm
             GetCellHit(cell, isOver, hitState)
             If isOver AndAlso record.Mode = 2 Then
                 CellEditor.Begin(cell, hitState)
-                StatusTracker.Mark(13, 1)
+                Effects.Play(13, 1)
             End If
             GameBoard.MouseInside(cell) = True
             If isOver Then GameBoard.CellStates(cell) = 2
             If Not isOver Then GameBoard.CellStates(cell) = 3
-            StatusTracker.Mark(13, 2)
-            StatusTracker.Mark(13, 5)
+            Effects.Play(13, 2)
+            Effects.Play(13, 5)
         End If
         If cellState = 2 Then isOver = True
 
@@ -131,7 +131,7 @@ Partial Friend Class AudioPlayerForm
         menuLeft = boxBounds.Left + boxBounds.Width \ 2
         menuTop = boxBounds.Top - 4 - 16
 
-        If isOver Then ColorReader.ShowAt(4, cell, menuLeft, menuTop)
+        If isOver Then CellMenu.ShowAt(4, cell, menuLeft, menuTop)
         If Not isOver Then CellMenu.ShowAt(0, cell, menuLeft, menuTop)
     End Sub
 
@@ -189,11 +189,11 @@ Partial Friend Class AudioPlayerForm
         scaleValue = ResizeState.Scale
         DisplayConfig.ResizeCount = resizeCount + 1
         ResizeState.Scale = scaleValue + 1.0F
-        workArea = ScreenInfo.WorkArea
+        workArea = ScreenInfo.WorkingArea
         screenWidth = workArea.Width
         Dim borderHeight As Integer
         Dim screenHeight As Integer = workArea.Height
-        If LayoutMode.Current = 3 Then AdjustHeight(screenHeight)
+        If ViewSettings.LayoutMode = 3 Then AdjustHeight(screenHeight)
 
         ' Border size is the outer size minus the client size. For example, a Width of 816 and a
         ' client width of 800 gives 16.
@@ -215,7 +215,7 @@ Partial Friend Class AudioPlayerForm
             clientHeight = screenHeight - borderHeight
             SizeHelper.MakeSize(clientWidth, clientHeight, targetSize)
             LayoutState.ClientSize = targetSize
-            ModelReader.GetOuterSize(borderWidth, borderHeight, targetSize, outerSize)
+            ModelReader.GetFormSize(borderWidth, borderHeight, targetSize, outerSize)
             origin = SoundAssets.Origin
             innerSize = New System.Drawing.Size(outerSize.Width - borderWidth, outerSize.Height - borderHeight)
             CenterHelper.GetOffset(innerSize, targetSize, centerOffset)
@@ -224,7 +224,7 @@ Partial Friend Class AudioPlayerForm
             ' the window 30 left and 20 up.
             offsetX = centerOffset.X - origin.X
             offsetY = centerOffset.Y - origin.Y
-            topLeft = DisplayDefaults.Bounds.Location
+            topLeft = DisplayDefaults.SavedBounds.Location
             topLeft.Offset(-offsetX, -offsetY)
             ' Left and top are clamped before right and bottom, so a window larger than the work
             ' area ends up aligned to the right or bottom edge. For example, a work area spanning
@@ -234,7 +234,7 @@ Partial Friend Class AudioPlayerForm
             If topLeft.X + outerSize.Width > workArea.Right Then topLeft.X = workArea.Right - outerSize.Width
             If topLeft.Y + outerSize.Height > workArea.Bottom Then topLeft.Y = workArea.Bottom - outerSize.Height
             newBounds = New System.Drawing.Rectangle(topLeft, outerSize)
-            If LayoutMode.Current = 3 Then AdjustBounds(newBounds)
+            If ViewSettings.LayoutMode = 3 Then AdjustBounds(newBounds)
             MinSizeHelper.GetMinimum(Me, minimum)
             MinimumSize = minimum
             DesktopBounds = newBounds
@@ -243,7 +243,7 @@ Partial Friend Class AudioPlayerForm
             borderHeight = newBorderHeight
         Loop
         ' The final bounds are stored so the next call starts from this position.
-        DisplayDefaults.Bounds = DesktopBounds
+        DisplayDefaults.SavedBounds = DesktopBounds
     End Sub
 
     Friend Function GetContentHeight() As Integer
@@ -259,10 +259,10 @@ Partial Friend Class AudioPlayerForm
         Dim initCount As Integer = CallCounter.Inits
         If GameBoard.UseRegionName Then LyricsText = IdentityHelper.GetName()
         If Not GameBoard.UseRegionName Then LyricsText = MediaUtilities.BuildIdentifier()
-        Clock.Stamp(SessionStamp)
+        Clock.GetTicks(SessionStamp)
         PlaySound()
         GameBoard.IsReady = True
-        OverlayHost.Current.Display()
+        ListForms.PagedList.Display()
     End Sub
 
     Friend Sub MoveToCell(ByVal keyCode As System.Windows.Forms.Keys)
@@ -369,7 +369,7 @@ Partial Friend Class AudioPlayerForm
             Exit Sub
         End If
         If Unused.Handle <> Integer.MinValue Then
-            StatusQuery.GetCode(Unused.Handle, code)
+            ChannelStatus.GetStatus(Unused.Handle, code)
             ' Only code 526 gives False. Every other code gives True.
             If code = 526 Then result = False
             If code <> 526 Then result = True : Exit Sub
@@ -382,18 +382,18 @@ Partial Friend Class AudioPlayerForm
         Dim pageCount As Integer = PageNumberState.Count
         Dim page As Integer = CurrentPage
         row = CurrentRow
-        HighlightCell(page, row)
-        LineBuffer.FindEntry(FlipDirection, TargetPage, entry)
+        HandleClick(page, row)
+        LineBuffer.FindIndex(FlipDirection, TargetPage, entry)
         ' Nothing is marked when FindEntry returns -1.
         If entry <> -1 Then
             SetDirty(True)
             If LayoutState.MarkPrimary Then
                 GameBoard.PrimaryMarks(entry) = True
-                StatusTracker.Mark(8, 3)
+                Effects.Play(8, 3)
             End If
             If FontSettings.MarkSecondary Then
                 GameBoard.SecondaryMarks(entry) = True
-                StatusTracker.Mark(9, 3)
+                Effects.Play(9, 3)
             End If
             If MarkOptions.MarkThird Then
             End If
@@ -424,7 +424,7 @@ Partial Friend Class AudioPlayerForm
         FrameIndex.Value = frame + 1
         GameBoard.LoadFactor = factor + 1.0F
         TickCounter.Ticks = frame + CInt(factor)
-        Text = CallCounter.TitleSource.Text
+        Text = MainHost.Main.TitleLabel.Text
         BackColor = ThemeColors.Background
         ' KeyPreview lets the form's KeyPress handler see keys before the focused control does.
         KeyPreview = True
@@ -511,16 +511,16 @@ Partial Friend Class AudioPlayerForm
         If Form.ActiveForm IsNot Nothing AndAlso e.Button = Windows.Forms.MouseButtons.None AndAlso Not MouseGate.Suppressed Then
             Dim x As Integer = e.X
             y = e.Y
-            RefreshView.GetAnchors(ViewHost, textPoint, buttonPoint, dropPoint)
+            RefreshView.GetFramePoints(ViewHost, textPoint, buttonPoint, dropPoint)
             Dim textRect As New System.Drawing.Rectangle(textPoint, TeacherPlayerSettings.CurrentRecord.TextSize)
             ' Areas are tested in order and the first match wins. The text and button areas share
             ' the same TextSize. Outside all three, no timer starts.
             If textRect.Contains(x, y) Then
                 AnimatePageFlip(0, 0)
             ElseIf (New System.Drawing.Rectangle(buttonPoint, TeacherPlayerSettings.CurrentRecord.TextSize)).Contains(x, y) Then
-                HoverButton(0, 0)
+                FadeInOverlay(0, 0)
             ElseIf (New System.Drawing.Rectangle(dropPoint, TeacherPlayerSettings.CurrentRecord.DropSize)).Contains(x, y) Then
-                HoverDropDown(0, 0)
+                FadeInOverlay(0, 0)
             Else
                 Exit Sub
             End If

@@ -374,7 +374,7 @@ Partial Friend Class AudioPlayerForm
 	Friend Sub OnShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrimaryButton.MouseEnter, SecondButton.MouseEnter, ActionButton1.MouseEnter, ModeButton2.MouseEnter, ModeButton1.MouseEnter, ActionButton3.MouseEnter, ActionButton2.MouseEnter, ModeButton3.MouseEnter, ActionButton4.MouseEnter, MenuButton1.MouseEnter, MenuButton2.MouseEnter
 		Dim hovered As System.Windows.Forms.Control
 		
-		If Not RegionPainter.IsPainting Then RefreshView.Run(True, True, True)
+		If Not RegionPainter.IsPainting Then RefreshView.Apply(True, True, True)
 		
 		hovered = CType(sender, System.Windows.Forms.Control)
 		
@@ -404,7 +404,7 @@ Partial Friend Class AudioPlayerForm
 			position = limit
 		End If
 		
-		SetPosition(index, position)
+		SyncPosition(index, position)
 	End Sub
 	
 	Friend Sub UpdateButtonsForStage(ByVal stage As Integer)
@@ -444,7 +444,7 @@ Partial Friend Class AudioPlayerForm
 	Friend Sub GetTargetRegion(ByRef result As Integer)
 		Dim region As Integer
 		
-		RegionState.GetRegion(FlipDirection, TargetPage, region)
+		RegionState.HitTest(FlipDirection, TargetPage, region)
 		result = region
 	End Sub
 	
@@ -470,7 +470,7 @@ Partial Friend Class AudioPlayerForm
 	Friend Sub ReadSetting(ByVal layoutId As Integer, ByVal zone As Integer, ByVal x As Integer, ByVal y As Integer, ByRef hit As Integer, ByRef hitId As Integer)
 		Dim bounds As System.Drawing.Rectangle
 		
-		BoardLayout.GetBounds(1, layoutId, bounds)
+		BoardLayout.GetInnerBounds(1, layoutId, bounds)
 		
 		If bounds.Contains(x, y) Then
 			
@@ -523,14 +523,14 @@ Partial Friend Class AudioPlayerForm
 		Dim path As String
 		Dim found As Boolean
 		
-		path = AssetPaths.GetPath(1, LyricsText & ".ogg")
+		path = AppPaths.Combine(1, LyricsText & ".ogg")
 		CanvasHelpers.ReadFileContents(path, 1, found, LineCounters.CurrentFile)
 		
 		If found Then
-			AudioEngine.Load(LineCounters.CurrentFile, 1, Unused.Handle)
+			AudioLoader.Load(LineCounters.CurrentFile, 1, Unused.Handle)
 			
 			If Unused.Handle <> Integer.MinValue Then
-				SoundChannel.Play(Unused.Handle, -1, -1, result)
+				AudioPlayer.Play(Unused.Handle, -1, -1, result)
 				If result = 0 Then Exit Sub
 			Else
 				MediaUtilities.DeleteFileIfExists(LineCounters.CurrentFile)

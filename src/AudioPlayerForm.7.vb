@@ -4,21 +4,21 @@ Partial Class AudioPlayerForm
     Inherits Form
 
     Friend Sub SyncPosition(ByVal Index As Integer, ByVal Rate As Double)
-        Dim Paused As Boolean = HoldPaused(Index)
+        Dim Paused As Boolean = PlayerPaused(Index)
         '-- sync
         If Not Paused Then
-            MyWMP5(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.currentPosition = Rate
         End If
         ' While paused, the position is set around a short play and pause so that the player ends
         ' up paused at Rate.
         If Paused Then
-            MyWMP5(Index).Ctlcontrols.currentPosition = Rate
-            MyWMP5(Index).Ctlcontrols.play()
-            MyWMP5(Index).Ctlcontrols.currentPosition = Rate
-            MyWMP5(Index).Ctlcontrols.pause()
-            MyWMP5(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.play()
+            Players(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.pause()
+            Players(Index).Ctlcontrols.currentPosition = Rate
         End If
-        MoviePlayed(Index).SetDoneSet(True)
+        Viewers(Index).SetDoneSet(True)
     End Sub
 
     Friend Sub OnRefreshTick(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -27,7 +27,7 @@ Partial Class AudioPlayerForm
         If GameBoard.ActiveSlot = GameBoard.SlotCount Then
             Exit Sub
         End If
-        RefreshView()
+        RefreshView.Apply(True, True, True)
     End Sub
 
     Friend Sub DisableControls(ByVal Mode As Integer)
@@ -46,7 +46,7 @@ Partial Class AudioPlayerForm
         ' Mode 1 also restarts the timer. With LastTicks equal to StartTicks, the elapsed time is
         ' zero.
         If Mode = 1 Then
-            TickSource.GetTicks(GameBoard.StartTicks)
+            Clock.GetTicks(GameBoard.StartTicks)
             GameBoard.LastTicks = GameBoard.StartTicks
             GameBoard.TimerRunning = False
         End If
@@ -58,7 +58,7 @@ Partial Class AudioPlayerForm
         Dim X As Int32
         Dim Y As Int32
         If DisplayOptions.ShowControls OrElse ScreenOptions.ForceControls Then
-            If ColorPalette.Flags(36) Then
+            If ColorPalette.Options(36) Then
                 With ButtonPanel
                     ' Outer size minus client size is the border. Adding it back turns the wanted
                     ' client size into the outer size. Example: outer 110, client 100, button 50
@@ -68,7 +68,7 @@ Partial Class AudioPlayerForm
                     SingleButton.Location = New Point(3, 3)
                 End With
             End If
-            If Not ColorPalette.Flags(36) Then
+            If Not ColorPalette.Options(36) Then
                 With ButtonPanel
                     .Width = .Width - .ClientRectangle.Width + PairButtonLeft.Width + PairButtonRight.Width + ButtonGap
                     .Height = .Height - .ClientRectangle.Height + PairButtonLeft.Height + 6
@@ -153,7 +153,7 @@ Partial Class AudioPlayerForm
             X = GameBoard.ItemLeft(N)
             H = GameBoard.ItemTop(N)
             Swi = GameBoard.ItemFlags(N)
-            ColorReader.LocateHotspot(r, X, H, Swi, F, CX, Y)
+            ColorReader.FindVisiblePoint(r, X, H, Swi, F, CX, Y)
             If F Then
                 Exit Do
             End If
@@ -193,16 +193,16 @@ Partial Class AudioPlayerForm
     Friend Sub PlaceAtCurrentCell()
         Dim CX As Int32 = CurrentPage
         Dim YPos As Int32 = CurrentRow
-        PlaceMarker(CX, YPos)
+        HandleClick(CX, YPos)
         Dim GPLI As Integer
         RegionState.CanBeOnFormOnlyCopy(FlipDirection, TargetPage, GPLI)
         ' -1 means there is no cell to mark.
         If GPLI <> -1 Then
-            SetBusy(True)
+            SetDirty(True)
             GameBoard.CellUsed(GPLI) = True
-            Tracker.Notify(7, 3)
+            Effects.Play(7, 3)
             GameBoard.CellUsed(GPLI) = True
-            Tracker.Notify(7, 3)
+            Effects.Play(7, 3)
             MarkerLog.Add(CX, YPos, GPLI)
         End If
     End Sub
@@ -216,7 +216,7 @@ Partial Class AudioPlayerForm
             If GameBoard.ActiveSlot = GameBoard.SlotCount Then
                 Exit Sub
             End If
-            Tracker.Notify(13, 4)
+            Effects.Play(13, 4)
             If IsShuffled Then
                 Idx = GameBoard.SelectedIndex
                 If GameBoard.CurrentJumpPosition = 0 Then
@@ -235,8 +235,8 @@ Partial Class AudioPlayerForm
                 If GameBoard.SlotState(Idx) = 3 Then
                     GameBoard.SlotLocked(Idx) = False
                     GameBoard.SlotState(Idx) = 1
-                    Tracker.Notify(13, 2)
-                    Tracker.Notify(13, 5)
+                    Effects.Play(13, 2)
+                    Effects.Play(13, 5)
                     SlotHistory.Record(2, Idx)
                     CreateSplitter(False, False, True, True)
                 End If
@@ -309,8 +309,8 @@ Partial Class AudioPlayerForm
         ' Searches from the highest index down, so the last matching shape wins. Kind and Id stay
         ' unchanged when nothing matches, so the caller must preset them.
         For i = GameBoard.ShapeCount To 1 Step -1
-            If GameBoard.ShapeLayer(i) = Layer AndAlso GameBoard.ShapeKind(i) = 31 AndAlso GameBoard.ShapeRegions(i).IsVisible(CSng(X), CSng(Y)) Then
-                Kind = GameBoard.ShapeKind(i)
+            If GameBoard.ShapeLayer(i) = Layer AndAlso GameBoard.ShapeKinds(i) = 31 AndAlso GameBoard.ShapeRegions(i).IsVisible(CSng(X), CSng(Y)) Then
+                Kind = GameBoard.ShapeKinds(i)
                 Id = GameBoard.ShapeIds(i)
                 Exit Sub
             End If
@@ -355,22 +355,22 @@ Partial Class AudioPlayerForm
     Friend Sub ResetVideos()
         Dim i As Integer
         For i = 1 To 4
-            If GameBoard.VideoSlots(i) <> -1 AndAlso IsVideoActive(i) Then
-                MoviePlayed(i).SetDoneSet(True)
+            If GameBoard.VideoSlots(i) <> -1 AndAlso TrackEnabled(i) Then
+                Viewers(i).SetDoneSet(True)
             End If
         Next i
         ' Every active video is marked done before any is hidden, and all are hidden before any
         ' restarts.
         For i = 1 To 4
-            If GameBoard.VideoSlots(i) <> -1 AndAlso IsVideoActive(i) Then
+            If GameBoard.VideoSlots(i) <> -1 AndAlso TrackEnabled(i) Then
                 ShowVideo(i, False)
             End If
         Next i
         ' One start tick is taken before the restarts so all of them share the same base.
-        TickSource.GetTicks(StartTicks2)
+        Clock.GetTicks(StartTicks2)
         For i = 1 To 4
-            If GameBoard.VideoSlots(i) <> -1 AndAlso IsVideoActive(i) Then
-                MoviePlayed(i).Restart()
+            If GameBoard.VideoSlots(i) <> -1 AndAlso TrackEnabled(i) Then
+                Viewers(i).Restart()
             End If
         Next i
     End Sub

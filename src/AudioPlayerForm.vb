@@ -63,13 +63,13 @@ Partial Friend Class AudioPlayerForm
         ' With an active item and nothing pending, the press only tracks the pointer and no page
         ' is looked up or opened.
         If GameBoard.ActiveItem <> -1 AndAlso GameBoard.PendingItem = -1 Then
-            TrackPointer(x, y)
+            HandleClick(x, y)
             Exit Sub
         End If
 
-        ' The index is read before and after TrackPointer so the pointer move can be compared.
+        ' The index is read before and after HandleClick so the pointer move can be compared.
         LineBuffer.FindIndex(FlipDirection, TargetPage, firstIndex)
-        TrackPointer(x, y)
+        HandleClick(x, y)
         LineBuffer.FindIndex(FlipDirection, TargetPage, secondIndex)
 
         ' A page opens only when one was found before the move and the pointer then left it or
@@ -105,8 +105,8 @@ Partial Friend Class AudioPlayerForm
         LineCounters.Total = total + 1
 
         GameBoard.CurrentPage = page
-        SoundEffects.Play(13, 3)
-        ChangeView(1)
+        Effects.Play(13, 3)
+        SetView(1)
 
     End Sub
     Friend Sub ProcessMouseUp(ByVal button As System.Windows.Forms.MouseButtons, ByVal x As Integer, ByVal y As Integer)
@@ -118,7 +118,7 @@ Partial Friend Class AudioPlayerForm
         LoadCounter.Count = loadCount + 1
 
         LineBuffer.FindIndex(FlipDirection, TargetPage, firstIndex)
-        TrackPointer(x, y)
+        HandleClick(x, y)
         LineBuffer.FindIndex(FlipDirection, TargetPage, secondIndex)
 
         If firstIndex = -1 AndAlso secondIndex = -1 Then
@@ -131,7 +131,7 @@ Partial Friend Class AudioPlayerForm
                 ApplyPageLinkStyles(secondIndex, x, y)
                 If LinkOptions.MarkVisited Then
                     GameBoard.Visited(secondIndex) = True
-                    SoundEffects.Play(8, 3)
+                    Effects.Play(8, 3)
                     Exit Sub
                 End If
             End If
@@ -141,10 +141,10 @@ Partial Friend Class AudioPlayerForm
         ElseIf firstIndex = secondIndex Then
             ' Position is checked again after MoveTo, so styles also apply when the move leaves it
             ' at -10000.
-            If SessionState.Current.Position <> -10000 Then
-                SessionState.Current.MoveTo(1, x, y)
+            If DragTracker.Current.StartX <> -10000 Then
+                DragTracker.Current.Update(1, x, y)
             End If
-            If SessionState.Current.Position = -10000 Then
+            If DragTracker.Current.StartX = -10000 Then
                 ApplyPageLinkStyles(secondIndex, x, y)
             End If
             Exit Sub

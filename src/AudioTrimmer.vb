@@ -20,7 +20,7 @@ Module AudioTrimmer
             ' the trim step is skipped.
             FileLookup.FindTrackFile(trackIndex, 2, found, EncodingOptions.WaveFilePath)
             If Not found Then
-                EncodingOptions.WaveFilePath = PathBuilder.BuildPath(1, FileNaming.NewBaseName() & ".wav")
+                EncodingOptions.WaveFilePath = AppPaths.Combine(1, FileNaming.NewBaseName() & ".wav")
                 PageCounters.IsNewFile = True
             End If
             ' Mode 1 keeps the end inside this track: one sample before the next track's start, or
@@ -131,13 +131,13 @@ Module AudioTrimmer
             If GameBoard.ViewMode = 2 Then
                 ItemSelector.SelectItem(selectedIndex, True)
             End If
-            OpenForms.MainWindow.RefreshList(False, 0, False, True)
+            MainHost.Main.RefreshList(False, 0, False, True)
             LabelStyler.ApplyBorderStyle(2)
         End If
         If GameBoard.IsGrouped Then
             SelectionHelper.ClearHighlights()
             ItemSelector.SelectItem(selectedIndex, True)
-            OpenForms.MainWindow.RefreshList(False, 0, False, True)
+            MainHost.Main.RefreshList(False, 0, False, True)
             GridQuery.GetSelectedCount(selectedCount)
             ' In grouped view the border is applied only when at most one item is selected and not
             ' all items are.
@@ -149,7 +149,7 @@ Module AudioTrimmer
             GridQuery.GetSelectedCount(selectedCount)
             If selectedCount < GameBoard.TotalItems Then
                 If GameBoard.ViewMode = 1 Then
-                    OpenForms.MainWindow.ItemList.Select()
+                    MainHost.Main.ItemList.Select()
                 End If
                 If GameBoard.ViewMode = 2 Then
                     DetailForms.DetailWindow.EntryList.Select()
@@ -198,8 +198,8 @@ Module AudioTrimmer
             If position < LookupTables.RecordCount Then
                 position = LookupTables.RecordCount
             End If
-            If position > RecordLimits.MaxRecord Then
-                position = RecordLimits.MaxRecord
+            If position > PageRange.LastPage Then
+                position = PageRange.LastPage
             End If
             If RegionPainter.UseAlternateView Then
                 PlaybackControl.ScrollTo(position, True)

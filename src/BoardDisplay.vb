@@ -8,7 +8,7 @@ Module BoardDisplay
 
         styleIndex = GameBoard.SelectedStyleIndex
         ' The id stored on the next line must stay the same as the text id fetched here.
-        TextResources.GetText(47, messageText)
+        TextLoader.Load(47, messageText)
         StorageTable.MessageId = 47
         SoundAssets.MessageText = messageText
         ViewState.Mode = 6
@@ -115,7 +115,7 @@ Module BoardDisplay
             buttonFont = New Font(.FontName, GameBoard.ButtonFontSize, style)
         End With
 
-        With FormHost.BoardForm.ConfirmButton
+        With AppForms.BoardForm.ConfirmButton
             .Bounds = GameBoard.ConfirmBounds
             .BackColor = StyleTable.Entries(index).ButtonBackColor
             .ForeColor = StyleTable.Entries(index).ButtonForeColor
@@ -125,7 +125,7 @@ Module BoardDisplay
             .Visible = True
         End With
 
-        With FormHost.BoardForm.BackButton
+        With AppForms.BoardForm.BackButton
             .Bounds = GameBoard.BackBounds
             .BackColor = StyleTable.Entries(index).ButtonBackColor
             .ForeColor = StyleTable.Entries(index).ButtonForeColor
@@ -173,7 +173,7 @@ Module BoardDisplay
         ' Not binds tighter than And, and And binds tighter than Or, so this means Pinned Or form
         ' visible. Both operands are always evaluated, so OverlayForm is read even when the
         ' overlay is pinned.
-        result = Not OverlayState.Pinned And DisplayConfig.OverlayForm.Visible Or OverlayState.Pinned
+        result = Not OverlayState.Pinned And RefreshOverlay.Instance.Visible Or OverlayState.Pinned
 
         IsOverlayVisible = result
     End Function
@@ -221,7 +221,7 @@ Module BoardDisplay
                 Next
             End If
 
-            If CursorMode.Enabled Then
+            If CursorMode.IsActive Then
                 ' This pass highlights the tracker's current cell, not the selected argument.
                 CursorHost.Tracker.GetCurrent(current)
                 For index = 1 To cellCount
@@ -478,7 +478,7 @@ Module BoardDisplay
         Dim playResult As Integer
 
         If SoundOptions.Enabled Then
-            Dim soundPath As String = PathHelper.Combine(1, LayerRenderer.GetSoundName() & ".wav")
+            Dim soundPath As String = AppPaths.Combine(1, LayerRenderer.GetSoundName() & ".wav")
             If File.Exists(soundPath) Then
                 AudioLoader.Load(soundPath, 1, RenderLimits.RetryCount)
                 ' An Integer.MinValue left in RetryCount after Load skips Play without a report.

@@ -304,16 +304,16 @@ Module BoardMaintenance
     Friend Sub RestoreBoardView(ByVal selectBoard As Boolean, ByVal applyBorder As Boolean)
         Dim selectedIndex As Integer
         AppForms.BoardForm.SetUpdating(True)
-        MenuForms.MainMenu.ToggleRedraw()
+        MainHost.Main.ToggleRedraw()
         ' Commands are switched off while the board is rebuilt, then switched back on once the
         ' rebuild has been reported.
-        MenuForms.MainMenu.UpdateCommands(False, 0, False, False)
+        MainHost.Main.UpdateCommands(False, 0, False, False)
         ' The selected index is read before the rebuild and used after it. The clip regions are
         ' therefore combined for the index that was selected when the call began.
         AppHelpers.GetSelectedIndex(selectedIndex)
         BoardRebuilder.Rebuild(False, False, False, True)
         StatusReporter.Report(11, 4)
-        MenuForms.MainMenu.UpdateCommands(False, 0, True, True)
+        MainHost.Main.UpdateCommands(False, 0, True, True)
         ShadingHelpers.CombineClipRegions(1, selectedIndex, 4)
         If selectBoard Then
             AppForms.BoardForm.BoardPanel.Select()
@@ -396,7 +396,7 @@ Module BoardMaintenance
         ' still reset but nothing is loaded, so the board is left empty.
         skipLoad = CryptoSettings2.IsLocked Or RunFlags.IsSilent
         SelectionPainter.ClearSelection()
-        ModelReader.ResetModel()
+        ModelReader.ResetBoard()
         If Not skipLoad Then
             BoardLoader.LoadBoard()
             StatusReporter.Report(8, 1)
@@ -532,7 +532,7 @@ Module BoardMaintenance
         Dim fillColor As Color = SessionAudioSettings.SoundEntries(entryIndex).FillColor
         ' The override colour is never used while printing. Printed output always shows the
         ' entry's own fill colour.
-        If Not RegionPainter.IsPrinting AndAlso ViewOptions.HighlightEnabled AndAlso SelectionInfo.HasSelection Then
+        If Not RegionPainter.IsPrinting AndAlso ViewOptions.HighlightEnabled AndAlso SelectionState.HasSelection Then
             ColorOverrides.GetColor(23, entryIndex, fillColor)
         End If
         CanvasHelpers.FillRegionWithColor(fillColor, fillRegion)

@@ -17,13 +17,13 @@ Friend Module BoardRoutines
         Dim layer As Integer = GameBoard.SlotLayers(slot)
         labelMode = LayerTable.Layers(layer).LabelMode
         layerKind = LayerTable.Layers(layer).Kind
-        StorageTable.GetBounds(5, layer, backgroundRect)
-        BoardLayout.GetBounds(5, layer, slotRect)
-        RegionState.Adjust(1, slotRect)
+        MediaPlayerHelpers.GetItemBounds(5, layer, backgroundRect)
+        BoardLayout.GetInnerBounds(5, layer, slotRect)
+        RegionState.AdjustRectangle(1, slotRect)
         ' The background is painted only around the slot, so it never overdraws the slot's
         ' contents.
         GameBoard.Canvas.SetClip(slotRect, CombineMode.Exclude)
-        RegionState.Adjust(2, slotRect)
+        RegionState.AdjustRectangle(2, slotRect)
         If Not GameBoard.Canvas.IsVisibleClipEmpty Then
             LayerRenderer.DrawBackground(backgroundRect)
         End If
@@ -73,7 +73,7 @@ Friend Module BoardRoutines
                                 caption = SpecialLabels.CountText
                             End If
                         End If
-                        caption = TextFormatter.Format(caption, activeCount.ToString(), False)
+                        caption = TextFormatter.FormatMessage(caption, activeCount.ToString(), False)
                     End If
                 End If
             End If
@@ -153,11 +153,11 @@ Friend Module BoardRoutines
         ' Odd kinds also place their own layer, at the given point.
         If kind = 5 Or kind = 7 Or kind = 9 Or kind = 11 Then SlotPlacer.Place(slotIndex, kind, 2, x, y)
 
-        If kind = 6 Then FormHost.Board.SetMode(2)
+        If kind = 6 Then AppForms.BoardForm.SetMode(2)
 
         ' Suspension is lifted before the full-surface repaint, so the repaint is not held back.
         RedrawState.Suspended = False
-        Dim boardRegion As New Region(FormHost.Board.Surface.ClientRectangle)
+        Dim boardRegion As New Region(AppForms.BoardForm.BoardPanel.ClientRectangle)
         BoardPainter.Repaint(boardRegion)
         boardRegion.Dispose()
         boardRegion = Nothing

@@ -218,11 +218,11 @@ Failed:
 CloseFiles:
 
         On Error Resume Next
-        MediaTools.CloseStreams(stream, reader)
+        MediaTools.CloseReader(stream, reader)
 
         GoTo Failed
 ErrorHandler:
-        LineBuffer.ReportError()
+        LineBuffer.Report()
         ' Resume clears the error, so the close below runs under On Error Resume Next before
         ' Failed sets the outputs.
         Resume CloseFiles

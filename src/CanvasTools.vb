@@ -234,7 +234,7 @@ Module CanvasTools
             ' Any nonzero MCI code is shown with caption 3.
             If result <> 0 Then
                 If result <> 0 Then
-                    MciErrors.ShowError(deviceId, Captions.Texts(3), result)
+                    MciErrors.Report(deviceId, Captions.Texts(3), result)
                 End If
             End If
 AnimFrameVarWrong:

@@ -19,7 +19,7 @@ Module ClipRegionHelpers
         area.MakeEmpty()
         LineBuffer.PrepareRegion(area)
         AreaRegions.AddArea(column, row, area)
-        RepaintHelpers.InvalidateRegion(area)
+        RegionUtilities.InvalidateRegion(area)
         area.Dispose()
         area = Nothing
     End Sub
@@ -77,7 +77,7 @@ Module ClipRegionHelpers
         ItemGeometry.GetBounds(4, itemId, itemBounds)
 
         Dim clipBounds As Rectangle
-        BoardLayout.GetItemRectangle(4, itemId, clipBounds)
+        BoardLayout.GetInnerBounds(4, itemId, clipBounds)
         RegionState.AdjustRectangle(1, clipBounds)
 
         ' The rectangle is excluded after adjustment 1, while the item is drawn inside it after

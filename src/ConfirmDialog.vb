@@ -69,7 +69,7 @@ Friend Class ConfirmDialog
         RangeStart.BackgroundColor
 
         area = _
-        TitleColumns.MainForm.RectangleToScreen(TitleColumns.MainForm.ContentArea.Bounds)
+        MainHost.Main.RectangleToScreen(MainHost.Main.ContentArea.Bounds)
 
 
         x = area.Left + (area.Width - Width) \ 2
@@ -88,9 +88,9 @@ Friend Class ConfirmDialog
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         _isBusy = True
 
-        ActiveDialog.Current = Me
-        WindowEffects.ApplyStyle(5)
-        ActiveDialog.Current = Nothing
+        ActiveForms.Current = Me
+        LanguageHolder.Language.ApplyLanguage(5)
+        ActiveForms.Current = Nothing
 
         ApplyLayout()
 

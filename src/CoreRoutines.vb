@@ -53,7 +53,7 @@ Module CoreRoutines
 
         If mode = 2 Then
             AppHelpers.PrepareRedraw()
-            area = New Region(TitleColumns.MainWindow.DrawingPanel.ClientRectangle)
+            area = New Region(MainHost.Main.picVideo.ClientRectangle)
             RegionLayout.FillClipRegion(area)
             BoardPainter.Draw()
             RegionUtilities.InvalidateRegion(area)
@@ -353,7 +353,7 @@ Module CoreRoutines
 
         If sizeState = FormWindowState.Normal Then
             If RegionPainter.IsScaled Then
-                TitleColumns.MainWindow.ApplyScaledLayout()
+                MainHost.Main.ApplyScaledLayout()
             End If
             If Not RegionPainter.IsScaled Then
                 SheetViews.ActiveView.RestoreLayout()
@@ -364,8 +364,8 @@ Module CoreRoutines
         If GameBoard.ShowControls Then WindowLayoutHelpers.LayoutPanels(3)
         If LoadCounter.ShowDisplay Then WindowLayoutHelpers.LayoutPanels(2)
 
-        If AppState.RibbonWindow IsNot Nothing Then
-            AppState.RibbonWindow.ArrangeControls()
+        If FormRegistry.PlayerForm IsNot Nothing Then
+            FormRegistry.PlayerForm.ArrangeControls()
         End If
         If ControlPanels.Window IsNot Nothing Then
             ControlPanels.Window.Reposition()
@@ -415,8 +415,8 @@ Module CoreRoutines
         FrameIndex.Value += 1
 
         RegionState.ResizeArray(SheetData.Sheets, newSize)
-        ArrayHelpers.ResizeStrings(LookupTables.EntryNames, newSize)
-        ArrayHelpers.ResizeStrings(SheetNames.Titles, newSize)
+        RegionState.ResizeArray(LookupTables.EntryNames, newSize)
+        RegionState.ResizeArray(SheetNames.Titles, newSize)
         ReDim Preserve CallCounter.SheetEntries(newSize)
 
     End Sub
@@ -437,7 +437,7 @@ Module CoreRoutines
 
     Friend Sub WriteHeaderSection(ByRef output As MemoryStream)
 
-        PackageWriter.WriteRecord(PackageState.Source, 0, 1, 1, -1, 10, PageState.SectionOffsets(1), 0, GameBoard.SectionSizes(1), SectionKeys.Lengths(1), 0, SectionFlags.Values(1), output)
+        ArchiveReader.ReadEntry(PackageState.Source, 0, 1, 1, -1, 10, PageState.SectionOffsets(1), 0, GameBoard.SectionSizes(1), SectionKeys.Lengths(1), 0, SectionFlags.Values(1), output)
     End Sub
 
     Friend Sub ApplyTransparency(ByVal column As Integer, ByVal row As Integer, ByRef pixelColor As Color)
@@ -468,7 +468,7 @@ Module CoreRoutines
     Friend Sub ExtractPackage(ByVal source As FileStream, ByVal copyFirst As Integer, ByVal copySecond As Integer, ByVal copyThird As Integer, _
                               ByVal firstId As Integer, ByVal secondId As Integer, ByVal position As Long, _
                               ByVal firstLength As Integer, ByVal secondLength As Integer, ByVal thirdLength As Integer, _
-                              ByVal firstExtra As Short, ByVal secondExtra As Short, ByRef destination As FileStream)
+                              ByVal firstExtra As Short, ByVal secondExtra As Short, ByRef destination As Stream)
         Dim data() As Byte
         Dim total As Integer
         Dim signature() As Byte

@@ -160,9 +160,9 @@ Module GameBoard
     Friend Const ListHeight As Integer = 96
     Friend Const ThumbWidth As Integer = 40
     Friend Const InfoWidth As Integer = 140
-    Friend Const ColumnCount As Integer = 6
-    Friend Const RowCount As Integer = 6
-    Friend Const PageCount As Integer = 2
+    Friend ColumnCount As Integer
+    Friend RowCount As Integer
+    Friend PageCount As Integer
     Friend PrimaryPen As PenSettings.PenStyle
     Friend SecondaryPen As PenSettings.PenStyle
     Friend HighlightPen As PenSettings.PenStyle

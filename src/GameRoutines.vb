@@ -16,8 +16,8 @@ Module GameRoutines
             If Not PlaybackOptions.KeepTracking Then ProgressDisplay.Tracker.SetHold(True)
         End If
         Dim currentTicks As Long
-        NativeTimer.GetTicks(currentTicks)
-        delta = CInt(currentTicks - TimerState.LastTicks)
+        Clock.GetTicks(currentTicks)
+        delta = CInt(currentTicks - GameBoard.LastTicks)
         elapsed = elapsed + delta
         SessionDefaults.AutoAdvance = False
     End Sub
@@ -37,26 +37,26 @@ Module GameRoutines
         For slot = 1 To GameBoard.SlotCount
             If GameBoard.SlotBitmapIndex(slot) = -2 Then
                 entry = GameBoard.SlotEntry(slot)
-                If CellTable.Entries(entry).ImageName.Length = 0 Then
+                If CellTable.Cells(entry).PicturePath.Length = 0 Then
                     GameBoard.SlotBitmapIndex(slot) = -1
                 Else
                     For bitmapIndex = 1 To 12
-                        If GameBoard.SlotBitmaps(bitmapIndex) IsNot Nothing AndAlso CellTable.Entries(entry).ImageName = GameBoard.BitmapNames(bitmapIndex) Then
-                            If mode = 1 AndAlso GameBoard.BitmapFlags(bitmapIndex) = 0 Then
-                                imageWidth = GameBoard.SlotBitmaps(bitmapIndex).Width
-                                imageHeight = GameBoard.SlotBitmaps(bitmapIndex).Height
-                                If imageWidth = CellTable.Entries(entry).Width AndAlso imageHeight = CellTable.Entries(entry).Height Then Exit For
+                        If GameBoard.Pictures(bitmapIndex) IsNot Nothing AndAlso CellTable.Cells(entry).PicturePath = GameBoard.PicturePaths(bitmapIndex) Then
+                            If mode = 1 AndAlso GameBoard.PictureStatus(bitmapIndex) = 0 Then
+                                imageWidth = GameBoard.Pictures(bitmapIndex).Width
+                                imageHeight = GameBoard.Pictures(bitmapIndex).Height
+                                If imageWidth = CellTable.Cells(entry).PictureWidth AndAlso imageHeight = CellTable.Cells(entry).PictureHeight Then Exit For
                             End If
-                            If mode = 2 AndAlso GameBoard.BitmapFlags(bitmapIndex) = 0 Then Exit For
+                            If mode = 2 AndAlso GameBoard.PictureStatus(bitmapIndex) = 0 Then Exit For
                         End If
                     Next
                     If bitmapIndex <= 12 Then
                         GameBoard.SlotBitmapIndex(slot) = bitmapIndex
                     Else
                         For bitmapIndex = 1 To 12
-                            If GameBoard.BitmapNames(bitmapIndex).Length = 0 Then Exit For
+                            If GameBoard.PicturePaths(bitmapIndex).Length = 0 Then Exit For
                         Next
-                        BitmapLoader.LoadBitmap(entry, bitmapIndex, mode)
+                        PlayerRoutines.LoadCellPicture(entry, bitmapIndex, mode)
                         GameBoard.SlotBitmapIndex(slot) = bitmapIndex
                     End If
                 End If
@@ -91,9 +91,9 @@ Module GameRoutines
         For index = 1 To 11
             ScoreTable.LineTotals(index) = 0
         Next
-        ScoreState.Score = 0
+        GameBoard.Score = 0
         PlayerState.Lines = 0
-        LevelState.Level = 0
+        GameBoard.Level = 0
     End Sub
 
     Friend Sub DrawBevelBorder(ByVal target As Graphics, ByVal highlightColor As Color, ByVal shadowColor As Color, ByVal bounds As Rectangle)
@@ -141,7 +141,7 @@ Module GameRoutines
         End If
         BitmapLoader.PrepareTiles(TileSet.Count)
         Dim mouseOver As Boolean, index As Integer
-        Dim record As TileTypes.TileRecord
+        Dim record As TileTypes.ControlTile
         For index = 1 To TileSet.Count
             record.Visible = CBool(reader.ReadByte)
             record.ForeColor = reader.ReadInt32

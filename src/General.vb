@@ -89,7 +89,7 @@ Module General
 			If VideoSettings.ClipStarts(clipIndex) > 0 Then
 				' The end position is start + length + fade. For example, 2000 + 5000 + 500 gives
 				' 7500.
-				MediaPlayback.PlaySegment(PlayerHost.Player, AudioOutput.Device, True, True, CType(0, Long), 0, ClipFiles.FileNames(clipIndex), VideoSettings.ClipStarts(clipIndex) + ClipTiming.ClipLengths(clipIndex) + FadeSettings.FadeLengths(clipIndex), 0, VideoSettings.ClipStarts(clipIndex), ClipTiming.ClipLengths(clipIndex), FadeSettings.FadeLengths(clipIndex), ClipFlags.Volumes(clipIndex), played, message)
+				MediaPlayback.PlaySegment(FormRegistry.PlayerForm, AudioOutput.Device, True, True, CType(0, Long), 0, ClipFiles.FileNames(clipIndex), VideoSettings.ClipStarts(clipIndex) + ClipTiming.ClipLengths(clipIndex) + FadeSettings.FadeLengths(clipIndex), 0, VideoSettings.ClipStarts(clipIndex), ClipTiming.ClipLengths(clipIndex), FadeSettings.FadeLengths(clipIndex), ClipFlags.Volumes(clipIndex), played, message)
 				played = played
 				message = message
 				Exit Sub
@@ -172,10 +172,10 @@ Module General
 			Clock.GetTicks(slideStart)
 		End If
 		If SoundState.Active AndAlso AutoSound.Enabled AndAlso GameBoard.SoundMode = 1 Then
-			MainScreen.Form.StartSound(1)
+			FormRegistry.PlayerForm.StartSound(1)
 		End If
 		If GameBoard.StepMode Then
-			MainScreen.Form.ShowStepButtons(1)
+			FormRegistry.PlayerForm.ShowStepButtons(1)
 		End If
 		If GameBoard.StepMode AndAlso SoundState.Active Then
 			If PlayerPrefs.RepeatSound OrElse SoundControl.Restart OrElse Not SoundLoop.Enabled Then
@@ -195,7 +195,7 @@ Module General
 
 		If CryptoSettings2.RedrawPending Then
 			CryptoSettings2.RedrawPending = False
-			pageRegion = New System.Drawing.Region(MainScreen.Form.Canvas.ClientRectangle)
+			pageRegion = New System.Drawing.Region(FormRegistry.PlayerForm.BoardCanvas.ClientRectangle)
 			ScreenPainter.PaintRegion(pageRegion)
 			pageRegion.Dispose()
 			pageRegion = Nothing
@@ -208,7 +208,7 @@ Module General
 					ClickSound.Play(1, 0, 1)
 				End If
 				If videoKind = 3 Then
-					VideoControl.ShowPicture(MainScreen.Form.Pictures(GameBoard.PictureIndex))
+					VideoControl.ShowPicture(FormRegistry.PlayerForm.Pictures(GameBoard.PictureIndex))
 				End If
 				GameBoard.VideoPhase = 3
 				If GameBoard.StepMode Then
@@ -245,13 +245,13 @@ Module General
 			If PauseState.Paused Then Continue Do
 			If SessionDefaults.AutoAdvance Then ImageHelpers.WaitNextFrame(GameBoard.LastTick)
 			If SoundState.Active AndAlso GameBoard.SoundSync Then
-				MainScreen.Form.GetSoundPosition(soundPosition)
+				FormRegistry.PlayerForm.GetSoundPosition(soundPosition)
 				Clock.GetTicks(now)
 				elapsed = now - soundPosition
 				' When SoundTimed is off, the finished check runs on every pass. Otherwise it
 				' waits until the drift reaches SyncTolerance.
 				If Not GameBoard.SoundTimed OrElse elapsed >= MainScreen.SyncTolerance Then
-					MainScreen.Form.IsSoundFinished(soundFinished)
+					FormRegistry.PlayerForm.CheckStatus(soundFinished)
 					If soundFinished OrElse elapsed >= SyncLimits.MaxDrift Then
 						SoundSync.Resync()
 					End If
@@ -265,21 +265,21 @@ Module General
 				videoEnded = status = -1 Or status >= 11
 			End If
 			If VideoState.Active AndAlso GameBoard.VideoPlaying Then
-				MainScreen.Form.GetSoundPosition(soundPosition)
+				FormRegistry.PlayerForm.GetSoundPosition(soundPosition)
 				Clock.GetTicks(now)
 				elapsed = now - soundPosition
 				If Not GameBoard.VideoTimed OrElse elapsed >= MainScreen.SyncTolerance Then
-					MainScreen.Form.IsSoundFinished(soundFinished)
+					FormRegistry.PlayerForm.CheckStatus(soundFinished)
 					If soundFinished OrElse elapsed >= SyncLimits.MaxDrift Then
 						GameBoard.VideoPlaying = False
 						StatusDisplay.SetState(13, 6)
-						MainScreen.Form.StopClip(False, False, True, True)
+						FormRegistry.PlayerForm.CreateSplitter(False, False, True, True)
 						If videoEnded Then
 							ClickSound.Play(1, 0, 1)
 						End If
 						If videoEnded AndAlso Not GameBoard.VideoOpening AndAlso Not GameBoard.VideoClosing Then
 							If GameBoard.VideoKind = 3 Then
-								VideoControl.ShowPicture(MainScreen.Form.Pictures(GameBoard.PictureIndex))
+								VideoControl.ShowPicture(FormRegistry.PlayerForm.Pictures(GameBoard.PictureIndex))
 							End If
 							' Phase 3 is entered once. In step mode LastTick is stamped only on
 							' that first change.
@@ -299,7 +299,7 @@ Module General
 				StatusDisplay.SetState(13, 6)
 				If videoEnded Then
 					If GameBoard.VideoKind = 3 Then
-						VideoControl.ShowPicture(MainScreen.Form.Pictures(GameBoard.PictureIndex))
+						VideoControl.ShowPicture(FormRegistry.PlayerForm.Pictures(GameBoard.PictureIndex))
 					End If
 					If GameBoard.VideoPhase <> 3 Then
 						GameBoard.VideoPhase = 3
@@ -386,7 +386,7 @@ Module General
 					' Slide delays are in seconds, and the ticks compare in thousands. A delay of
 					' 3 waits 3000 ticks.
 					If slideNow - slideStart >= GameBoard.SlideDelays(GameBoard.SlideIndex) * 1000 Then
-						MainScreen.Form.ShowSlide(GameBoard.SlideFiles(GameBoard.SlideIndex), 1)
+						FormRegistry.PlayerForm.ShowPage(GameBoard.SlideFiles(GameBoard.SlideIndex), 1)
 						If LookupTables.ChecksumSeed <> Integer.MinValue Then
 							SlideState.Showing = True
 						End If
@@ -396,7 +396,7 @@ Module General
 					' Any window state other than 526 hides the slide and starts the next slide's
 					' delay from now.
 					If slideWindowState <> 526 Then
-						MainScreen.Form.HideSlide()
+						FormRegistry.PlayerForm.ReleaseSample()
 						SlideState.Showing = False
 						GameBoard.SlideIndex += 1
 						Clock.GetTicks(slideStart)
@@ -532,21 +532,21 @@ Module General
 		' This uses the counts read before the increments above. With PaintCount 4 and ElapsedTime
 		' 2.6, CInt rounds to 3 and the result is 7.
 		DisplayConfig.RefreshCount = paintCount + CInt(elapsedTime)
-		RefreshView.Update(True, False, True)
+		RefreshView.Apply(True, False, True)
 		' Exactly one of the viewer or the main form is checked and redrawn, depending on
 		' UseViewer.
 		If RegionPainter.UseViewer Then
 			RefreshOverlay.Instance.NeedsRedraw(ImageData.Viewer, needsRedraw)
 		End If
 		If Not RegionPainter.UseViewer Then
-			RefreshOverlay.Instance.NeedsRedraw(MainScreen.Form, needsRedraw)
+			RefreshOverlay.Instance.NeedsRedraw(FormRegistry.PlayerForm, needsRedraw)
 		End If
 		If needsRedraw Then
 			If RegionPainter.UseViewer Then
 				ImageData.Viewer.Redraw(1, 1)
 			End If
 			If Not RegionPainter.UseViewer Then
-				MainScreen.Form.Redraw(1, 1)
+				FormRegistry.PlayerForm.Redraw(1, 1)
 			End If
 		End If
 	End Sub
@@ -574,7 +574,7 @@ Module General
 		Dim savedClip As System.Drawing.Region
 		Dim hasFrame As Boolean = ImageData.Images(imageIndex).HasFrame
 		ItemBounds.GetBounds(3, imageIndex, itemRect)
-		BoardLayout.GetItemArea(3, imageIndex, area)
+		BoardLayout.GetInnerBounds(3, imageIndex, area)
 		areaLeft = area.Left
 		areaWidth = area.Width
 		' The bottom 55 pixels of the item area hold the caption. For example, an area 300 high
@@ -584,9 +584,9 @@ Module General
 		If hasFrame Then
 			' Frame rectangle 1 is cut out of the clip so the frame draws only around it. The
 			' variable area is then replaced by frame rectangle 2, the area used from here on.
-			RegionState.GetFrameRect(1, area)
+			RegionState.AdjustRectangle(1, area)
 			GameBoard.Surface.SetClip(area, CombineMode.Exclude)
-			RegionState.GetFrameRect(2, area)
+			RegionState.AdjustRectangle(2, area)
 			If Not GameBoard.Surface.IsVisibleClipEmpty Then
 				PageRenderer.DrawFrame(imageIndex, itemRect, area)
 				If GameBoard.ShowMarks Then
@@ -669,14 +669,14 @@ Module General
 				' Each entry adds one slot to the values and names arrays together, keeping both
 				' at the same index.
 				newIndex = UBound(Totals.Values) + 1
-				RegionState.ResizeValues(Totals.Values, newIndex)
+				RegionState.ResizeArray(Totals.Values, newIndex)
 				ArrayTools.ResizeNames(NoteNames.Items, newIndex)
 				Totals.Values(newIndex) = TimeColumns.CurrentValue
 				NoteNames.Items(newIndex) = CurrentNote.Name
 			End If
 			If ImageFolders.ItemKind = 10 OrElse ImageFolders.ItemKind = 3 Then
 				newIndex = UBound(TimeMarks.Values) + 1
-				RegionState.ResizeValues(TimeMarks.Values, newIndex)
+				RegionState.ResizeArray(TimeMarks.Values, newIndex)
 				ArrayTools.ResizeNames(StateMap.MarkNames, newIndex)
 				TimeMarks.Values(newIndex) = TimeColumns.CurrentValue
 				StateMap.MarkNames(newIndex) = GraphicsState2.CurrentLabel
@@ -698,12 +698,12 @@ Module General
 			If FrameCounter.ItemKind = 5 Then
 				' UBound + 1 grows the times array by exactly one slot per entry.
 				newIndex = UBound(LineCounters.Times) + 1
-				RegionState.ResizeValues(LineCounters.Times, newIndex)
+				RegionState.ResizeArray(LineCounters.Times, newIndex)
 				LineCounters.Times(newIndex) = RegionPainter.CurrentTime
 			End If
 			If FrameCounter.ItemKind = 7 OrElse FrameCounter.ItemKind = 3 Then
 				newIndex = UBound(ShapeTables.Marks) + 1
-				RegionState.ResizeValues(ShapeTables.Marks, newIndex)
+				RegionState.ResizeArray(ShapeTables.Marks, newIndex)
 				ArrayTools.ResizeNames(FrameCounter.NoteIndexes, newIndex)
 				ShapeTables.Marks(newIndex) = LanguageSettings.CursorIndex
 				FrameCounter.NoteIndexes(newIndex) = GraphicsState2.CurrentLabel

@@ -18,7 +18,7 @@ Module HistoryModule
         For i = 1 To 8
             ' Option Compare Text makes this StrComp ignore case, so paths differing only in
             ' letter case count as the same entry.
-            If StrComp(filePath, PathColumns.wvwvvvwwvvvwvvw(i)) = 0 Then
+            If StrComp(filePath, PathColumns.Paths(i)) = 0 Then
                 Ex = True
                 Exit For
             End If
@@ -31,94 +31,94 @@ Module HistoryModule
         Dim IconValue As Integer
         If Ex AndAlso i > 1 Then
             'if its on history move to the top
-            Filename = PathColumns.wvwvvvwwvvvwvvw(i)
-            StarText = TitleColumns.wwvwwwvvwvwvwv(i)
-            StarValue = SizeColumns.wwvwwvwwwvwvv(i)
-            Title = TitleColumns.vvvvwwwwvwwvvvv(i)
-            Lst = ItemValues.vvwvwvwwvwwvvw(i)
-            Added = TimeColumns.vvwvwwwvvvwvwvw(i)
-            IconValue = IconColumns.vwvwwwwvvvwvwvw(i)
-            Dim SizeValue As Integer = SizeColumns.vwwvwvvvwwwvv(i)
-            TablePath = PathTable.vvwvvvwvwwwvwww(i)
-            fullname = NoteColumns.wvwvwvwvvwwwvwv(i)
-            abc = ResourceTables.wvvwvwwvvwvwvwv(i)
-            cnt = OrderColumns.vwvwvvvvwvvwvvv(i)
+            Filename = PathColumns.Paths(i)
+            StarText = TitleColumns.Titles(i)
+            StarValue = SizeColumns.Widths(i)
+            Title = TitleColumns.Subtitles(i)
+            Lst = ItemValues.Values(i)
+            Added = TimeColumns.Durations(i)
+            IconValue = IconColumns.Icons(i)
+            Dim SizeValue As Integer = SizeColumns.Heights(i)
+            TablePath = PathTable.Folders(i)
+            fullname = NoteColumns.Notes(i)
+            abc = ResourceTables.Fonts(i)
+            cnt = OrderColumns.Orders(i)
             ' Array.Copy handles the overlapping source and target correctly. For example, with i
             ' = 5, A = 4 moves slots 1-4 into 2-5 and overwrites the old slot 5.
             Dim A As Integer = i - 1
             'move file stuff one down
-            tmparr = PathColumns.wvwvvvwwvvvwvvw
+            tmparr = PathColumns.Paths
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.wwvwwwvvwvwvwv
+            tmparr = TitleColumns.Titles
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.wwvwwvwwwvwvv
+            tmparr = SizeColumns.Widths
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.vvvvwwwwvwwvvvv
+            tmparr = TitleColumns.Subtitles
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ItemValues.vvwvwvwwvwwvvw
+            tmparr = ItemValues.Values
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TimeColumns.vvwvwwwvvvwvwvw
+            tmparr = TimeColumns.Durations
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = IconColumns.vwvwwwwvvvwvwvw
+            tmparr = IconColumns.Icons
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.vwwvwvvvwwwvv
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-
-            tmparr = PathTable.vvwvvvwvwwwvwww
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = NoteColumns.wvwvwvwvvwwwvwv
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ResourceTables.wvvwvwwvvwvwvwv
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = OrderColumns.vwvwvvvvwvvwvvv
+            tmparr = SizeColumns.Heights
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
 
-            PathColumns.wvwvvvwwvvvwvvw(1) = Filename
-            TitleColumns.wwvwwwvvwvwvwv(1) = StarText
-            SizeColumns.wwvwwvwwwvwvv(1) = StarValue
-            TitleColumns.vvvvwwwwvwwvvvv(1) = Title
-            ItemValues.vvwvwvwwvwwvvw(1) = Lst
-            TimeColumns.vvwvwwwvvvwvwvw(1) = Added
-            IconColumns.vwvwwwwvvvwvwvw(1) = IconValue
-            SizeColumns.vwwvwvvvwwwvv(1) = SizeValue
-            PathTable.vvwvvvwvwwwvwww(1) = TablePath
-            NoteColumns.wvwvwvwvvwwwvwv(1) = fullname
-            ResourceTables.wvvwvwwvvwvwvwv(1) = abc
-            OrderColumns.vwvwvvvvwvvwvvv(1) = cnt
+            tmparr = PathTable.Folders
+            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+            tmparr = NoteColumns.Notes
+            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+            tmparr = ResourceTables.Fonts
+            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+            tmparr = OrderColumns.Orders
+            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+
+            PathColumns.Paths(1) = Filename
+            TitleColumns.Titles(1) = StarText
+            SizeColumns.Widths(1) = StarValue
+            TitleColumns.Subtitles(1) = Title
+            ItemValues.Values(1) = Lst
+            TimeColumns.Durations(1) = Added
+            IconColumns.Icons(1) = IconValue
+            SizeColumns.Heights(1) = SizeValue
+            PathTable.Folders(1) = TablePath
+            NoteColumns.Notes(1) = fullname
+            ResourceTables.Fonts(1) = abc
+            OrderColumns.Orders(1) = cnt
         End If
 
         If Ex = False Then
             'If its not in the history move everything down removing last item
             Dim A As Integer = 7
-            tmparr = PathColumns.wvwvvvwwvvvwvvw
+            tmparr = PathColumns.Paths
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.wwvwwwvvwvwvwv
+            tmparr = TitleColumns.Titles
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.wwvwwvwwwvwvv
+            tmparr = SizeColumns.Widths
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.vvvvwwwwvwwvvvv
+            tmparr = TitleColumns.Subtitles
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ItemValues.vvwvwvwwvwwvvw
+            tmparr = ItemValues.Values
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TimeColumns.vvwvwwwvvvwvwvw
+            tmparr = TimeColumns.Durations
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = IconColumns.vwvwwwwvvvwvwvw
+            tmparr = IconColumns.Icons
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.vwwvwvvvwwwvv
+            tmparr = SizeColumns.Heights
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
 
-            tmparr = PathTable.vvwvvvwvwwwvwww
+            tmparr = PathTable.Folders
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = NoteColumns.wvwvwvwvvwwwvwv
+            tmparr = NoteColumns.Notes
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ResourceTables.wvvwvwwvvwvwvwv
+            tmparr = ResourceTables.Fonts
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = OrderColumns.vwvwvvvvwvvwvvv
+            tmparr = OrderColumns.Orders
             System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            LayerDrawer.wwvwvwvvvvwwvv(1, 1, True)
+            LayerDrawer.DrawLayers(1, 1, True)
             ' Only the path column of slot 1 is written here. The other columns keep the values
             ' that were copied down to slot 2.
-            PathColumns.wvwvvvwwvvvwvvw(1) = filePath
+            PathColumns.Paths(1) = filePath
         End If
     End Sub
 End Module

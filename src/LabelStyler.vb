@@ -13,7 +13,7 @@ Module LabelStyler
 		PageIndexState.Value = count + 1
 		RefreshOverlay.Ticks = ticks + 1
 		FrameCounter.Total = count + CInt(ticks)
-		Dim listForm As PagedListForm = OpenForms.ListForm
+		Dim listForm As PagedListForm = ListForms.PagedList
 		If style = 1 Then
 			label = listForm.FooterLabel
 		End If
@@ -26,7 +26,7 @@ Module LabelStyler
 		StyleHelpers.ApplyStyle(label)
 		listForm.ActiveLabel = label
 		listForm.BorderMode = 2
-		OpenForms.ListForm.RefreshLayout()
+		ListForms.PagedList.RefreshLayout()
 		listForm = Nothing
 	End Sub
 

@@ -63,9 +63,9 @@ Friend Class LanguageForm
 
     Friend Sub LocalizePrintPreview(ByVal section As Integer)
         LoadSection(section)
-        With PreviewState.PreviewForm
+        With DialogHost.Preview
             NextString(.Text)
-            NextString(.HeadingLabel.Text)
+            NextString(.CaptionLabel.Text)
             NextString(.TitleLabel.Text)
             NextString(.ValueLabel.Text)
             NextString(.DescriptionLabel.Text)
@@ -98,7 +98,7 @@ Friend Class LanguageForm
             NextString(._fileExtension)
             NextString(._dataKey)
         End With
-        With PreviewState.PreviewForm
+        With DialogHost.Preview
             .ConfirmButton.Text = CloseTexts.CloseText
         End With
     End Sub
@@ -141,7 +141,7 @@ Friend Class LanguageForm
 
     Friend Sub LocalizeAudioPlayer(ByVal section As Integer)
         LoadSection(section)
-        With ActiveForms.PlayerForm
+        With FormRegistry.PlayerForm
             NextString(.Text1)
             NextString(.Text2)
         End With
@@ -149,7 +149,7 @@ Friend Class LanguageForm
 
     Friend Sub LocalizeSettingsForm(ByVal section As Integer)
         LoadSection(section)
-        With FormHolder.SettingsWindow
+        With FormHolder.SettingsDialog
             NextString(.Text)
             NextString(.Text1)
             FillStringList(8, .Options)
@@ -161,7 +161,7 @@ Friend Class LanguageForm
             NextString(.Text4)
             NextString(.Text5)
         End With
-        With FormHolder.SettingsWindow
+        With FormHolder.SettingsDialog
             .CloseButton.Text = CloseTexts.CloseText
         End With
     End Sub
@@ -240,7 +240,7 @@ L3:
             LocalizeMenuItem(.FileMenu)
             NextString(.HelpMenu.Text)
             LocalizeMenuItem(.HelpMenu)
-            .TitleLabel.Text = TextFormatter.InsertProductName(.TitleLabel.Text, "Teacher Player", False)
+            .TitleLabel.Text = TextFormatter.FormatMessage(.TitleLabel.Text, "Teacher Player", False)
             NextString(.StartButton.Text)
             NextString(.OkButton.Text)
             NextString(.CancelButton.Text)
@@ -418,7 +418,7 @@ L3:
             End If
             If ActiveForms.Current Is NavigationHolder.Navigation Then
                 NavigationHolder.Navigation.ResetButtonVisibility()
-                NavigationHolder.Navigation.ArrangeToolBars()
+                NavigationHolder.Navigation.CenterToolBars()
             End If
             If ActiveForms.Current Is RichForms.Viewer Then
             End If
@@ -473,7 +473,7 @@ L3:
             LocalizeExtraToolBar(11)
         End If
         If target = 5 Then
-            If ActiveForms.Current Is StateMap.MenuForm Then
+            If ActiveForms.Current Is MainHost.Main Then
                 LocalizeMenuWindow(12)
             End If
             If ActiveForms.Current Is MenuForms.MenuWindow2 Then
@@ -491,7 +491,7 @@ L3:
             If ActiveForms.Current Is ToolForms.ToolWindow Then
                 LocalizeToolWindow(16)
             End If
-            If ActiveForms.Current Is FormHolder.SettingsWindow Then
+            If ActiveForms.Current Is FormHolder.SettingsDialog Then
                 LocalizeSettingsForm(17)
             End If
             If ActiveForms.Current Is PageIndexState.SearchWindow Then
@@ -500,7 +500,7 @@ L3:
             If ActiveForms.Current Is OptionForms.OptionsDialog Then
                 LocalizeOptionsWindow(19)
             End If
-            If ActiveForms.Current Is PreviewState.PreviewForm Then
+            If ActiveForms.Current Is DialogHost.Preview Then
                 LocalizePrintPreview(20)
             End If
             If ActiveForms.Current Is ListForms.PagedList Then
@@ -596,10 +596,10 @@ L3:
         HelpFiles.HelpFile = ""
         LoadSection(section)
         HelpState.HelpTopic = CurrentStrings(HelpIndex.Index)
-        If ColorPalette.Flags(78) Then
+        If ColorPalette.Options(78) Then
             HelpFiles.HelpFile = ""
         End If
-        If Not ColorPalette.Flags(78) Then
+        If Not ColorPalette.Options(78) Then
             HelpFiles.HelpFile = ""
         End If
     End Sub
@@ -699,7 +699,7 @@ L3:
         Dim title As String = Nothing
         With AboutForms.AboutForm
             NextString(title)
-            .Text = TextFormatter.InsertProductName(title.Replace("&", ""), "Teacher Player", False)
+            .Text = TextFormatter.FormatMessage(title.Replace("&", ""), "Teacher Player", False)
             .IntroTab.Text = "Teacher Player"
             NextString(.ReferenceTab.Text)
             NextString(.FeatureTab.Text)
@@ -861,9 +861,9 @@ L3:
         Dim i As Integer
         Dim number As String
         Dim menu As MenuItem
-        With PageTexts.PageForm
+        With MainHost.Main
             LocalizeMainMenu(.MainMenu1)
-            .TitleLabel.Text = TextFormatter.InsertProductName(.TitleLabel.Text, "Teacher Player", False)
+            .TitleLabel.Text = TextFormatter.FormatMessage(.TitleLabel.Text, "Teacher Player", False)
             menu = .ZoomMenu
             For i = 0 To menu.MenuItems.Count - 1
                 number = (i * 10).ToString()
@@ -930,16 +930,16 @@ L3:
             NextString(.NextButton.Text)
             NextString(.CancelButton.Text)
             NextString(.PageTextI)
-            NextString(.PageTextB)
+            NextString(.Page1Text)
             NextString(.PageTextU)
-            NextString(.PageTextD)
+            NextString(.Page2AltText)
             NextString(.PageTextC)
             NextString(.PageTextA)
-            NextString(.PageTextE)
-            NextString(.PageTextF)
-            NextString(.PageTextG)
-            NextString(.PageTextH)
-            NextString(.PageTextL)
+            NextString(.Page4Text)
+            NextString(.Page5Text)
+            NextString(.Page5AltText)
+            NextString(.Page6Text)
+            NextString(.Page7Text)
             NextString(.PageTextK)
             NextString(.PageTextJ)
             NextString(.PageTextN)
@@ -979,7 +979,7 @@ L3:
             NextString(.ArchivePath)
             NextString(.ThumbnailPath)
             NextString(.CachePath)
-            NextString(.FolderPath)
+            NextString(.InfoPath)
             NextString(.ExportPath)
             NextString(.BackupPath)
             NextString(.TitleText)
@@ -1188,9 +1188,9 @@ L3:
         With ListForms.PagedList
             NextString(.Text)
             NextString(._selectPageButton.Text)
-            NextString(.NextPageButton.Text)
-            NextString(.PreviousPageButton.Text)
-            NextString(.LastPageButton.Text)
+            NextString(.ToolBarButton2.Text)
+            NextString(.ToolBarButton3.Text)
+            NextString(.ToolBarButton4.Text)
             NextString(.SecondaryWarning)
             NextString(.WarningMessage)
             NextString(.CurrentStatus)
@@ -1238,7 +1238,7 @@ L3:
             NextString(.StatusLabel.Text)
             NextString(.CancelButton.Text)
             NextString(.ConfirmButton.Text)
-            NextString(._promptText)
+            NextString(.SpaceLabel)
         End With
     End Sub
 
@@ -1300,7 +1300,7 @@ L3:
 
     Friend Sub LocalizeMenuWindow(ByVal section As Integer)
         LoadSection(section)
-        With StateMap.MenuForm
+        With MainHost.Main
             LocalizeMainMenu(.MainMenu1)
         End With
     End Sub
@@ -1581,7 +1581,7 @@ L3:
             NextString(.ArchivePath)
             NextString(.ThumbnailPath)
             NextString(.CachePath)
-            NextString(.FolderPath)
+            NextString(.InfoPath)
             NextString(.ExportPath)
             NextString(.BackupPath)
             NextString(.TitleText)

@@ -131,7 +131,7 @@ Friend Class MainForm3
 		
 		MediaUtilities.ProcessFrame(False)
 		
-		HoverFeedback.Trigger()
+		HoverFeedback.Notify()
 		
 	End Sub
 	
@@ -253,7 +253,7 @@ Friend Class MainForm3
 		ControlsHaveDisplay = Nothing
 		FocusAnimator.Animate(4, leftControl, ControlsHaveDisplay, FocusedItem)
 		
-		HoverTracker.Clear()
+		StatusDisplay.UpdateStatus()
 		
 	End Sub
 	
@@ -310,7 +310,7 @@ Friend Class MainForm3
 		
 		' The help key is built from the Name properties set in the designer, so renaming them
 		' changes which help is shown.
-		ContextHelp.ShowFor(Me.Name & "-" & focusedControl.Name)
+		ActivityLog.Record(Me.Name & "-" & focusedControl.Name)
 		
 	End Sub
 	
@@ -724,7 +724,7 @@ Friend Class MainForm3
 	
 	Friend Sub InitializeDialog()
 		
-		Me.BackColor = ThemeColors.DialogBack
+		Me.BackColor = ThemeColors.Background
 		
 		StatusLabel.Left = MainBoard.Left
 		StatusLabel.Height = StatusLabel.Height - 2
@@ -763,7 +763,7 @@ Friend Class MainForm3
 			' LoadFinished are ignored.
 			If ActivationState = 0 Then
 				ActivationState = 1
-				Me.Enabled = Not GameBoard.InputLocked
+				Me.Enabled = Not GameBoard.IsLocked
 				System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 				PageScrollBar.Select()
 				
@@ -797,9 +797,9 @@ Friend Class MainForm3
 		
 		LoadStarted = True
 		
-		FormRegistry.ActiveDialog = Me
-		ContextHelp.Prepare(5)
-		FormRegistry.ActiveDialog = Nothing
+		ActiveForms.Current = Me
+		LanguageHolder.Language.ApplyLanguage(5)
+		ActiveForms.Current = Nothing
 		
 		' Order matters: LayoutBoard needs MainBoard, and CreateOverlayBoard takes its left edge
 		' from MainBoard.Left.
@@ -914,7 +914,7 @@ Friend Class MainForm3
 			
 		Next 
 		
-		RegionState.TrimArray(TargetSymbols, lastFilled)
+		RegionState.ResizeArray(TargetSymbols, lastFilled)
 		
 	End Sub
 	
@@ -923,11 +923,11 @@ Friend Class MainForm3
 		' Only controls whose direct parent is host get a mark, so the scroll bar inside MainBoard
 		' gets none from the form's paint.
 		If FocusedItem IsNot Nothing AndAlso FocusedItem.Parent Is host Then
-			FocusPainter.DrawMark(1, target, FocusedItem, FocusedItem)
+			HighlightPainter.Draw(1, target, FocusedItem, FocusedItem)
 		End If
 		
 		If ControlsHaveDisplay IsNot Nothing AndAlso ControlsHaveDisplay.Parent Is host Then
-			FocusPainter.DrawMark(2, target, ControlsHaveDisplay, FocusedItem)
+			HighlightPainter.Draw(2, target, ControlsHaveDisplay, FocusedItem)
 		End If
 		
 	End Sub

@@ -18,9 +18,9 @@ Friend Class MainForm4
         Dim ci As System.Windows.Forms.Control
         ci = CType(sender, System.Windows.Forms.Control)
         Me.ActiveControl = ci
-        FocusAnimator.wvvvwvvwwwwvvwv(3, ci, Me.ActiveControl, Me.PreviousControl)
+        FocusAnimator.Animate(3, ci, Me.ActiveControl, Me.PreviousControl)
         MediaUtilities.ProcessFrame(False)
-        wvvwwvwvvvwvwvv.vvwwwvwvvwwwwvw()
+        HoverFeedback.Notify()
     End Sub
 
     Friend Sub UpdateNavigationState(ByVal target As System.Windows.Forms.Control)
@@ -36,14 +36,14 @@ Friend Class MainForm4
         If target.Enabled = False Then
             state += 1
         End If
-        vvwwwvvwwvwvwv.vvvwvvvwvwwvv.wvwvwwwwvvwvvvv(target, 1, False, 58, state)
+        SkinManager.Current.ApplyImage(target, 1, False, 58, state)
 
     End Sub
 
     Friend Sub SyncFormLocation(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LocationChanged
         If IsReady Then
             ' Only the normal window state is stored, so minimized bounds are never saved.
-            If Me.WindowState = Windows.Forms.FormWindowState.Normal Then ElapsedSeconds.wwwvwvvvwwvvvw.Location = DesktopBounds.Location
+            If Me.WindowState = Windows.Forms.FormWindowState.Normal Then ElapsedSeconds.Bounds.Location = DesktopBounds.Location
         End If
     End Sub
 
@@ -92,8 +92,8 @@ Friend Class MainForm4
         ci = CType(sender, System.Windows.Forms.Control)
         ' PreviousControl is cleared before the call, so the call receives Nothing for it.
         PreviousControl = Nothing
-        FocusAnimator.wvvvwvvwwwwvvwv(2, ci, Me.ActiveControl, Me.PreviousControl)
-        ResetFormLayout.vvvwwwvvvvwvw()
+        FocusAnimator.Animate(2, ci, Me.ActiveControl, Me.PreviousControl)
+        ResetFormLayout.Apply()
 
     End Sub
 
@@ -126,16 +126,16 @@ Friend Class MainForm4
         Dim ci As Control
         ci = CType(sender, Control)
         Me.PreviousControl = ci
-        FocusAnimator.wvvvwvvwwwwvvwv(1, ci, Me.ActiveControl, Me.PreviousControl)
+        FocusAnimator.Animate(1, ci, Me.ActiveControl, Me.PreviousControl)
         MediaUtilities.ProcessFrame(False)
 
         If ci Is MainTabControl Then
             ' For the tab control the key includes the selected tab, for example
             ' "MainForm4-MainTabControl2".
-            wwwvwvwvwwwvwvw.wvwwvwwvwwwvvvw(Me.Name & "-" & ci.Name & MainTabControl.SelectedIndex.ToString)
+            ActivityLog.Record(Me.Name & "-" & ci.Name & MainTabControl.SelectedIndex.ToString)
         End If
         If ci IsNot MainTabControl Then
-            wwwvwvwvwwwvwvw.wvwwvwwvwwwvvvw(Me.Name & "-" & ci.Name)
+            ActivityLog.Record(Me.Name & "-" & ci.Name)
         End If
 
     End Sub
@@ -197,15 +197,15 @@ Friend Class MainForm4
     End Sub
 
     Friend Overloads Sub OnClosing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        vwvvvwvvwwwwvwv.vvwwwwvwvwwwvvw()
+        DialogHost.Release()
     End Sub
 
     Friend Sub OnTabLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
         Dim ci As System.Windows.Forms.Control
         ci = CType(sender, System.Windows.Forms.Control)
         Me.ActiveControl = Nothing
-        FocusAnimator.wvvvwvvwwwwvvwv(4, ci, Me.ActiveControl, Me.PreviousControl)
-        vvwvwwwvvvwvwwv.vwwwvwvwvvvwww()
+        FocusAnimator.Animate(4, ci, Me.ActiveControl, Me.PreviousControl)
+        StatusDisplay.UpdateStatus()
     End Sub
 
     ''' <summary>
@@ -242,15 +242,15 @@ Friend Class MainForm4
         ' Only controls placed directly on the painted container are drawn, with the previous
         ' control first and the active one over it.
         If PreviousControl IsNot Nothing AndAlso PreviousControl.Parent Is container Then
-            vwvwvvwvwvwvwvw.wvwwwvvvwvwvw(1, g, PreviousControl, PreviousControl)
+            HighlightPainter.Draw(1, g, PreviousControl, PreviousControl)
         End If
         If Me.ActiveControl IsNot Nothing AndAlso Me.ActiveControl.Parent Is container Then
-            vwvwvvwvwvwvwvw.wvwwwvvvwvwvw(2, g, Me.ActiveControl, PreviousControl)
+            HighlightPainter.Draw(2, g, Me.ActiveControl, PreviousControl)
         End If
     End Sub
 
     Friend Sub InitializeLayout()
-        Me.BackColor = vwvwwvwwwwvwwvv.vvvvwvvvwvvwvv
+        Me.BackColor = ThemeColors.Background
         IntroPanel.BorderStyle = System.Windows.Forms.BorderStyle.None
         IntroPanel.Left = 6
         With IntroText
@@ -266,8 +266,8 @@ Friend Class MainForm4
         LayoutTextBox(FeatureText, FeatureTab)
         LayoutTextBox(LicenseText, LicenseTab)
         LayoutTextBox(CreditText, CreditTab)
-        ExitButton.BackColor = vvwwvvvwvwvwwvv.vwwwvwvvvvwvvww
-        vwwwvvwvvwwwwvw.vvwvwwvwwwwvwvw(2, 2, Me, ElapsedSeconds.wwwvwvvvwwvvvw)
+        ExitButton.BackColor = PrimaryColors.ButtonBack
+        ScreenFitter.FitToScreen(2, 2, Me, ElapsedSeconds.Bounds)
         ' The RTF must be loaded before ShowSettings, which scans the box text for markers.
         IntroText.Rtf = IntroRtf
         ReferenceText.Rtf = ReferenceRtf
@@ -283,7 +283,7 @@ Friend Class MainForm4
     End Sub
 
     Friend Sub ApplyStyles()
-        vvwwwvvwwvwvwv.vvvwvvvwvwwvv.wwvwvvwwwwvwww()
+        SkinManager.Current.ResetStatus()
     End Sub
 
     Friend Sub OnStartup(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -291,9 +291,9 @@ Friend Class MainForm4
         Me.Enabled = False
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         IsInitialized = True
-        vwvvvwvwwvwwv.vwvwwvvwvwvwwvw = Me
-        wwwvwvwvwwwvwvw.vvvwvvvvwwvwvvw(5)
-        vwvvvwvwwvwwv.vwvwwvvwvwvwwvw = Nothing
+        ActiveForms.Current = Me
+        LanguageHolder.Language.ApplyLanguage(5)
+        ActiveForms.Current = Nothing
         Me.InitializeLayout()
         ' IsReady is set only after layout, so the LocationChanged and SizeChanged handlers do not
         ' store the interim geometry.
@@ -304,15 +304,15 @@ Friend Class MainForm4
     End Sub
 
     Friend Sub OnStartupComplete(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
-        wvwwvvvwvwvww.vvwwvvwvvwvwwwv()
+        ActivityMonitor.Touch()
         If IsReady AndAlso StartupStep = 0 Then
             StartupStep = 1
             Me.Enabled = True
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             MainTabControl.Select()
             ' Setting DesktopLocation raises LocationChanged, which writes the same location back.
-            Me.DesktopLocation = ElapsedSeconds.wwwvwvvvwwvvvw.Location
-            RefreshView.wvvwvwvwvwvwvw(True, False, False)
+            Me.DesktopLocation = ElapsedSeconds.Bounds.Location
+            RefreshView.Apply(True, False, False)
         End If
     End Sub
 
@@ -363,9 +363,9 @@ Friend Class MainForm4
             Else
                 count += 1
             End If
-            RegionState.wvvvvwvwwvwwwvv(starts, count)
-            RegionState.wvvvvwvwwvwwwvv(ends, count)
-            vvvvwvvvwwvwvv.vwvvvwwwvwvwwvw(words, count)
+            RegionState.ResizeArray(starts, count)
+            RegionState.ResizeArray(ends, count)
+            ArrayTools.ResizeNames(words, count)
             starts(count) = startPos
             ends(count) = endPos
             words(count) = HelpUrls(k)
@@ -376,7 +376,7 @@ Friend Class MainForm4
     Friend Sub SyncFormSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
 
         If IsReady Then
-            If Me.WindowState = Windows.Forms.FormWindowState.Normal Then ElapsedSeconds.wwwvwvvvwwvvvw.Size = DesktopBounds.Size
+            If Me.WindowState = Windows.Forms.FormWindowState.Normal Then ElapsedSeconds.Bounds.Size = DesktopBounds.Size
         End If
 
     End Sub

@@ -10,13 +10,13 @@ Module MainWindowLauncher
     End Sub
 
     Friend Sub ShowMainWindow()
-        AppLog.Record(1)
+        ActivityLog.Write(1)
         ViewMode.MainWindowActive = False
         If ScrollSettings.ShouldRestoreScroll() Then
-            FormHost.TrackList.ResetScroll()
+            OpenForms.SidePanel.ResetScroll()
         End If
-        With FormHost.TrackList
-            .ListPanel.AutoScrollPosition = New Point(0, .CurrentRow.Top - .ListPanel.AutoScrollPosition.Y)
+        With OpenForms.SidePanel
+            .ScrollPanel.AutoScrollPosition = New Point(0, .ItemList.Top - .ScrollPanel.AutoScrollPosition.Y)
         End With
         TimeColumns.SelectedIndex = -1
         SearchState.Active = False
@@ -24,37 +24,37 @@ Module MainWindowLauncher
         EditState.Modified = False
         SelectionState.HasSelection = False
         StatusBar.SetPanel(6, 0)
-        DragState.Dragging = False
+        DragState.IsDragging = False
         SessionDefaults.AutoAdvance = False
         MenuFlags.DialogRequested = False
         Display.Update()
         If AppSettings.LayoutMode = 3 Then
-            PlayerHost.Player.DockPanel(LayoutHost.SidePanel)
-            PlayerHost.Player.SetView(1)
+            FormRegistry.PlayerForm.DockPanel(LayoutHost.SidePanel)
+            FormRegistry.PlayerForm.SetView(1)
         End If
         If AppSettings.LayoutMode = 3 Then
             AudioTrimmer.Prepare()
             Waveform.Load()
             WaveTableState.Reset()
         End If
-        PlayerHost.Player.ShowTracks()
-        MainHost.Main.Menu = MenuSource.Source.AppMenu.CloneMenu()
-        PlayerHost.Player.PrepareDisplay()
-        PlayerHost.Player.Visible = True
+        FormRegistry.PlayerForm.ShowTracks()
+        MainHost.Main.Menu = MainHost.Main.MainMenu1.CloneMenu()
+        FormRegistry.PlayerForm.PrepareDisplay()
+        FormRegistry.PlayerForm.Visible = True
         With MainHost.Main
             .Visible = False
             .Menu.Dispose()
             .Menu = Nothing
         End With
-        With PlayerHost.Player
+        With FormRegistry.PlayerForm
             .SetMode(2, 2)
             .ApplyTitle(Captions.AppTitle)
             .RefreshLayout()
         End With
         If EffectSettings.Animate Then
-            FormEffects.FadeIn(PlayerHost.Player, PlayerHost.Player.ViewHost)
+            FormEffects.FadeIn(FormRegistry.PlayerForm, FormRegistry.PlayerForm.ViewHost)
         End If
-        AppLog.Record(2)
+        ActivityLog.Write(2)
         Do
             PlaybackProfile.Apply()
             InputFlags.Handled = False
@@ -67,7 +67,7 @@ Module MainWindowLauncher
                 PauseLoop.Run()
                 Display.Update()
                 If AppSettings.LayoutMode = 3 Then
-                    PlayerHost.Player.SetView(1)
+                    FormRegistry.PlayerForm.SetView(1)
                 End If
                 If KeyFlags.Pressed(31) Then Continue Do
                 If KeyFlags.Pressed(32) Then Continue Do
@@ -78,25 +78,25 @@ Module MainWindowLauncher
                 MediaTools.ShowTags()
                 Display.Update()
                 If AppSettings.LayoutMode = 3 Then
-                    PlayerHost.Player.SetView(1)
+                    FormRegistry.PlayerForm.SetView(1)
                 End If
                 If KeyFlags.Pressed(31) Then Continue Do
                 If KeyFlags.Pressed(32) Then Continue Do
                 If KeyFlags.Pressed(33) Then Continue Do
             End If
             If MenuFlags.DialogRequested Then
-                RefreshView.Redraw(True, True, True)
+                RefreshView.Apply(True, True, True)
                 MenuFlags.DialogRequested = False
                 ColorDefaults.DialogChoice = -1
-                MainHost.Options = New OptionsDialog
-                With MainHost.Options
+                OptionForms.OptionsDialog = New OptionsDialog
+                With OptionForms.OptionsDialog
                     .StartPage = DialogDefaults.StartPage
                     .Heading = DialogText.Heading
                 End With
-                MainHost.Options.ShowDialog()
-                ColorDefaults.DialogChoice = MainHost.Options.Choice
-                MainHost.Options.Dispose()
-                MainHost.Options = Nothing
+                OptionForms.OptionsDialog.ShowDialog()
+                ColorDefaults.DialogChoice = OptionForms.OptionsDialog.Choice
+                OptionForms.OptionsDialog.Dispose()
+                OptionForms.OptionsDialog = Nothing
                 If ColorDefaults.DialogChoice = 1 Then
                     ColorDefaults.DialogChoice = -1
                     ListActions.Rebuild()
@@ -107,12 +107,12 @@ Module MainWindowLauncher
                     'Turn off flag
                     ColorDefaults.DialogChoice = -1
                     'Reset menu
-                    FormHost.TrackList.ClearSelection()
+                    OpenForms.SidePanel.ClearSelection()
                     If PlaybackState.IsRunning Then
                         MediaTools.ShowTags()
                         Display.Update()
                         If AppSettings.LayoutMode = 3 Then
-                            PlayerHost.Player.SetView(1)
+                            FormRegistry.PlayerForm.SetView(1)
                         End If
                         If KeyFlags.Pressed(31) Then Continue Do
                         If KeyFlags.Pressed(32) Then Continue Do
@@ -125,7 +125,7 @@ Module MainWindowLauncher
                         MediaTools.ShowTags()
                         Display.Update()
                         If AppSettings.LayoutMode = 3 Then
-                            PlayerHost.Player.SetView(1)
+                            FormRegistry.PlayerForm.SetView(1)
                         End If
                         If KeyFlags.Pressed(31) Then Continue Do
                         If KeyFlags.Pressed(32) Then Continue Do
@@ -139,12 +139,12 @@ Module MainWindowLauncher
         ToolbarState.SetState(1)
         ViewMode.MainWindowActive = True
         If ScrollSettings.ShouldRestoreScroll() Then
-            FormHost.TrackList.ResetScroll()
+            OpenForms.SidePanel.ResetScroll()
         End If
         Display.Update()
         If AppSettings.LayoutMode = 3 Then
-            PlayerHost.Player.AdjustHeight(LayoutHost.SidePanel.Height)
-            PlayerHost.Player.SetView(7)
+            FormRegistry.PlayerForm.AdjustHeight(LayoutHost.SidePanel.Height)
+            FormRegistry.PlayerForm.SetView(7)
         End If
         If AppSettings.LayoutMode = 3 Then
             AudioTrimmer.Prepare()
@@ -152,18 +152,18 @@ Module MainWindowLauncher
             WaveTableState.Reset()
         End If
         MainHost.Main.RestoreLayout()
-        PlayerHost.Player.Menu = MenuSource.Source.AppMenu.CloneMenu()
+        FormRegistry.PlayerForm.Menu = MainHost.Main.MainMenu1.CloneMenu()
         MainHost.Main.ShowContent()
         MainHost.Main.Visible = True
-        With PlayerHost.Player
+        With FormRegistry.PlayerForm
             .Visible = False
             .Menu.Dispose()
             .Menu = Nothing
         End With
-        If Not EffectSettings.Animate AndAlso FormHost.TrackList.Visible Then
-            FormHost.TrackList.Visible = False
-            FormHost.TrackList.AttachTo(MainHost.Main, 1.0F)
-            FormHost.TrackList.Visible = True
+        If Not EffectSettings.Animate AndAlso OpenForms.SidePanel.Visible Then
+            OpenForms.SidePanel.Visible = False
+            OpenForms.SidePanel.AttachTo(MainHost.Main, 1.0F)
+            OpenForms.SidePanel.Visible = True
             MainHost.Main.StartTimer()
         End If
         With MainHost.Main
@@ -175,7 +175,7 @@ Module MainWindowLauncher
             .ResumeView()
         End With
         If EffectSettings.Animate Then
-            FormEffects.FadeIn(MainHost.Main, MainHost.Main.ContentHost)
+            FormEffects.FadeIn(MainHost.Main, MainHost.Main.ContentArea)
         End If
         If PlaybackState.ResumePending Then
             ToolbarState.SetState(2)
@@ -197,20 +197,20 @@ Module MainWindowLauncher
 
     Friend Sub UpdateToolbarState()
         Dim changed As Boolean
-        RefreshView.Redraw(False, True, True)
+        RefreshView.Apply(False, True, True)
         'make sure main toolbar buttons are set properly
         If ViewMode.MainWindowActive = True Then
-            FormHost.TrackList.SyncButtons(MainHost.Main, changed)
+            OpenForms.SidePanel.SyncButtons(MainHost.Main, changed)
         End If
         If ViewMode.MainWindowActive = False Then
-            FormHost.TrackList.SyncButtons(PlayerHost.Player, changed)
+            OpenForms.SidePanel.SyncButtons(FormRegistry.PlayerForm, changed)
         End If
         If changed = True Then
             If ViewMode.MainWindowActive = True Then
                 MainHost.Main.AnimatePageFlip(1, 1)
             End If
             If ViewMode.MainWindowActive = False Then
-                PlayerHost.Player.AnimatePageFlip(1, 1)
+                FormRegistry.PlayerForm.AnimatePageFlip(1, 1)
             End If
         End If
     End Sub

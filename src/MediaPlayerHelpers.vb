@@ -15,7 +15,7 @@ Module MediaPlayerHelpers
         Dim span As Long
         AudioTrimmer.SendCommand(2, AudioDevice.Target, deviceId)
         Dim nowTicks As Long
-        HighResTimer.GetTicks(nowTicks)
+        HighResTimer.QueryCounter(nowTicks)
         span = CInt(nowTicks - PlaybackClock.LastTicks)
         elapsed = elapsed + span
         SessionDefaults.AutoAdvance = False
@@ -28,7 +28,7 @@ Module MediaPlayerHelpers
             Return
         End If
         MciData.StatusParams.Item = 1
-        result = MciApi.mciSendCommandStatus(deviceId, 2068, 258, MciData.StatusParams)
+        result = MciStatusGlobals.mciSendCommandStatus(deviceId, 2068, 258, MciData.StatusParams)
         If result = 0 Then
             status = MciData.StatusParams.ReturnValue
         End If
@@ -155,7 +155,7 @@ Module MediaPlayerHelpers
             For j = 1 To 5
                 LabelPainter.ReadText(reader, record.Comments(j))
             Next
-            RecordCopier.Copy(TrackLibrary.Tracks(i), record)
+            RecordStore.Copy(ViewGlobals.Tracks(i), record)
         Next
     End Sub
 
@@ -245,7 +245,7 @@ Module MediaPlayerHelpers
                         End If
                 End Select
             End If
-            HighResTimer.GetTicks(startTicks)
+            HighResTimer.QueryCounter(startTicks)
             nowTicks = startTicks
             InputBuffer.Clear(1)
             Do
@@ -279,17 +279,17 @@ Module MediaPlayerHelpers
                     If PointerLayout.NextClicked Then
                         target = pageIndex + 1
                     End If
-                    PageNavigator.GoToPage(target, True)
+                    Navigator.GoToPage(target, True)
                     Exit Do
                 End If
                 If EncodingOptions.JumpBack OrElse JumpState.JumpForward Then
                     If EncodingOptions.JumpBack Then
-                        SlideControl.FindPage(27, target)
+                        PageLinks.FindPage(27, target)
                     End If
                     If JumpState.JumpForward Then
-                        SlideControl.FindPage(28, target)
+                        PageLinks.FindPage(28, target)
                     End If
-                    PageNavigator.GoToPage(target, True)
+                    Navigator.GoToPage(target, True)
                     Exit Do
                 End If
                 If HoldState.HoldRequested Then
@@ -302,11 +302,11 @@ Module MediaPlayerHelpers
                     Exit Do
                 End If
                 If AppLimits.IsLocked Then
-                    PageNavigator.GoToPage(pageIndex, True)
+                    Navigator.GoToPage(pageIndex, True)
                     Exit Do
                 End If
                 If FrameIndex.StopRequested Then
-                    PageNavigator.GoToPage(pageIndex, True)
+                    Navigator.GoToPage(pageIndex, True)
                     outcome = 2
                     LookupTables.HasIndex = False
                     Return
@@ -331,9 +331,9 @@ Module MediaPlayerHelpers
                 If RegionHolder.CurrentRegion <> PlaybackClock.ActiveRegion Then
                     MediaCatalog.MarkDirty(itemId, 1)
                 End If
-                ClockDisplay.Update()
+                ClockDisplay.UpdateClock()
                 If hasMedia Then
-                    HighResTimer.GetTicks(nowTicks)
+                    HighResTimer.QueryCounter(nowTicks)
                     LayerRenderer.CheckFinished(mediaType, autoUpdate, startTicks, nowTicks, finished)
                     If finished Then
                         outcome = 4
@@ -350,7 +350,7 @@ Module MediaPlayerHelpers
     Friend Sub StartPlayback(ByVal fileName As String, ByVal itemType As Integer, ByVal caption As String, ByVal positionX As Integer, ByVal positionY As Integer, ByVal targetPage As Integer, ByVal soundIndex As Integer)
         CursorManager.SetCursor(17)
         RegionState.Open(1, fileName, itemType, caption, positionX, positionY)
-        If PlayState.Ready Then
+        If RecorderState.IsActive Then
             SoundPlayer.Play(soundIndex)
             If targetPage < LookupTables.RecordCount Then
                 targetPage = LookupTables.RecordCount
@@ -359,10 +359,10 @@ Module MediaPlayerHelpers
                 targetPage = PageRange.LastPage
             End If
             If RegionPainter.UseAnimation Then
-                AnimatedNavigator.GoToPage(targetPage, True)
+                PlaybackControl.ScrollTo(targetPage, True)
             End If
             If Not RegionPainter.UseAnimation Then
-                PageNavigator.GoToPage(targetPage, True)
+                Navigator.GoToPage(targetPage, True)
             End If
         End If
     End Sub
@@ -389,7 +389,7 @@ Module MediaPlayerHelpers
                     target = 5
                 End If
             Case 43
-                If DisplayConfig.Items(tokenValue).EntryType <> 2 Then
+                If DisplayConfig.TextBoxes(tokenValue).EntryType <> 2 Then
                     target = 2
                 Else
                     target = 5
@@ -533,7 +533,7 @@ Module MediaPlayerHelpers
         If Path.GetFileNameWithoutExtension(filePath).Length > 8 OrElse Path.GetExtension(filePath) <> ".wav" Then
             WaveConverter.Convert(filePath)
         End If
-        FormLinks.PlayerForm.MediaPlayer.URL = EncodingOptions.PlayFileName
+        FormRegistry.PlayerForm.MediaPlayer.URL = EncodingOptions.PlayFileName
         TimerSettings.PlaybackActive = True
         FocusAnimator.Begin(1, FadeTimes.Duration)
     End Sub

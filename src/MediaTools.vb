@@ -123,7 +123,7 @@ Module MediaTools
 		Dim y As Single
 		Dim alignRight As Boolean
 		Dim defaultLayout As Boolean = (SessionAudioSettings.SoundEntries(index).LayoutMode = 0)
-		LabelPainter.GetBounds(kind, index, x, y, width, height)
+		LabelPainter.GetLabelBounds(kind, index, x, y, width, height)
 		Dim frameHeight As Single
 		Dim stretch As Boolean
 		RegionLayout.ResolveFlags(kind, index, alignLeft, alignRight, stretch, style, hasFrame)
@@ -167,7 +167,7 @@ Module MediaTools
 				Case 42
 					If SessionAudioSettings.SoundEntries(index).Side = 1 Then GoTo QueueShape
 				Case 43
-					If DisplayConfig.Entries(index).Side = 1 Then GoTo QueueShape
+					If DisplayConfig.TextBoxes(index).Side = 1 Then GoTo QueueShape
 				Case 44, 45, 46
 					If SessionAudioSettings.SoundEntries(index).Side = 1 Then GoTo QueueShape
 			End Select
@@ -179,7 +179,7 @@ Module MediaTools
 				Case 42
 					If SessionAudioSettings.SoundEntries(index).Side = 2 Then GoTo SetOverlay
 				Case 43
-					If DisplayConfig.Entries(index).Side = 2 Then GoTo SetOverlay
+					If DisplayConfig.TextBoxes(index).Side = 2 Then GoTo SetOverlay
 				Case 44, 45, 46
 					If SessionAudioSettings.SoundEntries(index).Side = 2 Then GoTo SetOverlay
 			End Select
@@ -208,7 +208,7 @@ QueueShape:
 		If slot > 6000 Then
 			Exit Sub
 		End If
-		PageClipper.CanPlace(kind, index, allowed)
+		PageClipper.Validate(kind, index, allowed)
 		If allowed = False Then
 			Exit Sub
 		End If
@@ -221,7 +221,7 @@ QueueLine:
 		If slot > 4112 Then
 			Exit Sub
 		End If
-		PageClipper.CanPlace(kind, index, allowed)
+		PageClipper.Validate(kind, index, allowed)
 		If allowed = False Then
 			Exit Sub
 		End If
@@ -234,7 +234,7 @@ QueueMarker:
 		If slot > 1001 Then
 			Exit Sub
 		End If
-		PageClipper.CanPlace(kind, index, allowed)
+		PageClipper.Validate(kind, index, allowed)
 		If allowed = False Then
 			Exit Sub
 		End If
@@ -251,7 +251,7 @@ SetOverlay:
 		If GameBoard.OverlayKind <> 0 Then
 			Exit Sub
 		End If
-		PageClipper.CanPlace(kind, index, allowed)
+		PageClipper.Validate(kind, index, allowed)
 		If allowed = False Then
 			Exit Sub
 		End If
@@ -270,7 +270,7 @@ Done:
 		RangeStart.Offset = offset + 1
 		If ItemValues.RefreshTimer Is Nothing Then
 			ItemValues.RefreshTimer = New System.Windows.Forms.Timer
-			AddHandler ItemValues.RefreshTimer.Tick, AddressOf FormEvents.OnFormActivated
+			AddHandler ItemValues.RefreshTimer.Tick, AddressOf AppRoutines.OnFormActivated
 			ItemValues.RefreshTimer.Interval = 100
 			ItemValues.RefreshTimer.Enabled = True
 		End If
@@ -310,12 +310,12 @@ Done:
 		Select Case GameBoard.PlayMode
 			Case 3
 				If GameBoard.TransitionModes(GameBoard.CurrentTrack) = 2 Then
-					PlayerHost.Player.BeginFade()
+					FormRegistry.PlayerForm.BeginFade()
 				End If
 				Call Playlist.PickNext(found, shuffle, shuffle, trackNumber, trackPath)
 				Call TrackLoader.Load(trackNumber)
 			Case Else
-				PlayerHost.Player.SetState(4)
+				FormRegistry.PlayerForm.SetState(4)
 		End Select
 		BusyState.IsBusy = False
 		ScreenUpdater.Refresh()
@@ -352,7 +352,7 @@ Done:
 			RegionState.ResizeArray(layout.CellX, cellCount)
 			RegionState.ResizeArray(layout.CellY, cellCount)
 			ClipRegionHelpers.ResizeColorArray(layout.FillColors, cellCount)
-			MediaPlayerHelpers.ResizeArray(layout.CellMedia, cellCount)
+			MediaPlayerHelpers.ResizeDashStyles(layout.CellMedia, cellCount)
 			RegionState.ResizeArray(layout.CellWidth, cellCount)
 			RegionState.ResizeArray(layout.CellHeight, cellCount)
 			MathHelpers.ResizeArray(layout.PenWidths, cellCount)
@@ -376,17 +376,17 @@ Done:
 		FrameCounter.CallCount = count + 1
 		Select Case StorageTable.ActionId
 			Case 20
-				SoundExporter.Export(SoundAssets.Library, ViewState.Folder, ExportOptions.Format)
+				SoundExporter.Export(SoundAssets.Library, ViewState.Folder, AudioFormat.FormatType)
 			Case 21
 				LayerSlicer.Slice(PageIndexState.CurrentPage)
 			Case 22
 				LayerSlicer.Slice(PageIndexState.CurrentPage)
 			Case 85
-				TitlePainter.Paint()
+				TitlePainter.Repaint()
 			Case 86, 87, 88
 				WaveformView.Render()
 			Case 47, 48
-				AudioTrimmer.Trim()
+				AudioTrimmer.Start()
 			Case 90, 91
 				PageRegionPrinter.InitializeDisplay()
 			Case 49, 50, 54

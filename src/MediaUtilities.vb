@@ -45,7 +45,7 @@ Module MediaUtilities
 			End If
 		End If
 
-		ResetFormLayout.Run()
+		ResetFormLayout.Apply()
 		StageCleanup.Run()
 		TextLayer.Reset()
 		ImageLayer.Reset()
@@ -61,7 +61,7 @@ Module MediaUtilities
 		errorText = Space(128)
 		resultCode = NativeMethods.mciGetErrorString(errorCode, errorText, Len(errorText))
 		MainWindowLauncher.FormatAssignment(resultCode, errorText)
-		status = TextFormatter.Format(CallCounter.LastCommand, command, True)
+		status = TextFormatter.FormatMessage(CallCounter.LastCommand, command, True)
 
 		' Integer.MinValue means there is no device, so the command is not sent.
 		If deviceId <> Integer.MinValue Then
@@ -131,7 +131,7 @@ Module MediaUtilities
 		Return result
 	End Function
 
-	Friend Sub RefreshLayout(ByRef item As LayoutTypes.LayoutItem)
+	Friend Sub RefreshLayout(ByRef item As LayoutTypes.ItemLayout)
 		LayoutEngine.Apply(GameBoard.CurrentLayout, item)
 	End Sub
 
@@ -148,11 +148,11 @@ Module MediaUtilities
 	Friend Sub CaptureScreen()
 		Dim width As Integer
 		Dim height As Integer
-		width = TitleColumns.frmMain.picVideo.ClientRectangle.Width
-		height = TitleColumns.frmMain.picVideo.ClientRectangle.Height
+		width = MainHost.Main.picVideo.ClientRectangle.Width
+		height = MainHost.Main.picVideo.ClientRectangle.Height
 
 		' The buffer matches the video box's client size and the form's pixel format.
-		OffscreenBuffer.bmpBackground = New Bitmap(width, height, TitleColumns.frmMain.PixelFormat)
+		OffscreenBuffer.bmpBackground = New Bitmap(width, height, MainHost.Main.PixelFormat)
 
 		GraphicsState.OGraphics = Graphics.FromImage(OffscreenBuffer.bmpBackground)
 
@@ -164,7 +164,7 @@ Module MediaUtilities
 		GraphicsState.OGraphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.None
 		GraphicsState.OGraphics.SmoothingMode = Drawing2D.SmoothingMode.None
 
-		GraphicsState.OGraphics.Clear(TitleColumns.frmMain.picVideo.BackColor)
+		GraphicsState.OGraphics.Clear(MainHost.Main.picVideo.BackColor)
 
 		Call BackgroundPainter.Paint(OffscreenBuffer.bmpBackground, GraphicsState.OGraphics, 1)
 	End Sub
@@ -200,7 +200,7 @@ Module MediaUtilities
 			' Grouped mode is checked last, so it overrides single mode when both are set. It
 			' scans every fifth image from the group offset.
 			If ModeFlags.GroupedMode Then
-				start = 1 + GroupState.Current.GetOffset()
+				start = 1 + LayerMap.Instance.GetOffset()
 				stepSize = 5
 			End If
 
@@ -328,7 +328,7 @@ Module MediaUtilities
 		End If
 		GoTo Cleanup
 Fallback:
-		converted = Messages.Lookup(MessageKeys.LoadFailed, False)
+		converted = DrawOptions.Messages.GetText(MessageKeys.LoadFailed, False)
 		text = converted
 Cleanup:
 		If Not rtb Is Nothing Then
@@ -345,7 +345,7 @@ Recover:
 		ShadingHelpers.CloseStream(stream)
 		GoTo Fallback
 ErrorHandler:
-		LineBuffer.Flush()
+		LineBuffer.Report()
 		' Resume clears the error state before recovery runs.
 		Resume Recover
 	End Sub

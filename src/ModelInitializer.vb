@@ -65,13 +65,13 @@ Friend Module ModelInitializer
         For i = 1 To 5
             found(i) = False
             If fileNames(i).Length > 0 Then
-                ResourceFiles.Extract(fileNames(i), found(i), TempFiles.Paths(i))
+                CanvasHelpers.ReadFileContents(fileNames(i), 1, found(i), TempFiles.Paths(i))
             End If
         Next
 
         For i = 1 To 5
             If found(i) Then
-                SoundLoader.Load(TempFiles.Paths(i), 1, SoundSlots.Ids(i))
+                AudioLoader.Load(TempFiles.Paths(i), 1, ChannelTable.ChannelIds(i))
             End If
         Next
 
@@ -79,7 +79,7 @@ Friend Module ModelInitializer
             If found(i) Then
                 ' Integer.MinValue marks a failed load. The extracted file is deleted, errors from
                 ' the delete are ignored, and the path is cleared.
-                If SoundSlots.Ids(i) = Integer.MinValue Then
+                If ChannelTable.ChannelIds(i) = Integer.MinValue Then
                     On Error Resume Next
                     File.Delete(TempFiles.Paths(i))
                     TempFiles.Paths(i) = ""
@@ -90,14 +90,14 @@ Friend Module ModelInitializer
         For i = 1 To 5
             If found(i) Then
                 ' Only slots that both extracted and loaded are started.
-                If SoundSlots.Ids(i) <> Integer.MinValue Then
+                If ChannelTable.ChannelIds(i) <> Integer.MinValue Then
                     If offsets Is Nothing Then
                         offset = -1
                     End If
                     If offsets IsNot Nothing Then
                         offset = offsets(i)
                     End If
-                    SoundPlayer.Start(SoundSlots.Ids(i), offset, -1, result)
+                    AudioPlayer.Play(ChannelTable.ChannelIds(i), offset, -1, result)
                 End If
             End If
         Next

@@ -88,17 +88,17 @@ Friend Class NavigationForm
         If Not target.Enabled Then
             imageIndex += 1
         End If
-        ButtonAnimator.Instance.Start(target, 1, False, 50, imageIndex)
+        SkinManager.Current.ApplyImage(target, 1, False, 50, imageIndex)
     End Sub
 
     Friend Sub OnToolBarMouseEnterSelect(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MouseEnter, PrerequisitesBar.MouseEnter, SuggestionsBar.MouseEnter, PlainFacilitationBar.MouseEnter, SolutionBar.MouseEnter, ProcedureBar.MouseEnter, ExplainedFacilitationBar.MouseEnter
         ' Hovering over the panel sends keyboard focus to the player; in view mode 3, that means
         ' the current page box.
         If GameBoard.ViewMode <> 3 Then
-            AppForms.Player.ViewHost.Select()
+            FormRegistry.PlayerForm.ViewHost.Select()
         End If
         If GameBoard.ViewMode = 3 Then
-            AppForms.Player.PageBoxes(GameBoard.PageIndex).Select()
+            FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex).Select()
         End If
     End Sub
 
@@ -107,11 +107,11 @@ Friend Class NavigationForm
     End Sub
 
     Friend Sub OnMouseEnterActivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MouseEnter
-        RefreshView.RefreshAll(True, True, True)
+        RefreshView.Apply(True, True, True)
     End Sub
 
     Friend Sub ResetNavigation()
-        ButtonAnimator.Instance.Stop()
+        SkinManager.Current.ResetStatus()
     End Sub
 
     ''' <summary>
@@ -174,8 +174,8 @@ Friend Class NavigationForm
         Next
         ' The panel's screen position is 4 pixels right of the viewer and 5 pixels above its top.
         ' It is only stored here and applied on first activation.
-        GameBoard.PanelBounds.Location = AppForms.Player.PointToScreen(New System.Drawing.Point(AppForms.Player.ViewHost.Right + 4, AppForms.Player.ViewHost.Top - 4 - 1))
-        WindowPlacer.Place(2, 4, Me, GameBoard.PanelBounds)
+        GameBoard.PanelBounds.Location = FormRegistry.PlayerForm.PointToScreen(New System.Drawing.Point(FormRegistry.PlayerForm.ViewHost.Right + 4, FormRegistry.PlayerForm.ViewHost.Top - 4 - 1))
+        ScreenFitter.FitToScreen(2, 4, Me, GameBoard.PanelBounds)
     End Sub
 
     Friend Sub UpdateCaption()
@@ -209,12 +209,12 @@ Friend Class NavigationForm
     Friend Sub UpdateButtonEnabledState()
         ' Buttons must be enabled or disabled before UpdateButtonImage runs, because it picks the
         ' image from button.Enabled.
-        PrerequisitesButton.Enabled = ColorPalette.Availability(49)
-        SuggestionsButton.Enabled = ColorPalette.Availability(50)
-        PlainFacilitationButton.Enabled = ColorPalette.Availability(51)
-        ExplainedFacilitationButton.Enabled = ColorPalette.Availability(52)
-        SolutionButton.Enabled = ColorPalette.Availability(53)
-        ProcedureButton.Enabled = ColorPalette.Availability(54)
+        PrerequisitesButton.Enabled = ColorPalette.Options(49)
+        SuggestionsButton.Enabled = ColorPalette.Options(50)
+        PlainFacilitationButton.Enabled = ColorPalette.Options(51)
+        ExplainedFacilitationButton.Enabled = ColorPalette.Options(52)
+        SolutionButton.Enabled = ColorPalette.Options(53)
+        ProcedureButton.Enabled = ColorPalette.Options(54)
         UpdateButtonImage(PrerequisitesButton, 0)
         UpdateButtonImage(SuggestionsButton, 2)
         UpdateButtonImage(PlainFacilitationButton, 4)
@@ -223,12 +223,12 @@ Friend Class NavigationForm
         UpdateButtonImage(ProcedureButton, 10)
         ' Each bar takes the same availability as its button. AnimateControlFocus reads the bar's
         ' Enabled, so the two must agree or hover shows the wrong image.
-        PrerequisitesBar.Enabled = ColorPalette.Availability(49)
-        SuggestionsBar.Enabled = ColorPalette.Availability(50)
-        PlainFacilitationBar.Enabled = ColorPalette.Availability(51)
-        ExplainedFacilitationBar.Enabled = ColorPalette.Availability(52)
-        SolutionBar.Enabled = ColorPalette.Availability(53)
-        ProcedureBar.Enabled = ColorPalette.Availability(54)
+        PrerequisitesBar.Enabled = ColorPalette.Options(49)
+        SuggestionsBar.Enabled = ColorPalette.Options(50)
+        PlainFacilitationBar.Enabled = ColorPalette.Options(51)
+        ExplainedFacilitationBar.Enabled = ColorPalette.Options(52)
+        SolutionBar.Enabled = ColorPalette.Options(53)
+        ProcedureBar.Enabled = ColorPalette.Options(54)
     End Sub
 
     ''' <summary>
@@ -237,15 +237,15 @@ Friend Class NavigationForm
     ''' </summary>
     Friend Sub OnToolBarSelect(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click, PrerequisitesBar.Click, SuggestionsBar.Click, PlainFacilitationBar.Click, SolutionBar.Click, ProcedureBar.Click, ExplainedFacilitationBar.Click
         If GameBoard.ViewMode <> 3 Then
-            AppForms.Player.ViewHost.Select()
+            FormRegistry.PlayerForm.ViewHost.Select()
         End If
         If GameBoard.ViewMode = 3 Then
-            AppForms.Player.PageBoxes(GameBoard.PageIndex).Select()
+            FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex).Select()
         End If
     End Sub
 
     Friend Sub OnToolBarMouseEnterFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.MouseEnter, SuggestionsBar.MouseEnter, PlainFacilitationBar.MouseEnter, SolutionBar.MouseEnter, ProcedureBar.MouseEnter, ExplainedFacilitationBar.MouseEnter
-        RefreshView.RefreshAll(True, True, True)
+        RefreshView.Apply(True, True, True)
         AnimateControlFocus(CType(sender, System.Windows.Forms.Control))
     End Sub
 
@@ -296,9 +296,9 @@ Friend Class NavigationForm
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         _isNavigating = True
         ' ActiveDialog points at this form only while the log is flushed.
-        AppForms.ActiveDialog = Me
-        ActivityLog.Flush(5)
-        AppForms.ActiveDialog = Nothing
+        ActiveForms.Current = Me
+        LanguageHolder.Language.ApplyLanguage(5)
+        ActiveForms.Current = Nothing
         SetupForm()
         UpdateCaption()
         ' Before this flag is set, Activated does nothing. The explicit call below runs the
@@ -365,10 +365,10 @@ Friend Class NavigationForm
             ' player view.
             If Not Me.ClientRectangle.Contains(Me.PointToClient(System.Windows.Forms.Cursor.Position)) Then
                 If GameBoard.ViewMode <> 3 Then
-                    AppForms.Player.ViewHost.Select()
+                    FormRegistry.PlayerForm.ViewHost.Select()
                 End If
                 If GameBoard.ViewMode = 3 Then
-                    AppForms.Player.PageBoxes(GameBoard.PageIndex).Select()
+                    FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex).Select()
                 End If
                 Return
             End If

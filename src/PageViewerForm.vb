@@ -96,17 +96,17 @@ Friend Class PageViewerForm
         Dim highlightRegion As System.Drawing.Region = Nothing
         ' The overlay covers the main window exactly, so client coordinates line up with the main
         ' window's screen area.
-        Me.Bounds = TitleColumns.MainWindow.Bounds
+        Me.Bounds = MainHost.Main.Bounds
         Opacity = 1.0
         PreparePages()
         ' This must run before anything indexes HighlightRects, including the write to entry 0
         ' below and UpdateNavigationButtons.
         ComputeHighlightBounds()
-        bounds = TitleColumns.MainWindow.ContentArea.Bounds
+        bounds = MainHost.Main.ContentArea.Bounds
         ' Integer division centres the panel. For a 1000-wide area at left 0 and a 298-wide panel,
         ' the left edge is 351.
         panelLeft = bounds.Left + (bounds.Width - HighlightPanel.Width) \ 2
-        bounds = Me.RectangleToClient(TitleColumns.MainWindow.ContentArea.RectangleToScreen(TitleColumns.MainWindow.ContentArea.Bounds))
+        bounds = Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(MainHost.Main.ContentArea.Bounds))
         Dim panelTop As Integer = bounds.Top - 4
         Dim shadeRegion As System.Drawing.Region = Nothing
         Dim pageText As String = Nothing
@@ -248,10 +248,10 @@ Friend Class PageViewerForm
         Me.Enabled = False
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         IsLoading = True
-        ' DialogOwner.Current points at this form only while PageLoader.Load runs.
-        DialogOwner.Current = Me
-        PageLoader.Load(5)
-        DialogOwner.Current = Nothing
+        ' ActiveForms.Current points at this form only while the language step runs.
+        ActiveForms.Current = Me
+        LanguageHolder.Language.ApplyLanguage(5)
+        ActiveForms.Current = Nothing
         ' ApplyTheme resets to page 0 and builds HighlightRects. IsLoaded is set after it so the
         ' activation below enables the form.
         ApplyTheme()
@@ -348,7 +348,7 @@ Friend Class PageViewerForm
 
     Friend Sub ApplyTheme()
         Dim panelWidth As Integer
-        BackColor = FormColors.Background
+        BackColor = ThemeColors.Background
         ContentBox.BackColor = PanelColors.Background
         PageNumberLabel.BackColor = PanelColors.Background
         PageNumberLabel.BorderStyle = System.Windows.Forms.BorderStyle.None
@@ -459,7 +459,7 @@ Friend Class PageViewerForm
     End Sub
 
     Friend Sub HandleActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
-        ActivationMonitor.Notify()
+        ActivityMonitor.Touch()
         ' CurrentIndex moves from 0 to 1, so this branch runs once. Later activations only notify
         ' ActivationMonitor.
         If IsLoaded AndAlso CurrentIndex = 0 Then
@@ -473,14 +473,14 @@ Friend Class PageViewerForm
     End Sub
 
     Friend Function GetButtonClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(ButtonHost.SourceForm.ContentPanel.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(RefreshOverlay.SourceForm.ContentPanel.RectangleToScreen(target.Bounds))
     End Function
 
     Friend Sub HandleClosing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
     End Sub
 
     Friend Function GetPanelClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(PanelHost.SourceForm.ContentPanel.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(RefreshOverlay.SourceForm.ContentPanel.RectangleToScreen(target.Bounds))
     End Function
 
 End Class

@@ -64,7 +64,7 @@ Partial Friend Class PagedListForm
 
     Friend Sub OnToolBarKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         MediaUtilities.ProcessFrame(False)
-        Dim bar As ToolBar
+        Dim bar As System.Windows.Forms.ToolBar
         bar = sender
         If e.KeyCode = Keys.Enter Then
             If bar Is ToolBar1 Then
@@ -304,16 +304,16 @@ Partial Friend Class PagedListForm
         _mouseX = e.X
         _mouseY = e.Y
         ' The modes are tested separately, so every active mode's tracker runs.
-        If RenderFlags.IsTopicMode Then
+        If RenderFlags.IsActive Then
             TrackTopicHover(e.Button, e.X, e.Y)
         End If
-        If DirectoryMode.IsActive Then
+        If DetailFlags.IsActive Then
             TrackDirectoryHover(e.Button, e.X, e.Y)
         End If
-        If StationMode.IsActive Then
-            TrackStationHover(e.Button, e.X, e.Y)
+        If StatusFlags.IsActive Then
+            TrackPointer(e.Button, e.X, e.Y)
         End If
-        If FileMode.IsActive Then
+        If MessageFlags.IsActive Then
             TrackFileHover(e.Button, e.X, e.Y)
         End If
     End Sub
@@ -342,7 +342,7 @@ Partial Friend Class PagedListForm
     End Sub
 
     Friend Sub OnOverlayClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Board.MouseEnter, NextButton.MouseEnter, RestartButton.MouseEnter
-        RefreshView.UpdateAll(True, True, True)
+        RefreshView.Apply(True, True, True)
         FocusControl(sender)
     End Sub
 
@@ -365,16 +365,16 @@ Partial Friend Class PagedListForm
         Dim isOn As Boolean
         ' Each mode's button, label and toolbar follow one option flag, while the board and scroll
         ' bars are always enabled.
-        isOn = ColorPalette.OptionFlags(41)
+        isOn = ColorPalette.Options(41)
         _selectPageButton.Enabled = isOn
         _unusedLabel.Enabled = isOn
-        isOn = ColorPalette.OptionFlags(42)
+        isOn = ColorPalette.Options(42)
         ToolBarButton2.Enabled = isOn
         Label2.Enabled = isOn
-        isOn = ColorPalette.OptionFlags(43)
+        isOn = ColorPalette.Options(43)
         ToolBarButton3.Enabled = isOn
         Label3.Enabled = isOn
-        isOn = ColorPalette.OptionFlags(44)
+        isOn = ColorPalette.Options(44)
         ToolBarButton4.Enabled = isOn
         Label4.Enabled = isOn
         Board.Enabled = True
@@ -386,10 +386,10 @@ Partial Friend Class PagedListForm
         SetButtonImage(ToolBarButton2, 3)
         SetButtonImage(ToolBarButton3, 6)
         SetButtonImage(ToolBarButton4, 9)
-        ToolBar1.Enabled = ColorPalette.OptionFlags(41)
-        ToolBar2.Enabled = ColorPalette.OptionFlags(42)
-        ToolBar3.Enabled = ColorPalette.OptionFlags(43)
-        ToolBar4.Enabled = ColorPalette.OptionFlags(44)
+        ToolBar1.Enabled = ColorPalette.Options(41)
+        ToolBar2.Enabled = ColorPalette.Options(42)
+        ToolBar3.Enabled = ColorPalette.Options(43)
+        ToolBar4.Enabled = ColorPalette.Options(44)
     End Sub
 
     Friend Sub ResetBaseline()
@@ -400,7 +400,7 @@ Partial Friend Class PagedListForm
         ' Redraws only on a real change of position.
         If e.NewValue <> ItemScrollBar.Value Then
             ItemScrollBar.Value = e.NewValue
-            RedrawContent()
+            RedrawItems()
         End If
     End Sub
 
@@ -412,11 +412,11 @@ Partial Friend Class PagedListForm
         ctl = sender
         If ctl Is CenterMarker Then
             ToolBar1.Select()
-            MainForms.Player.PlayButton.Select()
+            FormRegistry.PlayerForm.PlayButton.Select()
         End If
         If ctl Is CursorOverlay Then
             RestartButton.Select()
-            MainForms.Player.StopButton.Select()
+            FormRegistry.PlayerForm.StopButton.Select()
         End If
         IsDragging = False
     End Sub
@@ -444,32 +444,32 @@ Partial Friend Class PagedListForm
             ' Only directory and station modes consume keys. In the other modes the key stays
             ' unhandled.
             Case Keys.Up, Keys.Down, Keys.Left, Keys.Right, Keys.PageUp, Keys.PageDown, Keys.Home, Keys.End
-                If RenderFlags.IsTopicMode Then
+                If RenderFlags.IsActive Then
                 End If
-                If DirectoryMode.IsActive Then
+                If DetailFlags.IsActive Then
                     MoveSelection(e.KeyCode())
                     e.Handled = True
                 End If
-                If StationMode.IsActive Then
+                If StatusFlags.IsActive Then
                     MoveSelection(e.KeyCode())
                     e.Handled = True
                 End If
-                If FileMode.IsActive Then
+                If MessageFlags.IsActive Then
                 End If
         End Select
 
         If e.KeyCode = Keys.Enter Then
-            If RenderFlags.IsTopicMode Then
+            If RenderFlags.IsActive Then
             End If
-            If DirectoryMode.IsActive Then
+            If DetailFlags.IsActive Then
                 OpenSelectedItem()
                 e.Handled = True
             End If
-            If StationMode.IsActive Then
+            If StatusFlags.IsActive Then
                 RefreshPageView(True)
                 e.Handled = True
             End If
-            If FileMode.IsActive Then
+            If MessageFlags.IsActive Then
             End If
         End If
     End Sub
@@ -484,7 +484,7 @@ Partial Friend Class PagedListForm
         _contentWidth = Board.ClientRectangle.Width - 3 - ItemScrollBar.Width - 3
         LayoutScrollBars()
         If _hasContent Then
-            RedrawContent()
+            RedrawItems()
         End If
     End Sub
 

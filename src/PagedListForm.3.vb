@@ -85,7 +85,7 @@ Partial Class PagedListForm
         End If
     End Sub
 
-    Friend Sub OnControlSelected(ByVal sender As Object, ByVal e As System.EventArgs) Handles ItemList.GotFocus, RestartButton.GotFocus
+    Friend Sub OnControlSelected(ByVal sender As Object, ByVal e As System.EventArgs) Handles ItemScrollBar.GotFocus, RestartButton.GotFocus
         ' Focus changes are ignored while the window is resized or something is dragged.
         If IsScrollLocked Or IsDragging Then Exit Sub
         Dim ctl As Control

@@ -10,8 +10,8 @@ Partial Friend Class PagedListForm
     Friend WithEvents DelayTimer As System.Windows.Forms.Timer
 #End Region
     Friend Sub Form_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        AppSession.EndSession()
-        DisposeBuffer()
+        SessionTracker.EndSession()
+        ReleaseGraphics()
         MediaUtilities.ProcessFrame(True)
         SaveState()
         StopResizeTimer()
@@ -23,7 +23,7 @@ Partial Friend Class PagedListForm
     ''' it, so it must be in range.
     ''' </summary>
     Friend Sub SetSizeIndex(ByVal index As Integer)
-        _sizeIndex = index
+        _zoomIndex = index
         Me.RedrawItems()
         Me.ApplyToolBarState()
     End Sub
@@ -106,9 +106,9 @@ Partial Friend Class PagedListForm
     ''' </summary>
     Friend Sub CreateBuffer()
         With Board
-            _bufferImage = New Bitmap(.ClientRectangle.Width, .ClientRectangle.Height, .CreateGraphics)
+            _backBuffer = New Bitmap(.ClientRectangle.Width, .ClientRectangle.Height, .CreateGraphics)
         End With
-        ItemGraphics = Graphics.FromImage(_bufferImage)
+        ItemGraphics = Graphics.FromImage(_backBuffer)
         ItemGraphics.CompositingMode = Drawing2D.CompositingMode.SourceOver
     End Sub
 
@@ -116,16 +116,16 @@ Partial Friend Class PagedListForm
     ''' The modes are tested independently, so each active mode reacts to the same click.
     ''' </summary>
     Friend Sub Board_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Board.Click
-        If RenderFlags.Active Then
+        If RenderFlags.IsActive Then
             ResetBaseline()
         End If
-        If MarkMode.Active Then
+        If DetailFlags.IsActive Then
             MarkSelection()
         End If
-        If PageMode.Active Then
+        If StatusFlags.IsActive Then
             RefreshPageView(True)
         End If
-        If ReviewMode.Active Then
+        If MessageFlags.IsActive Then
             ShowReview()
         End If
     End Sub
@@ -133,7 +133,7 @@ Partial Friend Class PagedListForm
     Friend Sub UpdateTitle()
         With TitleLabel
             If .Enabled Then
-                .Text = RegionPainter.Sizes(_sizeIndex).ToString()
+                .Text = RegionPainter.Sizes(_zoomIndex).ToString()
             Else
                 .Text = ""
             End If
@@ -145,7 +145,7 @@ Partial Friend Class PagedListForm
     ''' </summary>
     Friend Sub Form_Resized(ByVal sender As Object, ByVal e As System.EventArgs)
         If _isLoaded Then
-            GameBoard.Surface.Size = DesktopBounds.Size
+            Board.Size = DesktopBounds.Size
             GridLayout.Arrange(11, 5)
         End If
     End Sub
@@ -156,7 +156,7 @@ Partial Friend Class PagedListForm
     ''' </summary>
     Friend Sub TrackPointer(ByVal button As System.Windows.Forms.MouseButtons, ByVal x As Integer, ByVal y As Integer)
         Dim row As Integer
-        If x > _listWidth - 1 Then
+        If x > _contentWidth - 1 Then
             If HintOptions.Enabled Then
                 HintWindow.Dismiss()
                 Exit Sub
@@ -198,7 +198,7 @@ Partial Friend Class PagedListForm
         Dim fore As System.Drawing.Color
         Dim isSolved As Boolean
         Dim back As System.Drawing.Color
-        If RenderFlags.Active Then
+        If RenderFlags.IsActive Then
             rowGroup = PageStarts(index)
             If rowGroup = group Then
                 back = _highlightBackColor
@@ -209,7 +209,7 @@ Partial Friend Class PagedListForm
                 fore = _checkedForeColor
             End If
         End If
-        If MarkMode.Active Then
+        If DetailFlags.IsActive Then
             If index = _selectedRow Then
                 back = _highlightBackColor
                 fore = _highlightForeColor
@@ -228,7 +228,7 @@ Partial Friend Class PagedListForm
         ' A solved group always gets the checked colours. Otherwise, with no group selected, only
         ' the row under the pointer is highlighted. With a group selected, every row of that group
         ' is highlighted.
-        If PageMode.Active Then
+        If StatusFlags.IsActive Then
             rowGroup = PageStarts(index)
             isSolved = GameBoard.GroupSolved(rowGroup)
             If GameBoard.SelectedGroup = -1 Then
@@ -270,7 +270,7 @@ Partial Friend Class PagedListForm
                 End If
             End If
         End If
-        If ReviewMode.Active Then
+        If MessageFlags.IsActive Then
             rowGroup = PageStarts(index)
             If rowGroup = group Then
                 back = _highlightBackColor
@@ -329,7 +329,7 @@ Partial Friend Class PagedListForm
     ''' The keyboard hook sees the key first. If it marks the key handled, nothing below runs.
     ''' </summary>
     Friend Sub Form_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        KeyboardHook.Instance.ProcessKey(e)
+        Session.Shortcuts.HandleKeyDown(e)
         Dim pressedKey As Keys
         If e.Handled = True Then
             Exit Sub
@@ -373,7 +373,7 @@ Partial Friend Class PagedListForm
         ' unwrapped line.
         group = PageStarts(index)
         Dim rowText As String = GameBoard.GroupNames(group)
-        Dim fontSize As Integer = RegionPainter.Sizes(_sizeIndex)
+        Dim fontSize As Integer = RegionPainter.Sizes(_zoomIndex)
         TextPainter.DrawText(ItemGraphics, rowText, 1, fontSize, 0, textColor, rowBounds, StringAlignment.Near, StringAlignment.Center, StringFormatFlags.NoWrap, 3)
     End Sub
 
@@ -386,9 +386,9 @@ Partial Friend Class PagedListForm
         Cursor.Current = Cursors.WaitCursor
         _loadStarted = True
         ' The progress dialog is owned by this form only for the loading steps.
-        ProgressDialog.Owner = Me
-        LoadingSteps.Advance(5)
-        ProgressDialog.Owner = Nothing
+        ActiveForms.Current = Me
+        LanguageHolder.Language.ApplyLanguage(5)
+        ActiveForms.Current = Nothing
         CreateExplainButton()
         CreateToolButtons()
         CreateRestartButton()

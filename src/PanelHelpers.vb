@@ -6,7 +6,7 @@ Module PanelHelpers
     ''' the form and the tray icon.
     ''' </summary>
     Friend Sub UpdateTitleText()
-        Dim title As String = CallCounter.TitleLabel.Text
+        Dim title As String = MainHost.Main.TitleLabel.Text
 
         If TitleOptions.ShowFileName Then
             title = title & " / " & Path.GetFileNameWithoutExtension(ClipLimits.CurrentFile)
@@ -16,7 +16,7 @@ Module PanelHelpers
             title = title & " / " & ScreenLayout.DeviceName.TrimEnd()
         End If
 
-        TitleColumns.MainForm.Text = title
+        MainHost.Main.Text = title
         TrayState.TrayIcon.Text = title
     End Sub
 

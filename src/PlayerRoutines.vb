@@ -1,7 +1,7 @@
 Friend Module PlayerRoutines
 
     Friend Sub GetPlayState(ByRef playState As WMPLib.WMPPlayState)
-        playState = MainForms.PlayerForm.MediaPlayer.playState
+        playState = FormRegistry.PlayerForm.MediaPlayer.playState
     End Sub
 
     Friend Sub LookupDisplayText(ByVal index As Integer, ByRef displayText As String)
@@ -71,7 +71,7 @@ Friend Module PlayerRoutines
     Friend Sub ValidateCulture()
         Dim culture As Globalization.CultureInfo
         Dim cultureId As Integer
-        cultureId = CryptoSettings.CultureId
+        cultureId = CryptoSettings.DefaultLcid
         For Each culture In Globalization.CultureInfo.GetCultures(Globalization.CultureTypes.NeutralCultures)
             If cultureId = culture.LCID Then
                 GoTo CultureFound
@@ -84,7 +84,7 @@ Friend Module PlayerRoutines
         Next
         cultureId = Globalization.CultureInfo.InstalledUICulture.LCID
 CultureFound:
-        CryptoSettings.CultureId = cultureId
+        CryptoSettings.DefaultLcid = cultureId
     End Sub
 
     Friend Sub LoadCellPicture(ByVal cellIndex As Integer, ByVal boardIndex As Integer, ByVal unusedValue As Integer)
@@ -175,7 +175,7 @@ CultureFound:
 
     Friend Sub StartPlayback()
 
-        MainForms.PlayerForm.MediaPlayer.Ctlcontrols.play()
+        FormRegistry.PlayerForm.MediaPlayer.Ctlcontrols.play()
 
     End Sub
 

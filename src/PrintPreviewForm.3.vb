@@ -39,10 +39,10 @@ Partial Friend Class PrintPreviewForm
         ' ScaledOffsetY serves as the top margin here, matching topValue above.
         printableHeight = pageHeight - ScaledOffsetY - BottomMargin
 
-        vwvvwvvvvwwww(leftValue, WarningLabel)
-        vwvvwvvvvwwww(topValue, NoteLabel)
-        vwvvwvvvvwwww(printableWidth, InfoLabel)
-        vwvvwvvvvwwww(printableHeight, ErrorLabel)
+        ShowMeasure(leftValue, WarningLabel)
+        ShowMeasure(topValue, NoteLabel)
+        ShowMeasure(printableWidth, InfoLabel)
+        ShowMeasure(printableHeight, ErrorLabel)
 
         ' Outside this case all three parts are empty strings, so the label is cleared rather than
         ' left showing stale text.
@@ -70,15 +70,15 @@ Partial Friend Class PrintPreviewForm
         Dim defaultDocument As New Printing.PrintDocument
         Dim samePrinter As Boolean
 
-        wwwwvwwvwvvvwvw()
+        ReadPrinterMetrics()
 
         ' Both the printer name and the paper kind must match for the stored margins to be kept.
         If Document.PrinterSettings.PrinterName = defaultDocument.PrinterSettings.PrinterName And Document.DefaultPageSettings.PaperSize.Kind = defaultDocument.DefaultPageSettings.PaperSize.Kind Then samePrinter = True Else samePrinter = False
 
         If samePrinter = True Then
             If Document.DefaultPageSettings.Landscape <> defaultDocument.DefaultPageSettings.Landscape Then
-                wvwwvwvvwwvvwwv(HardMarginX, HardMarginY)
-                wvwwvwvvwwvvwwv(RightMarginRounded, BottomMarginRounded)
+                SwapValues(HardMarginX, HardMarginY)
+                SwapValues(RightMarginRounded, BottomMarginRounded)
             End If
         End If
 

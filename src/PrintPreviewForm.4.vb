@@ -35,14 +35,14 @@ Partial Class PrintPreviewForm
     End Sub
 
     Friend Sub RefreshLayout()
-        UpdatePreview()
+        RedrawPreview(1)
     End Sub
 
     Friend Sub RestartTimer()
         RefreshTimer.Enabled = False
-        RedrawPreview(True)
+        RepeatButtonAction(True)
         If Not _pressedButton.Enabled Then
-            EndRepeat()
+            StopButtonRepeat()
             Return
         End If
         RefreshTimer.Interval = RowHeight
@@ -60,9 +60,9 @@ Partial Class PrintPreviewForm
         Me.Enabled = False
         Cursor.Current = Cursors.WaitCursor
         IsPreviewInitialized = True
-        FormContext.CurrentForm = Me
-        LoadingScreen.Advance(5)
-        FormContext.CurrentForm = Nothing
+        ActiveForms.Current = Me
+        LanguageHolder.Language.ApplyLanguage(5)
+        ActiveForms.Current = Nothing
         WidthLabelPrefix = DetailsGroupBox.Text
         HeightLabelPrefix = HoverGroup.Text
         _versionText = SecondaryButton.Text
@@ -70,7 +70,7 @@ Partial Class PrintPreviewForm
         StateMap.SettingsWindow.Show()
         Dim cancel As Boolean = False
         StateMap.SettingsWindow.AttachOwner(Me)
-        LoadSettings()
+        ReplaceContentPanel()
         ReplaceButton(CloseButton2, "ButtonSpostaASinistra", BrowseButton)
         ReplaceButton(ZoomButton, "ButtonSpostaInAlto", CancelButton)
         ReplaceButton(PreviousButton, "ButtonSpostaADestra", OkButton)
@@ -85,7 +85,7 @@ Partial Class PrintPreviewForm
             Return
         End If
         _isLoaded = True
-        HandleSizeChanged(Nothing, New EventArgs())
+        PrintPreviewForm_Activated(Nothing, New EventArgs())
     End Sub
 
     Friend Sub ResizeOnMouse(ByVal button As System.Windows.Forms.MouseButtons, ByVal x As Integer, ByVal y As Integer)
@@ -100,14 +100,14 @@ Partial Class PrintPreviewForm
 
     Friend Sub UpdateStatusText()
         Dim suffix As String = Nothing
-        If _pageCount = 0 Then
+        If _targetCount = 0 Then
             suffix = ""
         End If
-        If _pageCount = 1 Then
-            suffix = _singlePageText
+        If _targetCount = 1 Then
+            suffix = _warningText
         End If
-        If _pageCount > 1 Then
-            suffix = TextFormatter.ReplacePlaceholder(_errorText, _pageCount.ToString(), False)
+        If _targetCount > 1 Then
+            suffix = TextFormatter.FormatMessage(_errorText, _targetCount.ToString(), False)
         End If
         SecondaryButton.Text = _versionText & suffix
     End Sub
@@ -172,7 +172,7 @@ Partial Class PrintPreviewForm
         If Not ctl.Enabled Then
             code += 1
         End If
-        SkinRenderer.Instance.ApplyImage(ctl, 1, False, 47, code)
+        SkinManager.Current.ApplyImage(ctl, 1, False, 47, code)
     End Sub
 
     Friend Sub HandlePrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Document.EndPrint
@@ -206,7 +206,7 @@ Partial Class PrintPreviewForm
     End Sub
 
     Friend Sub InitializeLayout(ByRef cancel As Boolean)
-        BackColor = ThemeColors.FormBackground
+        BackColor = ThemeColors.Background
         ThirdRadioButton.Top += 2
         FourthRadioButton.Top += 1
         FirstRadioButton.Top += 2
@@ -224,7 +224,7 @@ Partial Class PrintPreviewForm
         SecondaryButton.Left += 3
         ConfirmButton.Left += -1
         ConfirmButton.BackColor = AppState.ButtonColor
-        FormHelper.ApplyBorder(2, 2, Me, BorderStyles.Current)
+        ScreenFitter.FitToScreen(2, 2, Me, BorderStyles.Current)
         _zoomLevel = 1
         _isCompleted = RegionInfo.CurrentRegion.IsMetric
         _isReadOnly = True
@@ -283,9 +283,9 @@ Partial Class PrintPreviewForm
 
     Friend Sub CreateBackBuffer()
         With HostControl
-            _backBuffer = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, .CreateGraphics())
+            _pageBitmap = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, .CreateGraphics())
         End With
-        _canvas = Graphics.FromImage(_backBuffer)
+        _canvas = Graphics.FromImage(_pageBitmap)
         With _canvas
             .CompositingMode = CompositingMode.SourceCopy
             .InterpolationMode = InterpolationMode.NearestNeighbor
@@ -314,7 +314,7 @@ Partial Class PrintPreviewForm
     Friend Sub HandleShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles SettingsButton.Click
         CenterPage()
         CalculateMargins()
-        ShowPage(1)
+        RedrawPreview(1)
     End Sub
 
     Friend Sub DrawControlHighlight(ByVal g As System.Drawing.Graphics, ByVal container As System.Windows.Forms.Control)
@@ -338,9 +338,9 @@ Partial Class PrintPreviewForm
         Dim ctl As Control
         ctl = CType(sender, Control)
         SelectedControl = ctl
-        FocusAnimator.Start(3, ctl, SelectedControl, _activeControl)
+        FocusAnimator.Animate(3, ctl, SelectedControl, _activeControl)
         MediaUtilities.ProcessFrame(False)
-        UiFeedback.Notify()
+        HoverFeedback.Notify()
     End Sub
 
 End Class

@@ -65,7 +65,7 @@ Partial Friend Class PrintPreviewForm
 	Friend Sub PrintPreviewForm_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LocationChanged
 		If _isLoaded Then
 			' The main form follows this window only after load and only in the Normal state.
-			If WindowState = System.Windows.Forms.FormWindowState.Normal Then FormRegistry.MainForm.Location = DesktopBounds.Location
+			If WindowState = System.Windows.Forms.FormWindowState.Normal Then MainHost.Main.Location = DesktopBounds.Location
 		End If
 	End Sub
 
@@ -119,7 +119,7 @@ Partial Friend Class PrintPreviewForm
 	End Sub
 
 	Friend Sub HintControl_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles HintControl1.MouseLeave, HintControl2.MouseLeave, HintControl3.MouseLeave
-		ClearHint()
+		StatusDisplay.UpdateStatus()
 	End Sub
 
 	Friend Sub ShadeMatchingRegions()
@@ -214,7 +214,7 @@ L1:
 			GoTo L0
 		End If
 L2:
-		LineBuffer.Reset()
+		LineBuffer.Report()
 		Resume L1
 	End Sub
 
@@ -273,7 +273,7 @@ L3:
 			GoTo L2
 		End If
 L4:
-		LineBuffer.Reset()
+		LineBuffer.Report()
 		Resume L3
 	End Sub
 
@@ -403,23 +403,23 @@ L4:
 	Friend Sub Document_QueryPageSettings(ByVal sender As Object, ByVal e As System.Drawing.Printing.QueryPageSettingsEventArgs) Handles Document.QueryPageSettings
 	End Sub
 
-	Friend Sub Control_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptionControl1.LostFocus, OptionControl2.LostFocus, SecondaryButton.LostFocus, OptionControl3.LostFocus, PrimaryComboBox.LostFocus, SecondaryComboBox.LostFocus, OptionControl4.LostFocus, OptionControl5.LostFocus, OptionControl6.LostFocus, OptionControl7.LostFocus, PrinterCombo.LostFocus, FourthComboBox.LostFocus, PreviousButton.LostFocus, NextButton.LostFocus, CloseButton2.LostFocus, ZoomButton.LostFocus, FitButton.LostFocus, PrintButton.LostFocus, SettingsButton.LostFocus
+	Friend Sub Control_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeComboBox.LostFocus, ActionButton.LostFocus, SecondaryButton.LostFocus, ConfirmButton.LostFocus, PrimaryComboBox.LostFocus, SecondaryComboBox.LostFocus, FirstRadioButton.LostFocus, SecondRadioButton.LostFocus, ThirdRadioButton.LostFocus, FourthRadioButton.LostFocus, PrinterCombo.LostFocus, FourthComboBox.LostFocus, PreviousButton.LostFocus, NextButton.LostFocus, CloseButton2.LostFocus, ZoomButton.LostFocus, FitButton.LostFocus, PrintButton.LostFocus, SettingsButton.LostFocus
 		Dim focusedControl As Control
 		focusedControl = CType(sender, Control)
 		_activeControl = Nothing
-		FocusAnimator.UpdateFocus(2, focusedControl, SelectedControl, _activeControl)
-		ResetFormLayout.Run()
+		FocusAnimator.Animate(2, focusedControl, SelectedControl, _activeControl)
+		ResetFormLayout.Apply()
 	End Sub
 
 	Friend Sub PrintPreviewForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-		WindowTracker.Notify()
+		ActivityMonitor.Touch()
 		' Runs once per load, while _columnIndex is still 0.
 		If _isLoaded AndAlso _columnIndex = 0 Then
 			_columnIndex = 1
 			Me.Enabled = True
 			Cursor.Current = Cursors.Default
 			SecondaryButton.Select()
-			DesktopLocation = FormRegistry.MainForm.Location
+			DesktopLocation = MainHost.Main.Location
 			Exit Sub
 		End If
 	End Sub

@@ -51,20 +51,20 @@ Partial Friend Class PrintPreviewForm
             If sender Is PrinterCombo Then
                 Document.PrinterSettings.PrinterName = PrinterCombo.Items(PrinterCombo.SelectedIndex).ToString()
             End If
-            SetProgressStage(1)
-            RebuildPreview(False, True, True, abort)
+            SetBusyState(1)
+            PreparePrinter(False, True, True, abort)
             If abort Then
                 StopTimer()
                 Close()
                 Return
             End If
-            RenderPreview(False, abort)
+            RebuildPreview(False, abort)
             If abort Then
                 StopTimer()
                 Close()
                 Return
             End If
-            SetProgressStage(2)
+            SetBusyState(2)
         End If
     End Sub
 
@@ -98,20 +98,20 @@ Partial Friend Class PrintPreviewForm
 
     Friend Sub OnFormClosing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
         SessionTracker.EndSession()
-        ResetControlState()
+        SkinManager.Current.ResetStatus()
         MediaUtilities.ProcessFrame(False)
         ShutdownHelper.ReleaseAll()
         Me.Visible = False
         Menu.Dispose()
         Menu = Nothing
-        StateMap.Resource.Dispose()
-        StateMap.Resource = Nothing
+        StateMap.SettingsWindow.Dispose()
+        StateMap.SettingsWindow = Nothing
         SavePrinterSettings()
         StopTimer()
     End Sub
 
     Friend Sub OnPreviewMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseUp
-        EndDrag()
+        ResetVisibleState()
     End Sub
 
     Friend Sub UpdateMarginOffsets(ByVal offsetX As Integer, ByVal offsetY As Integer)
@@ -137,7 +137,7 @@ Partial Friend Class PrintPreviewForm
             ColorModeStore.UseColor = .DefaultPageSettings.Color
             OrientationStore.Landscape = .DefaultPageSettings.Landscape
             RegionPainter.PreviewScale = SetPreviewScale
-            RefreshMetrics()
+            ReadPrinterMetrics()
             HardMarginStore.LeftOffset = LeftMargin2
             EncodingOptions.TopOffset = TopMargin
             RightMarginStore.RightOffset = RightMargin2
@@ -210,20 +210,20 @@ Partial Friend Class PrintPreviewForm
         FirstPanel.Update()
         MarginPanel.Invalidate()
         MarginPanel.Update()
-        UpdateMarginTexts()
+        UpdateStatusText()
     End Sub
 
-    Friend Sub OnPreviewShown(ByVal sender As Object, ByVal e As EventArgs) Handles OptionControl1.MouseLeave, _
-        ActionButton.MouseLeave, OptionControl2.MouseLeave, OptionControl3.MouseLeave, OptionControl4.MouseLeave, _
-        OptionControl5.MouseLeave, OptionControl6.MouseLeave, OptionControl7.MouseLeave, OptionControl8.MouseLeave, _
-        OptionControl9.MouseLeave, PrinterCombo.MouseLeave, OptionControl10.MouseLeave, OptionControl11.MouseLeave, _
-        OptionControl12.MouseLeave, OptionControl13.MouseLeave, OptionControl14.MouseLeave, OptionControl15.MouseLeave, _
-        OptionControl16.MouseLeave, OptionControl17.MouseLeave
+    Friend Sub OnPreviewShown(ByVal sender As Object, ByVal e As EventArgs) Handles ModeComboBox.MouseLeave, _
+        ActionButton.MouseLeave, SecondaryButton.MouseLeave, ConfirmButton.MouseLeave, PrimaryComboBox.MouseLeave, _
+        SecondaryComboBox.MouseLeave, FirstRadioButton.MouseLeave, SecondRadioButton.MouseLeave, ThirdRadioButton.MouseLeave, _
+        FourthRadioButton.MouseLeave, PrinterCombo.MouseLeave, FourthComboBox.MouseLeave, PreviousButton.MouseLeave, _
+        NextButton.MouseLeave, CloseButton2.MouseLeave, ZoomButton.MouseLeave, FitButton.MouseLeave, _
+        PrintButton.MouseLeave, SettingsButton.MouseLeave
         Dim ctl As Control
         ctl = CType(sender, Control)
         SelectedControl = Nothing
         FocusAnimator.Animate(4, ctl, SelectedControl, _activeControl)
-        HintDisplay.Refresh()
+        StatusDisplay.UpdateStatus()
     End Sub
 
     Friend Sub DisposeImages()
@@ -291,18 +291,18 @@ Partial Friend Class PrintPreviewForm
         End If
     End Sub
 
-    Friend Sub OnActiveControlChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionControl1.GotFocus, _
-        ActionButton.GotFocus, OptionControl2.GotFocus, OptionControl3.GotFocus, OptionControl4.GotFocus, _
-        OptionControl5.GotFocus, OptionControl6.GotFocus, OptionControl7.GotFocus, OptionControl8.GotFocus, _
-        OptionControl9.GotFocus, PrinterCombo.GotFocus, OptionControl10.GotFocus, OptionControl11.GotFocus, _
-        OptionControl12.GotFocus, OptionControl13.GotFocus, OptionControl14.GotFocus, OptionControl15.GotFocus, _
-        OptionControl16.GotFocus, OptionControl17.GotFocus
+    Friend Sub OnActiveControlChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ModeComboBox.GotFocus, _
+        ActionButton.GotFocus, SecondaryButton.GotFocus, ConfirmButton.GotFocus, PrimaryComboBox.GotFocus, _
+        SecondaryComboBox.GotFocus, FirstRadioButton.GotFocus, SecondRadioButton.GotFocus, ThirdRadioButton.GotFocus, _
+        FourthRadioButton.GotFocus, PrinterCombo.GotFocus, FourthComboBox.GotFocus, PreviousButton.GotFocus, _
+        NextButton.GotFocus, CloseButton2.GotFocus, ZoomButton.GotFocus, FitButton.GotFocus, _
+        PrintButton.GotFocus, SettingsButton.GotFocus
         Dim ctl As Control
         ctl = CType(sender, Control)
         _activeControl = ctl
         FocusAnimator.Animate(1, ctl, SelectedControl, _activeControl)
         MediaUtilities.ProcessFrame(False)
-        HelpTracker.ShowTopic(Me.Name & "-" & ctl.Name)
+        ActivityLog.Record(Me.Name & "-" & ctl.Name)
     End Sub
 
     Friend Sub LoadPrinterSettings()
@@ -330,7 +330,7 @@ Partial Friend Class PrintPreviewForm
                 .DefaultPageSettings.Color = .PrinterSettings.SupportsColor And ColorModeStore.UseColor
                 .DefaultPageSettings.Landscape = OrientationStore.Landscape
                 SetPreviewScale = RegionPainter.PreviewScale
-                RefreshMetrics()
+                ReadPrinterMetrics()
                 LeftMargin2 = HardMarginStore.LeftOffset
                 TopMargin = EncodingOptions.TopOffset
                 RightMargin2 = RightMarginStore.RightOffset
@@ -346,7 +346,7 @@ Partial Friend Class PrintPreviewForm
                 Return
             End If
         End With
-        RefreshMetrics()
+        ReadPrinterMetrics()
     End Sub
 
     Friend Sub HitTestControls(ByVal controlList As Control.ControlCollection, ByVal x As Integer, ByVal y As Integer)
@@ -358,6 +358,6 @@ Partial Friend Class PrintPreviewForm
                 End If
             End If
         Next
-        ResetControlState()
+        SkinManager.Current.ResetStatus()
     End Sub
 End Class

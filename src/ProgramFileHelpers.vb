@@ -50,7 +50,7 @@ Module ProgramFileHelpers
         End If
         index = programIdx
         ProgramIndex.GetProgramLocation(index, startPosition, location, headerSize)
-        TextFormatter.LoadProgram(fileStream, reader, True, True, 0, 0, startPosition, location, headerSize, ScreenLayout.ProgramLengths(index), RefreshOverlay.HeaderBlocks(index), RangeEnd.StreamCounts(index), 2, success, message)
+        TextFormatter.ProcessDataFromByteRange(fileStream, reader, True, True, 0, 0, startPosition, location, headerSize, ScreenLayout.ProgramLengths(index), RefreshOverlay.HeaderBlocks(index), RangeEnd.StreamCounts(index), 2, success, message)
         reader.Close()
         reader = Nothing
         fileStream.Close()
@@ -68,13 +68,13 @@ ReturnFailure:
         Exit Sub
 
 CloseAndFail:
-        MediaTools.CloseFiles(fileStream, reader)
+        MediaTools.CloseReader(fileStream, reader)
         GoTo ReturnFailure
 
 CleanUp:
         ' Resume Next lets every release step run even if an earlier one fails.
         On Error Resume Next
-        MediaTools.CloseFiles(fileStream, reader)
+        MediaTools.CloseReader(fileStream, reader)
         LoadCleanup.ReleaseBuffers()
         CacheCleanup.ReleaseCache()
         ReaderHelpers.CloseReader(sectionReader)
@@ -82,7 +82,7 @@ CleanUp:
         GoTo ReturnFailure
 
 ErrorHandler:
-        LineBuffer.LogError()
+        LineBuffer.Report()
         Resume CleanUp
     End Sub
 
@@ -185,7 +185,7 @@ ErrorHandler:
         PrintSetup.Prepare()
         ' With no installed printer, a message is shown and PrintRequested is left unchanged.
         If System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count < 1 Then
-            MsgBox(Messages.GetText(ExportOptions.ExportName, False), MsgBoxStyle.Exclamation)
+            MsgBox(DrawOptions.Messages.GetText(ExportOptions.ExportName, False), MsgBoxStyle.Exclamation)
             Exit Sub
         End If
         LayerTable.PrintRequested = True
@@ -221,7 +221,7 @@ ErrorHandler:
         '
         ' Description:            get the device independent bitmap data from file
         '*************************************************************************************
-        AudioStreamReader.ReadStream(sourceStream, 0, 1, 1, -1, 10, startPosition, 0, count, totalRead, 0, headerBlocks, resultStream)
+        ArchiveReader.ReadEntry(sourceStream, 0, 1, 1, -1, 10, startPosition, 0, count, totalRead, 0, headerBlocks, resultStream)
 
     End Sub
 

@@ -8,7 +8,7 @@ Friend Module RecordLoader
 		bounds = region.GetBounds(graphics)
 	End Sub
 	Friend Sub TagWithCounter(ByVal tag As String)
-		With PageCounters : .TagCount += 1 : End With
+		PageCounters.TagCount += 1
 		TemplateStrings.CurrentTag = TagSettings.Prefix & " " & tag.ToString()
 	End Sub
 	Friend Sub LoadFrames(ByVal reader As IO.BinaryReader, ByVal version As Integer, ByVal index As Integer)
@@ -16,8 +16,8 @@ Friend Module RecordLoader
 		Dim frame As PieceTypes.FrameRecord
 		Dim lastIndex As Integer
 		Dim transparency As Single
-		With PageNumberState : .LoadCount += 1 : End With
-		With GameBoard : .LoadProgress += 1 : End With
+		PageNumberState.LoadCount += 1
+		GameBoard.LoadProgress += 1
 
 		If index = -1 Then
 			RecordHeader.FrameCount = reader.ReadInt16()

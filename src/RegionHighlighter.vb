@@ -30,7 +30,7 @@ Module RegionHighlighter
 		combined.Dispose()
 		combined = Nothing
 		RegionFill.FillRegion(21, index, fillRegion)
-		SelectionPainter.GetBounds(21, index, left, top, width, height)
+		LabelPainter.GetLabelBounds(21, index, left, top, width, height)
 		bounds = New Rectangle(left, top, width, height)
 		LineWidths.GetLineWidth(index, lineWidth)
 		' Labels are drawn with a line width of at least 2.

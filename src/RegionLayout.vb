@@ -8,13 +8,13 @@ Module RegionLayout
 	''' </summary>
 	Sub GrowPageArrays(ByVal newSize As Integer)
 		RegionState.ResizeArray(PageStore.PageFlags, newSize)
-		ArrayResizer.Resize(CallCounter.Counts, newSize)
+		RegionState.ResizeArray(CallCounter.Counts, newSize)
 		RegionState.ResizeArray(PageLinks.Targets, newSize)
 		RegionState.ResizeArray(PageStyles.BackgroundIds, newSize)
 		RegionState.ResizeArray(TeacherPlayerSettings.PageOrder, newSize)
-		TextArrayResizer.Resize(PageTexts.Titles, newSize)
-		TextArrayResizer.Resize(PageNotes.Notes, newSize)
-		TextArrayResizer.Resize(PageMedia.SoundFiles, newSize)
+		RegionState.ResizeArray(PageTexts.Titles, newSize)
+		RegionState.ResizeArray(PageNotes.Notes, newSize)
+		RegionState.ResizeArray(PageMedia.SoundFiles, newSize)
 
 		' Preserve keeps the cached records of pages that already exist.
 		ReDim Preserve PageCache.Records(newSize)
@@ -97,11 +97,10 @@ Module RegionLayout
 
 			Case 41, 42, 43
 				Dim found As Boolean = False
-				With GameBoard
-					For groupSlot As Integer = 1 To .GroupCount
-						If .GroupZones(groupSlot) = zone Then
-							If .GroupItems(groupSlot) = item Then
-								groupIndex = .GroupIndexes(groupSlot)
+					For groupSlot As Integer = 1 To GameBoard.GroupCount
+						If GameBoard.GroupZones(groupSlot) = zone Then
+							If GameBoard.GroupItems(groupSlot) = item Then
+								groupIndex = GameBoard.GroupIndexes(groupSlot)
 								found = True
 								Exit For
 							End If
@@ -110,23 +109,20 @@ Module RegionLayout
 					' If neither the group table nor the current entry matches, groupIndex stays
 					' 0.
 					If Not found Then
-						If .CurrentZone = zone Then
-							If .CurrentItem = item Then
-								groupIndex = .CurrentIndex
+						If GameBoard.CurrentZone = zone Then
+							If GameBoard.CurrentItem = item Then
+								groupIndex = GameBoard.CurrentIndex
 							End If
 						End If
 					End If
-				End With
 
-				With GameBoard
-					bounds = .LineBounds(.FirstLine(groupIndex))
+					bounds = GameBoard.LineBounds(GameBoard.EntryFirstLine(groupIndex))
 					' Joins the bounds of every line in the group. A group with a single line
 					' keeps its first bounds.
-					For lineIndex = .FirstLine(groupIndex) + 1 To .LastLine(groupIndex)
-						bounds = System.Drawing.Rectangle.Union(bounds, .LineBounds(lineIndex))
+					For lineIndex = GameBoard.EntryFirstLine(groupIndex) + 1 To GameBoard.EntryLastLine(groupIndex)
+						bounds = System.Drawing.Rectangle.Union(bounds, GameBoard.LineBounds(lineIndex))
 					Next
 					clipRegion = New System.Drawing.Region(bounds)
-				End With
 				Exit Sub
 
 			Case 23, 31, 32, 44, 45, 46

@@ -1,10 +1,10 @@
 Module RegionUtilities
 
 	Friend Sub InvalidateRegion(ByVal region As System.Drawing.Region)
-		TitleColumns.frmMain.picVideo.Invalidate(region)
+		MainHost.Main.picVideo.Invalidate(region)
 		' Update repaints the invalidated area immediately instead of waiting for the message
 		' loop.
-		TitleColumns.frmMain.picVideo.Update()
+		MainHost.Main.picVideo.Update()
 	End Sub
 
 	''' <summary>

@@ -18,7 +18,7 @@ Module RenderCycle
 			If (slot = 1) Then slot = -1
 		End If
 
-		If DisplayConfig.PopupForm.PopupPanel.Visible Then DisplayConfig.PopupForm.HidePopup(True)
+		If FormRegistry.PlayerForm.PopupPanel.Visible Then FormRegistry.PlayerForm.HidePopup(True)
 	End Sub
 
 	Sub AddEntry(ByVal zone As Integer, ByVal item As Integer, ByVal kind As Integer, ByVal region As System.Drawing.Region, ByVal rtfText As String, ByVal extraText As String, ByVal left As Integer, ByVal top As Integer)

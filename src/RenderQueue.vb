@@ -29,13 +29,13 @@ Module RenderQueue
     Friend Sub PauseMedia()
         ' Counted before the pause call, so the count also grows if pause throws.
         LineCounters.PauseCount += 1
-        MediaForms.PlayerWindow.MediaPlayer.Ctlcontrols.pause()
+        FormRegistry.PlayerForm.MediaPlayer.Ctlcontrols.pause()
     End Sub
 
     Friend Sub AdvanceFrame()
         FrameIndex.Count += 1
-        LayerDrawer.DrawAll()
-        MediaForms.PlayerWindow.SetActive(True)
+        General.DrawAllLayers()
+        FormRegistry.PlayerForm.SetActive(True)
         Scoreboard.SetEntry(2, 1, 0)
         Scoreboard.Redraw()
         HudPainter.Paint()
@@ -52,13 +52,13 @@ Module RenderQueue
         RegionState.ResizeArray(GameBoard.PlayerScores, playerCount)
         RegionState.ResizeArray(GameBoard.PlayerLives, playerCount)
 
-        ListHelpers.ResizeArray(GameBoard.TeamFlags, teamCount)
-        LabelPainter.ResizeArray(GameBoard.TeamLabels, teamCount)
+        RegionState.ResizeArray(GameBoard.TeamFlags, teamCount)
+        RegionState.ResizeArray(GameBoard.TeamLabels, teamCount)
         RegionState.ResizeArray(GameBoard.TeamScores, teamCount)
         RegionState.ResizeArray(GameBoard.TeamBases, teamCount)
 
         RegionState.ResizeArray(GameBoard.BoardWidths, boardCount)
-        LabelPainter.ResizeArray(GameBoard.BoardTitles, boardCount)
+        RegionState.ResizeArray(GameBoard.BoardTitles, boardCount)
         RegionState.ResizeArray(GameBoard.BoardHeights, boardCount)
         RegionState.ResizeArray(GameBoard.BoardLevels, boardCount)
 
@@ -67,17 +67,17 @@ Module RenderQueue
         RegionState.ResizeArray(GameBoard.PieceWidth, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceHeight, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceKind, pieceCount)
-        LabelPainter.ResizeArray(GameBoard.PieceLabels, pieceCount)
+        RegionState.ResizeArray(GameBoard.PieceLabels, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceOwner, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceFrame, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceState, pieceCount)
-        ClipRegionHelpers.ResizeColorArray(GameBoard.PieceColors, pieceCount)
-        MediaPlayerHelpers.ResizeArray(GameBoard.PieceStyles, pieceCount)
+        RegionState.ResizeArray(GameBoard.PieceColors, pieceCount)
+        MediaPlayerHelpers.ResizeDashStyles(GameBoard.PieceStyles, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceLayer, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceTimer, pieceCount)
-        ValueHelpers.ResizeArray(GameBoard.PieceAngles, pieceCount)
+        RegionState.ResizeArray(GameBoard.PieceAngles, pieceCount)
         MainWindowLauncher.ExpandDashCaps(GameBoard.PieceDashCaps, pieceCount)
-        ValueHelpers.ResizeArray(GameBoard.PieceSpeeds, pieceCount)
+        RegionState.ResizeArray(GameBoard.PieceSpeeds, pieceCount)
         RegionState.ResizeArray(GameBoard.PieceValues, pieceCount)
 
         RegionState.ResizeArray(GameBoard.EffectX, effectCount)
@@ -109,7 +109,7 @@ Module RenderQueue
             OpenForms.MediaPlayerWindow = New MediaPlayerForm
             ' Setting the owner keeps the player above the main window and minimizes it along with
             ' it.
-            OpenForms.MediaPlayerWindow.Owner = AppForms.MainWindow
+            OpenForms.MediaPlayerWindow.Owner = MainHost.Main
             OpenForms.MediaPlayerWindow.Show()
         End If
     End Sub
@@ -144,14 +144,14 @@ Module RenderQueue
             End If
         End If
 
-        BoardLayout.GetLayerRect(2, layer, layerRect)
+        BoardLayout.GetInnerBounds(2, layer, layerRect)
 
         If hasOverlay Then
             If drawOverlay Then
-                RegionState.ScaleRect(1, layerRect)
+                RegionState.AdjustRectangle(1, layerRect)
                 ' Excluding the layer rectangle confines the overlay to the area around the layer.
                 GameBoard.Surface.SetClip(layerRect, System.Drawing.Drawing2D.CombineMode.Exclude)
-                RegionState.ScaleRect(2, layerRect)
+                RegionState.AdjustRectangle(2, layerRect)
                 If Not GameBoard.Surface.IsVisibleClipEmpty Then
                     ClipRegionHelpers.DrawIndexedColor(layer, overlayBounds, layerRect)
                     If GameBoard.SplitScreen Then
@@ -252,7 +252,7 @@ Module RenderQueue
             LabelPainter.ReadText(reader, tile.Note)
             tile.GroupId = reader.ReadInt16()
             tile.Order = reader.ReadInt16()
-            TitleColumns.Entries(i) = tile
+            TileStore.Tiles(i) = tile
         Next
     End Sub
 

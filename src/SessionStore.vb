@@ -47,17 +47,17 @@ Friend Class SessionStore
         ' order and types. Any change alters the file layout, so change the header text too, or
         ' old files will still pass the header check.
         For index As Integer = 1 To 8
-            RecordWriter.WriteRecords(writer, PathColumns.Paths(index))
-            RecordWriter.WriteRecords(writer, TitleColumns.Titles(index))
+            MediaTools.WriteString(writer, PathColumns.Paths(index))
+            MediaTools.WriteString(writer, TitleColumns.Titles(index))
             writer.Write(SizeColumns.Widths(index))
-            RecordWriter.WriteRecords(writer, TitleColumns.Subtitles(index))
+            MediaTools.WriteString(writer, TitleColumns.Subtitles(index))
             writer.Write(ItemValues.Values(index))
             writer.Write(TimeColumns.Durations(index))
             writer.Write(IconColumns.Icons(index))
             writer.Write(SizeColumns.Heights(index))
-            RecordWriter.WriteRecords(writer, PathTable.Folders(index))
-            RecordWriter.WriteRecords(writer, NoteColumns.Notes(index))
-            StyleWriter.WriteStyle(writer, ResourceTables.Fonts(index))
+            MediaTools.WriteString(writer, PathTable.Folders(index))
+            MediaTools.WriteString(writer, NoteColumns.Notes(index))
+            PlayerRoutines.WriteBitmap(writer, ResourceTables.Fonts(index))
             writer.Write(OrderColumns.Orders(index))
         Next
     End Sub
@@ -70,16 +70,16 @@ Friend Class SessionStore
     Friend Sub ReadRecords(ByVal reader As BinaryReader)
         ' Must mirror SaveRecords field by field. A mismatch shifts every later read.
         For index As Integer = 1 To 8
-            LabelPainter.ReadValue(reader, PathColumns.Paths(index))
-            LabelPainter.ReadValue(reader, TitleColumns.Titles(index))
+            LabelPainter.ReadString(reader, PathColumns.Paths(index))
+            LabelPainter.ReadString(reader, TitleColumns.Titles(index))
             SizeColumns.Widths(index) = reader.ReadInt32()
-            LabelPainter.ReadValue(reader, TitleColumns.Subtitles(index))
+            LabelPainter.ReadString(reader, TitleColumns.Subtitles(index))
             ItemValues.Values(index) = reader.ReadInt32()
             TimeColumns.Durations(index) = reader.ReadInt32()
             IconColumns.Icons(index) = reader.ReadInt32()
             SizeColumns.Heights(index) = reader.ReadInt32()
-            LabelPainter.ReadValue(reader, PathTable.Folders(index))
-            LabelPainter.ReadValue(reader, NoteColumns.Notes(index))
+            LabelPainter.ReadString(reader, PathTable.Folders(index))
+            LabelPainter.ReadString(reader, NoteColumns.Notes(index))
             StyleReader.ReadStyle(reader, ResourceTables.Fonts(index))
             OrderColumns.Orders(index) = reader.ReadInt32()
         Next
@@ -95,17 +95,17 @@ Friend Class SessionStore
         ' The count comes from the file. A count of zero or less reads no entries.
         count = reader.ReadInt32()
         For index As Integer = 1 To count
-            LabelPainter.ReadValue(reader, EntryPaths.Paths(index))
-            LabelPainter.ReadValue(reader, EntryTitles.Titles(index))
-            LabelPainter.ReadValue(reader, EntryComments.Comments(index))
+            LabelPainter.ReadString(reader, EntryPaths.Paths(index))
+            LabelPainter.ReadString(reader, EntryTitles.Titles(index))
+            LabelPainter.ReadString(reader, EntryComments.Comments(index))
             EntryNumbers.Numbers(index) = reader.ReadInt32()
-            LabelPainter.ReadValue(reader, FrameIndex.Names(index))
+            LabelPainter.ReadString(reader, FrameIndex.Names(index))
             EntryFlags.Flags(index) = reader.ReadInt32()
             ElapsedSeconds.Values(index) = reader.ReadInt32()
             DisplayConfig.Modes(index) = reader.ReadInt32()
             ColorDefaults.Colors(index) = reader.ReadInt32()
-            LabelPainter.ReadValue(reader, EntryLinks.Links(index))
-            LabelPainter.ReadValue(reader, EntrySounds.Sounds(index))
+            LabelPainter.ReadString(reader, EntryLinks.Links(index))
+            LabelPainter.ReadString(reader, EntrySounds.Sounds(index))
             StyleReader.ReadStyle(reader, EntryFonts.Fonts(index))
         Next
     End Sub
@@ -136,7 +136,7 @@ RetrySave:
         writer = New BinaryWriter(stream)
 
         ' This text must equal the literal that LoadSession compares against.
-        FixedTextWriter.WriteText(writer, "BrireLor/Teacher Player/Last session data 2b/2020.0/")
+        MediaTools.WriteString(writer, "BrireLor/Teacher Player/Last session data 2b/2020.0/")
 
         ' Reserve the positions of the data blocks
         stream.Position = 56
@@ -212,7 +212,7 @@ SaveError:
 ' Resume, not GoTo, is needed: it ends the error state, so a later error, for example during a
 ' retry, is trapped again.
 ErrorHandler:
-        LineBuffer.HandleError()
+        LineBuffer.Report()
         Resume SaveError
     End Sub
 
@@ -227,18 +227,18 @@ ErrorHandler:
         PageRegionPrinter.CountFilledRows(count)
         writer.Write(count)
         For index As Integer = 1 To count
-            RecordWriter.WriteRecords(writer, EntryPaths.Paths(index))
-            RecordWriter.WriteRecords(writer, EntryTitles.Titles(index))
-            RecordWriter.WriteRecords(writer, EntryComments.Comments(index))
+            MediaTools.WriteString(writer, EntryPaths.Paths(index))
+            MediaTools.WriteString(writer, EntryTitles.Titles(index))
+            MediaTools.WriteString(writer, EntryComments.Comments(index))
             writer.Write(EntryNumbers.Numbers(index))
-            RecordWriter.WriteRecords(writer, FrameIndex.Names(index))
+            MediaTools.WriteString(writer, FrameIndex.Names(index))
             writer.Write(EntryFlags.Flags(index))
             writer.Write(ElapsedSeconds.Values(index))
             writer.Write(DisplayConfig.Modes(index))
             writer.Write(ColorDefaults.Colors(index))
-            RecordWriter.WriteRecords(writer, EntryLinks.Links(index))
-            RecordWriter.WriteRecords(writer, EntrySounds.Sounds(index))
-            StyleWriter.WriteStyle(writer, EntryFonts.Fonts(index))
+            MediaTools.WriteString(writer, EntryLinks.Links(index))
+            MediaTools.WriteString(writer, EntrySounds.Sounds(index))
+            PlayerRoutines.WriteBitmap(writer, EntryFonts.Fonts(index))
         Next
     End Sub
 
@@ -325,7 +325,7 @@ LoadFailed:
 ' Header or position table failed. Reports with False, unlike the True used by ReadError.
 BadFile:
         MediaTools.CloseReader(stream, reader)
-        message = MessageBuilder.BuildFileMessage(ExportPath, sessionPath, SourcePath, CachePath, False)
+        message = BoardRoutines.FillTemplate(ExportPath, sessionPath, SourcePath, CachePath, False)
         style = MsgBoxStyle.Exclamation
         MsgBox(message, style)
         GoTo LoadFailed
@@ -333,13 +333,13 @@ BadFile:
 ReadError:
         On Error Resume Next
         MediaTools.CloseReader(stream, reader)
-        message = MessageBuilder.BuildFileMessage(BackupPath, sessionPath, SourcePath, CachePath, True)
+        message = BoardRoutines.FillTemplate(BackupPath, sessionPath, SourcePath, CachePath, True)
         style = MsgBoxStyle.Exclamation
         MsgBox(message, style)
         GoTo LoadFailed
 
 ErrorHandler:
-        LineBuffer.HandleError()
+        LineBuffer.Report()
         Resume ReadError
     End Sub
 

@@ -55,13 +55,13 @@ Module ShadingHelpers
         End If
 
         ' Layout is updated first, so the info bar position read below is the current one.
-        LayoutManager.UpdateLayout()
+        LayoutManager.Rebuild()
 
-        With FormRefs.MainForm
-            Dim contentPanel As System.Windows.Forms.Panel = .ContentPanel
+        With MainHost.Main
+            Dim contentPanel As System.Windows.Forms.Panel = .ContentArea
             Dim scrollX As Integer = 0
             Dim infoBarTop As Integer = .InfoBar.Top
-            Dim currentScroll As System.Drawing.Point = .ContentPanel.AutoScrollPosition
+            Dim currentScroll As System.Drawing.Point = .ContentArea.AutoScrollPosition
             ' AutoScrollPosition reads back as negative values but is set with positive ones.
             ' Subtracting the current Y adds the distance already scrolled to the info bar's top.
             Dim newScroll As New System.Drawing.Point(scrollX, infoBarTop - currentScroll.Y)
@@ -70,7 +70,7 @@ Module ShadingHelpers
 
         If RegionPainter.IsSingleView Then
             ' ShowPage is passed one less than CurrentPage.
-            PageNavigator.ShowPage(PageInfo.CurrentPage - 1, True)
+            PageNavigator.ShowPage(PageIndexState.CurrentPage - 1, True)
         End If
         If Not RegionPainter.IsSingleView Then
             ScrollState.ScrollWasMoved = True
@@ -198,7 +198,7 @@ Module ShadingHelpers
             sameKind = False
             If Not GameBoard.Regions(regionIndex).IsEmpty(RegionFlags.MeasureGraphics) Then
                 For i = 1 To GameBoard.ItemCount
-                    If (GameBoard.ItemRegions(i) = regionIndex) AndAlso selected(i) Then
+                    If (GameBoard.ItemRegions(i) Is GameBoard.Regions(regionIndex)) AndAlso selected(i) Then
                         ' The clip region is created only when a region has at least one selected
                         ' item. Regions with none are skipped entirely.
                         If clipRegion Is Nothing Then
@@ -212,12 +212,12 @@ Module ShadingHelpers
                         ' clip. Items of the same kind only set sameKind.
                         If GameBoard.ItemKinds(i) <> GameBoard.RegionKinds(regionIndex) Then
                             ItemGeometry.GetItemBounds(GameBoard.ItemShapes(i), RegionFlags.MeasureGraphics, itemBounds)
-                            RegionMath.AddRectangle(clipRegion, itemBounds)
+                            ProgramFileHelpers.AddRectToRegion(clipRegion, itemBounds)
                         End If
                     End If
                 Next
                 If clipRegion IsNot Nothing Then
-                    BoardLayout.GetRegionBounds(GameBoard.RegionKinds(regionIndex), GameBoard.RegionPositions(regionIndex), itemBounds)
+                    BoardLayout.GetInnerBounds(GameBoard.RegionKinds(regionIndex), GameBoard.RegionPositions(regionIndex), itemBounds)
                     ' Trims the clip to the region's layout bounds and to its actual shape.
                     clipRegion.Intersect(itemBounds)
                     clipRegion.Intersect(GameBoard.Regions(regionIndex))
@@ -225,9 +225,9 @@ Module ShadingHelpers
                     ' merged into the clip.
                     If sameKind Then
                         excludedRegion = GameBoard.Regions(regionIndex).Clone()
-                        RegionState.GetBounds(1, itemBounds)
+                        RegionState.AdjustRectangle(1, itemBounds)
                         excludedRegion.Exclude(itemBounds)
-                        RegionState.GetBounds(2, itemBounds)
+                        RegionState.AdjustRectangle(2, itemBounds)
                         PageRegionPrinter.MergeRegions(clipRegion, excludedRegion)
                         excludedRegion.Dispose()
                         excludedRegion = Nothing
@@ -246,7 +246,7 @@ Module ShadingHelpers
             End If
         Next
 
-        RegionOutput.Invalidate(combined)
+        RegionUtilities.InvalidateRegion(combined)
         combined.Dispose()
         combined = Nothing
         ' Highlighted stays sized to the item count only while the painters run. It is shrunk
@@ -371,7 +371,7 @@ Module ShadingHelpers
                 page = .PageIndex
             End With
         ElseIf isPanelKind Then
-            With DisplayConfig.Panels(itemIndex)
+            With DisplayConfig.TextBoxes(itemIndex)
                 placement = .Placement
                 page = .PageIndex
             End With
@@ -415,7 +415,7 @@ Module ShadingHelpers
                 offsetY = .OffsetY
             End With
         ElseIf isPanelKind Then
-            With DisplayConfig.Panels(itemIndex)
+            With DisplayConfig.TextBoxes(itemIndex)
                 offsetX = .OffsetX
                 offsetY = .OffsetY
             End With
@@ -537,7 +537,7 @@ Module ShadingHelpers
             Case 1
                 ShapePainter.PaintShape(regionIndex, targetRegion)
             Case 2
-                RenderQueue.PaintQueued(regionIndex, targetRegion)
+                RenderQueue.PaintScreen(regionIndex, targetRegion)
             Case 3
                 ImagePainter.PaintImage(regionIndex, targetRegion)
             Case 4
@@ -576,7 +576,7 @@ Module ShadingHelpers
                 End With
 
             Case 3
-                With TitleColumns.Titles(itemIndex)
+                With TitleColumns.Columns(itemIndex)
                     foundCaption = .Caption
                     foundSource = .SourceId
                     foundVariant = .VariantId
@@ -604,7 +604,7 @@ Module ShadingHelpers
                 End With
 
             Case 43
-                With DisplayConfig.Panels(itemIndex)
+                With DisplayConfig.TextBoxes(itemIndex)
                     foundCaption = .Caption
                     foundSource = .SourceId
                     foundVariant = .VariantId

@@ -129,8 +129,8 @@ Partial Friend Class StatusPanel
         iType = Surface.LineType
         RefreshFlags()
         ValidateValues()
-        bVlag29 = ColorPalette.Flags(29)
-        bVlag84 = ColorPalette.Flags(84)
+        bVlag29 = ColorPalette.Options(29)
+        bVlag84 = ColorPalette.Options(84)
 
         Dim align As StringAlignment
         Dim iHoogte As Integer
@@ -139,8 +139,8 @@ Partial Friend Class StatusPanel
         Dim iBoven As Integer
         Dim sTekst As String
         Dim kleurAchter As Color
-        Dim bVlag58 As Boolean = ColorPalette.Flags(58)
-        bVlag59 = ColorPalette.Flags(59)
+        Dim bVlag58 As Boolean = ColorPalette.Options(58)
+        bVlag59 = ColorPalette.Options(59)
 
         BufferGraphics.Clear(Surface.BackColor)
 
@@ -417,7 +417,7 @@ Partial Friend Class StatusPanel
 
             If Surface.LineType = 23 Then
                 If Not RegionPainter.AutoSwap Then
-                    DragState.Active = True
+                    DragState.IsDragging = True
                     ColorPalette.NeedsRedraw = True
                 End If
             End If

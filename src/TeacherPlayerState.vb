@@ -76,8 +76,8 @@ Friend Class TeacherPlayerState
         SignalFiles.SignalFile1 = "SegnaleLSD1.dat"
         ' Must follow the assignment of DataFolder, or it would copy the previous value.
         ActivePaths.CurrentDataFolder = SessionPaths.DataFolder
-        FormHolder.SessionFile2 = "LastSessionData2c.dat"
-        TimerSettings.SignalFile2 = "SegnaleLSD2c.dat"
+        FormHolder.SessionFileName = "LastSessionData2c.dat"
+        TimerSettings.MarkerFileName = "SegnaleLSD2c.dat"
     End Sub
 
     Friend Sub ClearCurrentItem()
@@ -88,7 +88,7 @@ Friend Class TeacherPlayerState
         CallCounter.Elapsed = elapsed + 1.0F
         ClipLimits.CurrentText = ""
         ItemFlags.IsLoaded = False
-        ItemList.Refresh()
+        MainHost.Main.ItemList.Refresh()
     End Sub
 
     Friend Sub ResetAll()
@@ -217,7 +217,7 @@ Friend Class TeacherPlayerState
         For index = 1 To 5
             ' Integer.MinValue is the reset value for every integer here. It differs from the -1
             ' used for selections elsewhere.
-            RangeStart.Values(index) = Integer.MinValue
+            RangeStart.Entries(index) = Integer.MinValue
         Next
         ListState.FirstIndex = Integer.MinValue
         SelectionRange.StartIndex = Integer.MinValue
@@ -226,7 +226,7 @@ Friend Class TeacherPlayerState
         For index = 1 To 5
             ArrayStore.Offsets(index) = Integer.MinValue
         Next
-        Unused.Value = Integer.MinValue
+        Unused.Handle = Integer.MinValue
         TrackCounters.Current = Integer.MinValue
         IndexCounters.Current = Integer.MinValue
         OrderColumns.Position = Integer.MinValue
@@ -237,7 +237,7 @@ Friend Class TeacherPlayerState
         NavigationState.TargetIndex = Integer.MinValue
         EncodingOptions.Name = ""
         For index = 1 To 5
-            LabelStore.Labels(index) = ""
+            LabelStore.Labels(index) = Nothing
         Next
         FileOptions.FileName = ""
         SessionPaths.LastTitle = ""
@@ -278,7 +278,7 @@ Friend Class TeacherPlayerState
         DesktopState.IconsFit = ScreenInfo.Bounds.Width >= 940 And ScreenInfo.Bounds.Height >= 630
         AppLimits.IsInitialized = DesktopState.IconsFit
 
-        DisplayDefaults.LastBounds = bounds
+        DisplayDefaults.SavedBounds = bounds
         TimeColumns.Height = 126
         PanelSize.Width = 190
         LayerTable.Top = 17

@@ -27,11 +27,11 @@ Module TrackTimeline
 
         ' Every per-cell array is sized to cellCount and every per-frame array to frameCount, so
         ' that parallel arrays share one length.
-        RegionState.Resize(GameBoard.CellKinds, cellCount)
-        RegionState.Resize(GameBoard.CellOwners, cellCount)
-        RegionState.Resize(GameBoard.CellColors, cellCount)
+        RegionState.ResizeArray(GameBoard.CellKinds, cellCount)
+        RegionState.ResizeArray(GameBoard.CellOwners, cellCount)
+        RegionState.ResizeArray(GameBoard.CellColors, cellCount)
         RegionArrayHelpers.ResizeRegionArray(GameBoard.CellRegions, cellCount)
-        RegionState.Resize(GameBoard.CellGroups, cellCount)
+        RegionState.ResizeArray(GameBoard.CellGroups, cellCount)
 
         ValueArrayHelpers.ResizeValues(GameBoard.CellPositionsX, cellCount)
         ValueArrayHelpers.ResizeValues(GameBoard.CellPositionsY, cellCount)
@@ -39,14 +39,14 @@ Module TrackTimeline
         ValueArrayHelpers.ResizeValues(GameBoard.CellHeights, cellCount)
         ValueArrayHelpers.ResizeValues(GameBoard.CellDepths, cellCount)
 
-        RegionState.Resize(GameBoard.CellLinks, cellCount)
-        RegionState.Resize(GameBoard.CellParents, cellCount)
-        RegionState.Resize(GameBoard.CellChildren, cellCount)
+        RegionState.ResizeArray(GameBoard.CellLinks, cellCount)
+        RegionState.ResizeArray(GameBoard.CellParents, cellCount)
+        RegionState.ResizeArray(GameBoard.CellChildren, cellCount)
 
         ValueArrayHelpers.ResizeValues(GameBoard.CellAnglesX, cellCount)
         ValueArrayHelpers.ResizeValues(GameBoard.CellAnglesY, cellCount)
 
-        RegionState.Resize(GameBoard.CellLayers, cellCount)
+        RegionState.ResizeArray(GameBoard.CellLayers, cellCount)
 
         ValueArrayHelpers.ResizeValues(GameBoard.CellOffsetsX, cellCount)
         ValueArrayHelpers.ResizeValues(GameBoard.CellOffsetsY, cellCount)
@@ -55,11 +55,11 @@ Module TrackTimeline
         ValueArrayHelpers.ResizeValues(GameBoard.CellEndTimes, cellCount)
         ValueArrayHelpers.ResizeValues(GameBoard.CellDurations, cellCount)
 
-        RegionState.Resize(GameBoard.CellMarkers, cellCount)
-        RegionState.Resize(GameBoard.CellTargets, cellCount)
+        RegionState.ResizeArray(GameBoard.CellMarkers, cellCount)
+        RegionState.ResizeArray(GameBoard.CellTargets, cellCount)
 
-        RegionState.Resize(GameBoard.FrameKinds, frameCount)
-        RegionState.Resize(GameBoard.FrameTargets, frameCount)
+        RegionState.ResizeArray(GameBoard.FrameKinds, frameCount)
+        RegionState.ResizeArray(GameBoard.FrameTargets, frameCount)
 
         SingleArrayHelpers.ResizeSingles(GameBoard.CellWeights, cellCount)
         SingleArrayHelpers.ResizeSingles(GameBoard.CellScores, cellCount)
@@ -98,7 +98,7 @@ Module TrackTimeline
 
         NoteColumns.SelectionCalls += 1
 
-        SelectionSource.Current.GetSelectedIndex(selectedIndex)
+        AppHelpers.GetSelectedIndex(selectedIndex)
 
         ' -1 means no selection. Rows 1..BlockRows then each gain 0.5 where the StackCells test
         ' passes, while a selection adds 1 to that index alone.

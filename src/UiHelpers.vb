@@ -2,12 +2,12 @@ Module UiHelpers
 
     Friend Sub ResetRangeStart()
         If EventState.Kind = 10 OrElse EventState.Kind = 3 Then
-            RangeStart.Value = TimerSettings.DefaultValue
+            RangeStart.Value = TimerSettings.Interval
         End If
 
         ' AndAlso skips the CellFlags lookup when the index is past the end.
-        If EventState.Kind = 6 AndAlso EncodingOptions.CurrentIndex <= GameBoard.CellFlags.Length - 1 AndAlso (GameBoard.CellFlags(EncodingOptions.CurrentIndex) And 432) <> 0 Then
-            RangeStart.Value = TimerSettings.DefaultValue
+        If EventState.Kind = 6 AndAlso EncodingOptions.SelectedIndex <= GameBoard.CellFlags.Length - 1 AndAlso (GameBoard.CellFlags(EncodingOptions.SelectedIndex) And 432) <> 0 Then
+            RangeStart.Value = TimerSettings.Interval
         End If
     End Sub
 

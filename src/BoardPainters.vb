@@ -1,0 +1,265 @@
+Friend Module ImageCanvas
+    Friend Surface As Graphics
+End Module
+
+
+Friend Module CanvasReset
+
+    ''' <summary>
+    ''' Frees the back-buffer bitmap and its graphics made by CanvasHelpers.CreateCanvas.
+    ''' </summary>
+    Friend Sub ReleaseCanvas()
+        If CanvasState.CanvasGraphics IsNot Nothing Then
+            CanvasState.CanvasGraphics.Dispose()
+            CanvasState.CanvasGraphics = Nothing
+        End If
+        If IconColumns.CanvasBitmap IsNot Nothing Then
+            IconColumns.CanvasBitmap.Dispose()
+            IconColumns.CanvasBitmap = Nothing
+        End If
+    End Sub
+
+End Module
+
+
+Friend Module WindowMetrics
+
+    ''' <summary>
+    ''' Origin of the main window and size of its client area.
+    ''' </summary>
+    Friend Sub GetMainWindow(ByRef x As Integer, ByRef y As Integer, ByRef width As Integer, ByRef height As Integer)
+        With MainHost.Main
+            x = .Left
+            y = .Top
+            width = .ClientSize.Width
+            height = .ClientSize.Height
+        End With
+    End Sub
+
+End Module
+
+
+Friend Module WindowSizing
+    Friend Sub UpdateBounds()
+    End Sub
+End Module
+
+
+Friend Module DrawingHelpers
+
+    Friend Sub DrawText(ByVal surface As Graphics, ByVal text As String, ByVal textFont As Font, ByVal bounds As Rectangle)
+        surface.DrawString(text, textFont, SystemBrushes.ControlText, New RectangleF(bounds.X, bounds.Y, bounds.Width, bounds.Height))
+    End Sub
+
+End Module
+
+
+Friend Module ZoneGeometry
+
+    ''' <summary>
+    ''' Centre of the item's label bounds.
+    ''' </summary>
+    Friend Function GetCenter(ByVal zone As Integer, ByVal item As Integer) As PointF
+        Dim left, top, width, height As Single
+        LabelPainter.GetLabelBounds(zone, item, left, top, width, height)
+        Return New PointF(left + width / 2, top + height / 2)
+    End Function
+
+End Module
+
+
+Friend Module ZoneInfo
+    ''' <summary>
+    ''' Tells whether a zone's flip and rotation come from the sound entries, the overlays, or
+    ''' neither.
+    ''' </summary>
+    Friend Sub GetZoneSources(ByVal zone As Integer, ByRef useSoundEntry As Boolean, ByRef useOverlay As Boolean)
+    End Sub
+End Module
+
+
+Friend Module BorderSettings
+    Friend Sub GetBorderWidth(ByVal kind As Integer, ByRef width As Integer)
+    End Sub
+End Module
+
+
+Friend Module LineWidths
+    Friend Sub GetLineWidth(ByVal index As Integer, ByRef width As Single)
+    End Sub
+
+    Friend Sub GetLineWidth(ByVal styleIndex As Integer, ByVal style As Integer, ByRef width As Integer, ByVal mode As Integer)
+    End Sub
+End Module
+
+
+Friend Module AreaRegions
+    Friend Sub AddArea(ByVal column As Integer, ByVal row As Integer, ByVal area As Region)
+    End Sub
+End Module
+
+
+Friend Module OverlayCheck
+    Friend Sub CheckOverlay(ByRef drawOverlay As Boolean)
+    End Sub
+End Module
+
+
+Friend Module ColorOverrides
+    Friend Sub GetColor(ByVal kind As Integer, ByVal index As Integer, ByRef value As Color)
+    End Sub
+End Module
+
+
+Friend Module ColorPainter
+    Friend Sub DrawColor(ByVal itemColor As Color, ByVal sourceBounds As Rectangle, ByVal targetBounds As Rectangle)
+    End Sub
+End Module
+
+
+Friend Module RegionFill
+    Friend Sub FillRegion(ByVal kind As Integer, ByVal index As Integer, ByVal area As Region)
+    End Sub
+End Module
+
+
+Friend Module BackgroundPainter
+    Friend Sub Paint(ByVal target As Bitmap, ByVal surface As Graphics, ByVal mode As Integer)
+    End Sub
+
+    Friend Sub DrawBackground(ByVal itemBounds As Rectangle, ByVal clipBounds As Rectangle)
+    End Sub
+
+    Friend Sub PaintBackground(ByVal layer As Integer, ByVal layerRect As Rectangle)
+    End Sub
+End Module
+
+
+Friend Module TilePainter
+    Friend Sub PaintTiles(ByVal layer As Integer, ByVal layerRect As Rectangle)
+    End Sub
+End Module
+
+
+Friend Module ScreenPresenter
+    Friend Sub Present(ByVal screenIndex As Integer, ByVal area As Region)
+    End Sub
+End Module
+
+
+Friend Module ItemGeometry
+    Friend Sub GetBounds(ByVal kind As Integer, ByVal itemId As Integer, ByRef bounds As Rectangle)
+    End Sub
+
+    Friend Sub GetItemBounds(ByVal shape As Integer, ByVal surface As Graphics, ByRef bounds As Rectangle)
+    End Sub
+End Module
+
+
+Friend Module ItemPainter
+    Friend Sub DrawItem(ByVal itemId As Integer, ByVal clipBounds As Rectangle)
+    End Sub
+End Module
+
+
+Friend Module ItemLabels
+    Friend Sub DrawLabel(ByVal itemId As Integer, ByVal clipBounds As Rectangle)
+    End Sub
+End Module
+
+
+Friend Module ItemState
+    Friend Sub MarkPainted(ByVal itemId As Integer)
+    End Sub
+End Module
+
+
+Friend Module SelectionPainter
+    Friend Sub ClearSelection()
+    End Sub
+
+    Friend Sub DrawSelection(ByVal layer As Integer)
+    End Sub
+End Module
+
+
+Friend Module LayerDrawer
+    Friend Sub DrawLayers(ByVal firstLayer As Integer, ByVal lastLayer As Integer, ByVal redraw As Boolean)
+    End Sub
+
+    Friend Sub DrawFooter(ByVal layer As Integer, ByVal footerRect As Rectangle)
+    End Sub
+End Module
+
+
+Friend Module HudPainter
+    Friend Sub Paint()
+    End Sub
+End Module
+
+
+Friend Module StyleHelpers
+    Friend Sub ApplyStyle(ByVal label As Label)
+    End Sub
+
+    Friend Sub MeasureSpan(ByVal fromPoint As Integer, ByVal toPoint As Integer, ByRef length As Single)
+    End Sub
+End Module
+
+
+Friend Module SegmentMeasure
+    Friend Sub MeasureClosing(ByVal segment As Integer, ByRef length As Single)
+    End Sub
+End Module
+
+
+Friend Module LabelRenderer
+    Friend Sub RenderLabel(ByVal index As Integer, ByRef image As Image)
+    End Sub
+
+    Friend Sub Reset(ByVal mode As Integer)
+    End Sub
+End Module
+
+
+Friend Module SnapshotMaker
+    Friend Function TakeSnapshot() As Bitmap
+        Return Nothing
+    End Function
+End Module
+
+
+Friend Module CaptionBar
+    Friend Sub SetCaption(ByVal caption As String)
+    End Sub
+End Module
+
+
+Friend Module StatusLine
+    Friend Sub Redraw()
+    End Sub
+End Module
+
+
+Friend Module ClockDisplay
+    Friend Sub UpdateClock()
+    End Sub
+End Module
+
+
+Friend Module StatusReporter
+    Friend Sub Report(ByVal message As Integer, ByVal detail As Integer)
+    End Sub
+End Module
+
+
+Friend Module StatusText
+    Friend Sub ShowMessage(ByVal message As Integer)
+    End Sub
+End Module
+
+
+Friend Module EventQueue
+    Friend Sub Post(ByVal eventKind As Integer, ByVal argument As Integer)
+    End Sub
+End Module

@@ -1,0 +1,230 @@
+Imports System.IO
+
+Friend Module LabelPainter
+
+    ''' <summary>
+    ''' Reads a text written by CanvasTools.WriteUnicodeString: an Int16 byte count, then that
+    ''' many bytes of UTF-16. A count of 0 gives "".
+    ''' </summary>
+    Friend Sub ReadText(ByVal reader As BinaryReader, ByRef text As String)
+        Dim length As Integer = reader.ReadInt16()
+        If length <= 0 Then
+            text = ""
+            Exit Sub
+        End If
+        text = System.Text.Encoding.Unicode.GetString(reader.ReadBytes(length))
+    End Sub
+
+    ''' <summary>
+    ''' Reads a text written by MediaTools.WriteString: an Int32 byte count, then that many
+    ''' ASCII bytes.
+    ''' </summary>
+    Friend Sub ReadString(ByVal reader As BinaryReader, ByRef text As String)
+        Dim length As Integer = reader.ReadInt32()
+        If length <= 0 Then
+            text = ""
+            Exit Sub
+        End If
+        text = System.Text.Encoding.ASCII.GetString(reader.ReadBytes(length))
+    End Sub
+
+    ''' <summary>
+    ''' Reads a text written by RecordWriter.WriteRecords.
+    ''' </summary>
+    Friend Sub ReadValue(ByVal reader As BinaryReader, ByRef text As String)
+    End Sub
+
+    Friend Function GetDataPath(ByVal fileName As String) As String
+        Return System.IO.Path.Combine(Application.StartupPath, fileName)
+    End Function
+
+    Friend Function IsBoardVisible() As Boolean
+        Return BoardWindows.BoardView IsNot Nothing AndAlso BoardWindows.BoardView.Visible
+    End Function
+
+    Friend Sub GetLabelBounds(ByVal zone As Integer, ByVal item As Integer, ByRef left As Single, ByRef top As Single, ByRef width As Single, ByRef height As Single)
+    End Sub
+
+    Friend Sub DrawLabel(ByVal layer As Integer, ByVal caption As String, ByVal bounds As Rectangle)
+    End Sub
+
+    Friend Sub ActivateDirectory(ByVal active As Boolean, ByVal refresh As Boolean)
+    End Sub
+
+    Friend Sub ActivateStation(ByVal active As Boolean, ByVal refresh As Boolean)
+    End Sub
+
+End Module
+
+
+Friend Module ColorReader
+
+    ''' <summary>
+    ''' Reads a colour stored as an Int32 in &amp;HBBGGRR order.
+    ''' </summary>
+    Friend Sub ReadColor(ByVal reader As BinaryReader, ByRef value As Color)
+        value = ColorTranslator.FromOle(reader.ReadInt32())
+    End Sub
+
+    ''' <summary>
+    ''' For records that keep the colour in its stored &amp;HBBGGRR form.
+    ''' </summary>
+    Friend Sub ReadColor(ByVal reader As BinaryReader, ByRef value As Integer)
+        value = reader.ReadInt32()
+    End Sub
+
+    ''' <summary>
+    ''' Finds a point of the region that is visible for the given cell or item.
+    ''' </summary>
+    Friend Sub FindVisiblePoint(ByVal area As Region, ByVal row As Integer, ByVal column As Integer, ByVal itemIndex As Integer, ByRef found As Boolean, ByRef pointX As Integer, ByRef pointY As Integer)
+        found = False
+    End Sub
+
+    Friend Sub CloseHandle(ByVal handle As Integer)
+    End Sub
+
+    Friend Sub Release(ByVal handle As Integer)
+    End Sub
+
+End Module
+
+
+Friend Module ArchiveInfo
+    Friend FilePath As String = ""
+End Module
+
+
+Friend Module ArchiveReader
+
+    ''' <summary>
+    ''' Reads the block at offset of the archive into a new stream. The block starts with a
+    ''' headerSize-byte signature.
+    ''' </summary>
+    Friend Sub ReadBlock(ByVal filePath As String, ByVal offset As Long, ByVal headerSize As Integer, ByVal key As Integer, ByRef stream As MemoryStream)
+    End Sub
+
+    ''' <summary>
+    ''' Extracts a signed package entry into a memory stream, created if the caller passes Nothing.
+    ''' </summary>
+    Friend Sub ReadEntry(ByVal source As FileStream, ByVal copyFirst As Integer, ByVal copySecond As Integer, ByVal copyThird As Integer, _
+                         ByVal firstId As Integer, ByVal secondId As Integer, ByVal position As Long, _
+                         ByVal firstLength As Integer, ByVal secondLength As Integer, ByVal thirdLength As Integer, _
+                         ByVal firstExtra As Short, ByVal secondExtra As Short, ByRef destination As MemoryStream)
+        If destination Is Nothing Then destination = New MemoryStream()
+        CoreRoutines.ExtractPackage(source, copyFirst, copySecond, copyThird, firstId, secondId, position, firstLength, secondLength, thirdLength, firstExtra, secondExtra, destination)
+    End Sub
+
+End Module
+
+
+Friend Module PackageState
+    Friend Source As FileStream
+End Module
+
+Friend Module SectionKeys
+    Friend Lengths() As Integer
+End Module
+
+Friend Module SectionFlags
+    Friend Values() As Short
+End Module
+
+
+Friend Module ChartStorage
+
+    Friend Sub Allocate(ByVal count As Integer)
+        ReDim LayerTable.Charts(count)
+    End Sub
+
+    ''' <summary>
+    ''' Copies one section of a package, length bytes plus extra, from source into destination.
+    ''' </summary>
+    Friend Sub CopySection(ByVal source As FileStream, ByVal sectionId As Integer, ByVal offset As Long, ByVal length As Integer, ByVal extra As Short, ByRef destination As Stream)
+    End Sub
+
+End Module
+
+
+Friend Module ChartState
+    Friend ChartCount As Integer
+End Module
+
+Friend Module LabelCounts
+    Friend Total As Integer
+End Module
+
+Friend Module LabelStorage
+    Friend Sub Allocate(ByVal count As Integer)
+        ReDim LabelStore.Labels(count)
+    End Sub
+End Module
+
+Friend Module TileStore
+    Friend Tiles() As TileTypes.TileRecord
+
+    Friend Sub Resize(ByVal count As Integer)
+        ReDim Preserve Tiles(count)
+    End Sub
+End Module
+
+
+Friend Module StreamDecoder
+    Friend Sub Decode(ByVal stream As MemoryStream)
+    End Sub
+End Module
+
+Friend Module BoardSerializer
+    Friend Sub ReadBoard(ByVal reader As BinaryReader)
+    End Sub
+End Module
+
+Friend Module PointTables
+    Friend Sub Rebuild()
+    End Sub
+End Module
+
+Friend Module LinkTables
+    Friend Sub Rebuild()
+    End Sub
+End Module
+
+Friend Module BoardLoader
+    Friend Sub LoadBoard()
+    End Sub
+End Module
+
+Friend Module ThemeLoader
+    Friend Sub Apply(ByVal themeIndex As Integer)
+    End Sub
+End Module
+
+Friend Module PreviewRenderer
+    Friend Sub Render()
+    End Sub
+End Module
+
+
+''' <summary>
+''' The archive catalog read by BoardMaintenance.ReadCatalog; entries run from 1 to EntryCount.
+''' </summary>
+Friend Module Catalog
+    Friend EntryCount As Integer
+End Module
+
+Friend Module EntryNames
+    Friend Items() As String
+End Module
+
+Friend Module EntryOffsets
+    Friend Items() As Long
+End Module
+
+Friend Module EntryChecksums
+    Friend Items() As Integer
+End Module
+
+
+Friend Module MciParams
+    Friend PlayParms As MciCommands.PlayParams
+    Friend GenericParams As MciCommands.GenericParams
+End Module

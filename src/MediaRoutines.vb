@@ -1,0 +1,79 @@
+' Members of the media modules that other files call.
+
+Partial Friend Module AudioTrimmer
+    Friend Sub Prepare()
+    End Sub
+
+    Friend Sub Refresh()
+    End Sub
+
+    Friend Sub Reset()
+    End Sub
+
+    Friend Sub Run()
+    End Sub
+
+    ''' <summary>
+    ''' Trims the recording (the trim button and storage actions 47 and 48).
+    ''' </summary>
+    Friend Sub Start()
+    End Sub
+
+    Friend Sub SendCommand(ByVal command As Integer, ByVal target As Integer, ByVal deviceId As Integer)
+    End Sub
+End Module
+
+Partial Friend Module MediaPlayerHelpers
+    Friend Sub GetItemBounds(ByVal kind As Integer, ByVal itemIndex As Integer, ByRef area As Rectangle)
+    End Sub
+
+    Friend Sub GetLayerBounds(ByVal kind As Integer, ByVal layer As Integer, ByRef bounds As Rectangle)
+    End Sub
+End Module
+
+Partial Friend Module MediaTools
+    Friend Sub DrawCaption(ByVal canvas As Graphics, ByVal area As Rectangle)
+    End Sub
+
+    Friend Sub ShowTags()
+    End Sub
+
+    Friend Sub OpenSolution()
+    End Sub
+
+    Friend Sub MeasureLines(ByVal zone As Integer, ByVal item As Integer)
+    End Sub
+End Module
+
+Partial Friend Module WaveTableState
+    Friend Sub Reset()
+    End Sub
+
+    Friend Sub Refresh()
+    End Sub
+End Module
+
+' Storage actions and playlist steps of MediaTools.RunStorageAction and RestartPlayback.
+
+Friend Module SoundExporter
+    ''' <summary>
+    ''' Exports the sound library to the folder in the recording's format (AudioFormat.FormatType).
+    ''' </summary>
+    Friend Sub Export(ByVal library As String, ByVal folder As String, ByVal format As Integer)
+    End Sub
+End Module
+
+Friend Module WaveformView
+    Friend Sub Render()
+    End Sub
+End Module
+
+Friend Module BatchConverter
+    Friend Sub Run()
+    End Sub
+End Module
+
+Friend Module TrackLoader
+    Friend Sub Load(ByVal trackNumber As Integer)
+    End Sub
+End Module

@@ -1,0 +1,439 @@
+' Helpers of the player window: hit lookups, refresh, sizing, focus, logs and actions.
+
+Friend Module LineBuffer
+    Friend LastError As String = ""
+
+    ''' <summary>
+    ''' Records the error being handled; called from error handlers before Resume.
+    ''' </summary>
+    Friend Sub Report()
+        LastError = Err.Number & " " & Err.Description
+        Trace.WriteLine(LastError)
+    End Sub
+
+    ''' <summary>
+    ''' The item index named by the last hit (kind, target); -1 when nothing was hit.
+    ''' </summary>
+    Friend Sub FindIndex(ByVal kind As Integer, ByVal target As Integer, ByRef index As Integer)
+        index = If(kind = 0, -1, target)
+    End Sub
+
+    Friend Sub StepInput(ByRef result As Integer)
+        Application.DoEvents()
+        result = 0
+    End Sub
+
+    Friend Sub OpenSuggestion()
+    End Sub
+
+    Friend Sub PrepareRegion(ByVal area As Region)
+    End Sub
+End Module
+
+Friend Module RefreshView
+    Friend Sub Apply(ByVal menus As Boolean, ByVal toolbar As Boolean, ByVal view As Boolean)
+    End Sub
+
+    Friend Sub GetFramePoints(ByVal host As Control, ByRef first As Point, ByRef second As Point, ByRef corner As Point)
+        first = host.Location
+        second = New Point(host.Right, host.Top)
+        corner = New Point(host.Right, host.Bottom)
+    End Sub
+
+    Friend Sub GetZoneRegion(ByVal zone As Integer, ByVal item As Integer, ByRef clipRegion As Region)
+        clipRegion = New Region()
+        clipRegion.MakeEmpty()
+    End Sub
+
+    ''' <summary>
+    ''' A time in milliseconds as m:ss.
+    ''' </summary>
+    Friend Function FormatTime(ByVal value As Long) As String
+        Return TimeSpan.FromMilliseconds(value).ToString("m\:ss")
+    End Function
+
+    Friend Sub Advance(ByVal steps As Integer, ByVal stepSize As Integer, ByVal scale As Single, ByRef advanced As Integer)
+        advanced = CInt(steps * stepSize * scale)
+    End Sub
+
+    Friend Sub MeasureItem(ByVal index As Integer, ByVal spacing As Integer, ByVal scale As Single, ByRef offset As Integer)
+        offset = 0
+    End Sub
+End Module
+
+Friend Module RefreshOverlay
+    Friend Instance As OverlayForm
+    ''' <summary>
+    ''' The layer/scale slider being edited (types 24 to 26).
+    ''' </summary>
+    Friend Current As New SliderTarget
+    Friend SourceForm As OverlayForm
+    Friend Page As PageView
+    Friend Rulers As New RulerSet
+    Friend Preview As Size
+    Friend TextColor As Color
+    Friend DefaultText As String = ""
+    Friend BottomOffset As Single
+    Friend HeaderBlocks(50) As Integer
+    Friend Marks() As Integer
+    Friend CurrentImage As Image
+    Friend Reviews() As Integer
+    Friend Ticks As Single
+    Friend ResetTicks As Integer
+    Friend EventCount As Integer
+    Friend Progress As Single
+    Friend Opacity As Single
+    Friend Level As Single
+End Module
+
+Friend Class RulerSet
+    Friend Zoom As Single = 1.0F
+
+    Friend Sub SetZoom(ByVal target As Control, ByVal zoom As Single)
+        Me.Zoom = zoom
+        target.Invalidate()
+    End Sub
+End Class
+
+Friend Class SkinPainter
+    Friend Sub PaintControl(ByVal target As Control, ByVal mode As Integer, ByVal pressed As Boolean, ByVal imageSet As Integer, ByVal imageIndex As Integer)
+        target.Invalidate()
+    End Sub
+End Class
+
+''' <summary>
+''' A pointer drag in progress; StartX is -10000 when none is.
+''' </summary>
+Friend Class PointerDrag
+    Friend StartX As Integer = -10000
+    Friend StartY As Integer
+    Friend LastX As Integer
+    Friend LastY As Integer
+
+    Friend Sub Update(ByVal mode As Integer, ByVal x As Integer, ByVal y As Integer)
+        LastX = x
+        LastY = y
+    End Sub
+End Class
+
+Friend Module DragTracker
+    Friend Current As New PointerDrag
+End Module
+
+Friend Module DragSession
+    Friend Active As PointerDrag
+End Module
+
+Friend Module SessionState
+    Friend IsReset As Boolean
+End Module
+
+Friend Class CommandPlayer
+    Friend SkipRequested As Boolean
+
+    Friend Sub Skip()
+        SkipRequested = True
+    End Sub
+End Class
+
+Friend Module PlayerHost
+    Friend Current As CommandPlayer
+End Module
+
+Friend Class BoardOverlay
+    Friend Sub Reset()
+    End Sub
+End Class
+
+Friend Module Overlays
+    Friend Current As New BoardOverlay
+End Module
+
+Friend Class LayerMapper
+    Friend Function GetOffset() As Integer
+        Return 0
+    End Function
+End Class
+
+Friend Module LayerMap
+    Friend Instance As New LayerMapper
+End Module
+
+Friend Module PopupHost
+    Friend ItemTip As New ItemTipForm
+End Module
+
+Friend Class RemoteClient
+    Friend Sub SendCommand(ByVal command As Integer, ByVal text1 As String, ByVal text2 As String, ByVal text3 As String, ByVal text4 As String, ByVal channel As RemoteCommands.Channel, ByVal mode As Integer, ByVal x As Integer, ByVal y As Integer)
+    End Sub
+
+    Friend Sub NotifyCursor(ByVal visible As Boolean)
+    End Sub
+End Class
+
+Friend Module RemoteLink
+    Friend Client As RemoteClient
+End Module
+
+Friend Module RemoteCommands
+    Friend Enum Channel
+        Primary = 1
+    End Enum
+End Module
+
+Friend Module PlayerStatus
+    Friend Sub GetState(ByRef state As WMPLib.WMPPlayState)
+        state = FormRegistry.PlayerForm.MediaPlayer.playState
+    End Sub
+End Module
+
+''' <summary>
+''' Sound handles of the five channels; Integer.MinValue means none.
+''' </summary>
+Friend Module ChannelTable
+    Friend ChannelIds() As Integer = {Integer.MinValue, Integer.MinValue, Integer.MinValue, Integer.MinValue, Integer.MinValue, Integer.MinValue}
+End Module
+
+Friend Module ChannelStatus
+    ''' <summary>
+    ''' The MCI mode of a sound handle; 526 while it plays.
+    ''' </summary>
+    Friend Sub GetStatus(ByVal handle As Integer, ByRef status As Integer)
+        status = 0
+    End Sub
+End Module
+
+Friend Module SoundModule
+    Friend Sub Play(ByVal fileName As String)
+        If fileName.Length = 0 OrElse Not IO.File.Exists(fileName) Then Return
+        Using sound As New System.Media.SoundPlayer(fileName)
+            sound.Play()
+        End Using
+    End Sub
+End Module
+
+Friend Module TempFiles
+    Friend CurrentPath As String = ""
+    Friend MusicFile As String = ""
+    Friend Paths(5) As String
+End Module
+
+Friend Module SoundAssets
+    Friend FileName As String = ""
+    Friend FileNames() As String
+    Friend Library As String = ""
+    Friend MessageText As String = ""
+    Friend CurrentClip As System.Media.SoundPlayer
+    Friend DecodedStream As IO.MemoryStream
+    Friend Origin As Point
+    Friend SavedLocation As Point
+End Module
+
+Friend Module Unused
+    Friend LanguageWindow As LanguageChooserForm
+    ''' <summary>
+    ''' Sound handle of the start-up sound; Integer.MinValue means none.
+    ''' </summary>
+    Friend Handle As Integer = Integer.MinValue
+    Friend Offset As Integer
+    Friend TotalAdvance As Integer
+End Module
+
+Friend Module IdentityHelper
+    Friend Function GetName() As String
+        Return ""
+    End Function
+End Module
+
+Friend Module TimeMath
+    Friend Sub ComputeOffset(ByVal stepSize As Double, ByVal steps As Integer, ByRef offset As Double)
+        offset = stepSize * steps
+    End Sub
+End Module
+
+Friend Module FormHelpers
+    Friend Sub GetPreferredSize(ByVal bounds As Rectangle, ByRef width As Integer, ByRef height As Integer)
+        width = bounds.Width
+        height = bounds.Height
+    End Sub
+
+    Friend Sub NotifyReady(ByVal percent As Integer)
+    End Sub
+End Module
+
+Friend Module SizeHelper
+    Friend Sub MakeSize(ByVal width As Integer, ByVal height As Integer, ByRef result As Size)
+        result = New Size(width, height)
+    End Sub
+End Module
+
+Friend Module CenterHelper
+    ''' <summary>
+    ''' The location that centres inner within outer.
+    ''' </summary>
+    Friend Sub GetOffset(ByVal outer As Size, ByVal inner As Size, ByRef offset As Point)
+        offset = New Point((outer.Width - inner.Width) \ 2, (outer.Height - inner.Height) \ 2)
+    End Sub
+End Module
+
+Friend Module MinSizeHelper
+    Friend Sub GetMinimum(ByVal target As Form, ByRef minimum As Size)
+        minimum = target.MinimumSize
+    End Sub
+End Module
+
+Friend Module ResizeHelper
+    Friend Sub Prepare()
+    End Sub
+End Module
+
+Friend Module WindowStateStore
+    Friend State As FormWindowState
+
+    Friend Sub Save(ByVal state As FormWindowState)
+        WindowStateStore.State = state
+    End Sub
+End Module
+
+Friend Module ScrollHelper
+    Friend Sub Attach(ByVal bar As ScrollBar)
+    End Sub
+End Module
+
+Friend Module FocusHelper
+    Friend Sub Prepare(ByVal target As Control)
+    End Sub
+End Module
+
+Friend Module FocusTracker
+    Friend Sub Refresh()
+    End Sub
+End Module
+
+Friend Module UsageLog
+    Friend Sub Write(ByVal text As String)
+        Trace.WriteLine(text)
+    End Sub
+End Module
+
+Friend Module VisitLog
+    Friend Sub Mark(ByVal link As Integer, ByVal visited As Boolean)
+    End Sub
+End Module
+
+Friend Module EntryMarker
+    Friend Sub Update(ByVal entry As Integer, ByVal marked As Boolean)
+    End Sub
+End Module
+
+Friend Module MarkerLog
+    Friend Sub Add(ByVal x As Integer, ByVal y As Integer, ByVal index As Integer)
+    End Sub
+End Module
+
+Friend Module SlotHistory
+    Friend Sub Record(ByVal kind As Integer, ByVal index As Integer)
+    End Sub
+End Module
+
+Friend Module BoardRenderer
+    Friend Sub Paint(ByVal e As PaintEventArgs)
+    End Sub
+
+    Friend Sub Redraw()
+    End Sub
+End Module
+
+Friend Module GridRenderer
+    Friend Sub Refresh()
+    End Sub
+End Module
+
+Friend Module OverlayRenderer
+    Friend Sub Render(ByVal surface As PictureBox)
+        surface.Invalidate()
+    End Sub
+End Module
+
+Friend Module ToolbarPainter
+    Friend Sub Draw(ByVal toolbar As Integer, ByVal first As Integer, ByVal last As Integer)
+    End Sub
+
+    Friend Sub Refresh()
+    End Sub
+End Module
+
+Friend Module BackAction
+    Friend Sub Execute()
+    End Sub
+End Module
+
+Friend Module ForwardAction
+    Friend Sub Execute()
+    End Sub
+End Module
+
+Friend Module ExtraActions
+    Friend Sub Run()
+    End Sub
+End Module
+
+Friend Module LayoutModule
+    Friend Sub ApplyLayout()
+    End Sub
+End Module
+
+Friend Module SelectionModule
+    Friend Sub SetSelection(ByVal mode As Integer, ByVal index As Integer)
+    End Sub
+End Module
+
+Friend Module EditorModule
+    Friend Sub BeginEdit(ByVal mode As Integer, ByVal first As Integer, ByVal last As Integer)
+    End Sub
+End Module
+
+Friend Module CellEditor
+    Friend Sub Begin(ByVal cell As Integer, ByVal hitState As Integer)
+    End Sub
+End Module
+
+Friend Module CellMenu
+    Friend Sub ShowAt(ByVal mode As Integer, ByVal cell As Integer, ByVal x As Integer, ByVal y As Integer)
+    End Sub
+End Module
+
+Friend Module PlaylistView
+    Friend Sub Open()
+    End Sub
+End Module
+
+Friend Module ListNavigator
+    Friend Sub MoveUp()
+    End Sub
+End Module
+
+Friend Module GridNavigator
+    Friend Sub MoveUp()
+    End Sub
+End Module
+
+Friend Module PlaybackController
+    Friend Sub Advance()
+    End Sub
+End Module
+
+Friend Module AppShutdown
+    Friend Sub Begin()
+    End Sub
+End Module
+
+Friend Module StartupTasks
+    Friend Sub Run()
+    End Sub
+End Module
+
+Friend Module AudioSettings
+    Friend Sub Load()
+    End Sub
+End Module

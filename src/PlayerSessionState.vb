@@ -1,0 +1,174 @@
+' State read and set by the player session (MainWindowLauncher.ShowMainWindow) and its dispatch
+' loop, and the small helpers that loop calls.
+
+Friend Module ViewMode
+    ''' <summary>
+    ''' True while the main window is shown, False while the player window has replaced it.
+    ''' </summary>
+    Friend MainWindowActive As Boolean = True
+End Module
+
+Friend Module AppSettings
+    Friend Class MenuState
+        Friend MenuClosed As Boolean
+    End Class
+
+    ''' <summary>
+    ''' 3 docks the side panel into the player window.
+    ''' </summary>
+    Friend LayoutMode As Integer
+    Friend Current As New MenuState
+End Module
+
+Friend Module EffectSettings
+    Friend Animate As Boolean
+End Module
+
+Friend Module Captions
+    Friend AppTitle As String = ""
+    Friend Texts(3) As String
+End Module
+
+Friend Module ScrollSettings
+    ''' <summary>
+    ''' -1 when no list position is kept.
+    ''' </summary>
+    Friend Position As Integer = -1
+    Friend Offset As Integer
+
+    Friend Function ShouldRestoreScroll() As Boolean
+        Return Position <> -1
+    End Function
+End Module
+
+Friend Module SearchState
+    Friend Active As Boolean
+    Friend IsSearching As Boolean
+End Module
+
+Friend Module PlaybackState
+    Friend Seeking As Boolean
+    Friend IsRunning As Boolean
+    Friend IsPlaying As Boolean
+    Friend ResumePending As Boolean
+    Friend Ready As Boolean
+    Friend AutoAdvance As Boolean
+End Module
+
+Friend Module MenuFlags
+    ''' <summary>
+    ''' Set when the options dialog is asked for during play; the session loop shows it.
+    ''' </summary>
+    Friend DialogRequested As Boolean
+End Module
+
+Friend Module InputFlags
+    Friend Handled As Boolean
+End Module
+
+Friend Module KeyFlags
+    Friend Pressed(255) As Boolean
+End Module
+
+Friend Module PendingWork
+    Friend HasItems As Boolean
+End Module
+
+''' <summary>
+''' A class, not a module, so its Process does not hide System.Diagnostics.Process.
+''' </summary>
+Friend NotInheritable Class WorkQueue
+    Friend Shared Sub Process()
+    End Sub
+End Class
+
+Friend Module PauseLoop
+    ''' <summary>
+    ''' Keeps window messages running while playback is paused.
+    ''' </summary>
+    Friend Sub Run()
+        Do While GraphicsState2.IsPaused AndAlso FormRegistry.PlayerForm.Visible
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+End Module
+
+Friend Module Display
+    Friend FrameCount As Integer
+
+    Friend Sub Update()
+    End Sub
+
+    Friend Sub Advance()
+        FrameCount += 1
+    End Sub
+End Module
+
+Friend Module ListActions
+    Friend Sub Rebuild()
+    End Sub
+End Module
+
+Friend Module Effects
+    Friend Sub Trigger(ByVal effect As Integer)
+    End Sub
+
+    Friend Sub Play(ByVal effect As Integer, ByVal repeat As Integer)
+    End Sub
+End Module
+
+Friend Module FormEffects
+    ''' <summary>
+    ''' Fades form in from transparent.
+    ''' </summary>
+    Friend Sub FadeIn(ByVal form As Form, ByVal area As Control)
+        For stepIndex As Integer = 1 To 10
+            form.Opacity = stepIndex / 10
+            form.Update()
+            Threading.Thread.Sleep(15)
+        Next
+    End Sub
+End Module
+
+Friend Module Waveform
+    Friend Sub Load()
+    End Sub
+End Module
+
+Friend Module DialogDefaults
+    Friend StartPage As Integer
+End Module
+
+Friend Module DialogText
+    Friend Heading As String = ""
+End Module
+
+Friend Module LayoutHost
+    ''' <summary>
+    ''' The side panel docked into the player window in layout mode 3.
+    ''' </summary>
+    Friend SidePanel As Control
+End Module
+
+Friend Module AssignmentText
+    Friend Prefix As String = ""
+End Module
+
+Friend Module TrackTable
+    Friend Lengths() As Integer
+End Module
+
+Friend Module ColorDefaults
+    ''' <summary>
+    ''' The options dialog's choice, 1 to 6, or -1 for none.
+    ''' </summary>
+    Friend DialogChoice As Integer = -1
+    Friend PendingAction As Integer = -1
+    Friend Angle As Double
+    Friend ColorsApplied As Boolean
+    Friend Bounds As Rectangle
+    Friend Colors(50) As Integer
+    Friend SlotColors(50) As Integer
+    Friend RecentColors(50) As Color
+End Module

@@ -1,0 +1,66 @@
+Imports System.IO
+
+Partial Friend Module BoardLayout
+
+    ''' <summary>
+    ''' Frees a sprite image the rebuilt board no longer uses.
+    ''' </summary>
+    Friend Sub ReleaseImage(ByVal imageId As Integer)
+    End Sub
+
+    ''' <summary>
+    ''' Builds the colour/shape regions again after RegionCache.Clear.
+    ''' </summary>
+    Friend Sub Rebuild()
+    End Sub
+
+End Module
+
+
+Partial Friend Module CanvasHelpers
+
+    Friend Sub Reset()
+    End Sub
+
+End Module
+
+
+Partial Friend Module CanvasTools
+
+    Friend Declare Function mciSendCommandPlay Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal myMessage As Integer, ByVal Param1 As Integer, ByRef Param2 As MciCommands.PlayParams) As Integer
+
+End Module
+
+
+Partial Friend Module ClipRegionHelpers
+
+    Friend Sub ApplyStyle(ByVal source As Integer, ByVal value As Integer)
+    End Sub
+
+End Module
+
+
+Partial Friend Module CoreRoutines
+
+    Friend RenderFlags As RenderFlagSet
+
+End Module
+
+
+''' <summary>
+''' Cells waiting to be repainted; ResetRenderState drops the list.
+''' </summary>
+Friend Structure RenderFlagSet
+    Friend DirtyCells As List(Of Integer)
+End Structure
+
+
+Partial Friend Module RenderQueue
+
+    ''' <summary>
+    ''' The list form's Next button.
+    ''' </summary>
+    Friend Sub [Next]()
+    End Sub
+
+End Module

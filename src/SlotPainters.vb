@@ -1,0 +1,81 @@
+''' <summary>
+''' Painters for the parts of a board slot, and slot placement. They draw on GameBoard.Canvas.
+''' </summary>
+Friend Module ContentPainter
+    Friend Sub DrawContent(ByVal layer As Integer, ByVal bounds As Rectangle)
+    End Sub
+
+    Friend Sub ResizeFrames(ByVal count As Integer)
+        ReDim Preserve CellTable.Frames(count)
+    End Sub
+
+    Friend Sub MeasurePage(ByVal page As Integer, ByRef lineCount As Integer)
+        lineCount = 0
+    End Sub
+End Module
+
+Friend Module TitlePainter
+    Friend Sub DrawTitle(ByVal layer As Integer, ByVal bounds As Rectangle)
+    End Sub
+
+    Friend Sub Repaint()
+    End Sub
+End Module
+
+Friend Module MiddlePainter
+    Friend Sub DrawMiddle(ByVal layer As Integer, ByVal bounds As Rectangle)
+    End Sub
+End Module
+
+Friend Module ItemCounter
+    Friend Sub CountItems(ByVal layer As Integer, ByRef count As Integer)
+        count = 0
+        For index As Integer = 1 To LanguageSettings.ItemCount
+            If ItemTable.LayerIndexes(index) = layer Then count += 1
+        Next
+    End Sub
+End Module
+
+Friend Module SlotMarker
+    Friend Sub Mark(ByVal slot As Integer, ByVal marked As Boolean, ByVal redraw As Boolean)
+    End Sub
+End Module
+
+Friend Module SlotPlacer
+    Friend Sub Place(ByVal slot As Integer, ByVal layer As Integer, ByVal mode As Integer, ByVal x As Long, ByVal y As Long)
+    End Sub
+End Module
+
+Friend Module FramePainter
+    ''' <summary>
+    ''' A bevelled edge on GameBoard.Canvas: highlight on the top and left, shadow on the bottom
+    ''' and right.
+    ''' </summary>
+    Friend Sub DrawBorder(ByVal highlight As Color, ByVal shadow As Color, ByVal frame As Rectangle)
+        GameRoutines.DrawBevelBorder(GameBoard.Canvas, highlight, shadow, frame)
+    End Sub
+
+    Friend Sub FillFrame(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal frameColor As Color)
+        Using framePen As New Pen(frameColor, 2)
+            framePen.Alignment = Drawing2D.PenAlignment.Inset
+            g.DrawRectangle(framePen, bounds)
+        End Using
+    End Sub
+
+    Friend Sub PaintFrame(ByVal regionIndex As Integer, ByVal targetRegion As Region)
+    End Sub
+
+    Friend Sub Build(ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single, ByVal alignLeft As Boolean, ByVal alignRight As Boolean, ByVal stretch As Boolean, ByVal style As Integer, ByRef outerPoints() As Point, ByRef innerPoints() As Point)
+        Dim frame As New Rectangle(CInt(x), CInt(y), CInt(width), CInt(height))
+        outerPoints = New Point() {New Point(frame.Left, frame.Top), New Point(frame.Right, frame.Top), New Point(frame.Right, frame.Bottom), New Point(frame.Left, frame.Bottom)}
+        innerPoints = CType(outerPoints.Clone(), Point())
+    End Sub
+End Module
+
+Friend Module PluralLabels
+    Friend CountText As String
+End Module
+
+Friend Module SpecialLabels
+    Friend CountText As String
+End Module
