@@ -473,7 +473,7 @@ L3:
             LocalizeExtraToolBar(11)
         End If
         If target = 5 Then
-            If ActiveForms.Current Is MainHost.Main Then
+            If ActiveForms.Current Is StateMap.MenuForm Then
                 LocalizeMenuWindow(12)
             End If
             If ActiveForms.Current Is MenuForms.MenuWindow2 Then
@@ -1300,7 +1300,7 @@ L3:
 
     Friend Sub LocalizeMenuWindow(ByVal section As Integer)
         LoadSection(section)
-        With MainHost.Main
+        With StateMap.MenuForm
             LocalizeMainMenu(.MainMenu1)
         End With
     End Sub

@@ -11,12 +11,6 @@ Partial Friend Class MainWindow
     Friend ReadOnly PixelFormat As System.Drawing.Imaging.PixelFormat = System.Drawing.Imaging.PixelFormat.Format32bppPArgb
     Friend Mode As Integer
 
-    Friend Sub OnFormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
-    End Sub
-
     Friend Sub ApplyTitle(ByVal title As String)
         Text = title
     End Sub

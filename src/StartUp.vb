@@ -30,12 +30,14 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
-    ''' Creates the main and player windows, once, and joins them to their holders.
+    ''' Creates the main and player windows and the track list beside them, once, and joins them
+    ''' to their holders.
     ''' </summary>
     Friend Sub CreateWindows()
         If MainHost.Main IsNot Nothing Then Return
         MainHost.Main = New MainWindow()
         FormRegistry.PlayerForm = New AudioPlayerForm()
+        OpenForms.SidePanel = New SidePanelForm()
     End Sub
 
     ''' <summary>

@@ -23,6 +23,10 @@ End Module
 
 Friend Module StateMap
     ''' <summary>
+    ''' A window with the menu of section 12, like MenuForms.MenuWindow2.
+    ''' </summary>
+    Friend MenuForm As MenuWindow
+    ''' <summary>
     ''' The modeless window the print layout dialog shows beside itself; it is disposed when that
     ''' dialog closes.
     ''' </summary>
