@@ -48,10 +48,20 @@ Friend Module LabelPainter
     Friend Sub DrawLabel(ByVal layer As Integer, ByVal caption As String, ByVal bounds As Rectangle)
     End Sub
 
+    ''' <summary>
+    ''' Mode 2 of the paged list, switched like TopicView.
+    ''' </summary>
     Friend Sub ActivateDirectory(ByVal active As Boolean, ByVal refresh As Boolean)
+        RenderFlags.SelectListMode(2)
+        If refresh AndAlso ListForms.PagedList IsNot Nothing Then ListForms.PagedList.UpdateStatus(False, 0, True, True)
     End Sub
 
+    ''' <summary>
+    ''' Mode 3 of the paged list, switched like TopicView.
+    ''' </summary>
     Friend Sub ActivateStation(ByVal active As Boolean, ByVal refresh As Boolean)
+        RenderFlags.SelectListMode(3)
+        If refresh AndAlso ListForms.PagedList IsNot Nothing Then ListForms.PagedList.UpdateStatus(False, 0, True, True)
     End Sub
 
 End Module

@@ -95,11 +95,21 @@ Friend Module ItemPreview
 End Module
 
 Friend Module RowPainter
+    ''' <summary>
+    ''' A new list starts with no highlighted row and no preview.
+    ''' </summary>
     Friend Sub Reset()
+        GameBoard.RowHighlighted = Nothing
+        ItemPreview.ActiveIndex = -1
     End Sub
 
+    ''' <summary>
+    ''' Repaints one row of the list; its colours (highlighted or not) follow the list state.
+    ''' </summary>
     Friend Sub PaintRow(ByVal row As Integer, ByVal highlighted As Boolean)
-        ListForms.PagedList.RedrawItems()
+        With ListForms.PagedList
+            .Board.Invalidate(.RowBounds(row))
+        End With
     End Sub
 End Module
 

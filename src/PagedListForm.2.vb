@@ -504,11 +504,11 @@ Partial Friend Class PagedListForm
             ' Bottom scroll position b is the content height minus the whole rows that fit, e.g.
             ' 10 pages of 20 and height 130 give 200 - 6*20 = 80. ItemsPerPage must be nonzero or
             ' these divisions throw.
-            b = PageCount * ItemsPerPage - h \ ItemsPerPage * ItemsPerPage
+            b = PageCount * ItemsPerPage - (h \ ItemsPerPage) * ItemsPerPage
             If b < d Then b = d
         End If
 
-        i = Board.ClientRectangle.Height \ ItemsPerPage * ItemsPerPage
+        i = (Board.ClientRectangle.Height \ ItemsPerPage) * ItemsPerPage
         If i < ItemsPerPage Then i = ItemsPerPage
         ' The page step never exceeds the scroll range plus one, so with no pages the step is 1
         ' and the range is 0 to 0.

@@ -85,7 +85,7 @@ Partial Class PagedListForm
         End If
     End Sub
 
-    Friend Sub OnControlSelected(ByVal sender As Object, ByVal e As System.EventArgs) Handles ItemScrollBar.GotFocus, RestartButton.GotFocus
+    Friend Sub OnControlSelected(ByVal sender As Object, ByVal e As System.EventArgs) Handles ItemScrollBar.GotFocus, RestartButton.GotFocus, ExplainButton.GotFocus, Board.GotFocus, ToolBar1.GotFocus, ToolBar2.GotFocus, ToolBar3.GotFocus, ToolBar4.GotFocus
         ' Focus changes are ignored while the window is resized or something is dragged.
         If IsScrollLocked Or IsDragging Then Exit Sub
         Dim ctl As Control
@@ -219,12 +219,12 @@ Partial Class PagedListForm
     End Sub
 
     Friend Sub StopResizeTimer()
-        If HideTimer IsNot Nothing Then
-            HideTimer.Enabled = False
-            HideTimer.Dispose()
+        If DelayTimer IsNot Nothing Then
+            DelayTimer.Enabled = False
+            DelayTimer.Dispose()
 
             ' Clearing the field makes repeated calls do nothing.
-            HideTimer = Nothing
+            DelayTimer = Nothing
         End If
 
     End Sub

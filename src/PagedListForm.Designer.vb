@@ -5,6 +5,19 @@ Partial Friend Class PagedListForm
         MyBase.New()
         InitializeComponent()
         AddHandler Me.Load, AddressOf Form_Load
+        AddHandler Me.Activated, AddressOf Form_Activated
+        AddHandler Me.Activated, AddressOf RefreshAll
+        AddHandler Me.Closing, AddressOf Form_Closing
+        AddHandler Me.Closed, AddressOf OnFormClosing
+        AddHandler Me.Resize, AddressOf Form_Resized
+        AddHandler Me.KeyDown, AddressOf Form_KeyDown
+        For Each bar As System.Windows.Forms.ToolBar In New System.Windows.Forms.ToolBar() {ToolBar1, ToolBar2, ToolBar3, ToolBar4}
+            AddHandler bar.KeyDown, AddressOf OnToolBarKeyDown
+            AddHandler bar.ButtonClick, AddressOf OnToolBarButtonClick
+        Next
+        AddHandler ItemScrollBar.Scroll, AddressOf OnScrollValueChanged
+        AddHandler Board.KeyDown, AddressOf OnBoardKeyDown
+        AddHandler Board.Paint, AddressOf OnBoardPaint
     End Sub
 
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -30,23 +30,85 @@ Partial Friend Class PagedListForm
     Friend StatusLine9 As String
     Friend StatusLine10 As String
 
+    ''' <summary>
+    ''' The font sizes the size bar (BottomScrollBar, 0 to 16) steps through; the zoom factor of a
+    ''' size is its ratio to the first, so text positions scale with it.
+    ''' </summary>
+    Friend Shared ReadOnly SizeSteps() As Integer = {8, 9, 10, 11, 12, 14, 16, 18, 20, 22, 24, 26, 28, 32, 36, 48, 72}
+
+    ''' <summary>
+    ''' One row per group of the lesson (GameBoard.GroupNames, 1-based), the size saved at the last
+    ''' close, and the list arrays sized to the rows and groups; then the saved place of the window.
+    ''' </summary>
     Friend Sub LoadPages()
-        ItemsPerPage = Board.Font.Height + 6
-        PageCount = 0
-        ReDim PageStarts(PageCount)
-        _hasContent = PageCount > 0
+        Dim groupCount As Integer = 0
+        If GameBoard.GroupNames IsNot Nothing Then groupCount = GameBoard.GroupNames.Length - 1
+        RegionPainter.Sizes = SizeSteps
+        ReDim RegionPainter.ZoomFactors(SizeSteps.Length - 1)
+        For i As Integer = 0 To SizeSteps.Length - 1
+            RegionPainter.ZoomFactors(i) = CSng(SizeSteps(i) / SizeSteps(0))
+        Next
         ConfigureScrollBar()
+        _zoomIndex = Math.Min(Math.Max(FileOptions.ZoomIndex, BottomScrollBar.Minimum), BottomScrollBar.Maximum)
+        BottomScrollBar.Value = _zoomIndex
+        SetRowHeight()
+        PageCount = groupCount
+        ReDim PageStarts(PageCount)
+        For row As Integer = 1 To PageCount
+            PageStarts(row) = row
+        Next
+        ReDim Preserve GameBoard.Checked(PageCount)
+        ReDim Preserve GameBoard.GroupSolved(groupCount)
+        ReDim GameBoard.RowHighlighted(groupCount)
+        _selectedRow = -1
+        _hasContent = PageCount > 0
+        If Not ListLayout.Bounds.IsEmpty Then Me.Bounds = ListLayout.Bounds
+        _contentWidth = Board.ClientRectangle.Width - 3 - ItemScrollBar.Width - 3
+        LayoutScrollBars()
     End Sub
 
     ''' <summary>
-    ''' Ends the load: the form comes back enabled unless the board is locked, then the scroll
-    ''' range, texts and rows are refreshed.
+    ''' Rows are as tall as a line of the current size plus 6 pixels.
+    ''' </summary>
+    Friend Sub SetRowHeight()
+        Using rowFont As New Font("Arial", RegionPainter.Sizes(_zoomIndex))
+            ItemsPerPage = rowFont.Height + 6
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Ends the load: the scroll range, back at the first row saved (Integer.MinValue: none), then
+    ''' the texts and rows.
     ''' </summary>
     Friend Sub OnPageChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        UpdateScrollBar()
+        If ListState.FirstIndex <> Integer.MinValue Then
+            With ItemScrollBar
+                .Value = Math.Min(Math.Max((ListState.FirstIndex - 1) * ItemsPerPage, .Minimum), .Maximum - .LargeChange + 1)
+            End With
+        End If
+        UpdateStatus(False, 0, True, True)
+    End Sub
+
+    ''' <summary>
+    ''' Load leaves the form disabled with a wait cursor; its first activation ends that.
+    ''' </summary>
+    Friend Sub Form_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not _loadStarted Then Return
+        _loadStarted = False
         Me.Enabled = Not GameBoard.IsLocked
         Cursor.Current = _defaultCursor
+    End Sub
+
+    ''' <summary>
+    ''' The size bar picks the text size: rows take its height, the range and title follow.
+    ''' </summary>
+    Friend Sub OnSizeScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles BottomScrollBar.Scroll
+        If e.NewValue = _zoomIndex Then Return
+        SetSizeIndex(e.NewValue)
+        SetRowHeight()
         UpdateScrollBar()
-        UpdateStatus(False, 0, True, True)
+        UpdateTitle()
     End Sub
 
     Friend Sub CreateToolButtons()
@@ -67,7 +129,26 @@ Partial Friend Class PagedListForm
         If hit <= PageCount Then row = hit
     End Sub
 
+    ''' <summary>
+    ''' The rows are drawn from the list state when the board paints.
+    ''' </summary>
     Friend Sub RedrawItems()
+        Board.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' The bounds of a row on the board, after scrolling.
+    ''' </summary>
+    Friend Function RowBounds(ByVal row As Integer) As Rectangle
+        Return New Rectangle(0, (row - 1) * ItemsPerPage - ItemScrollBar.Value, _contentWidth, ItemsPerPage)
+    End Function
+
+    ''' <summary>
+    ''' Draws the visible rows into the back buffer in their mode's colours (the hovered row's group
+    ''' passed to GetRowColors), each with its group name and separator, then the playing or idle
+    ''' icon at the opened item, and copies the buffer to the board.
+    ''' </summary>
+    Friend Sub PaintBoard(ByVal g As Graphics, ByVal sender As Object)
         If ItemsPerPage <= 0 OrElse Board.ClientRectangle.Width <= 0 OrElse Board.ClientRectangle.Height <= 0 Then Return
         If _backBuffer Is Nothing OrElse _backBuffer.Size <> Board.ClientRectangle.Size Then
             ReleaseGraphics()
@@ -78,21 +159,16 @@ Partial Friend Class PagedListForm
         If _selectedRow > 0 AndAlso _selectedRow <= PageCount Then group = PageStarts(_selectedRow)
         Dim rowBack, rowFore As Color
         For row As Integer = 1 To PageCount
-            Dim rowBounds As New Rectangle(0, (row - 1) * ItemsPerPage - ItemScrollBar.Value, _contentWidth, ItemsPerPage)
-            If rowBounds.Bottom > 0 AndAlso rowBounds.Top < Board.ClientRectangle.Height Then
+            Dim bounds As Rectangle = RowBounds(row)
+            If bounds.Bottom > 0 AndAlso bounds.Top < Board.ClientRectangle.Height Then
                 GetRowColors(row, group, rowBack, rowFore)
-                FillArea(rowBack, rowBounds)
-                DrawRowText(row, rowFore, rowBounds)
-                DrawSeparator(rowBounds)
+                FillArea(rowBack, bounds)
+                DrawRowText(row, rowFore, bounds)
+                DrawSeparator(bounds)
             End If
         Next
-        Board.Invalidate()
-    End Sub
-
-    Friend Sub PaintBoard(ByVal g As Graphics, ByVal sender As Object)
-        If _backBuffer IsNot Nothing Then
-            g.DrawImageUnscaled(_backBuffer, 0, 0)
-        End If
+        If GameBoard.CurrentRow > 0 AndAlso GameBoard.CurrentRow <= PageCount Then DrawPageImage()
+        g.DrawImageUnscaled(_backBuffer, 0, 0)
     End Sub
 
     Friend Sub ClearCanvas()
@@ -113,26 +189,89 @@ Partial Friend Class PagedListForm
         RedrawItems()
     End Sub
 
+    ''' <summary>
+    ''' Repaints the rows of item index (their colours follow the hovered row) and, with hints on,
+    ''' starts the hint for the item at the pointer (x, y on the board).
+    ''' </summary>
     Friend Sub HighlightRow(ByVal index As Integer, ByVal x As Integer, ByVal y As Integer)
-        RedrawItems()
-    End Sub
-
-    Friend Sub HideHint()
+        For row As Integer = 1 To PageCount
+            If PageStarts(row) = index Then RowPainter.PaintRow(row, True)
+        Next
         If HintOptions.Enabled Then
-            HintWindow.Dismiss()
+            _hintPoint = New Point(x, y)
+            HintTimer.Stop()
+            HintTimer.Start()
         End If
     End Sub
 
+    Friend _hintPoint As Point
+
     ''' <summary>
-    ''' Modes 1 and 4 colour rows by the group under the pointer, so a new row repaints the list.
+    ''' The hint shows the name of the previewed item just below the pointer.
+    ''' </summary>
+    Friend Sub OnHintTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles HintTimer.Tick
+        HintTimer.Stop()
+        If ItemPreview.ActiveIndex = -1 OrElse HintWindow.Window Is Nothing Then Return
+        With HintWindow.Window
+            .Text = GameBoard.GroupNames(ItemPreview.ActiveIndex)
+            .Location = Board.PointToScreen(New Point(_hintPoint.X, _hintPoint.Y + 20))
+            .Show()
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' A pending hint is dropped and a shown one goes after the hide timer's delay.
+    ''' </summary>
+    Friend Sub HideHint()
+        HintTimer.Stop()
+        If HintOptions.Enabled Then
+            StartHideTimer()
+        End If
+    End Sub
+
+    Friend Sub OnHideTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles HideTimer.Tick
+        HideTimer.Enabled = False
+        HideTimer.Dispose()
+        HideTimer = Nothing
+        HintWindow.Dismiss()
+    End Sub
+
+    ''' <summary>
+    ''' The resize has settled: the scroll range follows the new board height.
+    ''' </summary>
+    Friend Sub OnResizeTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles DelayTimer.Tick
+        StopResizeTimer()
+        UpdateScrollBar()
+        RedrawItems()
+    End Sub
+
+    ''' <summary>
+    ''' Modes 1 and 4 colour the rows of the hovered row's group, so a new row repaints them; the
+    ''' preview follows the row and the hint goes right of the list.
     ''' </summary>
     Friend Sub TrackTopicHover(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
         Dim row As Integer
-        If x > _contentWidth - 1 Then Return
+        If x > _contentWidth - 1 Then
+            HideHint()
+            Return
+        End If
         HitTestRow(x, y, row)
-        If row = _selectedRow Then Return
+        Dim oldRow As Integer = _selectedRow
+        If row = oldRow Then Return
         _selectedRow = row
+        If oldRow <> -1 Then
+            ItemPreview.SetActive(PageStarts(oldRow), False)
+            ClearHighlight()
+        End If
+        If row = -1 Then
+            HideHint()
+            UpdateStatus(False, 0, False, False)
+            Return
+        End If
+        HighlightRow(PageStarts(row), x, y)
+        GameBoard.RowHighlighted(PageStarts(row)) = True
         UpdateStatus(False, 0, False, False)
+        ItemPreview.SetActive(PageStarts(row), True)
     End Sub
 
     Friend Sub TrackFileHover(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
@@ -145,10 +284,28 @@ Partial Friend Class PagedListForm
         RedrawItems()
     End Sub
 
+    ''' <summary>
+    ''' Mode 4: the clicked row's item becomes the selected item and the banner shows its name.
+    ''' </summary>
     Friend Sub ShowReview()
+        If _selectedRow < 1 OrElse _selectedRow > PageCount Then Return
+        GameBoard.SelectedItem = PageStarts(_selectedRow)
+        ActiveItemName = GameBoard.GroupNames(GameBoard.SelectedItem)
+        UpdateStatus(False, 0, False, True)
     End Sub
 
+    ''' <summary>
+    ''' Mode 2: opens the selected row's item as RefreshPageView opens the one under the pointer,
+    ''' the icon at the row's start.
+    ''' </summary>
     Friend Sub OpenSelectedItem()
+        If _selectedRow < 1 OrElse _selectedRow > PageCount Then Return
+        GameBoard.ScaledX = 0
+        GameBoard.CurrentRow = _selectedRow
+        GameBoard.RowOffset = 0.5
+        Dim k As Integer = PageStarts(_selectedRow)
+        Navigator.OpenItem(2, 0, 0, k, GameBoard.ItemPaths(k), True)
+        RedrawItems()
     End Sub
 
     ''' <summary>
@@ -184,7 +341,12 @@ Partial Friend Class PagedListForm
         FocusAnimator.Animate(3, target, ItemPanel, ActiveControl)
     End Sub
 
+    ''' <summary>
+    ''' Keeps the window's place and the first row shown for the next load.
+    ''' </summary>
     Friend Sub SaveState()
+        ListLayout.Bounds = Me.Bounds
+        ListState.FirstIndex = ItemScrollBar.Value \ ItemsPerPage + 1
     End Sub
 
     ''' <summary>

@@ -11,6 +11,7 @@ Partial Friend Class PagedListForm
 #End Region
     Friend Sub Form_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
         SessionTracker.EndSession()
+        CloseCanvas()
         ReleaseGraphics()
         MediaUtilities.ProcessFrame(True)
         SaveState()
@@ -145,7 +146,7 @@ Partial Friend Class PagedListForm
     ''' </summary>
     Friend Sub Form_Resized(ByVal sender As Object, ByVal e As System.EventArgs)
         If _isLoaded Then
-            Board.Size = DesktopBounds.Size
+            StartResizeTimer()
             GridLayout.Arrange(11, 5)
         End If
     End Sub
@@ -389,6 +390,14 @@ Partial Friend Class PagedListForm
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+        SetUpList()
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: the run-time buttons, the rows, the toolbar state
+    ''' and the first drawing.
+    ''' </summary>
+    Friend Sub SetUpList()
         CreateExplainButton()
         CreateToolButtons()
         CreateRestartButton()
