@@ -14,6 +14,10 @@ Partial Friend Class PagedListForm
     Friend _loadStarted As Boolean
     Friend _defaultCursor As Cursor
     ''' <summary>
+    ''' Where on the board the pointer was when the hint for the hovered item was started.
+    ''' </summary>
+    Friend _hintPoint As Point
+    ''' <summary>
     ''' The banner label LabelStyler.ApplyBorderStyle picked, and the BorderStyle value that
     ''' RefreshLayout gives it.
     ''' </summary>
@@ -63,8 +67,7 @@ Partial Friend Class PagedListForm
         _selectedRow = -1
         _hasContent = PageCount > 0
         If Not ListLayout.Bounds.IsEmpty Then Me.Bounds = ListLayout.Bounds
-        _contentWidth = Board.ClientRectangle.Width - 3 - ItemScrollBar.Width - 3
-        LayoutScrollBars()
+        OnResize(Board, EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -204,8 +207,6 @@ Partial Friend Class PagedListForm
         End If
     End Sub
 
-    Friend _hintPoint As Point
-
     ''' <summary>
     ''' The hint shows the name of the previewed item just below the pointer.
     ''' </summary>
@@ -306,6 +307,16 @@ Partial Friend Class PagedListForm
         Dim k As Integer = PageStarts(_selectedRow)
         Navigator.OpenItem(2, 0, 0, k, GameBoard.ItemPaths(k), True)
         RedrawItems()
+    End Sub
+
+    ''' <summary>
+    ''' The arrows reach OnBoardKeyDown instead of moving the focus to the next control.
+    ''' </summary>
+    Friend Sub OnBoardPreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles Board.PreviewKeyDown
+        Select Case e.KeyCode
+            Case Keys.Up, Keys.Down, Keys.Left, Keys.Right
+                e.IsInputKey = True
+        End Select
     End Sub
 
     ''' <summary>

@@ -220,6 +220,9 @@ Public Class PagedListTests
     Public Sub KeysMoveTheSelectionAndEnterOpens()
         Dim form As PagedListForm = OpenList(3, 2)
         Try
+            Dim preview As New PreviewKeyDownEventArgs(Keys.Down)
+            Raise(form.Board, "OnPreviewKeyDown", preview)
+            Assert.True(preview.IsInputKey)
             Dim down As New KeyEventArgs(Keys.Down)
             Raise(form.Board, "OnKeyDown", down)
             Assert.True(down.Handled)
