@@ -5,7 +5,7 @@ Partial Friend Class PagedListForm
         MyBase.New()
         InitializeComponent()
         AddHandler Me.Load, AddressOf Form_Load
-        AddHandler Me.Activated, AddressOf Form_Activated
+        AddHandler Me.Activated, AddressOf OnPageChanged
         AddHandler Me.Activated, AddressOf RefreshAll
         AddHandler Me.Closing, AddressOf Form_Closing
         AddHandler Me.Closed, AddressOf OnFormClosing

@@ -42,7 +42,7 @@ Partial Friend Class PagedListForm
 
     ''' <summary>
     ''' One row per group of the lesson (GameBoard.GroupNames, 1-based), the size saved at the last
-    ''' close, and the list arrays sized to the rows and groups; then the saved place of the window.
+    ''' close, and the list arrays sized to the rows and groups.
     ''' </summary>
     Friend Sub LoadPages()
         Dim groupCount As Integer = 0
@@ -66,7 +66,6 @@ Partial Friend Class PagedListForm
         ReDim GameBoard.RowHighlighted(groupCount)
         _selectedRow = -1
         _hasContent = PageCount > 0
-        If Not ListLayout.Bounds.IsEmpty Then Me.Bounds = ListLayout.Bounds
         OnResize(Board, EventArgs.Empty)
     End Sub
 
@@ -80,27 +79,26 @@ Partial Friend Class PagedListForm
     End Sub
 
     ''' <summary>
-    ''' Ends the load: the scroll range, back at the first row saved (Integer.MinValue: none), then
-    ''' the texts and rows.
+    ''' Activated, and called by Load once loaded since Activated may come first. The first time it
+    ''' ends the load: the form is enabled unless the board is locked, the cursor restored, the
+    ''' window put back where it was closed and the list at the first row shown then
+    ''' (Integer.MinValue: none). Each time the scroll range, texts and rows are refreshed.
     ''' </summary>
     Friend Sub OnPageChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not _isLoaded Then Return
         UpdateScrollBar()
-        If ListState.FirstIndex <> Integer.MinValue Then
-            With ItemScrollBar
-                .Value = Math.Min(Math.Max((ListState.FirstIndex - 1) * ItemsPerPage, .Minimum), .Maximum - .LargeChange + 1)
-            End With
+        If _loadStarted Then
+            _loadStarted = False
+            Me.Enabled = Not GameBoard.IsLocked
+            Cursor.Current = _defaultCursor
+            If Not ListLayout.Bounds.IsEmpty Then Me.DesktopBounds = ListLayout.Bounds
+            If ListState.FirstIndex <> Integer.MinValue Then
+                With ItemScrollBar
+                    .Value = Math.Min(Math.Max((ListState.FirstIndex - 1) * ItemsPerPage, .Minimum), .Maximum - .LargeChange + 1)
+                End With
+            End If
         End If
         UpdateStatus(False, 0, True, True)
-    End Sub
-
-    ''' <summary>
-    ''' Load leaves the form disabled with a wait cursor; its first activation ends that.
-    ''' </summary>
-    Friend Sub Form_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
-        If Not _loadStarted Then Return
-        _loadStarted = False
-        Me.Enabled = Not GameBoard.IsLocked
-        Cursor.Current = _defaultCursor
     End Sub
 
     ''' <summary>
@@ -286,12 +284,11 @@ Partial Friend Class PagedListForm
     End Sub
 
     ''' <summary>
-    ''' Mode 4: the clicked row's item becomes the selected item and the banner shows its name.
+    ''' Mode 4: the clicked row's item becomes the selected item and the review banner is shown.
     ''' </summary>
     Friend Sub ShowReview()
         If _selectedRow < 1 OrElse _selectedRow > PageCount Then Return
         GameBoard.SelectedItem = PageStarts(_selectedRow)
-        ActiveItemName = GameBoard.GroupNames(GameBoard.SelectedItem)
         UpdateStatus(False, 0, False, True)
     End Sub
 
@@ -356,7 +353,7 @@ Partial Friend Class PagedListForm
     ''' Keeps the window's place and the first row shown for the next load.
     ''' </summary>
     Friend Sub SaveState()
-        ListLayout.Bounds = Me.Bounds
+        ListLayout.Bounds = Me.DesktopBounds
         ListState.FirstIndex = ItemScrollBar.Value \ ItemsPerPage + 1
     End Sub
 

@@ -27,15 +27,15 @@ Public Class PagedListTests
         GameBoard.MarkStart = -1
         GameBoard.MarkEnd = -1
         RenderFlags.SelectListMode(mode)
-        FileOptions.ZoomIndex = 0
-        ListLayout.Bounds = Rectangle.Empty
-        ListState.FirstIndex = Integer.MinValue
         Dim form As New PagedListForm()
         ListForms.PagedList = form
         If shown Then
             RemoveHandler form.Load, AddressOf form.Form_Load
             form.Show()
         End If
+        ' As Load does before the language step.
+        form.Enabled = False
+        form._loadStarted = True
         form.SetUpList()
         Return form
     End Function
@@ -53,6 +53,8 @@ Public Class PagedListTests
         GameBoard.CurrentRow = 0
         GameBoard.IsPlaying = False
         ItemPreview.ActiveIndex = -1
+        ListLayout.Bounds = Rectangle.Empty
+        ListState.FirstIndex = Integer.MinValue
     End Sub
 
     ''' <summary>
@@ -76,7 +78,7 @@ Public Class PagedListTests
     End Function
 
     <Fact>
-    Public Sub LoadMakesButtonsRowsAndToolbarsAndFirstActivationEnables()
+    Public Sub LoadMakesButtonsRowsAndToolbarsAndEnablesTheForm()
         ColorPalette.Options(41) = True
         ColorPalette.Options(42) = True
         Dim form As PagedListForm = OpenList(3, 2)
@@ -92,11 +94,8 @@ Public Class PagedListTests
             Assert.False(form._selectPageButton.Pushed)
             Assert.True(form.ToolBar2.Enabled)
             Assert.False(form.ToolBar3.Enabled)
-            ' As Load does before the language step.
-            form.Enabled = False
-            form._loadStarted = True
-            Raise(form, "OnActivated", EventArgs.Empty)
             Assert.True(form.Enabled)
+            Assert.False(form._loadStarted)
         Finally
             CloseList(form)
         End Try
@@ -207,10 +206,11 @@ Public Class PagedListTests
             Raise(form.Board, "OnClick", EventArgs.Empty)
             Assert.False(GameBoard.Checked(2))
             FileView.Activate(False, True)
+            form.ActiveItemName = "review"
             MoveTo(form, 40, 1)
             Raise(form.Board, "OnClick", EventArgs.Empty)
             Assert.Equal(1, GameBoard.SelectedItem)
-            Assert.StartsWith("Group 1" & vbCrLf, form.FooterLabel.Text)
+            Assert.StartsWith("review" & vbCrLf, form.FooterLabel.Text)
         Finally
             CloseList(form)
         End Try
@@ -431,7 +431,9 @@ Public Class PagedListTests
     Public Sub ClosingSavesStopsTheTimerAndDeletesTheTempFile()
         Dim temp As String = IO.Path.GetTempFileName()
         Dim form As PagedListForm = OpenList(3, 2)
+        Dim again As PagedListForm = Nothing
         Try
+            form.DesktopBounds = New Rectangle(100, 120, 560, 430)
             PathTable.CurrentHandle = 7
             FileOptions.TempFilePath = temp
             Raise(form.BottomScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.ThumbPosition, 0, 2))
@@ -443,14 +445,18 @@ Public Class PagedListTests
             Assert.Null(form.DelayTimer)
             Assert.Null(form._backBuffer)
             Assert.Equal(2, FileOptions.ZoomIndex)
-            Assert.Equal(form.Bounds, ListLayout.Bounds)
+            Assert.Equal(New Rectangle(100, 120, 560, 430), ListLayout.Bounds)
             Assert.Equal(1, ListState.FirstIndex)
+            ' The next list opens where this one was closed, at the saved size.
+            again = OpenList(3, 2)
+            Assert.Equal(New Rectangle(100, 120, 560, 430), again.DesktopBounds)
+            Assert.Equal("10", again.TitleLabel.Text)
         Finally
             PathTable.CurrentHandle = &H80000000
             FileOptions.TempFilePath = ""
             FileOptions.ZoomIndex = 0
-            ListLayout.Bounds = Rectangle.Empty
             If IO.File.Exists(temp) Then IO.File.Delete(temp)
+            If again IsNot Nothing Then again.Dispose()
             CloseList(form)
         End Try
     End Sub
