@@ -228,6 +228,9 @@ Partial Friend Class PagedListForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' The hide delay is over: the timer goes (StartHideTimer makes a new one) and so does the hint.
+    ''' </summary>
     Friend Sub OnHideTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles HideTimer.Tick
         HideTimer.Enabled = False
         HideTimer.Dispose()
