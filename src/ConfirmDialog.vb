@@ -92,6 +92,15 @@ Friend Class ConfirmDialog
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
 
+        PrepareDialog()
+
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: placement, colours and the first activation.
+    ''' </summary>
+    Friend Sub PrepareDialog()
+
         ApplyLayout()
 
         Me._hasLoaded = True

@@ -117,18 +117,3 @@ Friend Module ScreenFitter
         If bounds.Top < area.Top Then bounds.Y = area.Top
     End Sub
 End Module
-
-Friend Module ToolBarSizer
-    ''' <summary>
-    ''' Gives every bar the width of the widest, so they can be centred with one offset.
-    ''' </summary>
-    Friend Sub FitWidths(ByVal bars() As System.Windows.Forms.ToolBar)
-        Dim widest As Integer
-        For Each bar As System.Windows.Forms.ToolBar In bars
-            If bar.Width > widest Then widest = bar.Width
-        Next
-        For Each bar As System.Windows.Forms.ToolBar In bars
-            bar.Width = widest
-        Next
-    End Sub
-End Module

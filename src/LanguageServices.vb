@@ -171,6 +171,15 @@ End Module
 Friend Module DialogHost
     Friend Preview As PrintPreviewForm
 
+    ''' <summary>
+    ''' A dialog (the Yes/No box, the About box) is closing: the window beneath it takes the
+    ''' activation back, the player while it is shown, otherwise the main window.
+    ''' </summary>
     Friend Sub Release()
+        If FormRegistry.PlayerForm.Visible Then
+            FormRegistry.PlayerForm.Activate()
+        Else
+            MainHost.Main.Activate()
+        End If
     End Sub
 End Module

@@ -30,4 +30,12 @@ Partial Friend Class MainForm3
         Next
     End Sub
 
+    ''' <summary>
+    ''' The pointer over the form itself: the skin image of the control under it, as in the hint
+    ''' palette.
+    ''' </summary>
+    Friend Sub OnFormMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+        HitTestControls(Me.Controls, e.X, e.Y)
+    End Sub
+
 End Class

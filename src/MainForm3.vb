@@ -513,6 +513,9 @@ Friend Class MainForm3
 	
 	Friend Sub FinishSession()
 		
+		ReleaseBackBuffers(1)
+		ReleaseBackBuffers(2)
+		
 	End Sub
 	
 	''' <summary>
@@ -601,7 +604,19 @@ Friend Class MainForm3
 		
 	End Sub
 	
+	''' <summary>
+	''' The first time the palette opens, the recent symbols are an empty row of 21 cells, kept in
+	''' CallCounter.RecentSymbols for the next opening.
+	''' </summary>
 	Friend Sub ResetSelection()
+		
+		If RecentSymbols Is Nothing Then
+			RecentSymbols = New Integer(OverlayCellCount - 1) {}
+			For cellIndex As Integer = 0 To OverlayCellCount - 1
+				RecentSymbols(cellIndex) = NoSymbol
+			Next 
+			CallCounter.RecentSymbols = RecentSymbols
+		End If
 		
 	End Sub
 	
@@ -800,6 +815,16 @@ Friend Class MainForm3
 		ActiveForms.Current = Me
 		LanguageHolder.Language.ApplyLanguage(5)
 		ActiveForms.Current = Nothing
+		
+		PreparePalette()
+		
+	End Sub
+	
+	''' <summary>
+	''' What Load does after the language step: the two grids, the symbol list and the first
+	''' activation.
+	''' </summary>
+	Friend Sub PreparePalette()
 		
 		' Order matters: LayoutBoard needs MainBoard, and CreateOverlayBoard takes its left edge
 		' from MainBoard.Left.

@@ -193,7 +193,7 @@ Friend Class MainForm4
     End Sub
 
     Friend Sub OnIdleTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
-
+        MediaUtilities.ProcessFrame(False)
     End Sub
 
     Friend Overloads Sub OnClosing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
@@ -294,6 +294,14 @@ Friend Class MainForm4
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+        PrepareTabs()
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: the tabs, their texts and links, and the first
+    ''' activation.
+    ''' </summary>
+    Friend Sub PrepareTabs()
         Me.InitializeLayout()
         ' IsReady is set only after layout, so the LocationChanged and SizeChanged handlers do not
         ' store the interim geometry.
@@ -348,10 +356,12 @@ Friend Class MainForm4
             ' After the code is deleted, the link text begins at the marker's own position.
             startPos = pos
             For i = pos + 1 To box.TextLength - 1
-                box.SelectionStart = i
+                ' The format at a caret is that of the character before it, read here from that
+                ' character itself.
+                box.Select(i - 1, 1)
                 If Not box.SelectionFont.Underline Then
-                    ' The range ends two characters before the first character that is not
-                    ' underlined. For example, with the first plain character at 16, endPos is 14.
+                    ' The range ends at the last underlined character. For example, with the first
+                    ' plain character at 16, i is 17 and endPos is 15.
                     endPos = i - 2
                     Exit For
                 End If

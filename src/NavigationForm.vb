@@ -56,7 +56,7 @@ Friend Class NavigationForm
 
     Friend Sub CenterToolBars()
         Dim offset As Integer
-        ToolBarSizer.FitWidths(New System.Windows.Forms.ToolBar() {PrerequisitesBar, SuggestionsBar, PlainFacilitationBar, ExplainedFacilitationBar, SolutionBar, ProcedureBar})
+        CanvasTools.HarmonizeToolBars(New System.Windows.Forms.ToolBar() {PrerequisitesBar, SuggestionsBar, PlainFacilitationBar, ExplainedFacilitationBar, SolutionBar, ProcedureBar})
         ' Every bar is centred using PrerequisitesBar's width, so all six end up centred only if
         ' FitWidths leaves them at one width. With the designer sizes, (252 - 240) \ 2 = 6.
         offset = (ClientSize.Width - PrerequisitesBar.Width) \ 2
@@ -299,6 +299,13 @@ Friend Class NavigationForm
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+        PreparePalette()
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: layout, button states and the first activation.
+    ''' </summary>
+    Friend Sub PreparePalette()
         SetupForm()
         UpdateCaption()
         ' Before this flag is set, Activated does nothing. The explicit call below runs the

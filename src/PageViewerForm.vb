@@ -252,6 +252,15 @@ Friend Class PageViewerForm
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+        PrepareTour()
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: the shade behind the tour, page 0 and the first
+    ''' activation.
+    ''' </summary>
+    Friend Sub PrepareTour()
+        OpenShade()
         ' ApplyTheme resets to page 0 and builds HighlightRects. IsLoaded is set after it so the
         ' activation below enables the form.
         ApplyTheme()
@@ -308,7 +317,7 @@ Friend Class PageViewerForm
     ''' ContentPanel for this mapping to hold.
     ''' </summary>
     Friend Function GetLabelClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(RefreshOverlay.SourceForm.ContentPanel.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(target.Bounds))
     End Function
 
     Friend Sub ComputeHighlightBounds()
@@ -473,14 +482,15 @@ Friend Class PageViewerForm
     End Sub
 
     Friend Function GetButtonClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(RefreshOverlay.SourceForm.ContentPanel.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(target.Bounds))
     End Function
 
     Friend Sub HandleClosing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        CloseShade()
     End Sub
 
     Friend Function GetPanelClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(RefreshOverlay.SourceForm.ContentPanel.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(target.Bounds))
     End Function
 
 End Class

@@ -254,7 +254,7 @@ Partial Friend Class PagedListForm
     Friend Sub ArrangeToolBars()
         Dim bars As System.Windows.Forms.ToolBar() = {ToolBar1, ToolBar2, ToolBar3, ToolBar4}
         Dim labels As Label() = {_unusedLabel, Label2, Label3, Label4}
-        ToolBarSizer.FitWidths(bars)
+        CanvasTools.HarmonizeToolBars(bars)
         Dim x As Integer = ToolBar1.Left
         For i As Integer = 0 To 3
             bars(i).Left = x

@@ -67,7 +67,6 @@ Friend Module RefreshOverlay
     ''' The layer/scale slider being edited (types 24 to 26).
     ''' </summary>
     Friend Current As New SliderTarget
-    Friend SourceForm As OverlayForm
     Friend Page As PageView
     Friend Rulers As New RulerSet
     Friend Preview As Size

@@ -1,0 +1,63 @@
+''' <summary>
+''' The hint palette beside the player (NavigationForm): its six buttons, their availability, the
+''' Solution caption and the bars' common width.
+''' </summary>
+Public Class HintPaletteTests
+
+    <Fact>
+    Public Sub ButtonsFollowTheirAvailabilityAndSolutionShowsThePageProgress()
+        StartUp.CreateWindows()
+        If FormRegistry.PlayerForm.ViewHost Is Nothing Then
+            FormRegistry.PlayerForm.ViewHost = New CanvasPanel(2, False, False)
+            FormRegistry.PlayerForm.Controls.Add(FormRegistry.PlayerForm.ViewHost)
+        End If
+        Dim available() As Boolean = {True, False, True, False, True, False}
+        For i As Integer = 0 To 5
+            ColorPalette.Options(49 + i) = available(i)
+        Next
+        Session.SolutionCaption = "S"
+        GameBoard.CurrentPage = 2
+        GameBoard.PageCount = 5
+        NavigationHolder.Navigation = New NavigationForm()
+        Dim palette As NavigationForm = NavigationHolder.Navigation
+        Try
+            palette.PreparePalette()
+            Assert.Equal("S 3/5", palette.SolutionButton.Text)
+            Dim buttons() As ToolBarButton = {palette.PrerequisitesButton, palette.SuggestionsButton, palette.PlainFacilitationButton, palette.ExplainedFacilitationButton, palette.SolutionButton, palette.ProcedureButton}
+            Dim bars() As System.Windows.Forms.ToolBar = {palette.PrerequisitesBar, palette.SuggestionsBar, palette.PlainFacilitationBar, palette.ExplainedFacilitationBar, palette.SolutionBar, palette.ProcedureBar}
+            For i As Integer = 0 To 5
+                Assert.Equal(available(i), buttons(i).Enabled)
+                Assert.Equal(available(i), bars(i).Enabled)
+                ' Enabled images at even indexes, the disabled one next.
+                Assert.Equal(2 * i + If(available(i), 0, 1), buttons(i).ImageIndex)
+                ' All bars have one width and are centred with one offset.
+                Assert.Equal(bars(0).Width, bars(i).Width)
+                Assert.Equal(bars(0).Left, bars(i).Left)
+            Next
+            ' A disabled hint stays disabled when the pointer passes and on the next refresh.
+            palette.OnToolBarMouseEnterFocus(palette.SuggestionsBar, EventArgs.Empty)
+            palette.OnFormActivated(Nothing, EventArgs.Empty)
+            palette.UpdateCaption()
+            Assert.False(palette.SuggestionsButton.Enabled)
+            Assert.False(palette.SuggestionsBar.Enabled)
+            ' The next page moves the progress on.
+            GameBoard.CurrentPage = 3
+            palette.UpdateCaption()
+            Assert.Equal("S 4/5", palette.SolutionButton.Text)
+        Finally
+            palette.Dispose()
+            NavigationHolder.Navigation = Nothing
+            For i As Integer = 49 To 54
+                ColorPalette.Options(i) = False
+            Next
+            Session.SolutionCaption = ""
+            GameBoard.CurrentPage = 0
+            GameBoard.PageCount = 0
+            FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            MainHost.Main = Nothing
+        End Try
+    End Sub
+
+End Class

@@ -1,0 +1,120 @@
+''' <summary>
+''' The symbol palette beside the player (MainForm3): its grids, scrolling, hover, and typing into
+''' the player's current answer box.
+''' </summary>
+Public Class SymbolPaletteTests
+
+    ''' <summary>
+    ''' The windows as the start creates them, a player view and no lesson items; then the palette
+    ''' as the language step leaves it, with what its Load does next.
+    ''' </summary>
+    Private Shared Function OpenPalette() As MainForm3
+        StartUp.CreateWindows()
+        If FormRegistry.PlayerForm.ViewHost Is Nothing Then
+            FormRegistry.PlayerForm.ViewHost = New CanvasPanel(2, False, False)
+            FormRegistry.PlayerForm.Controls.Add(FormRegistry.PlayerForm.ViewHost)
+        End If
+        GameBoard.ItemCount = 0
+        GameBoard.CurrentBoxIndex = 1
+        CallCounter.RecentSymbols = Nothing
+        DocumentForms.ConfirmForm = New MainForm3()
+        DocumentForms.ConfirmForm.PreparePalette()
+        Return DocumentForms.ConfirmForm
+    End Function
+
+    Private Shared Sub ClosePalette()
+        If DocumentForms.ConfirmForm IsNot Nothing Then DocumentForms.ConfirmForm.Dispose()
+        DocumentForms.ConfirmForm = Nothing
+        CallCounter.RecentSymbols = Nothing
+        FormRegistry.PlayerForm.Dispose()
+        MainHost.Main.Dispose()
+        FormRegistry.PlayerForm = Nothing
+        MainHost.Main = Nothing
+    End Sub
+
+    Private Shared Function PointerAt(ByVal cell As Rectangle) As MouseEventArgs
+        Return New MouseEventArgs(MouseButtons.Left, 1, cell.Left + cell.Width \ 2, cell.Top + cell.Height \ 2, 0)
+    End Function
+
+    <Fact>
+    Public Sub ClickedCellIsTypedAtTheCaretAndBecomesTheFirstRecent()
+        Dim palette As MainForm3 = OpenPalette()
+        Try
+            Dim box As TextBox = FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex)
+            box.Text = "ab"
+            box.Select(1, 0)
+            ' Cell 15 is the third cell of the second row: 24-pixel cells between 1-pixel lines.
+            Assert.Equal(New Rectangle(51, 29, 24, 24), palette.SymbolCellRects(15))
+            Assert.Equal(New Rectangle(151, 54, 24, 24), palette.OverlayCellRects(20))
+            Dim args As MouseEventArgs = PointerAt(palette.SymbolCellRects(15))
+            palette.OnBoardMouseDown(palette.MainBoard, args)
+            Assert.Equal(15, palette.SelectedCell)
+            ' The cell under the pointer is drawn inverted.
+            Assert.Equal(Color.Black.ToArgb(), palette.MainBitmap.GetPixel(52, 30).ToArgb())
+            palette.InsertBoardSymbol(palette.MainBoard, args)
+            Assert.Equal("aPb", box.Text)
+            Assert.Equal(AscW("P"c), palette.RecentSymbols(0))
+            Assert.Same(palette.RecentSymbols, CallCounter.RecentSymbols)
+            ' A recent symbol typed again is not moved or repeated.
+            palette.OnOverlayMouseDown(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(0)))
+            palette.InsertOverlaySymbol(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(0)))
+            Assert.Equal("aPPb", box.Text)
+            Assert.Equal(AscW("P"c), palette.RecentSymbols(0))
+            Assert.Equal(-1, palette.RecentSymbols(1))
+        Finally
+            ClosePalette()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancelDeletesBeforeTheCaretConfirmAfterItAndBothASelection()
+        Dim palette As MainForm3 = OpenPalette()
+        Try
+            Dim box As TextBox = FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex)
+            box.Text = "abcd"
+            box.Select(2, 0)
+            palette.OnBackspaceClick(palette.CancelButton, EventArgs.Empty)
+            Assert.Equal("acd", box.Text)
+            palette.OnBackspaceClick(palette.ConfirmButton, EventArgs.Empty)
+            Assert.Equal("ad", box.Text)
+            box.Select(0, 2)
+            palette.OnBackspaceClick(palette.ConfirmButton, EventArgs.Empty)
+            Assert.Equal("", box.Text)
+            palette.OnBackspaceClick(palette.CancelButton, EventArgs.Empty)
+            Assert.Equal("", box.Text)
+        Finally
+            ClosePalette()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LessonTextsAddTheirNormalisedCharactersAndTheGridScrolls()
+        Dim palette As MainForm3 = OpenPalette()
+        Try
+            ' One lesson text with a minus sign (typed as "-") and a sharp s, not in the fixed list.
+            ContentLibrary.Sets = New ContentLibrary.TextSet(0) {}
+            ContentLibrary.Sets(0).Texts = New String() {"x " & ChrW(&H2212) & " " & ChrW(223)}
+            GameBoard.CurrentSetIndex = 0
+            GameBoard.ItemOrder = New Integer() {0, 0}
+            GameBoard.ItemCount = 1
+            palette.GenerateSymbolSequence()
+            Assert.Contains(AscW("-"c), palette.TargetSymbols)
+            Assert.Contains(223, palette.TargetSymbols)
+            ' Enough codes for 16 rows: the bar reaches row 6, and the wheel moves 3 rows a notch.
+            ReDim Preserve palette.TargetSymbols(199)
+            palette.ConfigureScrollBar()
+            palette.OnBoardMouseWheel(palette.MainBoard, New MouseEventArgs(MouseButtons.None, 0, 5, 5, -120))
+            Assert.Equal(SystemInformation.MouseWheelScrollLines, palette.PageScrollBar.Value)
+            Assert.Equal(palette.TargetSymbols(palette.PageScrollBar.Value * 13), palette.SymbolCells(0))
+            palette.PageScrollBar.Value = 6
+            palette.OnScrollBarScroll(palette.PageScrollBar, New ScrollEventArgs(ScrollEventType.ThumbPosition, 6))
+            Assert.Equal(palette.TargetSymbols(195), palette.SymbolCells(117))
+            Assert.Equal(-1, palette.SymbolCells(122))
+        Finally
+            GameBoard.ItemCount = 0
+            ContentLibrary.Sets = Nothing
+            ClosePalette()
+        End Try
+    End Sub
+
+End Class
