@@ -691,7 +691,9 @@ Friend Class MainForm3
 		
 		For index = 0 To cellRects.Length - 1
 			' A space glyph would be invisible, so space cells show SpaceLabel in the small font.
-			If symbols(index) <> 32 Then
+			If symbols(index) = -1 Then
+				' Empty cells (recent symbols not used yet, cells past the list) stay blank.
+			ElseIf symbols(index) <> 32 Then
 				
 				PageRegionPrinter.DrawTextBlock(target, ChrW(symbols(index)), symbolFont, textBrush, CType(cellRects(index), System.Drawing.RectangleF), textFormat)
 				

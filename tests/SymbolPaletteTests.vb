@@ -46,6 +46,12 @@ Public Class SymbolPaletteTests
             ' Cell 15 is the third cell of the second row: 24-pixel cells between 1-pixel lines.
             Assert.Equal(New Rectangle(51, 29, 24, 24), palette.SymbolCellRects(15))
             Assert.Equal(New Rectangle(151, 54, 24, 24), palette.OverlayCellRects(20))
+            ' The recent row starts empty: its cells stay blank.
+            For x As Integer = 152 To 174
+                For y As Integer = 55 To 77
+                    Assert.Equal(Color.White.ToArgb(), palette.OverlayBitmap.GetPixel(x, y).ToArgb())
+                Next
+            Next
             Dim args As MouseEventArgs = PointerAt(palette.SymbolCellRects(15))
             palette.OnBoardMouseDown(palette.MainBoard, args)
             Assert.Equal(15, palette.SelectedCell)
