@@ -105,6 +105,8 @@ Partial Friend Class AudioPlayerForm
         LineCounters.Total = total + 1
 
         GameBoard.CurrentPage = page
+        ' The hint palette's Solution caption shows the page progress.
+        If NavigationHolder.Navigation IsNot Nothing Then NavigationHolder.Navigation.UpdateCaption()
         Effects.Play(13, 3)
         SetView(1)
 

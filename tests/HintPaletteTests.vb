@@ -40,9 +40,8 @@ Public Class HintPaletteTests
             palette.UpdateCaption()
             Assert.False(palette.SuggestionsButton.Enabled)
             Assert.False(palette.SuggestionsBar.Enabled)
-            ' The next page moves the progress on.
-            GameBoard.CurrentPage = 3
-            palette.UpdateCaption()
+            ' Selecting the next page moves the progress on.
+            FormRegistry.PlayerForm.SelectPage(3)
             Assert.Equal("S 4/5", palette.SolutionButton.Text)
         Finally
             palette.Dispose()
