@@ -66,7 +66,7 @@ Friend Class ConfirmDialog
         HitCounter.HitCount = layoutCount + CInt(frameValue)
 
         BackColor = _
-        RangeStart.BackgroundColor
+        ThemeColors.Background
 
         area = _
         MainHost.Main.RectangleToScreen(MainHost.Main.ContentArea.Bounds)

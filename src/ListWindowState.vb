@@ -47,7 +47,6 @@ Friend Module IconIndexes
 End Module
 
 Friend Module Theme
-    Friend PanelBackColor As Color
     Friend AccentColor As Color
 End Module
 

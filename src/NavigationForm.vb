@@ -152,7 +152,7 @@ Friend Class NavigationForm
 
     Friend Sub SetupForm()
         Dim ctl As System.Windows.Forms.Control
-        BackColor = Theme.PanelBackColor
+        BackColor = ThemeColors.Background
         KeyPreview = True
         ' With AutoSize off, each toolbar keeps the width FitWidths gives it instead of resizing
         ' to its content. The designer's FixedSingle border is replaced here.

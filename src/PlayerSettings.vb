@@ -43,7 +43,6 @@ Friend Module RangeStart
     ''' </summary>
     Friend Entries(5) As Integer
     Friend PlaybackTimer As System.Windows.Forms.Timer
-    Friend BackgroundColor As Color
     Friend HighlightColor As Color
     Friend Offset As Integer
     Friend CallCount As Integer

@@ -19,6 +19,8 @@ Public Class AboutDialogTests
             Dim handle As IntPtr = about.Handle
             about.PrepareTabs()
             Assert.Equal(5, about.MainTabControl.TabPages.Count)
+            Assert.True(about.Enabled)
+            Assert.Equal(ElapsedSeconds.Bounds.Location, about.DesktopLocation)
             Assert.True(about.IntroText.ReadOnly)
             Assert.StartsWith("See site now.", about.IntroText.Text)
             Assert.Equal(New Integer() {4}, about.KeywordStarts0)

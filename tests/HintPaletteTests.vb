@@ -23,6 +23,8 @@ Public Class HintPaletteTests
         Try
             palette.PreparePalette()
             Assert.Equal("S 3/5", palette.SolutionButton.Text)
+            Assert.True(palette.Enabled)
+            Assert.Equal(GameBoard.PanelBounds.Location, palette.DesktopLocation)
             Dim buttons() As ToolBarButton = {palette.PrerequisitesButton, palette.SuggestionsButton, palette.PlainFacilitationButton, palette.ExplainedFacilitationButton, palette.SolutionButton, palette.ProcedureButton}
             Dim bars() As System.Windows.Forms.ToolBar = {palette.PrerequisitesBar, palette.SuggestionsBar, palette.PlainFacilitationBar, palette.ExplainedFacilitationBar, palette.SolutionBar, palette.ProcedureBar}
             For i As Integer = 0 To 5

@@ -40,6 +40,9 @@ Public Class SymbolPaletteTests
     Public Sub ClickedCellIsTypedAtTheCaretAndBecomesTheFirstRecent()
         Dim palette As MainForm3 = OpenPalette()
         Try
+            ' The first activation enabled the palette and moved it to its stored place.
+            Assert.True(palette.Enabled)
+            Assert.Equal(DialogBounds.SymbolWindow.Location, palette.DesktopLocation)
             Dim box As TextBox = FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex)
             box.Text = "ab"
             box.Select(1, 0)
