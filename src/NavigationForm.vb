@@ -48,7 +48,7 @@ Friend Class NavigationForm
             Return
         End If
         ' Enter on a focused toolbar re-activates the form and reselects that toolbar.
-        If _lastClickedControl IsNot Nothing AndAlso _activeControl.GetType() Is GetType(System.Windows.Forms.ToolBar) AndAlso e.KeyCode = System.Windows.Forms.Keys.Return Then
+        If _activeControl IsNot Nothing AndAlso _activeControl.GetType() Is GetType(System.Windows.Forms.ToolBar) AndAlso e.KeyCode = System.Windows.Forms.Keys.Return Then
             Activate()
             _activeControl.Select()
         End If

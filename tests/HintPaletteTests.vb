@@ -42,6 +42,10 @@ Public Class HintPaletteTests
             palette.UpdateCaption()
             Assert.False(palette.SuggestionsButton.Enabled)
             Assert.False(palette.SuggestionsBar.Enabled)
+            ' Keys reach the palette with a bar under the pointer and none focused.
+            palette.OnToolBarClick(palette.SolutionBar, EventArgs.Empty)
+            palette._activeControl = Nothing
+            palette.OnFormKeyDown(palette, New KeyEventArgs(Keys.Return))
             ' Selecting the next page moves the progress on.
             FormRegistry.PlayerForm.SelectPage(3)
             Assert.Equal("S 4/5", palette.SolutionButton.Text)
