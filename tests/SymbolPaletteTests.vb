@@ -70,6 +70,13 @@ Public Class SymbolPaletteTests
             Assert.Equal("aPPb", box.Text)
             Assert.Equal(AscW("P"c), palette.RecentSymbols(0))
             Assert.Equal(-1, palette.RecentSymbols(1))
+            ' Another symbol goes first; an older one used again comes back to the front.
+            palette.OnBoardMouseDown(palette.MainBoard, PointerAt(palette.SymbolCellRects(16)))
+            palette.InsertBoardSymbol(palette.MainBoard, PointerAt(palette.SymbolCellRects(16)))
+            palette.OnOverlayMouseDown(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(1)))
+            palette.InsertOverlaySymbol(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(1)))
+            Assert.Equal("aPPQPb", box.Text)
+            Assert.Equal(New Integer() {AscW("P"c), AscW("Q"c), -1}, palette.RecentSymbols.Take(3).ToArray())
         Finally
             ClosePalette()
         End Try
