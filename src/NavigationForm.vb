@@ -58,7 +58,7 @@ Friend Class NavigationForm
         Dim offset As Integer
         CanvasTools.HarmonizeToolBars(New System.Windows.Forms.ToolBar() {PrerequisitesBar, SuggestionsBar, PlainFacilitationBar, ExplainedFacilitationBar, SolutionBar, ProcedureBar})
         ' Every bar is centred using PrerequisitesBar's width, so all six end up centred only if
-        ' FitWidths leaves them at one width. With the designer sizes, (252 - 240) \ 2 = 6.
+        ' HarmonizeToolBars leaves them at one width, that of the widest button.
         offset = (ClientSize.Width - PrerequisitesBar.Width) \ 2
         PrerequisitesBar.Left = offset
         SuggestionsBar.Left = offset
@@ -154,8 +154,8 @@ Friend Class NavigationForm
         Dim ctl As System.Windows.Forms.Control
         BackColor = ThemeColors.Background
         KeyPreview = True
-        ' With AutoSize off, each toolbar keeps the width FitWidths gives it instead of resizing
-        ' to its content. The designer's FixedSingle border is replaced here.
+        ' With AutoSize off, each toolbar keeps the width HarmonizeToolBars gives it instead of
+        ' resizing to its content. The designer's FixedSingle border is replaced here.
         For i As Integer = 0 To Me.Controls.Count - 1
             ctl = Me.Controls(i)
             If ctl.GetType() Is GetType(System.Windows.Forms.ToolBar) Then

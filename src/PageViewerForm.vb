@@ -313,8 +313,8 @@ Friend Class PageViewerForm
     End Sub
 
     ''' <summary>
-    ''' target.Bounds is relative to its parent, so target must be a direct child of the source
-    ''' ContentPanel for this mapping to hold.
+    ''' target.Bounds is relative to its parent, so target must be a direct child of the main
+    ''' window's ContentArea for this mapping to hold.
     ''' </summary>
     Friend Function GetLabelClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
         Return Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(target.Bounds))
