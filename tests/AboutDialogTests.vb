@@ -40,6 +40,7 @@ Public Class AboutDialogTests
         Finally
             about.Dispose()
             AboutForms.AboutForm = Nothing
+            ElapsedSeconds.Bounds = Rectangle.Empty
             FormRegistry.PlayerForm.Dispose()
             MainHost.Main.Dispose()
             FormRegistry.PlayerForm = Nothing

@@ -58,6 +58,7 @@ Public Class HintPaletteTests
             Session.SolutionCaption = ""
             GameBoard.CurrentPage = 0
             GameBoard.PageCount = 0
+            GameBoard.PanelBounds = Rectangle.Empty
             FormRegistry.PlayerForm.Dispose()
             MainHost.Main.Dispose()
             FormRegistry.PlayerForm = Nothing

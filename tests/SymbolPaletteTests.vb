@@ -26,6 +26,8 @@ Public Class SymbolPaletteTests
         If DocumentForms.ConfirmForm IsNot Nothing Then DocumentForms.ConfirmForm.Dispose()
         DocumentForms.ConfirmForm = Nothing
         CallCounter.RecentSymbols = Nothing
+        DialogBounds.SymbolWindow = Rectangle.Empty
+        GameBoard.CurrentBoxIndex = 0
         FormRegistry.PlayerForm.Dispose()
         MainHost.Main.Dispose()
         FormRegistry.PlayerForm = Nothing
@@ -128,6 +130,7 @@ Public Class SymbolPaletteTests
             Assert.Equal(-1, palette.SymbolCells(122))
         Finally
             GameBoard.ItemCount = 0
+            GameBoard.ItemOrder = Nothing
             ContentLibrary.Sets = Nothing
             ClosePalette()
         End Try
