@@ -66,7 +66,7 @@ Friend Class ConfirmDialog
         HitCounter.HitCount = layoutCount + CInt(frameValue)
 
         BackColor = _
-        RangeStart.BackgroundColor
+        ThemeColors.Background
 
         area = _
         MainHost.Main.RectangleToScreen(MainHost.Main.ContentArea.Bounds)
@@ -91,6 +91,15 @@ Friend Class ConfirmDialog
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+
+        PrepareDialog()
+
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: placement, colours and the first activation.
+    ''' </summary>
+    Friend Sub PrepareDialog()
 
         ApplyLayout()
 

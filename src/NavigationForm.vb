@@ -48,7 +48,7 @@ Friend Class NavigationForm
             Return
         End If
         ' Enter on a focused toolbar re-activates the form and reselects that toolbar.
-        If _lastClickedControl IsNot Nothing AndAlso _activeControl.GetType() Is GetType(System.Windows.Forms.ToolBar) AndAlso e.KeyCode = System.Windows.Forms.Keys.Return Then
+        If _activeControl IsNot Nothing AndAlso _activeControl.GetType() Is GetType(System.Windows.Forms.ToolBar) AndAlso e.KeyCode = System.Windows.Forms.Keys.Return Then
             Activate()
             _activeControl.Select()
         End If
@@ -56,9 +56,9 @@ Friend Class NavigationForm
 
     Friend Sub CenterToolBars()
         Dim offset As Integer
-        ToolBarSizer.FitWidths(New System.Windows.Forms.ToolBar() {PrerequisitesBar, SuggestionsBar, PlainFacilitationBar, ExplainedFacilitationBar, SolutionBar, ProcedureBar})
+        CanvasTools.HarmonizeToolBars(New System.Windows.Forms.ToolBar() {PrerequisitesBar, SuggestionsBar, PlainFacilitationBar, ExplainedFacilitationBar, SolutionBar, ProcedureBar})
         ' Every bar is centred using PrerequisitesBar's width, so all six end up centred only if
-        ' FitWidths leaves them at one width. With the designer sizes, (252 - 240) \ 2 = 6.
+        ' HarmonizeToolBars leaves them at one width, that of the widest button.
         offset = (ClientSize.Width - PrerequisitesBar.Width) \ 2
         PrerequisitesBar.Left = offset
         SuggestionsBar.Left = offset
@@ -152,10 +152,10 @@ Friend Class NavigationForm
 
     Friend Sub SetupForm()
         Dim ctl As System.Windows.Forms.Control
-        BackColor = Theme.PanelBackColor
+        BackColor = ThemeColors.Background
         KeyPreview = True
-        ' With AutoSize off, each toolbar keeps the width FitWidths gives it instead of resizing
-        ' to its content. The designer's FixedSingle border is replaced here.
+        ' With AutoSize off, each toolbar keeps the width HarmonizeToolBars gives it instead of
+        ' resizing to its content. The designer's FixedSingle border is replaced here.
         For i As Integer = 0 To Me.Controls.Count - 1
             ctl = Me.Controls(i)
             If ctl.GetType() Is GetType(System.Windows.Forms.ToolBar) Then
@@ -299,6 +299,13 @@ Friend Class NavigationForm
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+        PreparePalette()
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: layout, button states and the first activation.
+    ''' </summary>
+    Friend Sub PreparePalette()
         SetupForm()
         UpdateCaption()
         ' Before this flag is set, Activated does nothing. The explicit call below runs the
