@@ -180,6 +180,8 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     Friend Sub HandleClick(ByVal x As Integer, ByVal y As Integer)
+        FlipDirection = 0
+        TargetPage = -1
         BuildRegions()
         For index As Integer = GameBoard.RegionCount To 1 Step -1
             If GameBoard.Regions(index).IsVisible(CSng(x), CSng(y)) Then

@@ -244,6 +244,7 @@ Partial Friend Class AudioPlayerForm
             FlipPhase = 1
             Me.Enabled = True
             Cursor.Current = Cursors.Default
+            InitializeSession()
             Exit Sub
         End If
     End Sub

@@ -72,14 +72,36 @@ Partial Friend Class AudioPlayerForm
         InitializeComponent()
         ShowMessagePanel()
         BuildSplitter()
+        JoinHandlers()
+    End Sub
+
+    ''' <summary>
+    ''' Joins the handlers that have no Handles clause to the players, timers and page controls
+    ''' created above.
+    ''' </summary>
+    Private Sub JoinHandlers()
+        Dim i As Integer
+        For i = 1 To 4
+            AddHandler Players(i).PlayStateChange, AddressOf Player_PlayStateChange
+        Next
+        AddHandler MediaPlayer.MediaError, AddressOf MediaPlayer_MediaError
+        AddHandler ScrollTimer.Tick, AddressOf OnRefreshTick
+        AddHandler PageTimer.Tick, AddressOf OnAutoSelect
+        For i = 1 To PlayerGlobals.ItemLimit
+            AddHandler PageBoxes(i).Click, AddressOf OnItemSelected
+            AddHandler PageButtons(i).Click, AddressOf OnItemSelected
+            AddHandler PageLabels(i).Click, AddressOf RequestFlip
+            AddHandler PageBoxes(i).KeyPress, AddressOf HandleKeyPress
+            AddHandler PageBoxes(i).KeyDown, AddressOf OnKeyDownCheck
+        Next
     End Sub
 
     Private Sub InitializeComponent()
         Dim i As Integer
         PlayTimer = New System.Windows.Forms.Timer With {.Interval = 100}
         PaintTimer = New System.Windows.Forms.Timer With {.Interval = 100}
-        PageTimer = New System.Windows.Forms.Timer
-        ScrollTimer = New System.Windows.Forms.Timer
+        PageTimer = New System.Windows.Forms.Timer With {.Interval = 100}
+        ScrollTimer = New System.Windows.Forms.Timer With {.Interval = 100}
         HostPanel = New System.Windows.Forms.Panel
         BoardCanvas = New CanvasPanel(1, False, False)
         HeaderCanvas = New CanvasPanel(4, False, False)
@@ -186,6 +208,9 @@ Partial Friend Class AudioPlayerForm
             PageButtons(i) = New System.Windows.Forms.Button With {.Name = "PageButton" & i, .Visible = False}
             Controls.AddRange(New Control() {PageBoxes(i), PageLabels(i), PageButtons(i)})
         Next
+        PageStates = New Integer(4) {}
+        IsRepeating = New Boolean(4) {}
+        ChannelFlags = New Boolean(4) {}
         ToolButtons = New System.Windows.Forms.Button() {Nothing, ExtraButton, FlipButton, LayoutButton, TrimButton}
         SlotItems = New ItemSlot() {Nothing, Slot1, Slot2, Slot3, Slot4}
         SlotPanels = New System.Windows.Forms.Panel(4) {}

@@ -132,22 +132,41 @@ Partial Friend Class AudioPlayerForm
     Friend Sub PrepareEdit()
     End Sub
 
+    ''' <summary>
+    ''' Enter in the cursor mode: the entry goes to the cell at the last pointer position.
+    ''' </summary>
     Friend Sub CommitEntry()
+        PlaceAtCurrentCell()
     End Sub
 
+    ''' <summary>
+    ''' Enter in the learn mode clicks the item the keys moved the pointer to.
+    ''' </summary>
     Friend Sub ConfirmLearnStep()
+        Dim p As Point = ViewHost.PointToClient(System.Windows.Forms.Cursor.Position)
+        SimulateClick(MouseButtons.Left, p.X, p.Y)
     End Sub
 
     Friend Sub RebuildList()
+        CreateSplitter(False, False, False, True)
     End Sub
 
+    ''' <summary>
+    ''' Navigation keys on the input box jump the pointer between the answer cells.
+    ''' </summary>
     Friend Sub HandleInputKey(ByVal keyCode As Keys)
+        MoveToCell(keyCode)
     End Sub
 
+    ''' <summary>
+    ''' Navigation keys in the learn and quick modes jump the pointer between the items.
+    ''' </summary>
     Friend Sub HandleLearnKey(ByVal keyCode As Keys)
+        NavigateByKey(keyCode)
     End Sub
 
     Friend Sub HandleQuickKey(ByVal keyCode As Keys)
+        NavigateByKey(keyCode)
     End Sub
 
     Friend Function IsBusy() As Boolean
@@ -167,7 +186,7 @@ Partial Friend Class AudioPlayerForm
     End Function
 
     Friend Function TrimInProgress() As Boolean
-        Return False
+        Return BusyState.IsBusy
     End Function
 
     Friend Sub OpenPage(ByVal page As Integer)
@@ -186,20 +205,48 @@ Partial Friend Class AudioPlayerForm
         Frames(index).Visible = visible
     End Sub
 
+    ''' <summary>
+    ''' Layout 3: the board is fitted into the height left under the header and the info box ...
+    ''' </summary>
     Friend Sub AdjustHeight(ByRef height As Integer)
+        SubtractChromeHeight(height)
     End Sub
 
+    ''' <summary>
+    ''' ... and the window then grows by that height again.
+    ''' </summary>
     Friend Sub AdjustBounds(ByRef bounds As Rectangle)
+        bounds.Height += GetContentHeight()
     End Sub
 
+    ''' <summary>
+    ''' After the info box moved or changed height: the side panel and its scroll bar follow it.
+    ''' </summary>
     Friend Sub ArrangeControls()
-        Invalidate(True)
+        SidePanel.Top = InfoBox.Top + 9
+        SideScrollBar.Top = SidePanel.Bottom + 2
+        SideScrollBar.Height = Math.Max(0, InfoBox.Bottom - SideScrollBar.Top - 9)
+        UpdateScrollRange()
     End Sub
 
+    ''' <summary>
+    ''' The two menu buttons one under the other, the panel centred on ViewHost.
+    ''' </summary>
     Friend Sub ArrangeMenu()
+        MenuButton1.Location = New Point(3, 3)
+        MenuButton2.Location = New Point(3, MenuButton1.Bottom + 3)
+        MenuPanel.ClientSize = New Size(Math.Max(MenuButton1.Width, MenuButton2.Width) + 6, MenuButton2.Bottom + 3)
+        MenuPanel.Location = New Point(ViewHost.Left + (ViewHost.Width - MenuPanel.Width) \ 2, ViewHost.Top + (ViewHost.Height - MenuPanel.Height) \ 2)
+        MenuPanel.Visible = True
+        MenuPanel.BringToFront()
     End Sub
 
+    ''' <summary>
+    ''' The side scroll bar scrolls the info box's lines.
+    ''' </summary>
     Friend Sub UpdateScrollRange()
+        SideScrollBar.Minimum = 0
+        SideScrollBar.Maximum = Math.Max(0, InfoBox.Lines.Length - 1)
     End Sub
 
     Friend Sub RenderInfoBox()
@@ -225,10 +272,28 @@ Partial Friend Class AudioPlayerForm
     Friend Sub UpdateNowPlaying()
     End Sub
 
+    ''' <summary>
+    ''' Repaints the skin of the buttons whose enabled state may have changed.
+    ''' </summary>
     Friend Sub UpdateButtons()
+        PaintControlSkin(PrimaryButton)
+        PaintControlSkin(SecondButton)
+        PaintControlSkin(ExtraButton)
+        PaintControlSkin(CloseControl)
     End Sub
 
+    ''' <summary>
+    ''' Mode 1 and 2 colour the page boxes by focus or by the selected page (HighlightPageBoxes);
+    ''' mode 3 by PageStates, where 1 is the normal state.
+    ''' </summary>
     Friend Sub UpdatePageStyles(ByVal mode As Integer)
+        If mode <> 3 Then
+            HighlightPageBoxes(mode)
+            Exit Sub
+        End If
+        For i As Integer = 1 To PageStates.Length - 1
+            PageBoxes(i).BackColor = If(PageStates(i) = 1, GameBoard.NormalColor, GameBoard.HighlightColor)
+        Next
     End Sub
 
     Friend Sub RefreshPages()
@@ -267,16 +332,37 @@ Partial Friend Class AudioPlayerForm
         FocusedControl = ctl
     End Sub
 
+    ''' <summary>
+    ''' The control under the pointer, marked by HighlightControl; Nothing when none is.
+    ''' </summary>
+    Friend HoveredControl As Control
+    Friend HoverTip As New ToolTip
+
     Friend Sub HighlightControl(ByVal ctl As Control)
+        If HoveredControl IsNot Nothing AndAlso HoveredControl IsNot ctl Then ClearHighlight()
+        HoveredControl = ctl
+        FocusAnimator.Animate(3, ctl, HoveredControl, FocusedControl)
+        PaintControlSkin(ctl)
     End Sub
 
     Friend Sub ClearHighlight()
+        Dim ctl As Control = HoveredControl
+        If ctl Is Nothing Then Exit Sub
+        HoveredControl = Nothing
+        FocusAnimator.Animate(4, ctl, HoveredControl, FocusedControl)
+        PaintControlSkin(ctl)
     End Sub
 
+    ''' <summary>
+    ''' Shows the tip text the language step gave ctl (HoverTip.SetToolTip) under it.
+    ''' </summary>
     Friend Sub ShowTooltipFor(ByVal ctl As Control)
+        Dim tip As String = HoverTip.GetToolTip(ctl)
+        If tip.Length > 0 Then HoverTip.Show(tip, ctl, 0, ctl.Height + 2)
     End Sub
 
     Friend Sub HideTooltipFor(ByVal ctl As Control)
+        HoverTip.Hide(ctl)
     End Sub
 
     Friend Sub StopDragging(ByVal redraw As Boolean)
@@ -345,6 +431,82 @@ Partial Friend Class AudioPlayerForm
     Friend Sub HidePopup(ByVal repaint As Boolean)
         PopupPanel.Visible = False
         If repaint Then ViewHost.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Delay, in HighResTimer counts, after the last hover over the frame areas before the overlay
+    ''' is hidden again.
+    ''' </summary>
+    Friend Const HideDelay As Long = 500
+
+    ''' <summary>
+    ''' The window was localized by the fourth language step at the start; its load sets it up.
+    ''' </summary>
+    Friend Sub OnFormLoad(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        SetUpWindow()
+    End Sub
+
+    ''' <summary>
+    ''' The controls, the window's size and place, the inner layout and the timers.
+    ''' </summary>
+    Friend Sub SetUpWindow()
+        HideOptionalControls()
+        InitializeLayout()
+        If DisplayDefaults.SavedBounds.IsEmpty Then
+            ResizeToScreen()
+        Else
+            ResizeToFit()
+        End If
+        ArrangeLayout(True)
+        PositionButtonPanel()
+        PaintTimer.Enabled = True
+        PageTimer.Enabled = True
+        ScrollTimer.Enabled = True
+        IsFlipEnabled = True
+    End Sub
+
+    Friend Sub OnHostMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ViewHost.MouseDown
+        ProcessMouseDown(e.Button, e.X, e.Y)
+    End Sub
+
+    Friend Sub OnHostMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ViewHost.MouseMove
+        If e.Button = MouseButtons.None Then
+            TrackPageHover(e.Button, e.X, e.Y)
+        Else
+            HandlePagePress(e.Button, e.X, e.Y)
+        End If
+    End Sub
+
+    Friend Sub OnHostMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ViewHost.MouseUp
+        ProcessMouseUp(e.Button, e.X, e.Y)
+    End Sub
+
+    Friend Sub OnBoardMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles BoardCanvas.MouseMove
+        TrackRegionHover(e.Button, e.X, e.Y)
+    End Sub
+
+    Friend Sub OnBoardMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles BoardCanvas.MouseUp
+        ' The drag tool (mode 4) checks the drag distance; the other tools take the cell states.
+        If GameBoard.ToolMode = 4 Then
+            HandleMouseUp(e.Button, e.X, e.Y)
+        Else
+            HandleBoardMouseUp(e.Button, e.X, e.Y)
+        End If
+    End Sub
+
+    Friend Sub OnSplitterMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles SplitBar.MouseUp
+        StopDragging(False)
+    End Sub
+
+    ''' <summary>
+    ''' Hides the overlay once the pointer has stayed off the frame areas for HideDelay.
+    ''' </summary>
+    Friend Sub OnHideTimerTick(ByVal sender As Object, ByVal e As EventArgs) Handles HideTimer.Tick
+        Dim nowTicks As Long
+        HighResTimer.QueryCounter(nowTicks)
+        If nowTicks - StartTicks < HideDelay Then Exit Sub
+        StopScrollTimer()
+        If RefreshOverlay.Instance IsNot Nothing Then RefreshOverlay.Instance.Visible = False
     End Sub
 
 End Class

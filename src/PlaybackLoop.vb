@@ -107,20 +107,48 @@ Friend Module SlideControl
     End Sub
 End Module
 
+''' <summary>
+''' Pages of the player board (GameBoard.PageRects, 1 to PageCount).
+''' </summary>
 Friend Module PageNavigator
+    ''' <summary>
+    ''' Makes page the current one; with show the board repaints it at once.
+    ''' </summary>
     Friend Sub ShowPage(ByVal page As Integer, ByVal show As Boolean)
+        GameBoard.CurrentPage = page
+        If show AndAlso FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.RedrawPage()
     End Sub
 
+    ''' <summary>
+    ''' The top left corner of page on the board.
+    ''' </summary>
     Friend Sub GetPageOrigin(ByVal page As Integer, ByRef pageX As Integer, ByRef pageY As Integer)
+        pageX = GameBoard.PageRects(page).Left
+        pageY = GameBoard.PageRects(page).Top
     End Sub
 
+    ''' <summary>
+    ''' Turns to the next page, from the last back to the first.
+    ''' </summary>
     Friend Sub FlipPage()
+        Dim page As Integer = GameBoard.ActivePage + 1
+        If page > GameBoard.PageCount Then page = 1
+        OpenPage(page, True)
     End Sub
 
+    ''' <summary>
+    ''' The next page; nothing on the last.
+    ''' </summary>
     Friend Sub MoveNext()
+        If GameBoard.ActivePage < GameBoard.PageCount Then OpenPage(GameBoard.ActivePage + 1, True)
     End Sub
 
+    ''' <summary>
+    ''' Opens page index: it becomes the active page and is shown.
+    ''' </summary>
     Friend Sub OpenPage(ByVal index As Integer, ByVal show As Boolean)
+        GameBoard.ActivePage = index
+        ShowPage(index, show)
     End Sub
 End Module
 

@@ -163,11 +163,29 @@ Friend Module PopupHost
     Friend ItemTip As New ItemTipForm
 End Module
 
+''' <summary>
+''' The remote end of the pointer link (RemoteLink.Client). Commands wait in Sent until the link
+''' takes them; CursorShown is the last cursor state sent.
+''' </summary>
 Friend Class RemoteClient
+    Friend Structure Command
+        Friend Code As Integer
+        Friend Texts() As String
+        Friend Channel As RemoteCommands.Channel
+        Friend Mode As Integer
+        Friend X As Integer
+        Friend Y As Integer
+    End Structure
+
+    Friend Sent As New Queue(Of Command)
+    Friend CursorShown As Boolean
+
     Friend Sub SendCommand(ByVal command As Integer, ByVal text1 As String, ByVal text2 As String, ByVal text3 As String, ByVal text4 As String, ByVal channel As RemoteCommands.Channel, ByVal mode As Integer, ByVal x As Integer, ByVal y As Integer)
+        Sent.Enqueue(New Command With {.Code = command, .Texts = New String() {text1, text2, text3, text4}, .Channel = channel, .Mode = mode, .X = x, .Y = y})
     End Sub
 
     Friend Sub NotifyCursor(ByVal visible As Boolean)
+        CursorShown = visible
     End Sub
 End Class
 
@@ -296,7 +314,11 @@ Friend Module WindowStateStore
 End Module
 
 Friend Module ScrollHelper
+    ''' <summary>
+    ''' The bar's value is kept in LayerTable.ScrollValue as the user scrolls.
+    ''' </summary>
     Friend Sub Attach(ByVal bar As ScrollBar)
+        AddHandler bar.ValueChanged, Sub(sender As Object, e As EventArgs) LayerTable.ScrollValue = CType(sender, ScrollBar).Value
     End Sub
 End Module
 
@@ -316,23 +338,49 @@ Friend Module UsageLog
     End Sub
 End Module
 
+''' <summary>
+''' The links visited in this session.
+''' </summary>
 Friend Module VisitLog
+    Friend Links As New List(Of Integer)
+
     Friend Sub Mark(ByVal link As Integer, ByVal visited As Boolean)
+        Links.Remove(link)
+        If visited Then Links.Add(link)
     End Sub
 End Module
 
+''' <summary>
+''' The entries that carry a mark.
+''' </summary>
 Friend Module EntryMarker
+    Friend Marked As New List(Of Integer)
+
     Friend Sub Update(ByVal entry As Integer, ByVal marked As Boolean)
+        EntryMarker.Marked.Remove(entry)
+        If marked Then EntryMarker.Marked.Add(entry)
     End Sub
 End Module
 
+''' <summary>
+''' The cells placed on, in order, with the pointer position of each.
+''' </summary>
 Friend Module MarkerLog
+    Friend Entries As New List(Of Point())
+
     Friend Sub Add(ByVal x As Integer, ByVal y As Integer, ByVal index As Integer)
+        Entries.Add(New Point() {New Point(x, y), New Point(index, 0)})
     End Sub
 End Module
 
+''' <summary>
+''' Changes of the slots, in order: (kind, slot index).
+''' </summary>
 Friend Module SlotHistory
+    Friend Entries As New List(Of Point)
+
     Friend Sub Record(ByVal kind As Integer, ByVal index As Integer)
+        Entries.Add(New Point(kind, index))
     End Sub
 End Module
 
@@ -363,13 +411,21 @@ Friend Module ToolbarPainter
     End Sub
 End Module
 
+''' <summary>
+''' The back button: the page before the active one; nothing on the first.
+''' </summary>
 Friend Module BackAction
     Friend Sub Execute()
+        If GameBoard.ActivePage > 1 Then PageNavigator.OpenPage(GameBoard.ActivePage - 1, True)
     End Sub
 End Module
 
+''' <summary>
+''' The forward button: the next page.
+''' </summary>
 Friend Module ForwardAction
     Friend Sub Execute()
+        PageNavigator.MoveNext()
     End Sub
 End Module
 
@@ -378,8 +434,13 @@ Friend Module ExtraActions
     End Sub
 End Module
 
+''' <summary>
+''' The layout button: the next of the three layout modes, applied to the player window.
+''' </summary>
 Friend Module LayoutModule
     Friend Sub ApplyLayout()
+        ViewSettings.LayoutMode = ViewSettings.LayoutMode Mod 3 + 1
+        FormRegistry.PlayerForm.ArrangeLayout(False)
     End Sub
 End Module
 
@@ -423,8 +484,19 @@ Friend Module PlaybackController
     End Sub
 End Module
 
+''' <summary>
+''' The orderly end: the player window hides and the main window closes, which ends the
+''' program's message loop. Running keeps a second request (the player's Closing) from starting
+''' it again.
+''' </summary>
 Friend Module AppShutdown
+    Friend Running As Boolean
+
     Friend Sub Begin()
+        If Running Then Exit Sub
+        Running = True
+        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Hide()
+        If MainHost.Main IsNot Nothing Then MainHost.Main.Close()
     End Sub
 End Module
 

@@ -1,0 +1,396 @@
+Imports System.Reflection
+
+''' <summary>
+''' The player window (AudioPlayerForm) as the start creates it: set-up, pointer, cells, keys,
+''' buttons, hover and focus, closing.
+''' </summary>
+Public Class PlayerWindowTests
+
+    ''' <summary>
+    ''' The windows as StartUp creates them; the player is returned.
+    ''' </summary>
+    Private Shared Function CreatePlayer() As AudioPlayerForm
+        StartUp.CreateWindows()
+        Return FormRegistry.PlayerForm
+    End Function
+
+    Private Shared Sub CloseWindows()
+        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
+        If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
+        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+        FormRegistry.PlayerForm = Nothing
+        OpenForms.SidePanel = Nothing
+        MainHost.Main = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' A board as the loader leaves it: an empty layer and one page-link region (kind 2) per
+    ''' rectangle, region i naming page i; the item arrays of the pages are empty.
+    ''' </summary>
+    Private Shared Sub FillBoard(ByVal ParamArray rects() As Rectangle)
+        Dim n As Integer = rects.Length
+        LayerTable.Layers = New LayerRecord(0) {}
+        LayerTable.Layers(0).TypeIds = New Integer(80) {}
+        LayerTable.Layers(0).SubIds = New Integer(80) {}
+        GameBoard.CurrentLayer = 0
+        GameBoard.RegionCount = n
+        GameBoard.Regions = New Region(n) {}
+        GameBoard.RegionKinds = New Integer(n) {}
+        GameBoard.RegionTargets = New String(n) {}
+        For i As Integer = 1 To n
+            GameBoard.Regions(i) = New Region(rects(i - 1))
+            GameBoard.RegionKinds(i) = 2
+            GameBoard.RegionTargets(i) = CStr(i)
+        Next
+        GameBoard.PageCount = n
+        GameBoard.ItemCount = n
+        GameBoard.EntryTags = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.ItemLinks = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.ItemAudio = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.ItemImage = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.ItemNote = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.PageTitles = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.PageLinks = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.Links = Enumerable.Repeat("", n + 1).ToArray()
+        GameBoard.ItemIds = New Integer(n) {}
+        GameBoard.ItemFlags = New Integer(n) {}
+        GameBoard.LinkTargets = New Integer(n) {}
+        GameBoard.PageState = New Integer(n) {}
+        GameBoard.PageStatus = New Integer(n) {}
+        GameBoard.Visited = New Boolean(n) {}
+        GameBoard.PageHovered = New Boolean(n) {}
+        GameBoard.PrimaryMarks = New Boolean(n) {}
+        GameBoard.ActiveItem = -1
+        GameBoard.PendingItem = -1
+        GameBoard.ActivePage = 1
+    End Sub
+
+    Private Shared Sub ClearBoard()
+        LayerTable.Layers = Nothing
+        GameBoard.RegionCount = 0
+        GameBoard.Regions = Nothing
+        GameBoard.PageCount = 0
+        GameBoard.ItemCount = 0
+        GameBoard.ActivePage = 0
+        GameBoard.CurrentPage = 0
+        GameBoard.IsDirty = False
+    End Sub
+
+    ''' <summary>
+    ''' Raises a control's protected event method (OnMouseMove, OnKeyDown ...) as a real event would.
+    ''' </summary>
+    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {e.GetType()}, Nothing).Invoke(target, New Object() {e})
+    End Sub
+
+    Private Shared Function Mouse(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer) As MouseEventArgs
+        Return New MouseEventArgs(button, 1, x, y, 0)
+    End Function
+
+    <Fact>
+    Public Sub SetUpLaysOutTheWindowWithinTheWorkingArea()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        ViewSettings.LayoutMode = 3
+        DisplayDefaults.SavedBounds = Rectangle.Empty
+        Try
+            player.SetUpWindow()
+            Assert.True(player.KeyPreview)
+            Assert.Same(player.ViewHost, player.PrimaryButton.Parent)
+            Assert.Same(player.ViewHost, player.PageBoxes(1).Parent)
+            Assert.True(player.InfoBox.ReadOnly)
+            Assert.True(ScreenInfo.WorkingArea.Contains(player.DesktopBounds))
+            Assert.Equal(player.DesktopBounds, DisplayDefaults.SavedBounds)
+            Assert.InRange(player.InfoBox.Height, 80, 300)
+            Assert.Equal(player.ViewHost.Bottom, player.TitleStrip.Top)
+            Assert.Equal(player.TitleStrip.Bottom, player.InfoBox.Top)
+            Assert.True(player.PaintTimer.Enabled)
+            Assert.True(player.IsFlipEnabled)
+        Finally
+            ViewSettings.LayoutMode = 0
+            DisplayDefaults.SavedBounds = Rectangle.Empty
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SplitterDragEndsOnMouseUp()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Try
+            Raise(player.SplitBar, "OnMouseDown", Mouse(MouseButtons.Left, 2, 2))
+            Assert.True(player.SplitterDragging)
+            Assert.Equal(player.InfoBox.Height, player.DragStartHeight)
+            Raise(player.SplitBar, "OnMouseUp", Mouse(MouseButtons.Left, 2, 40))
+            Assert.False(player.SplitterDragging)
+        Finally
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HoverOverAPageShowsItsTipAndHandUntilThePointerLeaves()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        GameBoard.ItemLinks(1) = "page2"
+        GameBoard.ItemAudio(1) = "one.wav"
+        GameBoard.ItemIds(1) = 7
+        LinkOptions.ShowLinks = True
+        PointerMode.HandDisabled = True
+        Try
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.None, 10, 10))
+            Assert.True(GameBoard.PageHovered(1))
+            Assert.Equal(7, PopupHost.ItemTip.ItemId)
+            Assert.Equal("one.wav", PopupHost.ItemTip.AudioFile)
+            Assert.Same(Cursors.Hand, player.Cursor)
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.None, 70, 10))
+            Assert.Same(player.HoverCursor, player.Cursor)
+            Assert.False(GameBoard.PageHovered(2))
+        Finally
+            LinkOptions.ShowLinks = False
+            PointerMode.HandDisabled = False
+            PopupHost.ItemTip.Hide()
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PressOpensThePageLeftAndReleaseMarksThePageEntered()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        LinkOptions.MarkVisited = True
+        GameBoard.ActivePage = 2
+        Try
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.None, 10, 10))
+            Raise(player.ViewHost, "OnMouseDown", Mouse(MouseButtons.Left, 70, 10))
+            Assert.Equal(1, GameBoard.ActivePage)
+            Assert.Equal(1, GameBoard.CurrentPage)
+            Raise(player.ViewHost, "OnMouseUp", Mouse(MouseButtons.Left, 120, 10))
+            Assert.True(GameBoard.Visited(2))
+            Assert.False(GameBoard.Visited(1))
+        Finally
+            LinkOptions.MarkVisited = False
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HitsAreTakenFromTheTopDown()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(20, 20, 50, 50))
+        GameBoard.ShapeCount = 2
+        GameBoard.ShapeLayer = New Integer() {0, 1, 1}
+        GameBoard.ShapeKinds = New Integer() {0, 31, 31}
+        GameBoard.ShapeRegions = New Region() {Nothing, New Region(New Rectangle(0, 0, 50, 50)), New Region(New Rectangle(20, 20, 50, 50))}
+        GameBoard.ShapeIds = New Integer() {0, 11, 12}
+        GameBoard.ButtonCount = 2
+        GameBoard.ButtonLayer = New Integer() {0, 1, 1}
+        GameBoard.ButtonKind = New Integer() {0, 21, 24}
+        GameBoard.ButtonRegions = GameBoard.ShapeRegions
+        GameBoard.ButtonIds = New Integer() {0, 21, 22}
+        Try
+            player.HandleClick(30, 30)
+            Assert.Equal(2, player.FlipDirection)
+            Assert.Equal(2, player.TargetPage)
+            player.HandleClick(5, 5)
+            Assert.Equal(1, player.TargetPage)
+            ' A miss names nothing, not the last hit.
+            player.HandleClick(90, 90)
+            Assert.Equal(0, player.FlipDirection)
+            Assert.Equal(-1, player.TargetPage)
+            Dim kind As Integer = 0, id As Integer = 0
+            player.FindShapeAt(1, 30, 30, kind, id)
+            Assert.Equal(12, id)
+            ' The top button is of no button kind, so the one under it is found.
+            player.FindButtonAt(1, 30, 30, kind, id)
+            Assert.Equal(21, id)
+        Finally
+            GameBoard.ShapeCount = 0
+            GameBoard.ButtonCount = 0
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MarkEntryMarksTheEntryUnderTheLastPress()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        LayoutState.MarkPrimary = True
+        Try
+            Raise(player.BoardCanvas, "OnMouseDown", Mouse(MouseButtons.Left, 110, 10))
+            Assert.Equal(110, player.CurrentPage)
+            player.MarkEntry()
+            Assert.True(GameBoard.PrimaryMarks(2))
+            Assert.False(GameBoard.PrimaryMarks(1))
+            Assert.True(GameBoard.IsDirty)
+        Finally
+            LayoutState.MarkPrimary = False
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EnterEditsTheSelectedCellWithItsNormalisedText()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim track As New PieceTypes.TrackRecord
+        track.Lines = New String() {"", "  a  b "}
+        ViewGlobals.Tracks = New PieceTypes.TrackRecord() {track}
+        GameBoard.SelectedCell = 1
+        GameBoard.CellStates = New Integer(1) {0, 2}
+        GameBoard.CellItems = New Integer(1) {0, 1}
+        EditOptions.AllowInsert = True
+        GameBoard.EditState = 3
+        GameBoard.LastIndex = 2
+        Try
+            Dim e As New KeyPressEventArgs(ChrW(13))
+            Raise(player, "OnKeyPress", e)
+            Assert.True(e.Handled)
+            Assert.True(player.PageBoxes(1).ReadOnly)
+            Assert.Equal("a b", player.PageBoxes(1).Text)
+            Assert.Equal(3, player.PageBoxes(1).SelectionStart)
+            Assert.True(player.IsShuffled)
+        Finally
+            ViewGlobals.Tracks = Nothing
+            EditOptions.AllowInsert = False
+            GameBoard.EditState = 0
+            GameBoard.LastIndex = 0
+            GameBoard.CellStates = Nothing
+            GameBoard.CellItems = Nothing
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeyPressTextIsNormalisedByMode()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Try
+            Dim text As String = "x − 1 nonesiste μ"
+            player.OnKeyPress(1, text)
+            Assert.Equal("x-1∄µ", text)
+            text = " x  ∈ y "
+            player.OnKeyPress(3, text)
+            Assert.Equal("x ∊ y", text)
+        Finally
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeysFollowTheMenuLevelAndTheMode()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        MenuState.Level = 1
+        ColorPalette.Options(AudioPlayerForm.ForwardOptionIndex) = True
+        PlayerHost.Current = New CommandPlayer
+        Try
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Right))
+            Assert.Equal(2, GameBoard.ActivePage)
+            ' B skips the command only in the learn and acquire modes.
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.B))
+            Assert.False(PlayerHost.Current.SkipRequested)
+            LearnMode.IsActive = True
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.B))
+            Assert.True(PlayerHost.Current.SkipRequested)
+            ' A window that is not enabled takes no keys.
+            LearnMode.IsActive = False
+            player.Enabled = False
+            GameBoard.ActivePage = 1
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Right))
+            Assert.Equal(1, GameBoard.ActivePage)
+        Finally
+            MenuState.Level = 0
+            ColorPalette.Options(AudioPlayerForm.ForwardOptionIndex) = False
+            LearnMode.IsActive = False
+            PlayerHost.Current = Nothing
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ButtonsTurnPagesAndPanelsFollowTheStage()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        Try
+            player.OnButtonClick(player.SecondButton, EventArgs.Empty)
+            Assert.Equal(2, GameBoard.ActivePage)
+            player.OnButtonClick(player.PrimaryButton, EventArgs.Empty)
+            Assert.Equal(1, GameBoard.ActivePage)
+            player.OnButtonClick(player.PrimaryButton, EventArgs.Empty)
+            Assert.Equal(1, GameBoard.ActivePage)
+            player.OnFlipTick(player.FlipButton, EventArgs.Empty)
+            player.OnFlipTick(player.FlipButton, EventArgs.Empty)
+            Assert.Equal(1, GameBoard.ActivePage)
+            ' A click on a page box selects its page.
+            player.OnItemSelected(player.PageBoxes(2), EventArgs.Empty)
+            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.Equal(1, GameBoard.ViewMode)
+            player.HighlightPageBoxes(2)
+            GameBoard.SelectedPage = 2
+            player.HighlightPageBoxes(2)
+            Assert.Equal(GameBoard.HighlightColor, player.PageBoxes(2).BackColor)
+            Assert.Equal(GameBoard.NormalColor, player.PageBoxes(1).BackColor)
+            player.UpdateButtonsForStage(1)
+            Assert.True(player.MenuPanel.Controls.Contains(player.MenuButton2))
+            Assert.Same(player.MenuButton2, player.FocusedControl)
+            Assert.True(player.MenuButton2.Top > player.MenuButton1.Top)
+            GameBoard.SlotCount = 2
+            player.DisableControls(1)
+            Assert.False(player.PrimaryButton.Enabled)
+            Assert.False(player.PageBoxes(2).Enabled)
+            Assert.False(GameBoard.TimerRunning)
+            Assert.Equal(GameBoard.StartTicks, GameBoard.LastTicks)
+        Finally
+            GameBoard.SelectedPage = 0
+            GameBoard.SlotCount = 0
+            GameBoard.ViewMode = 0
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HoverAndFocusAreTrackedPerControl()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Try
+            Raise(player.PrimaryButton, "OnMouseEnter", EventArgs.Empty)
+            Assert.Same(player.PrimaryButton, player.HoveredControl)
+            Raise(player.SecondButton, "OnMouseEnter", EventArgs.Empty)
+            Assert.Same(player.SecondButton, player.HoveredControl)
+            Raise(player.SecondButton, "OnMouseLeave", EventArgs.Empty)
+            Assert.Null(player.HoveredControl)
+            Raise(player.NextButton, "OnGotFocus", EventArgs.Empty)
+            Assert.Same(player.NextButton, player.FocusedControl)
+            Raise(player.TrimButton, "OnLostFocus", EventArgs.Empty)
+            Assert.Null(player.FocusedControl)
+            ' While muted, focus is not followed.
+            player.IsMuted = True
+            Raise(player.NextButton, "OnGotFocus", EventArgs.Empty)
+            Assert.Null(player.FocusedControl)
+        Finally
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosingIsCancelledAndStartsTheShutdownOnce()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Try
+            Dim e As New System.ComponentModel.CancelEventArgs()
+            player.OnClosing(player, e)
+            Assert.True(e.Cancel)
+            Assert.True(AppShutdown.Running)
+            Assert.True(RegionHolder.ClosingRequested)
+            player.AudioPlayerForm_MenuComplete(player, EventArgs.Empty)
+            Assert.True(AppSettings.Current.MenuClosed)
+        Finally
+            AppShutdown.Running = False
+            RegionHolder.ClosingRequested = False
+            AppSettings.Current.MenuClosed = False
+            CloseWindows()
+        End Try
+    End Sub
+
+End Class
