@@ -197,7 +197,12 @@ Partial Friend Class AudioPlayerForm
         PageNavigator.FlipPage()
     End Sub
 
+    ''' <summary>
+    ''' After each step of PlayPage: the progress follows the position of the page's player.
+    ''' </summary>
     Friend Sub PlayStep()
+        GameBoard.CurrentPosition = Players(ActivePage).Ctlcontrols.currentPosition
+        UpdateProgress()
     End Sub
 
     Friend Sub ShowVideo(ByVal index As Integer, ByVal visible As Boolean)
@@ -437,7 +442,7 @@ Partial Friend Class AudioPlayerForm
     ''' Delay, in HighResTimer counts, after the last hover over the frame areas before the overlay
     ''' is hidden again.
     ''' </summary>
-    Friend Const HideDelay As Long = 500
+    Friend Const HideDelay As Long = 1000000
 
     ''' <summary>
     ''' The window was localized by the fourth language step at the start; its load sets it up.

@@ -1,0 +1,293 @@
+''' <summary>
+''' The player window's media: the four player slots, the timed play-through, sound samples, the
+''' overlay fade, drawing and reset, and the remote pointer link.
+''' </summary>
+Public Class PlayerMediaTests
+
+    Private Shared Function CreatePlayer() As AudioPlayerForm
+        StartUp.CreateWindows()
+        Return FormRegistry.PlayerForm
+    End Function
+
+    Private Shared Sub CloseWindows()
+        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
+        If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
+        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+        FormRegistry.PlayerForm = Nothing
+        OpenForms.SidePanel = Nothing
+        MainHost.Main = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' A WAV file whose header gives it the length in seconds (1000 bytes a second, no samples).
+    ''' </summary>
+    Private Shared Function WriteWave(ByVal seconds As Integer) As String
+        Dim path As String = IO.Path.GetTempFileName()
+        Using writer As New BinaryWriter(File.Create(path))
+            writer.Write("RIFF".ToCharArray())
+            writer.Write(36 + seconds * 1000)
+            writer.Write("WAVEfmt ".ToCharArray())
+            writer.Write(16)
+            writer.Write(CShort(1))
+            writer.Write(CShort(1))
+            writer.Write(1000)
+            writer.Write(1000)
+            writer.Write(CShort(1))
+            writer.Write(CShort(8))
+            writer.Write("data".ToCharArray())
+            writer.Write(seconds * 1000)
+        End Using
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub SlotPlayersPlayPauseAndSeekWithinTheirLimits()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim wave As String = WriteWave(20)
+        PlaybackOptions.AutoShow = True
+        Try
+            player.Players(1).URL = wave
+            Assert.True(player.IsRepeating(1))
+            Assert.True(player.Viewers(1).IsActive)
+            Assert.False(player.IsRepeating(2))
+            player.PauseMedia(1)
+            player.StepSizes(1) = 1
+            player.MinPositions(1) = 2
+            player.MaxPositions(1) = 8
+            player.MoveSelection(1, 100)
+            Assert.Equal(8.0, player.Players(1).Ctlcontrols.currentPosition)
+            Assert.Equal(WMPLib.WMPPlayState.wmppsPaused, player.Players(1).playState)
+            player.MoveSelection(1, -100)
+            Assert.Equal(2.0, player.Players(1).Ctlcontrols.currentPosition)
+            player.PlayTrack(1, False)
+            Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, player.Players(1).playState)
+            Assert.False(player.ChannelFlags(1))
+            player.Players(1).Ctlcontrols.stop()
+            Assert.True(player.ChannelFlags(1))
+            ' A file that cannot be read is tagged with its name.
+            player.MediaPlayer.URL = IO.Path.Combine(IO.Path.GetTempPath(), "no such clip.wav")
+            Assert.EndsWith("MediaError / AxWmp5 / no such clip.wav", TemplateStrings.CurrentTag)
+        Finally
+            PlaybackOptions.AutoShow = False
+            CloseWindows()
+            File.Delete(wave)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SlotsAreReadyWhenTheirVideosStartedOrAfterTheTimeout()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        GameBoard.VideoSlots = New Integer() {-1, 3, -1, -1, -1}
+        Try
+            player.TrackEnabled(1) = True
+            Clock.GetTicks(player.StartTicks2)
+            player.UpdateReadyState()
+            Assert.False(PlaybackState.Ready)
+            player.StartTicks2 -= 501
+            player.UpdateReadyState()
+            Assert.True(PlaybackState.Ready)
+            Clock.GetTicks(player.StartTicks2)
+            player.IsRepeating(1) = True
+            player.UpdateReadyState()
+            Assert.True(PlaybackState.Ready)
+            ' The restart hides and restarts the active videos from one start tick.
+            player.Viewers(1).SetDoneSet(True)
+            player.ResetVideos()
+            Assert.True(player.Viewers(1).IsActive)
+            Assert.False(player.Viewers(1).IsDone)
+            Assert.False(player.Viewers(2).IsActive)
+        Finally
+            GameBoard.VideoSlots = New Integer(4) {}
+            PlaybackState.Ready = False
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PagePlayStepsThePlayerAndTheTimerUpdatesTheScreenWhenNothingPlays()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim wave As String = WriteWave(20)
+        PageTable.Entries = New PageTable.Entry(0) {}
+        PageTable.Entries(0).Kind = 1
+        Try
+            player.Players(1).URL = wave
+            player.PauseMedia(1)
+            player.StepSizes(1) = 1
+            player.MaxPositions(1) = 20
+            player.Viewers(1).SetActive(True)
+            player.PlayPage(1, 0, 3)
+            Assert.False(player.IsPlaying)
+            Assert.Equal(3.0, player.Players(1).Ctlcontrols.currentPosition)
+            Assert.Equal(3.0, GameBoard.CurrentPosition)
+            ' While the page's player plays, the timer leaves the screen alone.
+            player.PageTexts(1) = "first line"
+            player.MediaPlayer.URL = wave
+            player.OnTimerTick(player.PlayTimer, EventArgs.Empty)
+            Assert.Equal("", player.InfoBox.Text)
+            player.MediaPlayer.Ctlcontrols.stop()
+            player.OnTimerTick(player.PlayTimer, EventArgs.Empty)
+            Assert.Equal("first line", player.InfoBox.Text)
+            ' Outside page mode the sound channels decide; none is open here.
+            GameBoard.Mode = 1
+            player.PageTexts(1) = "second line"
+            player.OnTimerTick(player.PlayTimer, EventArgs.Empty)
+            Assert.Equal("second line", player.InfoBox.Text)
+        Finally
+            GameBoard.Mode = 0
+            GameBoard.CurrentPosition = 0
+            PageTable.Entries = Nothing
+            CloseWindows()
+            File.Delete(wave)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SamplesThatCannotBeReadLeaveNoHandleAndReleaseDeletesTheTempFile()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim temp As String = IO.Path.GetTempFileName()
+        Try
+            player.LyricsText = MediaUtilities.BuildIdentifier()
+            Assert.Equal("wrong1", player.LyricsText)
+            player.PlaySound()
+            Assert.Equal(Integer.MinValue, Unused.Handle)
+            Dim done As Boolean
+            player.CheckStatus(done)
+            Assert.True(done)
+            LookupTables.ChecksumSeed = Integer.MinValue
+            player.ShowPage(IO.Path.Combine(IO.Path.GetTempPath(), "no such sample.ogg"), 1)
+            Assert.Equal(Integer.MinValue, LookupTables.ChecksumSeed)
+            LookupTables.ChecksumSeed = 0
+            TempFiles.CurrentPath = temp
+            player.ReleaseSample()
+            Assert.False(File.Exists(temp))
+            Assert.Equal("", TempFiles.CurrentPath)
+        Finally
+            LookupTables.ChecksumSeed = Integer.MinValue
+            TempFiles.CurrentPath = ""
+            CloseWindows()
+            If File.Exists(temp) Then File.Delete(temp)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OverlayFadesInAndHidesAfterTheDelayAndTheFlipTimerTurnsOnce()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        RefreshOverlay.Instance = New OverlayForm
+        GameBoard.PageCount = 2
+        GameBoard.ActivePage = 1
+        Try
+            player.AnimatePageFlip(0, 1)
+            Assert.True(RefreshOverlay.Instance.Visible)
+            Assert.Equal(1.0, RefreshOverlay.Instance.Opacity, 2)
+            Assert.True(player.HideTimer.Enabled)
+            ' The overlay stays while the pointer was over the frame areas lately ...
+            player.OnHideTimerTick(player.HideTimer, EventArgs.Empty)
+            Assert.True(RefreshOverlay.Instance.Visible)
+            ' ... and hides once it has been away for the delay.
+            player.StartTicks -= AudioPlayerForm.HideDelay
+            player.OnHideTimerTick(player.HideTimer, EventArgs.Empty)
+            Assert.False(RefreshOverlay.Instance.Visible)
+            Assert.False(player.HideTimer.Enabled)
+            player.FadeInOverlay(1, 0)
+            Assert.True(RefreshOverlay.Instance.Visible)
+            player.RequestFlip(player.PageLabels(1), EventArgs.Empty)
+            Assert.NotNull(player.AnimationTimer)
+            player.HandleFormLoad(player.AnimationTimer, EventArgs.Empty)
+            Assert.Null(player.AnimationTimer)
+            Assert.Equal(2, GameBoard.ActivePage)
+        Finally
+            RefreshOverlay.Instance.Dispose()
+            RefreshOverlay.Instance = Nothing
+            GameBoard.PageCount = 0
+            GameBoard.ActivePage = 0
+            GameBoard.CurrentPage = 0
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResetClearsTextsAndSoundAndTheSpecialLayerSwapsColourSets()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        GameBoard.ColorCount = 6
+        GameBoard.Colors = Enumerable.Repeat(Color.Red, 8).ToArray()
+        GameBoard.Shades = Enumerable.Repeat(Color.Red, 8).ToArray()
+        GameBoard.SavedColorsA = New Color(7) {}
+        GameBoard.SavedShadesA = New Color(7) {}
+        GameBoard.SavedColorsB = Enumerable.Repeat(Color.Blue, 8).ToArray()
+        GameBoard.SavedShadesB = Enumerable.Repeat(Color.Blue, 8).ToArray()
+        GameBoard.RegionIndex = 0
+        GameBoard.Regions = New Region() {New Region(New Rectangle(0, 0, 10, 10))}
+        GameBoard.RegionKinds = New Integer(0) {}
+        GameBoard.SpecialLayer = 2
+        GameBoard.CurrentLayer = 1
+        Try
+            player.PageTexts(1) = "text"
+            player.LyricsText = "sound"
+            GameBoard.NeedsRedraw = True
+            player.CreateSplitter(True, False, True, True)
+            Assert.Equal("", player.PageTexts(1))
+            Assert.Equal("", player.LyricsText)
+            Assert.False(GameBoard.NeedsRedraw)
+            player.SetLayer(2)
+            Assert.Equal(Color.Blue, GameBoard.Colors(1))
+            Assert.Equal(Color.Blue, GameBoard.Colors(6))
+            Assert.Equal(Color.Red, GameBoard.Colors(2))
+            Assert.Equal(Color.Red, GameBoard.SavedColorsA(1))
+            GameBoard.Colors(1) = Color.Green
+            player.SetLayer(1)
+            Assert.Equal(Color.Red, GameBoard.Colors(1))
+            Assert.Equal(Color.Green, GameBoard.SavedColorsB(1))
+        Finally
+            GameBoard.ColorCount = 0
+            GameBoard.CurrentLayer = 0
+            GameBoard.SpecialLayer = 0
+            GameBoard.Regions = Nothing
+            GameBoard.RegionKinds = Nothing
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProgressBarIsDrawnInTheTimedModes()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        player.PaintPanel.Size = New Size(100, 10)
+        StateMap.MaxValue = 10
+        GameBoard.StartPosition = 0
+        GameBoard.CurrentPosition = 5
+        Try
+            Using image As New Bitmap(100, 10), g As Graphics = Graphics.FromImage(image)
+                g.Clear(Color.White)
+                player.DrawBoard(g)
+                Assert.Equal(Color.White.ToArgb(), image.GetPixel(10, 5).ToArgb())
+                AcquireMode.IsActive = True
+                player.DrawBoard(g)
+                Assert.NotEqual(image.GetPixel(90, 5).ToArgb(), image.GetPixel(10, 5).ToArgb())
+            End Using
+        Finally
+            AcquireMode.IsActive = False
+            GameBoard.CurrentPosition = 0
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PointerPositionAndCursorGoToTheRemoteClientWhenOneExists()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        Try
+            player.RestoreCursor(True)
+            RemoteLink.Client = New RemoteClient
+            player.SendPosition(5, 6)
+            Dim sent As RemoteClient.Command = RemoteLink.Client.Sent.Dequeue()
+            Assert.Equal(9, sent.Code)
+            Assert.Equal(New Point(5, 6), New Point(sent.X, sent.Y))
+            Assert.Equal(RemoteCommands.Channel.Primary, sent.Channel)
+            Assert.Equal(New Point(5, 6), New Point(player.RemoteX, player.RemoteY))
+            player.RestoreCursor(True)
+            Assert.True(RemoteLink.Client.CursorShown)
+        Finally
+            RemoteLink.Client = Nothing
+            CloseWindows()
+        End Try
+    End Sub
+
+End Class
