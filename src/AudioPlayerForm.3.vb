@@ -303,7 +303,7 @@ Partial Friend Class AudioPlayerForm
         CreateSplitter(True, True, True, True)
     End Sub
 
-    Friend Sub ApplyZoom()
+    Friend Sub ApplyZoom() Handles ZoomBar.ValueChanged
         InfoBox.ZoomFactor = ZoomTable.Factors(ZoomBar.Value)
     End Sub
 

@@ -294,7 +294,7 @@ Partial Friend Class AudioPlayerForm
                 audioFile = GameBoard.QuestionText(entryIndex)
                 imageFile = GameBoard.QuestionAudio(entryIndex)
                 If audioFile.Length > 0 OrElse imageFile.Length > 0 Then
-                    PopupHost.ItemTip.ShowItem(itemId, "", "", audioFile, imageFile, GameBoard.EntryFlags(entryIndex), 1, x, y)
+                    PopupHost.ItemTip.ShowItem(itemId, imageFile, "", audioFile, "", GameBoard.EntryFlags(entryIndex), 1, x, y)
                 End If
             End If
             If GameBoard.HasAnswers Then
@@ -303,7 +303,7 @@ Partial Friend Class AudioPlayerForm
                 imageFile = GameBoard.AnswerAudio(entryIndex)
                 If audioFile.Length > 0 OrElse imageFile.Length > 0 Then
                     GameBoard.TooltipPending = False
-                    PopupHost.ItemTip.ShowItem(itemId, "", audioFile, imageFile, "", GameBoard.EntryFlags(entryIndex), 1, x, y)
+                    PopupHost.ItemTip.ShowItem(itemId, imageFile, "", audioFile, "", GameBoard.EntryFlags(entryIndex), 1, x, y)
                 End If
             End If
         End If

@@ -173,7 +173,7 @@ Partial Friend Class AudioPlayerForm
 								e.Handled = True
 							End If
 							If CursorMode.IsActive Then
-								MoveCursorByKey(keyCode, e.Control, e.Shift)
+								MoveCursorByKey(keyCode, e.Shift, e.Control)
 								e.Handled = True
 							End If
 						End If
@@ -268,7 +268,7 @@ Partial Friend Class AudioPlayerForm
 					End If
 					
 					If filterMode = 4 Then
-						MoveCursorByKey(keyCode, e.Control, e.Shift)
+						MoveCursorByKey(keyCode, e.Shift, e.Control)
 						e.Handled = True
 					End If
 					

@@ -96,6 +96,19 @@ Partial Friend Class AudioPlayerForm
         Next
     End Sub
 
+    ''' <summary>
+    ''' The timers and the tip go with the window, as the designer's components would.
+    ''' </summary>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            For Each t As System.Windows.Forms.Timer In New System.Windows.Forms.Timer() {PlayTimer, PaintTimer, PageTimer, ScrollTimer, HideTimer, AnimationTimer}
+                If t IsNot Nothing Then t.Dispose()
+            Next
+            HoverTip.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
     Private Sub InitializeComponent()
         Dim i As Integer
         PlayTimer = New System.Windows.Forms.Timer With {.Interval = 100}

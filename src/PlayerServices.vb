@@ -384,11 +384,19 @@ Friend Module SlotHistory
     End Sub
 End Module
 
+''' <summary>
+''' The player's board canvas shows the board the painters drew into GameBoard.BackBuffer.
+''' </summary>
 Friend Module BoardRenderer
     Friend Sub Paint(ByVal e As PaintEventArgs)
+        If GameBoard.BackBuffer IsNot Nothing Then e.Graphics.DrawImageUnscaled(GameBoard.BackBuffer, 0, 0)
     End Sub
 
+    ''' <summary>
+    ''' Paints the board again and shows it.
+    ''' </summary>
     Friend Sub Redraw()
+        BoardPainter.Repaint()
     End Sub
 End Module
 

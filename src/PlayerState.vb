@@ -148,8 +148,11 @@ Friend Module DefaultTexts
     Friend NamePrompt As String = ""
 End Module
 
+''' <summary>
+''' The info box zoom for each position of ZoomBar (0 to 10).
+''' </summary>
 Friend Module ZoomTable
-    Friend Factors() As Single
+    Friend Factors() As Single = {1.0F, 1.25F, 1.5F, 1.75F, 2.0F, 2.25F, 2.5F, 2.75F, 3.0F, 3.5F, 4.0F}
 End Module
 
 Friend Module ThemeTable

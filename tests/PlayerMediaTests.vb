@@ -248,6 +248,25 @@ Public Class PlayerMediaTests
     End Sub
 
     <Fact>
+    Public Sub BoardCanvasShowsThePaintedBoard()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        GameBoard.BackBuffer = New Bitmap(20, 20)
+        Try
+            Using g As Graphics = Graphics.FromImage(GameBoard.BackBuffer)
+                g.Clear(Color.Red)
+            End Using
+            Using image As New Bitmap(20, 20), g As Graphics = Graphics.FromImage(image)
+                player.BoardCanvas.GetType().GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(player.BoardCanvas, New Object() {New PaintEventArgs(g, New Rectangle(0, 0, 20, 20))})
+                Assert.Equal(Color.Red.ToArgb(), image.GetPixel(5, 5).ToArgb())
+            End Using
+        Finally
+            GameBoard.BackBuffer.Dispose()
+            GameBoard.BackBuffer = Nothing
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ProgressBarIsDrawnInTheTimedModes()
         Dim player As AudioPlayerForm = CreatePlayer()
         player.PaintPanel.Size = New Size(100, 10)

@@ -105,6 +105,8 @@ Public Class PlayerWindowTests
             Assert.Equal(player.TitleStrip.Bottom, player.InfoBox.Top)
             Assert.True(player.PaintTimer.Enabled)
             Assert.True(player.IsFlipEnabled)
+            player.ZoomBar.Value = 4
+            Assert.Equal(2.0F, player.InfoBox.ZoomFactor)
         Finally
             ViewSettings.LayoutMode = 0
             DisplayDefaults.SavedBounds = Rectangle.Empty
@@ -147,6 +149,42 @@ Public Class PlayerWindowTests
         Finally
             LinkOptions.ShowLinks = False
             PointerMode.HandDisabled = False
+            PopupHost.ItemTip.Hide()
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub QuizTipsShowTheQuestionAndTheAnswerWithTheirSounds()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50))
+        QuizMode.IsActive = True
+        GameBoard.PageOffset = 1
+        GameBoard.HasQuestions = True
+        GameBoard.QuestionIds = New Integer() {0, 5}
+        GameBoard.QuestionText = New String() {"", "Question?"}
+        GameBoard.QuestionAudio = New String() {"", "q.wav"}
+        GameBoard.AnswerIds = New Integer() {0, 6}
+        GameBoard.AnswerText = New String() {"", "Answer."}
+        GameBoard.AnswerAudio = New String() {"", "a.wav"}
+        GameBoard.EntryFlags = New Integer(1) {}
+        Try
+            player.ApplyPageLinkStyles(1, 5, 5)
+            Assert.Equal(5, PopupHost.ItemTip.ItemId)
+            Assert.Equal("q.wav", PopupHost.ItemTip.AudioFile)
+            Assert.Equal("Question?", PopupHost.ItemTip.TipLabel.Text)
+            GameBoard.HasQuestions = False
+            GameBoard.HasAnswers = True
+            player.ApplyPageLinkStyles(1, 5, 5)
+            Assert.Equal(6, PopupHost.ItemTip.ItemId)
+            Assert.Equal("a.wav", PopupHost.ItemTip.AudioFile)
+            Assert.Equal("Answer.", PopupHost.ItemTip.TipLabel.Text)
+        Finally
+            QuizMode.IsActive = False
+            GameBoard.PageOffset = 0
+            GameBoard.HasQuestions = False
+            GameBoard.HasAnswers = False
             PopupHost.ItemTip.Hide()
             ClearBoard()
             CloseWindows()
@@ -310,6 +348,36 @@ Public Class PlayerWindowTests
     End Sub
 
     <Fact>
+    Public Sub ArrowsMoveThePointerByTheStepOfTheModifierKeys()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        AcquireMode.IsActive = True
+        EditState.IsEditing = True
+        CursorMode.IsActive = True
+        player.FocusedControl = player.InputBox
+        player.ViewHost.Size = New Size(400, 300)
+        Try
+            Dim start As Point = player.ViewHost.PointToScreen(New Point(100, 100))
+            System.Windows.Forms.Cursor.Position = start
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Right))
+            Assert.Equal(start.X + 10, System.Windows.Forms.Cursor.Position.X)
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Right Or Keys.Shift))
+            Assert.Equal(start.X + 11, System.Windows.Forms.Cursor.Position.X)
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Down Or Keys.Control))
+            Assert.Equal(start.Y + 50, System.Windows.Forms.Cursor.Position.Y)
+            ' The pointer stays inside the view.
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.PageDown))
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.PageDown))
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.PageDown))
+            Assert.Equal(player.ViewHost.PointToScreen(New Point(0, 299)).Y, System.Windows.Forms.Cursor.Position.Y)
+        Finally
+            AcquireMode.IsActive = False
+            EditState.IsEditing = False
+            CursorMode.IsActive = False
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ButtonsTurnPagesAndPanelsFollowTheStage()
         Dim player As AudioPlayerForm = CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
@@ -361,8 +429,17 @@ Public Class PlayerWindowTests
             Assert.Same(player.SecondButton, player.HoveredControl)
             Raise(player.SecondButton, "OnMouseLeave", EventArgs.Empty)
             Assert.Null(player.HoveredControl)
-            Raise(player.NextButton, "OnGotFocus", EventArgs.Empty)
+            Dim log As New IO.StringWriter()
+            Dim listener As New TextWriterTraceListener(log)
+            Trace.Listeners.Add(listener)
+            Try
+                Raise(player.NextButton, "OnGotFocus", EventArgs.Empty)
+                Trace.Flush()
+            Finally
+                Trace.Listeners.Remove(listener)
+            End Try
             Assert.Same(player.NextButton, player.FocusedControl)
+            Assert.Contains("AudioPlayerForm-", log.ToString())
             Raise(player.TrimButton, "OnLostFocus", EventArgs.Empty)
             Assert.Null(player.FocusedControl)
             ' While muted, focus is not followed.
