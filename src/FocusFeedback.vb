@@ -57,7 +57,16 @@ End Module
 ''' pointer is over it (disabled controls pass the odd index after their own).
 ''' </summary>
 Friend Class SkinImages
+    ''' <summary>
+    ''' The skin's image sets by id, filled when a skin is loaded.
+    ''' </summary>
+    Friend Sets As New Dictionary(Of Integer, ImageList)
+
     Friend Sub ApplyImage(ByVal ctl As Control, ByVal kind As Integer, ByVal animate As Boolean, ByVal setId As Integer, ByVal imageIndex As Integer)
+        Dim images As ImageList = Nothing
+        If Not Sets.TryGetValue(setId, images) OrElse imageIndex >= images.Images.Count Then Exit Sub
+        ctl.BackgroundImage = images.Images(imageIndex)
+        ctl.BackgroundImageLayout = ImageLayout.Stretch
     End Sub
 
     Friend Sub ResetStatus()

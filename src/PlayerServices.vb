@@ -95,9 +95,12 @@ Friend Class RulerSet
     End Sub
 End Class
 
+''' <summary>
+''' The player's skin painting is the skin images' (SkinManager.Current).
+''' </summary>
 Friend Class SkinPainter
     Friend Sub PaintControl(ByVal target As Control, ByVal mode As Integer, ByVal pressed As Boolean, ByVal imageSet As Integer, ByVal imageIndex As Integer)
-        target.Invalidate()
+        SkinManager.Current.ApplyImage(target, mode, pressed, imageSet, imageIndex)
     End Sub
 End Class
 
@@ -295,8 +298,11 @@ Friend Module CenterHelper
 End Module
 
 Friend Module MinSizeHelper
+    ''' <summary>
+    ''' The smallest window that still holds the fitted client area (LayoutState.ClientSize).
+    ''' </summary>
     Friend Sub GetMinimum(ByVal target As Form, ByRef minimum As Size)
-        minimum = target.MinimumSize
+        minimum = LayoutState.ClientSize + (target.Size - target.ClientSize)
     End Sub
 End Module
 

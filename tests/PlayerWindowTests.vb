@@ -429,6 +429,19 @@ Public Class PlayerWindowTests
             Assert.Same(player.SecondButton, player.HoveredControl)
             Raise(player.SecondButton, "OnMouseLeave", EventArgs.Empty)
             Assert.Null(player.HoveredControl)
+            ' The skin gives each control its image, the next one while it is disabled.
+            Dim images As New ImageList With {.ColorDepth = ColorDepth.Depth32Bit}
+            For i As Integer = 0 To AudioPlayerForm.SideClientWidth + 1
+                Dim picture As New Bitmap(16, 16)
+                picture.SetPixel(0, 0, Color.FromArgb(255, i, 0, 0))
+                images.Images.Add(picture)
+            Next
+            SkinManager.Current.Sets(36) = images
+            player.PaintControlSkin(player.SecondButton)
+            Assert.Equal(AudioPlayerForm.SideClientWidth, CType(player.SecondButton.BackgroundImage, Bitmap).GetPixel(0, 0).R)
+            player.SecondButton.Enabled = False
+            player.PaintControlSkin(player.SecondButton)
+            Assert.Equal(AudioPlayerForm.SideClientWidth + 1, CType(player.SecondButton.BackgroundImage, Bitmap).GetPixel(0, 0).R)
             Dim log As New IO.StringWriter()
             Dim listener As New TextWriterTraceListener(log)
             Trace.Listeners.Add(listener)
@@ -447,6 +460,7 @@ Public Class PlayerWindowTests
             Raise(player.NextButton, "OnGotFocus", EventArgs.Empty)
             Assert.Null(player.FocusedControl)
         Finally
+            SkinManager.Current.Sets.Clear()
             CloseWindows()
         End Try
     End Sub
