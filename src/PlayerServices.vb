@@ -31,7 +31,13 @@ Friend Module LineBuffer
 End Module
 
 Friend Module RefreshView
+    ''' <summary>
+    ''' Brings the main window's menus, the tool bar and the player's view up to date.
+    ''' </summary>
     Friend Sub Apply(ByVal menus As Boolean, ByVal toolbar As Boolean, ByVal view As Boolean)
+        If menus Then MainHost.Main.UpdateMenus()
+        If toolbar Then ToolbarState.Refresh()
+        If view Then FormRegistry.PlayerForm.ViewHost.Invalidate()
     End Sub
 
     Friend Sub GetFramePoints(ByVal host As Control, ByRef first As Point, ByRef second As Point, ByRef corner As Point)
