@@ -395,7 +395,6 @@ Public Class PlayerWindowTests
             player.OnItemSelected(player.PageBoxes(2), EventArgs.Empty)
             Assert.Equal(2, GameBoard.CurrentPage)
             Assert.Equal(1, GameBoard.ViewMode)
-            player.HighlightPageBoxes(2)
             GameBoard.SelectedPage = 2
             player.HighlightPageBoxes(2)
             Assert.Equal(GameBoard.HighlightColor, player.PageBoxes(2).BackColor)
