@@ -34,7 +34,7 @@ Module AppRoutines
         End If
 
         RefreshView.Apply(False, True, True)
-        StatusPanel.Clear()
+        StatusWindow.StatusPanel.ShowText("")
         NotesPanel.Clear()
         MarkerPanel.Clear()
         HistoryPanel.Clear()

@@ -47,7 +47,7 @@ Module AudioTrimmer
             ' The file is shortened from its tail by the frames not kept. It cannot take samples
             ' off the front. Example: kept 3800 of 4000 frames with BlockAlign 4 removes 800
             ' bytes.
-            If mode = 1 AndAlso Not PageCounters.IsNewFile Then
+            If mode = 1 AndAlso Not TitleColumns.KeepWhole AndAlso Not PageCounters.IsNewFile Then
                 keptLength = rangeEnd - rangeStart + 1
                 If trackIndex < TrackList.LastIndex Then
                     trackLength = TimeColumns.Entries(trackIndex + 1).StartPosition - TimeColumns.Entries(trackIndex).StartPosition
@@ -59,6 +59,12 @@ Module AudioTrimmer
                     ' this must run before OpenWaveFile.
                     waveStream = New System.IO.FileStream(EncodingOptions.WaveFilePath, System.IO.FileMode.Open, System.IO.FileAccess.ReadWrite, System.IO.FileShare.None)
                     waveStream.SetLength(waveStream.Length - (trackLength - keptLength) * AudioFormat.BlockAlign)
+                    ' The RIFF and data sizes of the 44-byte header follow the new length.
+                    Dim sizeWriter As New System.IO.BinaryWriter(waveStream)
+                    waveStream.Position = 4
+                    sizeWriter.Write(CInt(waveStream.Length - 8))
+                    waveStream.Position = 40
+                    sizeWriter.Write(CInt(waveStream.Length - 44))
                     waveStream.Close()
                 End If
             End If

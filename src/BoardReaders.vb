@@ -29,13 +29,10 @@ Friend Module LabelPainter
     End Sub
 
     ''' <summary>
-    ''' Reads a text written by RecordWriter.WriteRecords.
+    ''' The file of that name in the folder of the last-session data (ActivePaths.CurrentDataFolder).
     ''' </summary>
-    Friend Sub ReadValue(ByVal reader As BinaryReader, ByRef text As String)
-    End Sub
-
     Friend Function GetDataPath(ByVal fileName As String) As String
-        Return System.IO.Path.Combine(Application.StartupPath, fileName)
+        Return ActivePaths.CurrentDataFolder & PathSettings.Separator & fileName
     End Function
 
     Friend Function IsBoardVisible() As Boolean

@@ -575,7 +575,7 @@ Module GameBoard
     ''' </summary>
     Friend SlotRects(40) As Rectangle
     Friend SlotLabelRects(40) As Rectangle
-    Friend SlotValues(40) As Integer
+    Friend SlotValues(122) As Integer
     Friend SlotUsed(40) As Boolean
     Friend ZoomValues(10) As Integer
     ''' <summary>

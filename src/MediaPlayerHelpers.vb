@@ -532,6 +532,8 @@ Module MediaPlayerHelpers
     Friend Sub OpenWaveFile(ByVal filePath As String)
         If Path.GetFileNameWithoutExtension(filePath).Length > 8 OrElse Path.GetExtension(filePath) <> ".wav" Then
             WaveConverter.Convert(filePath)
+        Else
+            EncodingOptions.PlayFileName = filePath
         End If
         FormRegistry.PlayerForm.MediaPlayer.URL = EncodingOptions.PlayFileName
         TimerSettings.PlaybackActive = True

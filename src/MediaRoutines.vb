@@ -1,25 +1,48 @@
 ' Members of the media modules that other files call.
 
 Partial Friend Module AudioTrimmer
+    ''' <summary>
+    ''' Keeps the whole recording: the range editor runs from its first to its last sample.
+    ''' </summary>
     Friend Sub Prepare()
+        RangeEditor.Current.SetStart(1)
+        RangeEditor.Current.EndDrag(LookupTables.BlockSize)
     End Sub
 
     Friend Sub Refresh()
+        RedrawWave()
     End Sub
 
     Friend Sub Reset()
-    End Sub
-
-    Friend Sub Run()
+        ClearTracks()
     End Sub
 
     ''' <summary>
-    ''' Trims the recording (the trim button and storage actions 47 and 48).
+    ''' Replays the range chosen in the range editor, leaving the recording whole (the right tool
+    ''' button).
     ''' </summary>
-    Friend Sub Start()
+    Friend Sub Run()
+        FinishRecording(2, RangeEditor.Current.StartValue, RangeEditor.Current.EndValue)
     End Sub
 
+    ''' <summary>
+    ''' Trims the recording to the range chosen in the range editor (the trim button and storage
+    ''' actions 47 and 48).
+    ''' </summary>
+    Friend Sub Start()
+        FinishRecording(1, RangeEditor.Current.StartValue, RangeEditor.Current.EndValue)
+    End Sub
+
+    ''' <summary>
+    ''' Sends MCI command number command (1 play, 2 stop, 3 pause, 4 resume) to the device with the
+    ''' flags in target; a failure is reported under the command's name.
+    ''' </summary>
     Friend Sub SendCommand(ByVal command As Integer, ByVal target As Integer, ByVal deviceId As Integer)
+        Dim messages() As Integer = {0, &H806, &H808, &H809, &H855}
+        Dim result As Integer = PageState.mciSendCommandGeneric(deviceId, messages(command), target, MciParams.GenericParams)
+        If result <> 0 Then
+            MciErrors.Report(deviceId, MediaState.CommandNames(command), result)
+        End If
     End Sub
 End Module
 
@@ -46,10 +69,19 @@ Partial Friend Module MediaTools
 End Module
 
 Partial Friend Module WaveTableState
+    ''' <summary>
+    ''' Empties the slot, item, cell and link tables of the board and shows the emptied board.
+    ''' </summary>
     Friend Sub Reset()
+        ClearBoard()
+        Refresh()
     End Sub
 
+    ''' <summary>
+    ''' Repaints the picture the board is drawn in.
+    ''' </summary>
     Friend Sub Refresh()
+        MainHost.Main.picVideo.Invalidate()
     End Sub
 End Module
 

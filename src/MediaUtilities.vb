@@ -340,7 +340,7 @@ Cleanup:
 ' RichTextBox disposal.
 Recover:
 		On Error Resume Next
-		StatusPanel.Reset()
+		StatusWindow.StatusPanel.Reset()
 		ProgressState.Reset()
 		ShadingHelpers.CloseStream(stream)
 		GoTo Fallback

@@ -125,13 +125,19 @@ Friend Module PageNavigator
 End Module
 
 Friend Module PlaybackControl
+    ''' <summary>
+    ''' Stops the player window's media, so the recording can be cut.
+    ''' </summary>
     Friend Sub StopPlayback()
+        FormRegistry.PlayerForm.MediaPlayer.Ctlcontrols.stop()
+        TimerSettings.PlaybackActive = False
     End Sub
 
     ''' <summary>
     ''' Goes to the record in the alternate (animated) view; Navigator.GoToPage is the plain one.
     ''' </summary>
     Friend Sub ScrollTo(ByVal position As Integer, ByVal show As Boolean)
+        Navigator.GoToRecord(position, show)
     End Sub
 End Module
 
@@ -179,17 +185,46 @@ Friend Module VolumeControl
 End Module
 
 Friend Module SegmentPlayer
+    ''' <summary>
+    ''' Plays the recording open in the player window from sample rangeStart; the samples per second
+    ''' come from the WAV header of EncodingOptions.WaveFilePath. A new recording not yet written
+    ''' has nothing to play.
+    ''' </summary>
     Friend Sub PlayRange(ByVal rangeStart As Integer, ByVal rangeEnd As Integer)
+        Dim samplesPerSecond As Integer
+        If Not System.IO.File.Exists(EncodingOptions.WaveFilePath) Then Exit Sub
+        Using reader As New System.IO.BinaryReader(System.IO.File.OpenRead(EncodingOptions.WaveFilePath))
+            reader.BaseStream.Position = 24
+            samplesPerSecond = reader.ReadInt32()
+        End Using
+        With FormRegistry.PlayerForm.MediaPlayer.Ctlcontrols
+            .currentPosition = rangeStart / samplesPerSecond
+            .play()
+        End With
     End Sub
 End Module
 
 Friend Module WaveConverter
+    ''' <summary>
+    ''' Copies the file to an unused short (8.3) .wav name in the temporary folder, which becomes
+    ''' EncodingOptions.PlayFileName.
+    ''' </summary>
     Friend Sub Convert(ByVal filePath As String)
+        Dim number As Integer = 0
+        Do
+            number += 1
+            EncodingOptions.PlayFileName = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "PLAY" & number.ToString("0000") & ".wav")
+        Loop While System.IO.File.Exists(EncodingOptions.PlayFileName)
+        System.IO.File.Copy(filePath, EncodingOptions.PlayFileName)
     End Sub
 End Module
 
 Friend Module WaveDisplay
+    ''' <summary>
+    ''' Repaints the range slider, which shows the recording.
+    ''' </summary>
     Friend Sub Redraw()
+        StatusWindow.StatusPanel.Surface.Invalidate()
     End Sub
 End Module
 

@@ -150,7 +150,7 @@ CultureFound:
             Dim Rect As Rectangle
             With picture
                 Rect = New Rectangle(0, 0, width, height)
-                bitmapData = .LockBits(Rect, Imaging.ImageLockMode.ReadOnly, picture.PixelFormat)
+                bitmapData = .LockBits(Rect, Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format24bppRgb)
                 scan0 = bitmapData.Scan0
                 System.Runtime.InteropServices.Marshal.Copy(scan0, bytes, _
                         0, byteCount)

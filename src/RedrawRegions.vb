@@ -57,7 +57,15 @@ Friend Module PageRegionPrinter
     Friend Sub AdvancePage()
     End Sub
 
+    ''' <summary>
+    ''' The number of session entries: rows 1 up to the last one that holds a path.
+    ''' </summary>
     Friend Sub CountFilledRows(ByRef count As Integer)
+        count = 0
+        If EntryPaths.Paths Is Nothing Then Exit Sub
+        For row As Integer = 1 To UBound(EntryPaths.Paths)
+            If EntryPaths.Paths(row) <> "" Then count = row
+        Next
     End Sub
 
     Friend Sub InitializeDisplay()

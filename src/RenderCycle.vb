@@ -8,7 +8,7 @@ Module RenderCycle
 		If Not RegionPainter.EditMode Then ViewerHost.Viewer.Redraw()
 
 		TagParser.Refresh()
-		StatusPanel.UpdateStatus()
+		StatusWindow.StatusPanel.UpdateStatus()
 		ClockDisplay.UpdateClock()
 	End Sub
 

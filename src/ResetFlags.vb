@@ -217,26 +217,52 @@ Friend Module WindowFlags
 End Module
 
 Friend Module DriveState
+    ''' <summary>
+    ''' Forgets the drive, card and network where the lessons were found.
+    ''' </summary>
     Friend Sub Reset()
+        DriveFlags.DriveFound = False
+        DriveFlags.CardFound = False
+        DriveFlags.NetworkFound = False
     End Sub
 End Module
 
 Friend Module SourceState
+    ''' <summary>
+    ''' Marks the three lesson sources as not loaded.
+    ''' </summary>
     Friend Sub Reset()
+        LoadCounter.SourceOneLoaded = False
+        GameBoard.SourceTwoLoaded = False
+        SourceFlags.SourceThreeLoaded = False
     End Sub
 End Module
 
 Friend Module LanguageState
     Friend Sub Reset()
+        LanguagePaths.LanguageSet = False
     End Sub
 End Module
 
 Friend Module RefreshHelper
+    ''' <summary>
+    ''' Makes sure the folder of the last-session data exists, creating it the first time.
+    ''' </summary>
     Friend Sub Refresh()
+        ActivePaths.FolderExists = System.IO.Directory.Exists(ActivePaths.CurrentDataFolder)
+        If Not ActivePaths.FolderExists Then
+            System.IO.Directory.CreateDirectory(ActivePaths.CurrentDataFolder)
+            FolderFlags.FolderCreated = True
+            ActivePaths.FolderExists = True
+        End If
     End Sub
 End Module
 
 Friend Module ReloadHelper
+    ''' <summary>
+    ''' Loads the last session back; SessionFlags.LastSessionFound tells whether one was.
+    ''' </summary>
     Friend Sub Reload()
+        PageCounters.SessionData.LoadSession(SessionFlags.LastSessionFound)
     End Sub
 End Module

@@ -230,6 +230,26 @@ Friend Module EntryFonts
     Friend Fonts() As Bitmap
 End Module
 
+Friend Module SessionEntries
+    ''' <summary>
+    ''' Room for entries 1 to count in the twelve entry columns; the old entries are dropped.
+    ''' </summary>
+    Friend Sub Allocate(ByVal count As Integer)
+        ReDim EntryPaths.Paths(count)
+        ReDim EntryTitles.Titles(count)
+        ReDim EntryComments.Comments(count)
+        ReDim EntryNumbers.Numbers(count)
+        ReDim FrameIndex.Names(count)
+        ReDim EntryFlags.Flags(count)
+        ReDim ElapsedSeconds.Values(count)
+        ReDim DisplayConfig.Modes(count)
+        ReDim ColorDefaults.Colors(count)
+        ReDim EntryLinks.Links(count)
+        ReDim EntrySounds.Sounds(count)
+        ReDim EntryFonts.Fonts(count)
+    End Sub
+End Module
+
 Friend Module FixedTextReader
     ''' <summary>
     ''' Reads a field of size bytes written by MediaTools.WriteString: an Int32 length, then the

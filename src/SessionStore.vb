@@ -94,6 +94,7 @@ Friend Class SessionStore
         Dim count As Integer
         ' The count comes from the file. A count of zero or less reads no entries.
         count = reader.ReadInt32()
+        SessionEntries.Allocate(count)
         For index As Integer = 1 To count
             LabelPainter.ReadString(reader, EntryPaths.Paths(index))
             LabelPainter.ReadString(reader, EntryTitles.Titles(index))
@@ -136,7 +137,7 @@ RetrySave:
         writer = New BinaryWriter(stream)
 
         ' This text must equal the literal that LoadSession compares against.
-        MediaTools.WriteString(writer, "BrireLor/Teacher Player/Last session data 2b/2020.0/")
+        MediaTools.WriteString(writer, SessionAudioSettings.Session2bRoot)
 
         ' Reserve the positions of the data blocks
         stream.Position = 56
@@ -243,19 +244,55 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
+    ''' Checks the header, then reads the two block positions and checks them; False for a file
+    ''' that is not a session file.
+    ''' </summary>
+    Friend Function ReadPositions(ByVal stream As FileStream, ByVal reader As BinaryReader, ByVal positions() As Integer) As Boolean
+        Dim header As String = Nothing
+        Dim index As Integer
+        FixedTextReader.ReadText(reader, DataOffset, header)
+        If header <> SessionAudioSettings.Session2bRoot Then
+            Return False
+        End If
+
+        ' Positions of the data blocks
+        stream.Position = 56
+        For index = 1 To 2
+            positions(index) = reader.ReadInt32()
+        Next
+
+        ' Only 64 is accepted (56 header bytes + 8 table bytes).
+        If positions(1) <> ExpectedMarker Then
+            Return False
+        End If
+
+        ' Block positions must strictly increase. Records are written before entries.
+        For index = 1 To 1
+            If positions(index) >= positions(index + 1) Then
+                Return False
+            End If
+        Next
+
+        ' The entries block must start inside the file. For example, with a length of 500,
+        ' position 500 or more is rejected.
+        If positions(2) >= stream.Length Then
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Loads the session saved by SaveSession.
     ''' </summary>
     ''' <param name="success">Returns if loading finished successfully.</param>
     ''' <remarks></remarks>
     Friend Sub LoadSession(ByRef success As Boolean)
-        Dim header As String = Nothing
         Dim stream As FileStream
         Dim reader As BinaryReader
         Dim message As String
         Dim positions(2) As Integer
         On Error GoTo ErrorHandler
         Dim sessionPath As String = LabelPainter.GetDataPath(FormHolder.SessionFileName)
-        Dim index As Integer
         Dim style As MsgBoxStyle
         Dim markerPath As String = LabelPainter.GetDataPath(TimerSettings.MarkerFileName)
 
@@ -272,32 +309,7 @@ ErrorHandler:
         stream = New FileStream(sessionPath, FileMode.Open, FileAccess.Read, FileShare.Read)
         reader = New BinaryReader(stream)
 
-        FixedTextReader.ReadText(reader, DataOffset, header)
-        If header <> "BrireLor/Teacher Player/Last session data 2b/2020.0/" Then
-            GoTo BadFile
-        End If
-
-        ' Positions of the data blocks
-        stream.Position = 56
-        For index = 1 To 2
-            positions(index) = reader.ReadInt32()
-        Next
-
-        ' Only 64 is accepted (56 header bytes + 8 table bytes).
-        If positions(1) <> ExpectedMarker Then
-            GoTo BadFile
-        End If
-
-        ' Block positions must strictly increase. Records are written before entries.
-        For index = 1 To 1
-            If positions(index) >= positions(index + 1) Then
-                GoTo BadFile
-            End If
-        Next
-
-        ' The entries block must start inside the file. For example, with a length of 500,
-        ' position 500 or more is rejected.
-        If positions(2) >= stream.Length Then
+        If Not ReadPositions(stream, reader, positions) Then
             GoTo BadFile
         End If
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The slider shown in the status area; StatusPanel.Clear, Reset and UpdateStatus act on it.
+''' The range slider in the main window's information bar, created with the main window.
 ''' </summary>
 Friend Module StatusWindow
     Friend StatusPanel As StatusPanel

@@ -18,15 +18,35 @@ Friend Module StartUp
         Application.EnableVisualStyles()
         ProgramState = New TeacherPlayerState()
         ProgramState.InitializePaths()
+        CreateSessionStore()
         LanguageHolder.Language = New LanguageForm()
         For stage As Integer = 1 To 3
             LanguageHolder.Language.ApplyLanguage(stage)
         Next
+        ' The session data folder, then the last session, once the third step has localized the
+        ' session store's messages.
+        ProgramState.AdvanceAndRefresh()
         ' The fourth step localizes the main and player windows, so they must exist by then.
         CreateWindows()
         LanguageHolder.Language.ApplyLanguage(4)
         StartProgram()
         Application.Run(MainHost.Main)
+    End Sub
+
+    ''' <summary>
+    ''' The last-session store, held as the session window and the session data, which the third
+    ''' language step localizes.
+    ''' </summary>
+    Friend Sub CreateSessionStore()
+        PageCounters.SessionData = New SessionStore()
+        RegionPainter.SessionWindow = PageCounters.SessionData
+    End Sub
+
+    ''' <summary>
+    ''' The close of the main window ends the session: saved, then every global reset.
+    ''' </summary>
+    Friend Sub EndProgram(ByVal sender As Object, ByVal e As FormClosedEventArgs)
+        ProgramState.Tick()
     End Sub
 
     ''' <summary>
@@ -36,6 +56,12 @@ Friend Module StartUp
     Friend Sub CreateWindows()
         If MainHost.Main IsNot Nothing Then Return
         MainHost.Main = New MainWindow()
+        AddHandler MainHost.Main.FormClosed, AddressOf EndProgram
+        ' The range slider of the recording fills the information bar.
+        StatusWindow.StatusPanel = New StatusPanel(StatusPanel.LineTypeRange, MainHost.Main.InfoBar.ClientRectangle)
+        StatusWindow.StatusPanel.Dock = DockStyle.Fill
+        StatusWindow.StatusPanel.Surface.Dock = DockStyle.Fill
+        MainHost.Main.InfoBar.Controls.Add(StatusWindow.StatusPanel)
         FormRegistry.PlayerForm = New AudioPlayerForm()
         OpenForms.SidePanel = New SidePanelForm()
     End Sub

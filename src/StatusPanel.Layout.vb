@@ -7,28 +7,17 @@ Partial Friend Class StatusPanel
     Friend Const BarHeight As Integer = 5
 
     ''' <summary>
-    ''' Clears the text of the status slider (StatusWindow.StatusPanel).
+    ''' Puts the slider back to the start value of its type.
     ''' </summary>
-    Friend Shared Sub Clear()
-        If StatusWindow.StatusPanel IsNot Nothing Then StatusWindow.StatusPanel.ShowText("")
+    Friend Sub Reset()
+        CurrentValue = StartValue()
+        SelectionActive = False
+        ClearLabel()
+        Surface.Invalidate()
     End Sub
 
-    ''' <summary>
-    ''' Puts the status slider back to the start value of its type.
-    ''' </summary>
-    Friend Shared Sub Reset()
-        If StatusWindow.StatusPanel Is Nothing Then Exit Sub
-        With StatusWindow.StatusPanel
-            .CurrentValue = .StartValue()
-            .SelectionActive = False
-            .ClearLabel()
-            .Surface.Invalidate()
-        End With
-    End Sub
-
-    Friend Shared Sub UpdateStatus()
-        If StatusWindow.StatusPanel Is Nothing Then Exit Sub
-        StatusWindow.StatusPanel.Surface.Invalidate()
+    Friend Sub UpdateStatus()
+        Surface.Invalidate()
     End Sub
 
     Friend Sub ShowText(ByVal text As String)
@@ -71,7 +60,16 @@ Partial Friend Class StatusPanel
         If maximum < minimum Then maximum = minimum
     End Sub
 
+    ''' <summary>
+    ''' The line and range sliders are enabled (option 29) only while there is more than one value
+    ''' to choose: lines of the player, samples of the recording.
+    ''' </summary>
     Friend Sub RefreshFlags()
+        Dim minimum, maximum As Integer
+        If Surface.LineType = 23 OrElse Surface.LineType = LineTypeRange Then
+            GetRange(minimum, maximum)
+            ColorPalette.Options(29) = maximum > minimum
+        End If
     End Sub
 
     ''' <summary>

@@ -561,7 +561,9 @@ Partial Friend Class StatusPanel
         BufferGraphics = Graphics.FromImage(BufferBitmap)
         With BufferGraphics
 
-            .CompositingMode = Drawing2D.CompositingMode.SourceCopy
+            ' Drawing over, not source-copy: under libgdiplus a source-copy DrawImage clears the whole
+            ' buffer around the image. The knob images are opaque, so the picture is the same.
+            .CompositingMode = Drawing2D.CompositingMode.SourceOver
 
             .PageUnit = GraphicsUnit.Display
             .PixelOffsetMode = Drawing2D.PixelOffsetMode.None

@@ -133,13 +133,29 @@ Friend Module RecordingTarget
 End Module
 
 Friend Module FileLookup
+    ''' <summary>
+    ''' The track's file, named in TrackList.Names, in the media folder of that kind; found tells
+    ''' whether it exists.
+    ''' </summary>
     Friend Sub FindTrackFile(ByVal trackIndex As Integer, ByVal kind As Integer, ByRef found As Boolean, ByRef filePath As String)
+        filePath = AppPaths.Combine(kind, TrackList.Names(trackIndex))
+        found = TrackList.Names(trackIndex) <> "" AndAlso System.IO.File.Exists(filePath)
     End Sub
 End Module
 
 Friend Module FileNaming
+    ''' <summary>
+    ''' The first of REC00001, REC00002, ... with no .wav file in the recordings' folder (media
+    ''' folder 1).
+    ''' </summary>
     Friend Function NewBaseName() As String
-        Return ""
+        Dim number As Integer = 0
+        Dim name As String
+        Do
+            number += 1
+            name = "REC" & number.ToString("00000")
+        Loop While System.IO.File.Exists(AppPaths.Combine(1, name & ".wav"))
+        Return name
     End Function
 End Module
 
@@ -251,22 +267,33 @@ Friend Module EditorOptions
 End Module
 
 Friend Module SelectionHelper
+    ''' <summary>
+    ''' Clears the selection of the main window's item list.
+    ''' </summary>
     Friend Sub ClearHighlights()
+        MainHost.Main.ItemList.ClearSelected()
     End Sub
 End Module
 
 Friend Module ItemSelector
+    ''' <summary>
+    ''' Selects item index of the main window's list (-1 selects none); show also scrolls the list
+    ''' so the item is at its top.
+    ''' </summary>
     Friend Sub SelectItem(ByVal index As Integer, ByVal show As Boolean)
+        MainHost.Main.ItemList.SelectedIndex = index
+        If show AndAlso index >= 0 Then
+            MainHost.Main.ItemList.TopIndex = index
+        End If
     End Sub
 End Module
 
 Friend Module GridQuery
+    ''' <summary>
+    ''' The number of items selected in the main window's list.
+    ''' </summary>
     Friend Sub GetSelectedCount(ByRef count As Integer)
-    End Sub
-End Module
-
-Friend Module SelectionView
-    Friend Sub ShowSelection(ByVal index As Integer, ByVal show As Boolean)
+        count = MainHost.Main.ItemList.SelectedIndices.Count
     End Sub
 End Module
 

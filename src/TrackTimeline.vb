@@ -122,7 +122,7 @@ Module TrackTimeline
         End If
 
         If Not selectedIndex = -1 Then
-            SelectionView.ShowSelection(selectedIndex, True)
+            ItemSelector.SelectItem(selectedIndex, True)
         End If
 
     End Sub

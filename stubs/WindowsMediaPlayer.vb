@@ -163,8 +163,9 @@ Namespace AxWMPLib
                         Dim size As Integer = reader.ReadInt32()
                         If chunk = "fmt " Then
                             reader.ReadInt32()
+                            reader.ReadInt32()
                             bytesPerSecond = reader.ReadInt32()
-                            reader.BaseStream.Seek(size - 8, SeekOrigin.Current)
+                            reader.BaseStream.Seek(size - 12, SeekOrigin.Current)
                         ElseIf chunk = "data" Then
                             If bytesPerSecond = 0 Then Return 0
                             Return size / bytesPerSecond

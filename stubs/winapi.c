@@ -84,10 +84,10 @@ static long wave_length(const char *path)
         while (fread(chunk, 1, 8, f) == 8) {
             long size = chunk[4] | chunk[5] << 8 | chunk[6] << 16 | (long)chunk[7] << 24;
             if (!memcmp(chunk, "fmt ", 4)) {
-                unsigned char fmt[8];
-                if (fread(fmt, 1, 8, f) != 8) break;
-                bytes_per_second = fmt[4] | fmt[5] << 8 | fmt[6] << 16 | (long)fmt[7] << 24;
-                fseek(f, size - 8, SEEK_CUR);
+                unsigned char fmt[12];
+                if (fread(fmt, 1, 12, f) != 12) break;
+                bytes_per_second = fmt[8] | fmt[9] << 8 | fmt[10] << 16 | (long)fmt[11] << 24;
+                fseek(f, size - 12, SEEK_CUR);
             } else if (!memcmp(chunk, "data", 4)) {
                 if (bytes_per_second > 0) result = size * 1000L / bytes_per_second;
                 break;

@@ -1,0 +1,160 @@
+''' <summary>
+''' Finishing a recording (AudioTrimmer): the track's WAV cut from its end and replayed in the
+''' player window, and the refresh of the list selection.
+''' </summary>
+Public Class RecordingTests
+
+    Private Const SamplesPerSecond As Integer = 8000
+
+    ''' <summary>
+    ''' Writes one second of 16-bit mono sound at 8000 samples a second, with its 44-byte header.
+    ''' </summary>
+    Private Shared Sub WriteWave(ByVal filePath As String)
+        Using writer As New BinaryWriter(System.IO.File.Create(filePath))
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("RIFF"))
+            writer.Write(36 + 2 * SamplesPerSecond)
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("WAVEfmt "))
+            writer.Write(16)
+            writer.Write(CShort(1))
+            writer.Write(CShort(1))
+            writer.Write(SamplesPerSecond)
+            writer.Write(2 * SamplesPerSecond)
+            writer.Write(CShort(2))
+            writer.Write(CShort(16))
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("data"))
+            writer.Write(2 * SamplesPerSecond)
+            writer.Write(New Byte(2 * SamplesPerSecond - 1) {})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A recording of one track, one second long, in a new temporary folder that the media folders
+    ''' point at; the range editor keeps samples first to last.
+    ''' </summary>
+    Private Shared Function PrepareRecording(ByVal first As Integer, ByVal last As Integer) As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(folder)
+        AppPaths.BaseFolder = folder & Path.DirectorySeparatorChar
+        DataPaths.SubFolder = ""
+        WriteWave(folder & Path.DirectorySeparatorChar & "take1.wav")
+        TrackList.Names = {"", "take1.wav"}
+        TrackList.LastIndex = 1
+        ReDim TimeColumns.Entries(1)
+        TrackSelection.CurrentTrack = 1
+        LookupTables.BlockSize = SamplesPerSecond
+        AudioFormat.BlockAlign = 2
+        AudioFormat.FormatType = 1
+        RecorderState.IsActive = True
+        TimerSettings.PlayAfterRecording = True
+        PageCounters.IsNewFile = False
+        FormRegistry.PlayerForm = New AudioPlayerForm()
+        RangeEditor.Current.SetStart(first)
+        RangeEditor.Current.EndDrag(last)
+        Return folder
+    End Function
+
+    Private Shared Sub RemoveRecording(ByVal folder As String)
+        FormRegistry.PlayerForm.Dispose()
+        FormRegistry.PlayerForm = Nothing
+        RecorderState.IsActive = False
+        TimerSettings.PlayAfterRecording = False
+        TitleColumns.KeepWhole = False
+        AppPaths.BaseFolder = Nothing
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub TrimKeepsTheChosenStartOfTheRecording()
+        Dim folder As String = PrepareRecording(0, 5999)
+        Try
+            Dim filePath As String = folder & Path.DirectorySeparatorChar & "take1.wav"
+            AudioTrimmer.Start()
+            ' 0.25 s of 1 s cut from the end: 0.75 s of samples are left, and the header says so.
+            Assert.Equal(44L + 2 * 6000, New FileInfo(filePath).Length)
+            Using reader As New BinaryReader(System.IO.File.OpenRead(filePath))
+                reader.BaseStream.Position = 4
+                Assert.Equal(36 + 2 * 6000, reader.ReadInt32())
+                reader.BaseStream.Position = 40
+                Assert.Equal(2 * 6000, reader.ReadInt32())
+            End Using
+            With FormRegistry.PlayerForm.MediaPlayer
+                Assert.Equal(filePath, .URL)
+                Assert.Equal(0.75, .Duration, 3)
+                Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, .playState)
+            End With
+        Finally
+            RemoveRecording(folder)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeepWholeAndReplayLeaveTheRecordingWhole()
+        Dim folder As String = PrepareRecording(2000, 5999)
+        Try
+            Dim filePath As String = folder & Path.DirectorySeparatorChar & "take1.wav"
+            TitleColumns.KeepWhole = True
+            AudioTrimmer.Start()
+            Assert.Equal(44L + 2 * SamplesPerSecond, New FileInfo(filePath).Length)
+
+            ' The right tool replays the chosen range: from its first sample, 0.25 s in.
+            TitleColumns.KeepWhole = False
+            AudioTrimmer.Run()
+            Assert.Equal(44L + 2 * SamplesPerSecond, New FileInfo(filePath).Length)
+            With FormRegistry.PlayerForm.MediaPlayer
+                Assert.Equal(1.0, .Duration, 3)
+                Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, .playState)
+                Assert.InRange(.Ctlcontrols.currentPosition, 0.25, 0.5)
+            End With
+        Finally
+            RemoveRecording(folder)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NoTrackFileGivesANewRecordingName()
+        Dim folder As String = PrepareRecording(0, 5999)
+        Try
+            LineCounters.FrameFolder = ""
+            System.IO.File.WriteAllBytes(folder & Path.DirectorySeparatorChar & "REC00001.wav", New Byte() {})
+            TrackList.Names(1) = ""
+            AudioTrimmer.Start()
+            Assert.Equal(folder & Path.DirectorySeparatorChar & "REC00002.wav", EncodingOptions.WaveFilePath)
+            Assert.True(PageCounters.IsNewFile)
+        Finally
+            PageCounters.IsNewFile = False
+            RemoveRecording(folder)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RefreshSelectionSelectsTheBoardItemInTheList()
+        MainHost.Main = Nothing
+        Try
+            StartUp.CreateWindows()
+            ListForms.PagedList = New PagedListForm()
+            MainHost.Main.ItemList.Items.AddRange(New Object() {"one", "two", "three"})
+            GameBoard.IsGrouped = False
+            GameBoard.ViewMode = 1
+            GameBoard.SelectedIndex = 2
+            BusyState.IsUpdating = True
+            AudioTrimmer.RefreshSelection()
+            Assert.Equal(2, MainHost.Main.ItemList.SelectedIndex)
+            Assert.False(BusyState.IsUpdating)
+
+            ' Nothing selected on the board: mode 1 leaves the list cleared.
+            GameBoard.SelectedIndex = -1
+            AudioTrimmer.RefreshSelection()
+            Assert.Equal(-1, MainHost.Main.ItemList.SelectedIndex)
+        Finally
+            ListForms.PagedList.Dispose()
+            ListForms.PagedList = Nothing
+            FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            MainHost.Main = Nothing
+            FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
+            GameBoard.ViewMode = 0
+        End Try
+    End Sub
+
+End Class

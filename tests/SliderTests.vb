@@ -1,0 +1,70 @@
+''' <summary>
+''' The range slider (StatusPanel, type 28) that the start puts in the main window's information bar.
+''' </summary>
+Public Class SliderTests
+
+    Private Shared Function Mouse(ByVal x As Integer, ByVal y As Integer) As MouseEventArgs
+        Return New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+    End Function
+
+    ''' <summary>
+    ''' Paints the slider as its surface's Paint does and gives the picture.
+    ''' </summary>
+    Private Shared Function Paint(ByVal slider As StatusPanel) As Bitmap
+        Dim picture As New Bitmap(slider.Surface.Width, slider.Surface.Height)
+        Using g As Graphics = Graphics.FromImage(picture)
+            slider.Surface_Paint(slider.Surface, New PaintEventArgs(g, slider.Surface.ClientRectangle))
+        End Using
+        Return picture
+    End Function
+
+    <Fact>
+    Public Sub DraggedToTheMiddleGivesTheMiddleValue()
+        MainHost.Main = Nothing
+        Try
+            StartUp.CreateWindows()
+            Dim slider As StatusPanel = StatusWindow.StatusPanel
+            Assert.Same(MainHost.Main.InfoBar, slider.Parent)
+            LookupTables.BlockSize = 1001
+            slider.ValidateValues()
+            Dim y As Integer = slider.BarRect.Top + 2
+            Dim middle As Integer = (slider.BarRect.Left + slider.BarRect.Right - 1) \ 2
+            slider.Surface_MouseDown(slider.Surface, Mouse(slider.KnobRect.Left + slider.KnobRect.Width \ 2, y))
+            Assert.Equal(1, RangeEditor.Current.StartValue)
+            slider.Surface_MouseMove(slider.Surface, Mouse(middle, y))
+            slider.Surface_MouseUp(slider.Surface, Mouse(middle, y))
+            Assert.InRange(slider.CurrentValue, 500, 501)
+            Assert.Equal(slider.CurrentValue, RangeEditor.Current.EndValue)
+            Assert.False(RangeEditor.Current.IsDragging)
+
+            ' Enabled: the bar is filled green up to the knob, grey after it.
+            Using picture As Bitmap = Paint(slider)
+                Assert.True(ColorPalette.Options(29))
+                Assert.Equal(slider.GreenFillColor.ToArgb(), picture.GetPixel(slider.BarRect.Left + 2, y).ToArgb())
+                Assert.Equal(slider.ActiveBackColor.ToArgb(), picture.GetPixel(slider.BarRect.Right - 3, y).ToArgb())
+            End Using
+
+            ' A recording of one sample leaves nothing to choose: the slider is greyed.
+            LookupTables.BlockSize = 1
+            Using picture As Bitmap = Paint(slider)
+                Assert.False(ColorPalette.Options(29))
+                Assert.Equal(slider.InactiveBackColor.ToArgb(), picture.GetPixel(slider.BarRect.Right - 3, y).ToArgb())
+            End Using
+            Assert.Equal(1, slider.CurrentValue)
+
+            LookupTables.BlockSize = 1001
+            slider.CurrentValue = 700
+            slider.Reset()
+            Assert.Equal(1, slider.CurrentValue)
+        Finally
+            FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            MainHost.Main = Nothing
+            FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
+            LookupTables.BlockSize = 0
+            ColorPalette.Options(29) = False
+        End Try
+    End Sub
+
+End Class
