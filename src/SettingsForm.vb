@@ -60,7 +60,7 @@ Friend Class SettingsForm
     ''' <summary>
     ''' Lays out the localized texts: each heading above its options or list.
     ''' </summary>
-    Private Sub ShowTexts()
+    Friend Sub ShowTexts()
         ContentPanel.Controls.Clear()
         AddHeading(Text1)
         AddItems(Options, New CheckedListBox)

@@ -19,6 +19,8 @@ Friend Module StartUp
         ProgramState = New TeacherPlayerState()
         ProgramState.InitializePaths()
         CreateSessionStore()
+        ' The language steps start from the chosen language, which must be a known culture.
+        PlayerRoutines.ValidateCulture()
         LanguageHolder.Language = New LanguageForm()
         For stage As Integer = 1 To 3
             LanguageHolder.Language.ApplyLanguage(stage)
@@ -30,6 +32,7 @@ Friend Module StartUp
         CreateWindows()
         LanguageHolder.Language.ApplyLanguage(4)
         StartProgram()
+        PlayerRoutines.FinishSetup()
         Application.Run(MainHost.Main)
     End Sub
 
