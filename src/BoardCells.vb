@@ -186,7 +186,7 @@ Partial Friend Module GameBoard
     ''' <summary>
     ''' Sized together with CellValues by CoreRoutines.EnsureCellCapacity.
     ''' </summary>
-    Friend CellFlags() As Integer
+    Friend CellFlags(4112) As Integer
     Friend CellStyle() As Integer
     Friend CellUsed() As Boolean
     Friend CellMarked() As Boolean

@@ -35,10 +35,12 @@ Partial Friend Module AudioTrimmer
 
     ''' <summary>
     ''' Sends MCI command number command (1 play, 2 stop, 3 pause, 4 resume) to the device with the
-    ''' flags in target; a failure is reported under the command's name.
+    ''' flags in target; a failure is reported under the command's name. Integer.MinValue means
+    ''' there is no device, so nothing is sent.
     ''' </summary>
     Friend Sub SendCommand(ByVal command As Integer, ByVal target As Integer, ByVal deviceId As Integer)
         Dim messages() As Integer = {0, &H806, &H808, &H809, &H855}
+        If deviceId = Integer.MinValue Then Exit Sub
         Dim result As Integer = PageState.mciSendCommandGeneric(deviceId, messages(command), target, MciParams.GenericParams)
         If result <> 0 Then
             MciErrors.Report(deviceId, MediaState.CommandNames(command), result)

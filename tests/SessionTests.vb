@@ -169,9 +169,6 @@ Public Class SessionTests
             StartUp.CreateSessionStore()
             StartUp.ProgramState.AdvanceAndRefresh()
             StartUp.CreateWindows()
-            ReDim GameBoard.ItemValues(6000)
-            ReDim GameBoard.ItemNames(6000)
-            ReDim GameBoard.CellValues(4112)
             GameBoard.SlotFirst(7) = 3
             GameBoard.ItemCount = 12
             SelectionState.SelectedIndex = 4
@@ -194,9 +191,6 @@ Public Class SessionTests
             MainHost.Main = Nothing
             FormRegistry.PlayerForm = Nothing
             StatusWindow.StatusPanel = Nothing
-            GameBoard.ItemValues = Nothing
-            GameBoard.ItemNames = Nothing
-            GameBoard.CellValues = Nothing
             RemoveTemporaryFolders(folder)
         End Try
     End Sub
