@@ -60,6 +60,14 @@ Public Class RecordingTests
         TimerSettings.PlayAfterRecording = False
         TitleColumns.KeepWhole = False
         AppPaths.BaseFolder = Nothing
+        TrackList.Names = Nothing
+        TimeColumns.Entries = Nothing
+        LookupTables.BlockSize = 0
+        AudioFormat.BlockAlign = 0
+        AudioFormat.FormatType = 0
+        EncodingOptions.WaveFilePath = Nothing
+        EncodingOptions.PlayFileName = Nothing
+        RangeEditor.Current = New SliderTarget
         Directory.Delete(folder, True)
     End Sub
 

@@ -61,6 +61,8 @@ Public Class SessionTests
     <Fact>
     Public Sub SavedSessionLoadsBack()
         Dim folder As String = UseTemporaryFolders()
+        Dim paths() As String = CType(PathColumns.Paths.Clone(), String())
+        Dim heights() As Integer = CType(SizeColumns.Heights.Clone(), Integer())
         Try
             RefreshHelper.Refresh()
             StartUp.CreateSessionStore()
@@ -105,6 +107,8 @@ Public Class SessionTests
             Assert.Equal("second", EntryPaths.Paths(2))
             Assert.Equal(42, EntryNumbers.Numbers(2))
         Finally
+            PathColumns.Paths = paths
+            SizeColumns.Heights = heights
             SessionEntries.Allocate(0)
             For index As Integer = 1 To 8
                 ResourceTables.Fonts(index) = Nothing

@@ -64,6 +64,7 @@ Public Class SliderTests
             StatusWindow.StatusPanel = Nothing
             LookupTables.BlockSize = 0
             ColorPalette.Options(29) = False
+            RangeEditor.Current = New SliderTarget
         End Try
     End Sub
 
