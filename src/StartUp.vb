@@ -17,6 +17,10 @@ Friend Module StartUp
     Friend Sub Main()
         Application.EnableVisualStyles()
         ProgramState = New TeacherPlayerState()
+        ' The globals start from their defaults, then the paths are set.
+        ProgramState.InitializeDisplayFlags()
+        ProgramState.InitializeLayoutDefaults()
+        ProgramState.InitializeArrays()
         ProgramState.InitializePaths()
         CreateSessionStore()
         ' The language steps start from the chosen language, which must be a known culture.

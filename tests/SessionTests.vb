@@ -59,6 +59,24 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub GlobalsStartFromTheirDefaults()
+        Dim state As New TeacherPlayerState()
+        ListState.RowHeight = 0
+        ArrayStore.ScrollDuration = 0
+        ScrollSettings.Position = 3
+        SelectionRange.StartIndex = 3
+        RegionPainter.HomePageEnabled = False
+        state.InitializeDisplayFlags()
+        state.InitializeLayoutDefaults()
+        state.InitializeArrays()
+        Assert.Equal(17, ListState.RowHeight)
+        Assert.Equal(1500, ArrayStore.ScrollDuration)
+        Assert.Equal(-1, ScrollSettings.Position)
+        Assert.Equal(Integer.MinValue, SelectionRange.StartIndex)
+        Assert.True(RegionPainter.HomePageEnabled)
+    End Sub
+
+    <Fact>
     Public Sub SavedSessionLoadsBack()
         Dim folder As String = UseTemporaryFolders()
         Dim paths() As String = CType(PathColumns.Paths.Clone(), String())
