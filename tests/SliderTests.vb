@@ -52,7 +52,13 @@ Public Class SliderTests
             End Using
             Assert.Equal(1, slider.CurrentValue)
 
+            ' Hovering the bar shows the value under the mouse; leaving the slider clears it.
             LookupTables.BlockSize = 1001
+            slider.Surface_MouseMove(slider.Surface, Mouse(slider.BarRect.Right - 1, y))
+            Assert.Equal(RefreshView.FormatTime(1001), slider.Label)
+            slider.Surface_MouseLeave(slider.Surface, EventArgs.Empty)
+            Assert.Equal("", slider.Label)
+
             slider.CurrentValue = 700
             slider.Reset()
             Assert.Equal(1, slider.CurrentValue)
