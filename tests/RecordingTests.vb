@@ -119,6 +119,23 @@ Public Class RecordingTests
     End Sub
 
     <Fact>
+    Public Sub LongNamedRecordingPlaysFromAShortCopy()
+        Dim folder As String = PrepareRecording(0, 7999)
+        Try
+            System.IO.File.Move(folder & Path.DirectorySeparatorChar & "take1.wav", folder & Path.DirectorySeparatorChar & "first take.wav")
+            TrackList.Names(1) = "first take.wav"
+            AudioTrimmer.Run()
+            Dim played As String = FormRegistry.PlayerForm.MediaPlayer.URL
+            Assert.Equal("PLAY", Path.GetFileName(played).Substring(0, 4))
+            Assert.Equal(8, Path.GetFileNameWithoutExtension(played).Length)
+            Assert.Equal(1.0, FormRegistry.PlayerForm.MediaPlayer.Duration, 3)
+            System.IO.File.Delete(played)
+        Finally
+            RemoveRecording(folder)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NoTrackFileGivesANewRecordingName()
         Dim folder As String = PrepareRecording(0, 5999)
         Try

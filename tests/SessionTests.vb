@@ -5,6 +5,8 @@
 ''' </summary>
 Public Class SessionTests
 
+    Private Shared ReadOnly UserConfigFolder As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+
     ''' <summary>
     ''' A new empty folder under the temporary folder, made the per-user data folder; the paths are
     ''' then set as the start sets them.
@@ -19,7 +21,7 @@ Public Class SessionTests
     End Function
 
     Private Shared Sub RemoveTemporaryFolders(ByVal folder As String)
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Nothing)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", UserConfigFolder)
         StartUp.ProgramState = Nothing
         PageCounters.SessionData = Nothing
         RegionPainter.SessionWindow = Nothing
