@@ -57,8 +57,8 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
-    ''' Creates the main and player windows and the track list beside them, once, and joins them
-    ''' to their holders.
+    ''' Creates the main and player windows, the track list beside them and the paged list that the
+    ''' player's session opens, once, and joins them to their holders.
     ''' </summary>
     Friend Sub CreateWindows()
         If MainHost.Main IsNot Nothing Then Return
@@ -71,6 +71,7 @@ Friend Module StartUp
         MainHost.Main.InfoBar.Controls.Add(StatusWindow.StatusPanel)
         FormRegistry.PlayerForm = New AudioPlayerForm()
         OpenForms.SidePanel = New SidePanelForm()
+        ListForms.PagedList = New PagedListForm()
     End Sub
 
     ''' <summary>

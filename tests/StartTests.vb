@@ -54,11 +54,14 @@ Public Class StartTests
             StartUp.StartProgram()
             Assert.IsType(Of MainWindow)(MainHost.Main)
             Assert.IsType(Of AudioPlayerForm)(FormRegistry.PlayerForm)
+            Assert.IsType(Of PagedListForm)(ListForms.PagedList)
             Assert.True(MainHost.Main.Visible)
             Assert.False(FormRegistry.PlayerForm.Visible)
         Finally
             If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
             If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+            If ListForms.PagedList IsNot Nothing Then ListForms.PagedList.Dispose()
+            ListForms.PagedList = Nothing
             MainHost.Main = Nothing
             FormRegistry.PlayerForm = Nothing
         End Try
