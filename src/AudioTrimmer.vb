@@ -165,7 +165,7 @@ Module AudioTrimmer
         RegionState.Open(2, SoundAssets.FileName, ViewState.Index, WaveApi.DeviceName, ColorState.LeftEdge, WindowPlacement.TopEdge)
         If RecorderState.IsActive Then
             ToolbarState.SetMode(3)
-            Navigator.GoToRecord(LookupTables.RecordCount, True)
+            Navigator.GoToPage(LookupTables.RecordCount, True)
         End If
     End Sub
 
@@ -205,7 +205,7 @@ Module AudioTrimmer
                 PlaybackControl.ScrollTo(position, True)
             End If
             If Not RegionPainter.UseAlternateView Then
-                Navigator.GoToRecord(position, True)
+                Navigator.GoToPage(position, True)
             End If
         End If
     End Sub

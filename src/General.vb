@@ -392,7 +392,7 @@ Module General
 						End If
 					End If
 				Else
-					SlideWindow.GetState(LookupTables.ChecksumSeed, slideWindowState)
+					ChannelStatus.GetStatus(LookupTables.ChecksumSeed, slideWindowState)
 					' Any window state other than 526 hides the slide and starts the next slide's
 					' delay from now.
 					If slideWindowState <> 526 Then

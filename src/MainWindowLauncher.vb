@@ -23,13 +23,13 @@ Module MainWindowLauncher
         PlaybackState.Seeking = False
         EditState.Modified = False
         SelectionState.HasSelection = False
-        StatusBar.SetPanel(6, 0)
+        StatusDisplay.SetState(6, 0)
         DragState.IsDragging = False
         SessionDefaults.AutoAdvance = False
         MenuFlags.DialogRequested = False
         Display.Update()
         If AppSettings.LayoutMode = 3 Then
-            FormRegistry.PlayerForm.DockPanel(LayoutHost.SidePanel)
+            FormRegistry.PlayerForm.DockPanel(OpenForms.SidePanel.ScrollPanel)
             FormRegistry.PlayerForm.SetView(1)
         End If
         If AppSettings.LayoutMode = 3 Then
@@ -143,7 +143,7 @@ Module MainWindowLauncher
         End If
         Display.Update()
         If AppSettings.LayoutMode = 3 Then
-            FormRegistry.PlayerForm.AdjustHeight(LayoutHost.SidePanel.Height)
+            FormRegistry.PlayerForm.AdjustHeight(OpenForms.SidePanel.ScrollPanel.Height)
             FormRegistry.PlayerForm.SetView(7)
         End If
         If AppSettings.LayoutMode = 3 Then

@@ -13,6 +13,10 @@ Friend Module NativeMethods
     ''' success.
     ''' </summary>
     Friend Declare Function mciGetErrorString Lib "winmm.dll" Alias "mciGetErrorStringA" (ByVal errorCode As Integer, ByVal errorText As String, ByVal length As Integer) As Integer
+    ''' <summary>
+    ''' MCI_OPEN of a file (MCI_OPEN_ELEMENT); wDeviceID receives the new device. 0 means success.
+    ''' </summary>
+    Friend Declare Function mciSendCommandOpen Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal myMessage As Integer, ByVal Param1 As Integer, ByRef Param2 As MciCommands.OpenParams) As Integer
 End Module
 
 Friend Module WaveApi

@@ -19,7 +19,18 @@ Partial Friend Module AudioTrimmer
     Friend Sub Start()
     End Sub
 
+    ''' <summary>
+    ''' Sends an MCI command to the target device and to deviceId when that is another open
+    ''' device: 1 pause, 2 resume, 3 stop.
+    ''' </summary>
     Friend Sub SendCommand(ByVal command As Integer, ByVal target As Integer, ByVal deviceId As Integer)
+        Dim message As Integer
+        If command = 1 Then message = &H809
+        If command = 2 Then message = &H855
+        If command = 3 Then message = &H808
+        If message = 0 Then Return
+        If AudioLoader.IsValid(target) Then PageState.mciSendCommandGeneric(target, message, 2, MciParams.GenericParams)
+        If deviceId <> target AndAlso AudioLoader.IsValid(deviceId) Then PageState.mciSendCommandGeneric(deviceId, message, 2, MciParams.GenericParams)
     End Sub
 End Module
 
@@ -35,7 +46,43 @@ Partial Friend Module MediaTools
     Friend Sub DrawCaption(ByVal canvas As Graphics, ByVal area As Rectangle)
     End Sub
 
+    ''' <summary>
+    ''' The tag screen: while playback runs, plays the current page (General.RunPage), then its
+    ''' item phases 5, 7, 9 and 11 (MediaPlayerHelpers.RunPlaybackLoop), and goes on as the page
+    ''' ended: the next page after an ended page (playback stops after the last), the page moved to,
+    ''' the same page again on replay; Escape, Quit and Exit stop playback. It returns to the
+    ''' session loop when playback stops, pauses, a dialog is asked for or key 31, 32 or 33 is
+    ''' pressed.
+    ''' </summary>
     Friend Sub ShowTags()
+        Dim page, result, outcome, nextAction As Integer
+        Dim startMode As Integer = -1
+        Dim quit As Boolean
+        Do While PlaybackState.IsRunning
+            page = GameBoard.CurrentPage
+            General.RunPage(page, page, PageControl.PageDuration, startMode, result)
+            If result = 4 Then
+                nextAction = -1
+                For Each phase As Integer In New Integer() {5, 7, 9, 11}
+                    MediaPlayerHelpers.RunPlaybackLoop(page, page, Unused.Handle, phase, nextAction, outcome)
+                    If outcome <> 4 Then Exit For
+                Next
+                result = outcome
+            End If
+            quit = QuitKey.Pressed OrElse ExitState.ExitRequested
+            InputBuffer.Clear(1)
+            InputBuffer.Clear(2)
+            If result = 3 OrElse quit Then PlaybackState.IsRunning = False
+            If result = 4 Then
+                If page >= GameBoard.PageCount Then
+                    PlaybackState.IsRunning = False
+                Else
+                    Navigator.GoToPage(page + 1, True)
+                End If
+            End If
+            If GraphicsState2.IsPaused OrElse MenuFlags.DialogRequested Then Exit Do
+            If KeyFlags.Pressed(31) OrElse KeyFlags.Pressed(32) OrElse KeyFlags.Pressed(33) Then Exit Do
+        Loop
     End Sub
 
     Friend Sub OpenSolution()

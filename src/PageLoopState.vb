@@ -34,32 +34,115 @@ End Module
 
 Friend Module PageFlusher
     ''' <summary>
+    ''' The files of the page GetPageContent looked at last: its sound (PageMedia.SoundFiles),
+    ''' animation (the frame entry numbered as the page) and video (the video entry numbered as the
+    ''' page); "" when the page has none.
+    ''' </summary>
+    Friend SoundFile As String = ""
+    Friend AnimationFile As String = ""
+    Friend VideoFile As String = ""
+
+    ''' <summary>
     ''' Tells which media the page has.
     ''' </summary>
     Friend Sub GetPageContent(ByVal pageKey As Integer, ByRef hasSound As Boolean, ByRef hasAnimation As Boolean, ByRef hasVideo As Boolean)
-        hasSound = False
-        hasAnimation = False
-        hasVideo = False
+        SoundFile = ""
+        AnimationFile = ""
+        VideoFile = ""
+        If PageMedia.SoundFiles IsNot Nothing AndAlso pageKey >= 0 AndAlso pageKey <= PageMedia.SoundFiles.Length - 1 Then
+            If PageMedia.SoundFiles(pageKey) IsNot Nothing Then SoundFile = PageMedia.SoundFiles(pageKey)
+        End If
+        FindEntryFile(FrameData.Frames, pageKey, AnimationFile)
+        FindEntryFile(VideoData.Videos, pageKey, VideoFile)
+        hasSound = SoundFile.Length > 0
+        hasAnimation = AnimationFile.Length > 0
+        hasVideo = VideoFile.Length > 0
     End Sub
 
+    Private Sub FindEntryFile(ByVal entries() As PieceTypes.EntryRecord, ByVal number As Integer, ByRef fileName As String)
+        If entries Is Nothing Then Return
+        For Each entry As PieceTypes.EntryRecord In entries
+            If entry.Number = number AndAlso Not String.IsNullOrEmpty(entry.FilePath) Then
+                fileName = entry.FilePath
+                Return
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' What a board item of kind 9 (a picture item of ImageData.Images) carries: a video clip of
+    ''' the same number, a picture, and whether it needs the focus (an item with a frame).
+    ''' </summary>
     Friend Sub Inspect(ByVal itemId As Integer, ByRef hasVideo As Boolean, ByRef hasImage As Boolean, ByRef needsFocus As Boolean)
+        Dim videoFile As String = ""
         hasVideo = False
         hasImage = False
         needsFocus = False
+        If ImageData.Images Is Nothing OrElse itemId < 0 OrElse itemId > ImageData.Images.Length - 1 Then Return
+        With ImageData.Images(itemId)
+            FindEntryFile(VideoData.Videos, .Number, videoFile)
+            hasVideo = videoFile.Length > 0
+            hasImage = Not String.IsNullOrEmpty(.PictureFile)
+            needsFocus = .HasFrame
+        End With
     End Sub
 
+    ''' <summary>
+    ''' Writes out the page data the refresh timer found pending: the board is repainted.
+    ''' </summary>
     Friend Sub Flush()
+        PageFlags.Pending = False
+        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.BoardCanvas.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' Lets a sound handle play out before it is released.
+    ''' </summary>
     Friend Sub Flush(ByVal handle As Integer)
+        Dim status As Integer
+        Do
+            ChannelStatus.GetStatus(handle, status)
+            If status <> 526 Then Exit Do
+            Application.DoEvents()
+        Loop
     End Sub
 
+    ''' <summary>
+    ''' Releases the device of a sound or clip handle.
+    ''' </summary>
     Friend Sub Close(ByVal handle As Integer)
+        AudioLoader.Close(handle)
     End Sub
 End Module
 
 Friend Module MediaStarter
+    ''' <summary>
+    ''' Starts the media GetPageContent found: the sound (Unused.Handle, whose end the page loop
+    ''' watches), the animation (AnimationControl.Handle) and the video (VideoSettings.MediaHandle,
+    ''' the watched clip when the page has no sound).
+    ''' </summary>
     Friend Sub BeginPage(ByVal hasSound As Boolean, ByVal hasAnimation As Boolean, ByVal hasVideo As Boolean)
+        Dim result As Integer
+        If hasSound Then
+            AudioControl.StopSound()
+            AudioLoader.Load(PageFlusher.SoundFile, 1, Unused.Handle)
+            AudioPlayer.Play(Unused.Handle, 1, -1, result)
+        End If
+        If hasAnimation Then
+            AnimationControl.StopAnimation()
+            AudioLoader.Load(PageFlusher.AnimationFile, 2, AnimationControl.Handle)
+            AudioPlayer.Play(AnimationControl.Handle, 2, -1, result)
+        End If
+        If hasVideo Then
+            VideoControl.CloseVideo()
+            VideoState.VideoPlayer = New MediaPlayerHandle
+            AudioLoader.Load(PageFlusher.VideoFile, 3, VideoState.VideoPlayer.Handle)
+            VideoSettings.MediaHandle = VideoState.VideoPlayer.Handle
+            If Not hasSound Then Unused.Handle = VideoSettings.MediaHandle
+            AudioPlayer.Play(VideoSettings.MediaHandle, 3, -1, result)
+                GameBoard.VideoPlaying = result = 0
+        End If
+        Clock.GetTicks(FormRegistry.PlayerForm.StartTicks2)
     End Sub
 End Module
 
@@ -113,37 +196,89 @@ Friend Module VideoFlag
     Friend Value As Boolean
 End Module
 
+''' <summary>
+''' The states of the status area's items (panel 6 the pointer, 13 the clip, ...), shown by the
+''' main window's status line.
+''' </summary>
 Friend Module StatusDisplay
+    Friend States(20) As Integer
+
     Friend Sub SetState(ByVal item As Integer, ByVal state As Integer)
+        States(item) = state
+        UpdateStatus()
     End Sub
 
     Friend Sub UpdateStatus()
+        If MainHost.Main IsNot Nothing Then MainHost.Main.UpdateStatus()
     End Sub
 End Module
 
+''' <summary>
+''' The video area of the player's board: the page's clip (VideoState.VideoPlayer) and the still
+''' picture shown in its place.
+''' </summary>
 Friend Module VideoControl
+    ''' <summary>
+    ''' Takes the still picture off the board.
+    ''' </summary>
     Friend Sub Reset()
+        FormRegistry.PlayerForm.BoardCanvas.BackgroundImage = Nothing
     End Sub
 
     Friend Sub ShowPicture(ByVal picture As Image)
+        With FormRegistry.PlayerForm.BoardCanvas
+            .BackgroundImageLayout = ImageLayout.Zoom
+            .BackgroundImage = picture
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Plays the page's clip again from its start, as the running clip (phase 2).
+    ''' </summary>
+    Friend Sub PlayClip()
+        Dim result As Integer
+        AudioPlayer.Play(VideoSettings.MediaHandle, 3, -1, result)
+        GameBoard.VideoPlaying = result = 0
+        GameBoard.VideoPhase = 2
+        Clock.GetTicks(FormRegistry.PlayerForm.StartTicks2)
     End Sub
 
     Friend Sub CloseVideo()
+        If VideoState.VideoPlayer IsNot Nothing Then
+            VideoState.VideoPlayer.Release()
+            VideoState.VideoPlayer.Clear()
+            VideoState.VideoPlayer = Nothing
+        End If
+        If Unused.Handle = VideoSettings.MediaHandle Then Unused.Handle = Integer.MinValue
+        VideoSettings.MediaHandle = Integer.MinValue
+        GameBoard.VideoPlaying = False
     End Sub
 End Module
 
+''' <summary>
+''' The opening clip has played: the page's clip runs.
+''' </summary>
 Friend Module VideoOpen
     Friend Sub Complete()
+        VideoControl.PlayClip()
     End Sub
 End Module
 
+''' <summary>
+''' The closing clip has played: the clip is closed.
+''' </summary>
 Friend Module VideoEnd
     Friend Sub Complete()
+        VideoControl.CloseVideo()
     End Sub
 End Module
 
+''' <summary>
+''' The start clip has played: the page's clip runs.
+''' </summary>
 Friend Module VideoStart
     Friend Sub Complete()
+        VideoControl.PlayClip()
     End Sub
 End Module
 
@@ -156,13 +291,6 @@ Friend Module SlideState
 End Module
 
 Friend Module SlideWindow
-    ''' <summary>
-    ''' State of the slide window opened under the handle; 526 while it is shown.
-    ''' </summary>
-    Friend Sub GetState(ByVal handle As Integer, ByRef state As Integer)
-        state = 0
-    End Sub
-
     Friend Sub DrawPicture(ByVal imageIndex As Integer, ByVal area As Rectangle)
     End Sub
 End Module
@@ -186,12 +314,60 @@ Friend Module SoundLoop
 End Module
 
 Friend Module SoundSync
+    ''' <summary>
+    ''' Brings the page's timing back to its sound (Unused.Handle). A sound that has ended starts
+    ''' again when it loops, waits in step mode, and otherwise ends the page; a sound that still
+    ''' plays moves the start tick so that the clock and the sound position agree.
+    ''' </summary>
     Friend Sub Resync()
+        Dim finished As Boolean
+        Dim position, result As Integer
+        Dim nowTicks As Long
+        FormRegistry.PlayerForm.CheckStatus(finished)
+        Clock.GetTicks(nowTicks)
+        If Not finished Then
+            ChannelStatus.GetPosition(Unused.Handle, position)
+            FormRegistry.PlayerForm.StartTicks2 = nowTicks - position
+            Return
+        End If
+        If SoundLoop.Enabled Then
+            AudioPlayer.Play(Unused.Handle, 1, -1, result)
+            FormRegistry.PlayerForm.StartTicks2 = nowTicks
+            GameBoard.SoundLooped = True
+            Return
+        End If
+        If GameBoard.StepMode Then
+            GameBoard.SoundPaused = True
+            Return
+        End If
+        PageControl.EndRequested = True
     End Sub
 End Module
 
+''' <summary>
+''' The click sounds are SoundAssets.FileNames(sound).
+''' </summary>
 Friend Module ClickSound
+    Friend Handle As Integer = Integer.MinValue
+
+    ''' <summary>
+    ''' Waits delay milliseconds, then plays the sound count times, each time to its end.
+    ''' </summary>
     Friend Sub Play(ByVal sound As Integer, ByVal delay As Integer, ByVal count As Integer)
+        Dim startTicks, nowTicks As Long
+        Dim result As Integer
+        If SoundAssets.FileNames Is Nothing OrElse sound > SoundAssets.FileNames.Length - 1 Then Return
+        If String.IsNullOrEmpty(SoundAssets.FileNames(sound)) Then Return
+        Clock.GetTicks(startTicks)
+        Do
+            Clock.GetTicks(nowTicks)
+        Loop While nowTicks - startTicks < delay
+        AudioLoader.Close(Handle)
+        AudioLoader.Load(SoundAssets.FileNames(sound), 1, Handle)
+        For i As Integer = 1 To count
+            If i > 1 Then PageFlusher.Flush(Handle)
+            AudioPlayer.Play(Handle, 1, -1, result)
+        Next
     End Sub
 End Module
 
@@ -239,11 +415,21 @@ Friend Module HelpScreen
     Friend Visible As Boolean
 End Module
 
+''' <summary>
+''' The lesson's pages are numbered 1 to GameBoard.PageCount.
+''' </summary>
 Friend Module Navigator
+    ''' <summary>
+    ''' Makes page the current page, kept within the lesson; show also selects it in the player.
+    ''' </summary>
     Friend Sub GoToPage(ByVal page As Integer, ByVal show As Boolean)
-    End Sub
-
-    Friend Sub GoToRecord(ByVal record As Integer, ByVal show As Boolean)
+        If page > GameBoard.PageCount Then page = GameBoard.PageCount
+        If page < 1 Then page = 1
+        If show Then
+            FormRegistry.PlayerForm.SelectPage(page)
+        Else
+            GameBoard.CurrentPage = page
+        End If
     End Sub
 
     Friend Sub OpenItem(ByVal kind As Integer, ByVal x As Integer, ByVal y As Integer, ByVal item As Integer, ByVal itemPath As String, ByVal openNow As Boolean)
@@ -257,27 +443,63 @@ Friend Module PageLinks
     ''' Target page of a link kind (27 first page, 28 last page).
     ''' </summary>
     Friend Sub FindPage(ByVal linkKind As Integer, ByRef page As Integer)
+        If linkKind = 27 Then page = 1
+        If linkKind = 28 Then page = GameBoard.PageCount
     End Sub
 
+    ''' <summary>
+    ''' Shows the page link of the player's page box index lit or plain.
+    ''' </summary>
     Friend Sub SetHighlight(ByVal index As Integer, ByVal highlighted As Boolean)
+        GameBoard.PageState(index) = If(highlighted, 1, 0)
+        FormRegistry.PlayerForm.BoardCanvas.Invalidate()
     End Sub
 End Module
 
 Friend Module MenuLinks
+    ''' <summary>
+    ''' The page a menu entry's target names (kind 1: the page whose key in
+    ''' TeacherPlayerSettings.PageOrder is the target); a target no page has is taken as the page
+    ''' number itself.
+    ''' </summary>
     Friend Sub FindPage(ByVal kind As Integer, ByVal target As Integer, ByRef page As Integer)
+        page = target
+        If kind <> 1 OrElse TeacherPlayerSettings.PageOrder Is Nothing Then Return
+        For index As Integer = 1 To TeacherPlayerSettings.PageOrder.Length - 1
+            If TeacherPlayerSettings.PageOrder(index) = target Then
+                page = index
+                Return
+            End If
+        Next
     End Sub
 End Module
 
 Friend Module PageLayout
+    ''' <summary>
+    ''' Lays the player window out again for its new size, and keeps the size that was laid out.
+    ''' </summary>
     Friend Sub Recalculate()
+        ClipLimits.LastWidth = StateMap.CurrentWidth
+        LastHeight.Value = WindowState.CurrentHeight
+        VideoSettings.LastLeft = FrameCounter.CurrentLeft
+        FormRegistry.PlayerForm.PerformLayout()
     End Sub
 End Module
 
 Friend Module ViewRefresher
     Friend Sub Repaint()
+        Refresh(1)
     End Sub
 
+    ''' <summary>
+    ''' Repaints the player window (mode 1) or only its board (mode 2).
+    ''' </summary>
     Friend Sub Refresh(ByVal mode As Integer)
+        If mode = 2 Then
+            FormRegistry.PlayerForm.BoardCanvas.Invalidate()
+        Else
+            FormRegistry.PlayerForm.Invalidate(True)
+        End If
     End Sub
 End Module
 
@@ -294,7 +516,18 @@ Friend Module ImageHelpers
     Friend Sub GetImageSizes(ByRef leftWidth As Integer, ByRef rightWidth As Integer, ByRef bottomHeight As Integer)
     End Sub
 
+    ''' <summary>
+    ''' Auto-advance: once the page has been shown PageControl.PageDuration milliseconds since
+    ''' lastTick, the page ends. A lastTick of 0 starts the wait now.
+    ''' </summary>
     Friend Sub WaitNextFrame(ByRef lastTick As Long)
+        Dim nowTicks As Long
+        Clock.GetTicks(nowTicks)
+        If lastTick = 0 Then lastTick = nowTicks
+        If nowTicks - lastTick >= PageControl.PageDuration Then
+            lastTick = nowTicks
+            PageControl.EndRequested = True
+        End If
     End Sub
 
     ''' <summary>
@@ -374,12 +607,25 @@ End Module
 ' Media stop (General.StopMedia)
 
 Friend Module AnimationControl
+    ''' <summary>
+    ''' The device of the page's animation; Integer.MinValue when none.
+    ''' </summary>
+    Friend Handle As Integer = Integer.MinValue
+
     Friend Sub StopAnimation()
+        AudioLoader.Close(Handle)
+        Handle = Integer.MinValue
     End Sub
 End Module
 
 Friend Module AudioControl
+    ''' <summary>
+    ''' Stops and closes the page's sound (Unused.Handle), unless that is the video's clip.
+    ''' </summary>
     Friend Sub StopSound()
+        If Unused.Handle = VideoSettings.MediaHandle Then Return
+        AudioLoader.Close(Unused.Handle)
+        Unused.Handle = Integer.MinValue
     End Sub
 End Module
 

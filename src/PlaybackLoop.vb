@@ -31,7 +31,33 @@ Friend Module KeyboardState
 End Module
 
 Friend Module InputBuffer
+    ''' <summary>
+    ''' Drops the keys and clicks not yet acted on: mode 1 those of the playback loop
+    ''' (MediaPlayerHelpers.RunPlaybackLoop), mode 2 those of the page loop (General.RunPage).
+    ''' </summary>
     Friend Sub Clear(ByVal mode As Integer)
+        If mode = 1 Then
+            KeyboardState.AnyKeyDown = False
+            ExitState.ExitRequested = False
+            PrevButton.Clicked = False
+            PointerLayout.NextClicked = False
+            EncodingOptions.JumpBack = False
+            JumpState.JumpForward = False
+            HoldState.HoldRequested = False
+            CancelState.Cancelled = False
+            FrameIndex.StopRequested = False
+        End If
+        If mode = 2 Then
+            NavState.EscapePressed = False
+            NavKeys.PreviousPressed = False
+            PointerLayout.NextPressed = False
+            EncodingOptions.FirstPressed = False
+            LastKey.Pressed = False
+            HelpKey.Pressed = False
+            QuitKey.Pressed = False
+            MenuKey.Pressed = False
+            FrameIndex.ReplayRequested = False
+        End If
     End Sub
 End Module
 
@@ -44,46 +70,138 @@ Friend Module RunData
     Friend Misses() As Integer
 End Module
 
+''' <summary>
+''' The media of an item for each page phase: 5 its sound on the board side and 7 on the overlay
+''' side (the sound entries of the item, Side 1 and 2), 9 its picture (ImageData.Images) and 11
+''' its video clip (the video entry numbered as the item).
+''' </summary>
 Friend Module MediaCatalog
     ''' <summary>
     ''' Clip names in case-insensitive order, for MediaUtilities.FindSortedIndex.
     ''' </summary>
     Friend ClipNames(0) As String
+    ''' <summary>
+    ''' The file HasMedia found last, and the items whose media changed (MarkDirty).
+    ''' </summary>
+    Friend CurrentFile As String = ""
+    Friend DirtyItems As New Dictionary(Of Integer, Integer)
 
     Friend Sub HasMedia(ByVal itemId As Integer, ByVal kind As Integer, ByRef hasMedia As Boolean)
+        CurrentFile = ""
+        Select Case kind
+            Case 5, 7
+                If SessionAudioSettings.SoundEntries IsNot Nothing Then
+                    For Each entry As PieceTypes.SoundEntry In SessionAudioSettings.SoundEntries
+                        If entry.PageIndex = itemId AndAlso entry.Side = If(kind = 5, 1, 2) AndAlso Not String.IsNullOrEmpty(entry.FilePath) Then
+                            CurrentFile = entry.FilePath
+                            Exit For
+                        End If
+                    Next
+                End If
+            Case 9
+                If ImageData.Images IsNot Nothing AndAlso itemId >= 0 AndAlso itemId <= ImageData.Images.Length - 1 Then
+                    If ImageData.Images(itemId).PictureFile IsNot Nothing Then CurrentFile = ImageData.Images(itemId).PictureFile
+                End If
+            Case 11
+                If VideoData.Videos IsNot Nothing Then
+                    For Each entry As PieceTypes.EntryRecord In VideoData.Videos
+                        If entry.Number = itemId AndAlso Not String.IsNullOrEmpty(entry.FilePath) Then
+                            CurrentFile = entry.FilePath
+                            Exit For
+                        End If
+                    Next
+                End If
+        End Select
+        hasMedia = CurrentFile.Length > 0
     End Sub
 
+    ''' <summary>
+    ''' Records that the item's media must be shown again (the region changed under it).
+    ''' </summary>
     Friend Sub MarkDirty(ByVal itemId As Integer, ByVal state As Integer)
+        DirtyItems(itemId) = state
+        PlaybackClock.ActiveRegion = RegionHolder.CurrentRegion
+        GameBoard.NeedsRefresh = True
+        PageFlags.Pending = True
     End Sub
 End Module
 
+''' <summary>
+''' Starts the file MediaCatalog.HasMedia found: a sound or clip on its own device
+''' (AudioDevice.Target, which pausing and resuming address), a picture on the board.
+''' </summary>
 Friend Module MediaLauncher
     Friend Sub Start(ByVal mediaType As Integer, ByVal kind As Integer)
+        Dim result As Integer
+        AudioLoader.Close(AudioDevice.Target)
+        AudioDevice.Target = Integer.MinValue
+        If mediaType = 1 Then
+            If IO.File.Exists(MediaCatalog.CurrentFile) Then VideoControl.ShowPicture(Image.FromFile(MediaCatalog.CurrentFile))
+            StateMap.CurrentImage = RunData.CurrentItem
+            Return
+        End If
+        AudioLoader.Load(MediaCatalog.CurrentFile, kind, AudioDevice.Target)
+        AudioPlayer.Play(AudioDevice.Target, kind, -1, result)
     End Sub
 End Module
 
 Friend Module MediaRefresher
+    ''' <summary>
+    ''' Takes the position of the playing media (1 picture, 2 sound, 3 clip) as the one shown.
+    ''' </summary>
     Friend Sub Refresh(ByVal mediaType As Integer)
+        If mediaType = 1 Then ClipLimits.ShownImage = StateMap.CurrentImage
+        If mediaType = 2 Then AudioMarks.ShownPosition = MediaState.AudioPosition
+        If mediaType = 3 Then VideoSettings.ShownFrame = FrameCounter.CurrentFrame
     End Sub
 End Module
 
 Friend Module AudioCheck
+    ''' <summary>
+    ''' A sound can play only with a wave-out device and an open sound device.
+    ''' </summary>
     Friend Sub Verify(ByRef hasMedia As Boolean)
+        If WaveApi.waveOutGetNumDevs() = 0 OrElse Not AudioLoader.IsValid(AudioDevice.Target) Then hasMedia = False
     End Sub
 End Module
 
 Friend Module AudioCues
+    ''' <summary>
+    ''' Puts the item's sound cues (the entries of ElapsedSeconds.Entries on the item) in the five
+    ''' cue slots GameBoard.SoundIndices; -1 marks an empty slot.
+    ''' </summary>
     Friend Sub Prepare(ByVal itemId As Integer)
+        Dim slot As Integer
+        For slot = 1 To 5
+            GameBoard.SoundIndices(slot) = -1
+        Next
+        If ElapsedSeconds.Entries Is Nothing Then Return
+        slot = 0
+        For index As Integer = 0 To ElapsedSeconds.Entries.Length - 1
+            If ElapsedSeconds.Entries(index).PageIndex = itemId AndAlso slot < 5 Then
+                slot += 1
+                GameBoard.SoundIndices(slot) = index
+            End If
+        Next
     End Sub
 End Module
 
 Friend Module MessageCenter
+    ''' <summary>
+    ''' Shows program message messageId (GameBoard.Messages) in a box; mode 1 a critical one, 2 a
+    ''' warning.
+    ''' </summary>
     Friend Sub Show(ByVal messageId As Integer, ByVal mode As Integer)
+        AppHelpers.ShowMessage(mode, GameBoard.Messages(messageId))
     End Sub
 End Module
 
 Friend Module CursorManager
+    ''' <summary>
+    ''' Cursor 17 is the wait cursor; any other number the default one.
+    ''' </summary>
     Friend Sub SetCursor(ByVal cursorId As Integer)
+        System.Windows.Forms.Cursor.Current = If(cursorId = 17, Cursors.WaitCursor, Cursors.Default)
     End Sub
 End Module
 
@@ -103,7 +221,22 @@ Friend Module ScreenUpdater
 End Module
 
 Friend Module SlideControl
+    ''' <summary>
+    ''' Auto-advance of a picture or clip phase: the next slide of the page is shown and its wait
+    ''' starts now; once no slide is left, auto-advance ends.
+    ''' </summary>
     Friend Sub Advance()
+        Dim nowTicks As Long
+        If GameBoard.SlideIndex > GameBoard.SlideCount - 1 Then
+            SessionDefaults.AutoAdvance = False
+            Return
+        End If
+        Clock.GetTicks(nowTicks)
+        If GameBoard.LastTick = 0 Then GameBoard.LastTick = nowTicks
+        If nowTicks - GameBoard.LastTick < GameBoard.SlideDelays(GameBoard.SlideIndex) * 1000 Then Return
+        FormRegistry.PlayerForm.ShowPage(GameBoard.SlideFiles(GameBoard.SlideIndex), 1)
+        GameBoard.SlideIndex += 1
+        GameBoard.LastTick = nowTicks
     End Sub
 End Module
 
@@ -146,7 +279,31 @@ Friend Module LayerRenderer
     Friend Sub Render(ByVal channel As Integer, ByVal bank As Integer, ByVal startPosition As Long, ByVal length As Long, ByRef finished As Boolean)
     End Sub
 
+    ''' <summary>
+    ''' Whether the media the playback loop started (MediaLauncher) has ended: a sound or clip once
+    ''' its device stops playing, a picture once PageControl.PageDuration milliseconds have passed
+    ''' between the performance-counter ticks startTicks and nowTicks. The position reached is
+    ''' published for the loop's display. autoUpdate 2 ends the media now.
+    ''' </summary>
     Friend Sub CheckFinished(ByVal mediaType As Integer, ByVal autoUpdate As Integer, ByVal startTicks As Long, ByVal nowTicks As Long, ByRef finished As Boolean)
+        Dim status, position As Integer
+        Dim frequency As Long
+        If autoUpdate = 2 Then
+            AudioLoader.Close(AudioDevice.Target)
+            AudioDevice.Target = Integer.MinValue
+            finished = True
+            Return
+        End If
+        If mediaType = 1 Then
+            PlayerGlobals.QueryPerformanceFrequency(frequency)
+            finished = (nowTicks - startTicks) * 1000 \ frequency >= PageControl.PageDuration
+            Return
+        End If
+        ChannelStatus.GetStatus(AudioDevice.Target, status)
+        ChannelStatus.GetPosition(AudioDevice.Target, position)
+        If mediaType = 2 Then MediaState.AudioPosition = position
+        If mediaType = 3 Then FrameCounter.CurrentFrame = position
+        finished = status <> 526 AndAlso status <> 529
     End Sub
 
     Friend Function GetSoundName() As String
@@ -161,20 +318,40 @@ Friend Module LayerRenderer
 End Module
 
 Friend Module PlayerControl
+    ''' <summary>
+    ''' Stops every sound and clip and the page's media.
+    ''' </summary>
     Friend Sub StopAll()
+        AudioPlayer.StopChannel(-1)
+        General.StopMedia(True, True, True)
     End Sub
 
+    ''' <summary>
+    ''' Lets the player window's media player go on from where it was paused.
+    ''' </summary>
     Friend Sub ContinuePlay()
+        FormRegistry.PlayerForm.MediaPlayer.Ctlcontrols.play()
     End Sub
 End Module
 
 Friend Module MediaQueue
+    ''' <summary>
+    ''' Closes the media the playback loop and the click sounds left open.
+    ''' </summary>
     Friend Sub Clear()
+        AudioLoader.Close(AudioDevice.Target)
+        AudioDevice.Target = Integer.MinValue
+        AudioLoader.Close(ClickSound.Handle)
+        ClickSound.Handle = Integer.MinValue
     End Sub
 End Module
 
 Friend Module VolumeControl
+    ''' <summary>
+    ''' Both channels of the wave-out device back to full volume.
+    ''' </summary>
     Friend Sub Reset()
+        PlayerGlobals.waveOutSetVolume(0, -1)
     End Sub
 End Module
 

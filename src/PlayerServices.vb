@@ -200,6 +200,24 @@ Friend Module ChannelStatus
     ''' </summary>
     Friend Sub GetStatus(ByVal handle As Integer, ByRef status As Integer)
         status = 0
+        If Not AudioLoader.IsValid(handle) Then Return
+        ' MCI_STATUS (&H814) with MCI_WAIT Or MCI_STATUS_ITEM (&H102), item MCI_STATUS_MODE (4).
+        MciData.StatusParams.Item = 4
+        If MciStatusGlobals.mciSendCommandStatus(handle, &H814, &H102, MciData.StatusParams) = 0 Then
+            status = MciData.StatusParams.ReturnValue
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The play position of a sound handle in milliseconds (MCI_STATUS_POSITION); 0 when none.
+    ''' </summary>
+    Friend Sub GetPosition(ByVal handle As Integer, ByRef position As Integer)
+        position = 0
+        If Not AudioLoader.IsValid(handle) Then Return
+        MciData.StatusParams.Item = 2
+        If MciStatusGlobals.mciSendCommandStatus(handle, &H814, &H102, MciData.StatusParams) = 0 Then
+            position = MciData.StatusParams.ReturnValue
+        End If
     End Sub
 End Module
 

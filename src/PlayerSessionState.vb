@@ -78,16 +78,23 @@ End Module
 ''' A class, not a module, so its Process does not hide System.Diagnostics.Process.
 ''' </summary>
 Friend NotInheritable Class WorkQueue
+    ''' <summary>
+    ''' Runs the command queued in StorageTable.ActionId (MediaTools.RunStorageAction).
+    ''' </summary>
     Friend Shared Sub Process()
+        PendingWork.HasItems = False
+        MediaTools.RunStorageAction()
     End Sub
 End Class
 
 Friend Module PauseLoop
     ''' <summary>
-    ''' Keeps window messages running while playback is paused.
+    ''' Keeps window messages running while playback is paused, until it goes on or key 31, 32
+    ''' or 33 asks the session loop for a new pass.
     ''' </summary>
     Friend Sub Run()
         Do While GraphicsState2.IsPaused AndAlso FormRegistry.PlayerForm.Visible
+            If KeyFlags.Pressed(31) OrElse KeyFlags.Pressed(32) OrElse KeyFlags.Pressed(33) Then Exit Do
             Application.DoEvents()
             Threading.Thread.Sleep(10)
         Loop
@@ -97,7 +104,13 @@ End Module
 Friend Module Display
     Friend FrameCount As Integer
 
+    ''' <summary>
+    ''' Repaints the window in front: the main window, or the player while a session runs.
+    ''' </summary>
     Friend Sub Update()
+        Dim target As Form = FormRegistry.PlayerForm
+        If ViewMode.MainWindowActive Then target = MainHost.Main
+        If target IsNot Nothing AndAlso target.Visible Then target.Refresh()
     End Sub
 
     Friend Sub Advance()
@@ -106,15 +119,32 @@ Friend Module Display
 End Module
 
 Friend Module ListActions
+    ''' <summary>
+    ''' Fills the side panel's list with the lesson's page titles again and selects the current
+    ''' page.
+    ''' </summary>
     Friend Sub Rebuild()
+        Dim list As ListBox = CType(OpenForms.SidePanel.ItemList, ListBox)
+        list.BeginUpdate()
+        list.Items.Clear()
+        For page As Integer = 1 To GameBoard.PageCount
+            list.Items.Add(PageTexts.Titles(page))
+        Next
+        If GameBoard.CurrentPage >= 1 AndAlso GameBoard.CurrentPage <= list.Items.Count Then list.SelectedIndex = GameBoard.CurrentPage - 1
+        list.EndUpdate()
     End Sub
 End Module
 
+''' <summary>
+''' The sound effects are the click sounds (ClickSound, SoundAssets.FileNames).
+''' </summary>
 Friend Module Effects
     Friend Sub Trigger(ByVal effect As Integer)
+        ClickSound.Play(effect, 0, 1)
     End Sub
 
     Friend Sub Play(ByVal effect As Integer, ByVal repeat As Integer)
+        ClickSound.Play(effect, 0, repeat)
     End Sub
 End Module
 
@@ -142,13 +172,6 @@ End Module
 
 Friend Module DialogText
     Friend Heading As String = ""
-End Module
-
-Friend Module LayoutHost
-    ''' <summary>
-    ''' The side panel docked into the player window in layout mode 3.
-    ''' </summary>
-    Friend SidePanel As Control
 End Module
 
 Friend Module AssignmentText

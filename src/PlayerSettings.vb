@@ -161,21 +161,41 @@ Friend Module BlinkTiming
 End Module
 
 Friend Module StatusBar
-    Friend Sub ShowMessage(ByVal messageId As Integer)
-    End Sub
+    ''' <summary>
+    ''' The status message shown in the main window's status line.
+    ''' </summary>
+    Friend Text As String = ""
 
-    Friend Sub SetPanel(ByVal panel As Integer, ByVal state As Integer)
+    Friend Sub ShowMessage(ByVal messageId As Integer)
+        Text = GameBoard.Messages(messageId)
+        StatusDisplay.UpdateStatus()
     End Sub
 End Module
 
+''' <summary>
+''' The player's transport buttons: state 1 stopped (Play enabled), 2 playing (Stop enabled); the
+''' mode is the button set the recorder shows (1, 3, 4).
+''' </summary>
 Friend Module ToolbarState
-    Friend Sub SetMode(ByVal mode As Integer)
+    Friend Mode As Integer
+    Friend State As Integer
+
+    Friend Sub SetMode(ByVal newMode As Integer)
+        Mode = newMode
+        Refresh()
     End Sub
 
-    Friend Sub SetState(ByVal state As Integer)
+    Friend Sub SetState(ByVal newState As Integer)
+        State = newState
+        Refresh()
     End Sub
 
     Friend Sub Refresh()
+        With FormRegistry.PlayerForm
+            .PlayButton.Enabled = State <> 2
+            .StopButton.Enabled = State = 2
+            .ToolPanel.Invalidate()
+        End With
     End Sub
 End Module
 

@@ -322,13 +322,33 @@ End Class
 ''' <summary>
 ''' The video player slot of VideoState, released when media is torn down.
 ''' </summary>
+''' <summary>
+''' A clip player: the MCI device opened on the clip (Integer.MinValue when none).
+''' </summary>
 Friend Class MediaPlayerHandle
+    Friend Handle As Integer = Integer.MinValue
+
+    ''' <summary>
+    ''' Stops the clip and closes its device.
+    ''' </summary>
     Friend Sub Release()
+        If Not AudioLoader.IsValid(Handle) Then Return
+        PageState.mciSendCommandGeneric(Handle, &H808, 2, MciParams.GenericParams)
+        AudioLoader.Close(Handle)
     End Sub
 
+    ''' <summary>
+    ''' Puts an open clip back to its start (MCI_SEEK with MCI_SEEK_TO_START).
+    ''' </summary>
     Friend Sub Reset()
+        If Not AudioLoader.IsValid(Handle) Then Return
+        PageState.mciSendCommandGeneric(Handle, &H807, &H102, MciParams.GenericParams)
     End Sub
 
+    ''' <summary>
+    ''' Forgets the device.
+    ''' </summary>
     Friend Sub Clear()
+        Handle = Integer.MinValue
     End Sub
 End Class

@@ -201,7 +201,12 @@ End Module
 Friend Module Playback
     Friend SceneIndex As Integer
 
+    ''' <summary>
+    ''' Lets the playback paused by the session go on.
+    ''' </summary>
     Friend Sub [Resume]()
+        PlaybackState.ResumePending = False
+        PlayerControl.ContinuePlay()
     End Sub
 End Module
 

@@ -1,19 +1,22 @@
 ''' <summary>
-''' Sound handles, music and playback options. A handle is an index into AudioLoader.Sounds;
-''' Integer.MinValue means none.
+''' Sound handles, music and playback options. A handle is the MCI device opened on the sound file
+''' (winmm); Integer.MinValue means none.
 ''' </summary>
 Friend Module AudioLoader
-    Friend Sounds As New List(Of System.Media.SoundPlayer)
+    ''' <summary>
+    ''' The devices opened and not yet closed.
+    ''' </summary>
+    Friend OpenHandles As New List(Of Integer)
 
     Friend Sub Load(ByVal path As String, ByVal mode As Integer, ByRef handle As Integer)
+        Dim openParams As MciCommands.OpenParams
         handle = Integer.MinValue
-        Try
-            Dim sound As New System.Media.SoundPlayer(path)
-            sound.Load()
-            Sounds.Add(sound)
-            handle = Sounds.Count - 1
-        Catch ex As Exception
-        End Try
+        openParams.lpstrElementName = path
+        ' MCI_OPEN (&H803) with MCI_OPEN_ELEMENT (&H200).
+        If NativeMethods.mciSendCommandOpen(0, &H803, &H200, openParams) = 0 Then
+            handle = openParams.wDeviceID
+            OpenHandles.Add(handle)
+        End If
     End Sub
 
     Friend Sub LoadStream(ByVal path As String, ByVal mode As Integer, ByRef handle As Integer)
@@ -21,40 +24,45 @@ Friend Module AudioLoader
     End Sub
 
     Friend Function IsValid(ByVal handle As Integer) As Boolean
-        Return handle >= 0 AndAlso handle < Sounds.Count
+        Return OpenHandles.Contains(handle)
     End Function
+
+    ''' <summary>
+    ''' Closes the device (MCI_CLOSE) and forgets it.
+    ''' </summary>
+    Friend Sub Close(ByVal handle As Integer)
+        If Not IsValid(handle) Then Return
+        PageState.mciSendCommandGeneric(handle, &H804, 2, MciParams.GenericParams)
+        OpenHandles.Remove(handle)
+    End Sub
 End Module
 
 ''' <summary>
-''' Play and Start give result 0 when the sound started, 1 otherwise.
+''' Play and Start give result 0 when the sound started, otherwise the MCI error code (or 1 for
+''' no sound). A position of -1 plays from the start.
 ''' </summary>
 Friend Module AudioPlayer
     Friend Sub Play(ByVal handle As Integer, ByVal channel As Integer, ByVal position As Integer, ByRef result As Integer)
         result = 1
         If Not AudioLoader.IsValid(handle) Then Return
-        Try
-            AudioLoader.Sounds(handle).Play()
-            result = 0
-        Catch ex As Exception
-        End Try
+        MciParams.PlayParms.dwFrom = Math.Max(position, 0)
+        ' MCI_PLAY (&H806) with MCI_FROM (4).
+        result = CanvasTools.mciSendCommandPlay(handle, &H806, 4, MciParams.PlayParms)
     End Sub
 
+    ''' <summary>
+    ''' Stops every open sound (MCI_STOP with MCI_WAIT).
+    ''' </summary>
     Friend Sub StopChannel(ByVal channel As Integer)
-        For Each sound As System.Media.SoundPlayer In AudioLoader.Sounds
-            sound.Stop()
+        For Each handle As Integer In AudioLoader.OpenHandles
+            PageState.mciSendCommandGeneric(handle, &H808, 2, MciParams.GenericParams)
         Next
     End Sub
 End Module
 
 Friend Module AudioChannel
     Friend Sub Start(ByVal handle As Integer, ByVal channel As Integer, ByVal position As Integer, ByRef result As Integer)
-        result = 1
-        If Not AudioLoader.IsValid(handle) Then Return
-        Try
-            AudioLoader.Sounds(handle).PlayLooping()
-            result = 0
-        Catch ex As Exception
-        End Try
+        AudioPlayer.Play(handle, channel, position, result)
     End Sub
 End Module
 

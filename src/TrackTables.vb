@@ -33,7 +33,15 @@ Friend Module RecordCopier
         target = CType(RecordStore.CopyArrays(source), PieceTypes.ChartRecord)
     End Sub
 
+    ''' <summary>
+    ''' The media type of an item's phase (1 picture for phase 9, 3 clip for phase 11, 2 sound
+    ''' otherwise) and whether its display follows the media position (1 for sounds and clips).
+    ''' </summary>
     Friend Sub GetMediaInfo(ByVal itemId As Integer, ByVal kind As Integer, ByRef mediaType As Integer, ByRef autoUpdate As Integer)
+        mediaType = 2
+        If kind = 9 Then mediaType = 1
+        If kind = 11 Then mediaType = 3
+        autoUpdate = If(mediaType = 1, 0, 1)
     End Sub
 End Module
 
@@ -106,7 +114,23 @@ End Module
 Friend Module PlaybackProfile
     Friend Difficulty() As Short
 
+    ''' <summary>
+    ''' Sets the level (MediaTools.SetLevel, 1 to 21) at the start of each pass of the session
+    ''' loop: the current track's level from the profile when none is set yet or key 33 asks for
+    ''' it, one lower on key 31, one higher on key 32. The keys are then taken as handled.
+    ''' </summary>
     Friend Sub Apply()
+        Dim level As Integer = GameBoard.Level
+        If Difficulty IsNot Nothing AndAlso GameBoard.CurrentTrack >= 0 AndAlso GameBoard.CurrentTrack <= Difficulty.Length - 1 Then
+            If level = 0 OrElse KeyFlags.Pressed(33) Then level = Difficulty(GameBoard.CurrentTrack)
+        End If
+        If KeyFlags.Pressed(31) Then level -= 1
+        If KeyFlags.Pressed(32) Then level += 1
+        level = Math.Max(1, Math.Min(21, level))
+        If level <> GameBoard.Level Then MediaTools.SetLevel(level)
+        KeyFlags.Pressed(31) = False
+        KeyFlags.Pressed(32) = False
+        KeyFlags.Pressed(33) = False
     End Sub
 End Module
 

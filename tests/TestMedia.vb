@@ -1,0 +1,98 @@
+''' <summary>
+''' Media files and windows for the playback tests, made as the lesson loader and the start would.
+''' </summary>
+Friend Module TestMedia
+
+    ''' <summary>
+    ''' Writes a silent WAV file (8 kHz, 8-bit mono) that lasts the given milliseconds.
+    ''' </summary>
+    Friend Function WriteWave(ByVal milliseconds As Integer) As String
+        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".wav")
+        Dim dataSize As Integer = 8 * milliseconds
+        Using writer As New BinaryWriter(File.Create(path))
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("RIFF"))
+            writer.Write(36 + dataSize)
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("WAVEfmt "))
+            writer.Write(16)
+            writer.Write(CShort(1))
+            writer.Write(CShort(1))
+            writer.Write(8000)
+            writer.Write(8000)
+            writer.Write(CShort(1))
+            writer.Write(CShort(8))
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("data"))
+            writer.Write(dataSize)
+            writer.Write(New Byte(dataSize - 1) {})
+        End Using
+        Return path
+    End Function
+
+    ''' <summary>
+    ''' The main and player windows as the start creates them, and a lesson of pageCount pages
+    ''' with no media, on page 1.
+    ''' </summary>
+    Friend Sub StartLesson(ByVal pageCount As Integer)
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        RegionLayout.GrowPageArrays(pageCount)
+        GameBoard.PageCount = pageCount
+        GameBoard.CurrentPage = 1
+        SessionAudioSettings.SoundEntries = Nothing
+        FrameData.Frames = Nothing
+        VideoData.Videos = Nothing
+        ImageData.Images = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Closes the windows and clears what a test may have left: lesson, keys, page flags.
+    ''' </summary>
+    Friend Sub EndLesson()
+        PlayerControl.StopAll()
+        InputBuffer.Clear(1)
+        InputBuffer.Clear(2)
+        GameBoard.SoundSync = False
+        GameBoard.StepMode = False
+        GameBoard.VideoLoops = 0
+        GameBoard.StopAtEnd = False
+        GameBoard.VideoOpening = False
+        GameBoard.VideoStatus = 0
+        GameBoard.PageCount = 0
+        GameBoard.SlideCount = 0
+        GameBoard.SlideIndex = 0
+        SlideShow.Enabled = False
+        SlideState.Showing = False
+        SoundState.Active = False
+        VideoState.Active = False
+        AnimationState.Active = False
+        PageControl.EndRequested = False
+        PageControl.PageDuration = 0
+        PlaybackState.IsRunning = False
+        SessionDefaults.AutoAdvance = False
+        PauseState.Paused = False
+        RegionLayout.GrowPageArrays(0)
+        SessionAudioSettings.SoundEntries = Nothing
+        FrameData.Frames = Nothing
+        VideoData.Videos = Nothing
+        ImageData.Images = Nothing
+        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
+        If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
+        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+        FormRegistry.PlayerForm = Nothing
+        OpenForms.SidePanel = Nothing
+        MainHost.Main = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Runs action from the message loop after the given milliseconds, once.
+    ''' </summary>
+    Friend Function After(ByVal milliseconds As Integer, ByVal action As Action) As Timer
+        Dim timer As New Timer With {.Interval = milliseconds}
+        AddHandler timer.Tick, Sub()
+                                   timer.Stop()
+                                   action()
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+End Module
