@@ -97,41 +97,7 @@ Module MainWindowLauncher
                 ColorDefaults.DialogChoice = OptionForms.OptionsDialog.Choice
                 OptionForms.OptionsDialog.Dispose()
                 OptionForms.OptionsDialog = Nothing
-                If ColorDefaults.DialogChoice = 1 Then
-                    ColorDefaults.DialogChoice = -1
-                    ListActions.Rebuild()
-                    Display.Update()
-                    Continue Do
-                End If
-                If ColorDefaults.DialogChoice = 2 Or ColorDefaults.DialogChoice = 3 Then
-                    'Turn off flag
-                    ColorDefaults.DialogChoice = -1
-                    'Reset menu
-                    OpenForms.SidePanel.ClearSelection()
-                    If PlaybackState.IsRunning Then
-                        MediaTools.ShowTags()
-                        Display.Update()
-                        If AppSettings.LayoutMode = 3 Then
-                            FormRegistry.PlayerForm.SetView(1)
-                        End If
-                        If KeyFlags.Pressed(31) Then Continue Do
-                        If KeyFlags.Pressed(32) Then Continue Do
-                        If KeyFlags.Pressed(33) Then Continue Do
-                    End If
-                End If
-                If ColorDefaults.DialogChoice = 4 OrElse ColorDefaults.DialogChoice = 5 Then
-                    Effects.Trigger(21)
-                    If PlaybackState.IsRunning Then
-                        MediaTools.ShowTags()
-                        Display.Update()
-                        If AppSettings.LayoutMode = 3 Then
-                            FormRegistry.PlayerForm.SetView(1)
-                        End If
-                        If KeyFlags.Pressed(31) Then Continue Do
-                        If KeyFlags.Pressed(32) Then Continue Do
-                        If KeyFlags.Pressed(33) Then Continue Do
-                    End If
-                End If
+                If RunDialogChoice() Then Continue Do
             End If
             Exit Do
         Loop
@@ -186,6 +152,49 @@ Module MainWindowLauncher
             PanelHelpers.ToggleSidePanel()
         End If
     End Sub
+
+    ''' <summary>
+    ''' What the options dialog's choice (ColorDefaults.DialogChoice) does in the session loop;
+    ''' True when the loop must run again.
+    ''' </summary>
+    Friend Function RunDialogChoice() As Boolean
+        If ColorDefaults.DialogChoice = 1 Then
+            ColorDefaults.DialogChoice = -1
+            ListActions.Rebuild()
+            Display.Update()
+            Return True
+        End If
+        If ColorDefaults.DialogChoice = 2 Or ColorDefaults.DialogChoice = 3 Then
+            'Turn off flag
+            ColorDefaults.DialogChoice = -1
+            'Reset menu
+            OpenForms.SidePanel.ClearSelection()
+            If PlaybackState.IsRunning Then
+                MediaTools.ShowTags()
+                Display.Update()
+                If AppSettings.LayoutMode = 3 Then
+                    FormRegistry.PlayerForm.SetView(1)
+                End If
+                If KeyFlags.Pressed(31) Then Return True
+                If KeyFlags.Pressed(32) Then Return True
+                If KeyFlags.Pressed(33) Then Return True
+            End If
+        End If
+        If ColorDefaults.DialogChoice = 4 OrElse ColorDefaults.DialogChoice = 5 Then
+            Effects.Trigger(21)
+            If PlaybackState.IsRunning Then
+                MediaTools.ShowTags()
+                Display.Update()
+                If AppSettings.LayoutMode = 3 Then
+                    FormRegistry.PlayerForm.SetView(1)
+                End If
+                If KeyFlags.Pressed(31) Then Return True
+                If KeyFlags.Pressed(32) Then Return True
+                If KeyFlags.Pressed(33) Then Return True
+            End If
+        End If
+        Return False
+    End Function
 
     Friend Sub ExpandDashCaps(ByRef caps() As System.Drawing.Drawing2D.DashCap, ByVal upperBound As Integer)
         ReDim Preserve caps(upperBound)

@@ -55,6 +55,17 @@ Friend Class OptionsDialog
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+        ShowStartPage()
+    End Sub
+
+    ''' <summary>
+    ''' The heading the session gives above the choices, and the focus on the choice button of
+    ''' StartPage (1 to 3).
+    ''' </summary>
+    Friend Sub ShowStartPage()
+        Dim buttons() As Button = {Button1, Button2, Button3}
+        If Heading.Length > 0 Then Label1.Text = Heading
+        If StartPage >= 1 AndAlso StartPage <= 3 Then ActiveControl = buttons(StartPage - 1)
     End Sub
 
     Friend Sub OnChoiceClick(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click, Button2.Click, Button3.Click

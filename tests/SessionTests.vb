@@ -1,0 +1,99 @@
+''' <summary>
+''' The player session (MainWindowLauncher.ShowMainWindow): the player window in place of the main
+''' window, the dispatcher loop, and the main window back.
+''' </summary>
+Public Class SessionTests
+
+    <Fact>
+    Public Sub SessionPlaysTheLessonAndBringsTheMainWindowBack()
+        Dim sound As String = TestMedia.WriteWave(100)
+        Try
+            TestMedia.StartLesson(2)
+            PageMedia.SoundFiles(1) = sound
+            PageMedia.SoundFiles(2) = sound
+            GameBoard.SoundSync = True
+            AppSettings.LayoutMode = 3
+            PlaybackState.IsRunning = True
+            MainHost.Main.Show()
+            MainWindowLauncher.ShowMainWindow()
+            Assert.False(PlaybackState.IsRunning)
+            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.True(ViewMode.MainWindowActive)
+            Assert.True(MainHost.Main.Visible)
+            Assert.False(FormRegistry.PlayerForm.Visible)
+            Assert.Same(FormRegistry.PlayerForm, OpenForms.SidePanel.ScrollPanel.Parent)
+            Assert.Null(FormRegistry.PlayerForm.Menu)
+        Finally
+            AppSettings.LayoutMode = 0
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeyThirtyTwoRunsTheLoopAgainOneLevelHigher()
+        Dim sound As String = TestMedia.WriteWave(600)
+        Dim timer As Timer = Nothing
+        Try
+            TestMedia.StartLesson(1)
+            PageMedia.SoundFiles(1) = sound
+            GameBoard.SoundSync = True
+            GameBoard.Level = 5
+            PlaybackState.IsRunning = True
+            MainHost.Main.Show()
+            timer = TestMedia.After(200, Sub() KeyFlags.Pressed(32) = True)
+            MainWindowLauncher.ShowMainWindow()
+            Assert.Equal(6, GameBoard.Level)
+            Assert.False(KeyFlags.Pressed(32))
+            Assert.False(PlaybackState.IsRunning)
+        Finally
+            If timer IsNot Nothing Then timer.Dispose()
+            GameBoard.Level = 0
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OptionsChoiceOneRebuildsTheListAndRunsTheLoopAgain()
+        Try
+            TestMedia.StartLesson(3)
+            PageTexts.Titles(1) = "One"
+            PageTexts.Titles(2) = "Two"
+            PageTexts.Titles(3) = "Three"
+            GameBoard.CurrentPage = 2
+            ColorDefaults.DialogChoice = 1
+            Assert.True(MainWindowLauncher.RunDialogChoice())
+            Assert.Equal(-1, ColorDefaults.DialogChoice)
+            Dim list As ListBox = CType(OpenForms.SidePanel.ItemList, ListBox)
+            Assert.Equal(New Object() {"One", "Two", "Three"}, list.Items.Cast(Of Object)().ToArray())
+            Assert.Equal(1, list.SelectedIndex)
+            ColorDefaults.DialogChoice = 6
+            Assert.False(MainWindowLauncher.RunDialogChoice())
+            Assert.Equal(6, ColorDefaults.DialogChoice)
+        Finally
+            ColorDefaults.DialogChoice = -1
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OptionsChoiceTwoClearsTheListSelection()
+        Try
+            TestMedia.StartLesson(2)
+            PageTexts.Titles(1) = "One"
+            PageTexts.Titles(2) = "Two"
+            ListActions.Rebuild()
+            Dim list As ListBox = CType(OpenForms.SidePanel.ItemList, ListBox)
+            list.SelectedIndex = 0
+            ColorDefaults.DialogChoice = 2
+            Assert.False(MainWindowLauncher.RunDialogChoice())
+            Assert.Equal(-1, list.SelectedIndex)
+            Assert.Equal(-1, ColorDefaults.DialogChoice)
+        Finally
+            ColorDefaults.DialogChoice = -1
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+End Class
