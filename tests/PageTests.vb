@@ -76,4 +76,200 @@ Public Class PageTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Runs page 2 of a lesson of 4 pages whose page 2 has a long sound, with the given key flags
+    ''' set before the page starts; gives the result.
+    ''' </summary>
+    Private Shared Function RunPageTwo(ByVal press As Action) As Integer
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim result As Integer
+        Try
+            PageMedia.SoundFiles(2) = sound
+            GameBoard.CurrentPage = 2
+            press()
+            General.RunPage(2, 2, 0, -1, result)
+            InputBuffer.Clear(2)
+        Finally
+            File.Delete(sound)
+        End Try
+        Return result
+    End Function
+
+    <Fact>
+    Public Sub KeysMoveAsTheyAsk()
+        Try
+            TestMedia.StartLesson(4)
+            Assert.Equal(1, RunPageTwo(Sub() NavKeys.PreviousPressed = True))
+            Assert.Equal(1, GameBoard.CurrentPage)
+            Assert.Equal(1, RunPageTwo(Sub() LastKey.Pressed = True))
+            Assert.Equal(4, GameBoard.CurrentPage)
+            Assert.Equal(1, RunPageTwo(Sub() EncodingOptions.FirstPressed = True))
+            Assert.Equal(1, GameBoard.CurrentPage)
+            Assert.Equal(1, RunPageTwo(Sub() QuitKey.Pressed = True))
+            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.Equal(2, RunPageTwo(Sub() FrameIndex.ReplayRequested = True))
+            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.False(LookupTables.HasIndex)
+        Finally
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MenuJumpGoesToTheEntrysPageOrTheLastRecord()
+        Try
+            TestMedia.StartLesson(4)
+            TeacherPlayerSettings.PageOrder(3) = 30
+            LayerTable.Entries = New MenuEntry() {New MenuEntry With {.TargetPage = 30}, New MenuEntry With {.TargetPage = -1}}
+            LookupTables.RecordCount = 4
+            GameBoard.MenuIndex = 0
+            Assert.Equal(1, RunPageTwo(Sub() MenuKey.Pressed = True))
+            Assert.Equal(3, GameBoard.CurrentPage)
+            GameBoard.MenuIndex = 1
+            Assert.Equal(1, RunPageTwo(Sub() MenuKey.Pressed = True))
+            Assert.Equal(4, GameBoard.CurrentPage)
+        Finally
+            LayerTable.Entries = Nothing
+            LookupTables.RecordCount = 0
+            GameBoard.MenuIndex = 0
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HelpWaitsWhileTheHelpScreenShows()
+        Dim started, ended As Long
+        Try
+            TestMedia.StartLesson(4)
+            HelpScreen.Visible = True
+            Using timer As Timer = TestMedia.After(300, Sub() HelpScreen.Visible = False)
+                Clock.GetTicks(started)
+                Assert.Equal(1, RunPageTwo(Sub() HelpKey.Pressed = True))
+                Clock.GetTicks(ended)
+            End Using
+            Assert.InRange(ended - started, 250, 3000)
+            Assert.Equal(2, GameBoard.CurrentPage)
+        Finally
+            HelpScreen.Visible = False
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResizedWindowIsLaidOutOnce()
+        Try
+            TestMedia.StartLesson(4)
+            Using timer As Timer = TestMedia.After(100, Sub() NavState.EscapePressed = True)
+                Assert.Equal(3, RunPageTwo(Sub() StateMap.CurrentWidth = 640))
+            End Using
+            Assert.Equal(640, ClipLimits.LastWidth)
+        Finally
+            StateMap.CurrentWidth = 0
+            ClipLimits.LastWidth = 0
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SlidesShowAfterTheirDelaysWhileTheSoundPlays()
+        Dim sound As String = TestMedia.WriteWave(1500)
+        Dim firstSlide As String = TestMedia.WriteWave(200)
+        Dim result As Integer
+        Dim indexAtOneSecond As Integer = -1
+        Try
+            TestMedia.StartLesson(1)
+            PageMedia.SoundFiles(1) = sound
+            GameBoard.SoundSync = True
+            SlideShow.Enabled = True
+            GameBoard.SlideCount = 2
+            GameBoard.SlideDelays = New Integer() {0, 1}
+            GameBoard.SlideFiles = New String() {"one", "two"}
+            ' The first slide's sound, as the player window opens it.
+            AudioLoader.Load(firstSlide, 1, LookupTables.ChecksumSeed)
+            AudioPlayer.Play(LookupTables.ChecksumSeed, 1, -1, result)
+            Using timer As Timer = TestMedia.After(1000, Sub() indexAtOneSecond = GameBoard.SlideIndex)
+                General.RunPage(1, 1, 0, -1, result)
+            End Using
+            Assert.Equal(4, result)
+            Assert.Equal(1, indexAtOneSecond)
+            Assert.Equal(2, GameBoard.SlideIndex)
+        Finally
+            AudioLoader.Close(LookupTables.ChecksumSeed)
+            LookupTables.ChecksumSeed = Integer.MinValue
+            GameBoard.SlideDelays = Nothing
+            GameBoard.SlideFiles = Nothing
+            TestMedia.EndLesson()
+            File.Delete(sound)
+            File.Delete(firstSlide)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VideoThatEndsAfterItsOpeningClipEndsThePage()
+        Dim clip As String = TestMedia.WriteWave(200)
+        Dim result As Integer
+        Dim started, ended As Long
+        Try
+            TestMedia.StartLesson(1)
+            VideoData.Videos = New PieceTypes.EntryRecord() {New PieceTypes.EntryRecord With {.Number = 1, .FilePath = clip}}
+            GameBoard.VideoOpening = True
+            GameBoard.VideoLoops = 1
+            GameBoard.StopAtEnd = True
+            GameBoard.VideoStatus = -1
+            SyncLimits.MaxDrift = 10000
+            Clock.GetTicks(started)
+            General.RunPage(1, 1, 0, -1, result)
+            Clock.GetTicks(ended)
+            Assert.Equal(4, result)
+            Assert.InRange(ended - started, 350, 3000)
+            Assert.Equal(3, GameBoard.VideoPhase)
+            Assert.False(AudioLoader.IsValid(VideoSettings.MediaHandle))
+        Finally
+            SyncLimits.MaxDrift = 0
+            TestMedia.EndLesson()
+            File.Delete(clip)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PendingStopHoldsHalfASecondAndGivesFour()
+        Dim result As Integer
+        Dim started, ended As Long
+        Try
+            TestMedia.StartLesson(4)
+            CryptoSettings2.RedrawPending = True
+            ColorDefaults.PendingAction = 5
+            Clock.GetTicks(started)
+            result = RunPageTwo(Sub()
+                                End Sub)
+            Clock.GetTicks(ended)
+            Assert.Equal(4, result)
+            Assert.InRange(ended - started, 500, 3000)
+            Assert.False(SoundState.Active)
+            Assert.False(CryptoSettings2.RedrawPending)
+        Finally
+            ColorDefaults.PendingAction = -1
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AutoAdvanceEndsThePageAfterItsDuration()
+        Dim started, ended As Long
+        Try
+            TestMedia.StartLesson(4)
+            SessionDefaults.AutoAdvance = True
+            PageControl.PageDuration = 300
+            GameBoard.LastTick = 0
+            Clock.GetTicks(started)
+            Assert.Equal(4, RunPageTwo(Sub()
+                                       End Sub))
+            Clock.GetTicks(ended)
+            Assert.InRange(ended - started, 280, 3000)
+        Finally
+            GameBoard.LastTick = 0
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
 End Class
