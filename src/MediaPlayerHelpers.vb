@@ -349,22 +349,10 @@ Module MediaPlayerHelpers
 
     Friend Sub StartPlayback(ByVal fileName As String, ByVal itemType As Integer, ByVal caption As String, ByVal positionX As Integer, ByVal positionY As Integer, ByVal targetPage As Integer, ByVal soundIndex As Integer)
         CursorManager.SetCursor(17)
-        RegionState.Open(1, fileName, itemType, caption, positionX, positionY)
         If RecorderState.IsActive Then
             SoundPlayer.Play(soundIndex)
-            If targetPage < LookupTables.RecordCount Then
-                targetPage = LookupTables.RecordCount
-            End If
-            If targetPage > PageRange.LastPage Then
-                targetPage = PageRange.LastPage
-            End If
-            If RegionPainter.UseAnimation Then
-                PlaybackControl.ScrollTo(targetPage, True)
-            End If
-            If Not RegionPainter.UseAnimation Then
-                Navigator.GoToPage(targetPage, True)
-            End If
         End If
+        AudioTrimmer.OpenRegion(fileName, itemType, caption, positionX, positionY, targetPage)
     End Sub
 
     Friend Sub AppendToken(ByVal tokenKind As Integer, ByVal tokenValue As Integer)

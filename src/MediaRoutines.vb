@@ -104,23 +104,45 @@ End Module
 
 Friend Module SoundExporter
     ''' <summary>
-    ''' Exports the sound library to the folder in the recording's format (AudioFormat.FormatType).
+    ''' Exports the sound library (a sound file, or a folder of them) to the folder in the
+    ''' recording's format (AudioFormat.FormatType): format 1 keeps WAV files only, any other
+    ''' format every file. Files already in the folder are replaced.
     ''' </summary>
     Friend Sub Export(ByVal library As String, ByVal folder As String, ByVal format As Integer)
-    End Sub
-End Module
-
-Friend Module WaveformView
-    Friend Sub Render()
+        Dim files() As String
+        If IO.Directory.Exists(library) Then
+            files = IO.Directory.GetFiles(library)
+        ElseIf IO.File.Exists(library) Then
+            files = New String() {library}
+        Else
+            Return
+        End If
+        IO.Directory.CreateDirectory(folder)
+        For Each file As String In files
+            If format = 1 AndAlso Not file.EndsWith(".wav", StringComparison.OrdinalIgnoreCase) Then Continue For
+            IO.File.Copy(file, IO.Path.Combine(folder, IO.Path.GetFileName(file)), True)
+        Next
     End Sub
 End Module
 
 Friend Module BatchConverter
+    ''' <summary>
+    ''' Converts each track's file of the play list to a playable WAV (WaveConverter.Convert).
+    ''' </summary>
     Friend Sub Run()
+        For Each trackFile As String In GameBoard.TrackFiles
+            If Not String.IsNullOrEmpty(trackFile) Then WaveConverter.Convert(trackFile)
+        Next
     End Sub
 End Module
 
 Friend Module TrackLoader
+    ''' <summary>
+    ''' Makes the track the play list picked the current one and plays its file.
+    ''' </summary>
     Friend Sub Load(ByVal trackNumber As Integer)
+        GameBoard.CurrentTrack = trackNumber
+        GameBoard.TrackIndex = trackNumber
+        MusicPlayer.Player.Play(GameBoard.TrackFiles(trackNumber), MusicPlayer.Volume)
     End Sub
 End Module

@@ -384,7 +384,7 @@ Done:
 			Case 85
 				TitlePainter.Repaint()
 			Case 86, 87, 88
-				WaveformView.Render()
+				AudioTrimmer.RedrawWave()
 			Case 47, 48
 				AudioTrimmer.Start()
 			Case 90, 91

@@ -60,6 +60,8 @@ Module MediaUtilities
 		' passed as the limit.
 		errorText = Space(128)
 		resultCode = NativeMethods.mciGetErrorString(errorCode, errorText, Len(errorText))
+		' The text ends at the terminating null; the rest of the buffer is not part of it.
+		errorText = Split(errorText, vbNullChar)(0)
 		MainWindowLauncher.FormatAssignment(resultCode, errorText)
 		status = TextFormatter.FormatMessage(CallCounter.LastCommand, command, True)
 

@@ -10,7 +10,6 @@ Friend Module RegionPainter
     Friend IsEditing As Boolean
     Friend EditMode As Boolean
     Friend UseViewer As Boolean
-    Friend UseAnimation As Boolean
     Friend UseAlternateView As Boolean
     Friend UseDefaultColor As Boolean
     Friend AutoSwap As Boolean

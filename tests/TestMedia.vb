@@ -48,6 +48,7 @@ Friend Module TestMedia
     ''' </summary>
     Friend Sub EndLesson()
         PlayerControl.StopAll()
+        MediaQueue.Clear()
         InputBuffer.Clear(1)
         InputBuffer.Clear(2)
         GameBoard.SoundSync = False
