@@ -307,13 +307,13 @@ Module BoardMaintenance
         MainHost.Main.ToggleRedraw()
         ' Commands are switched off while the board is rebuilt, then switched back on once the
         ' rebuild has been reported.
-        MainHost.Main.UpdateCommands(False, 0, False, False)
+        MainHost.Main.RefreshList(False, 0, False, False)
         ' The selected index is read before the rebuild and used after it. The clip regions are
         ' therefore combined for the index that was selected when the call began.
         AppHelpers.GetSelectedIndex(selectedIndex)
         BoardRebuilder.Rebuild(False, False, False, True)
         StatusReporter.Report(11, 4)
-        MainHost.Main.UpdateCommands(False, 0, True, True)
+        MainHost.Main.RefreshList(False, 0, True, True)
         ShadingHelpers.CombineClipRegions(1, selectedIndex, 4)
         If selectBoard Then
             AppForms.BoardForm.BoardPanel.Select()

@@ -69,19 +69,59 @@ Partial Friend Class MainWindow
         picVideo.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' The scaled layout of a restored window: the picture follows the content area's size.
+    ''' </summary>
     Friend Sub ApplyScaledLayout()
+        picVideo.SizeMode = PictureBoxSizeMode.Zoom
+        PerformLayout()
     End Sub
 
+    ''' <summary>
+    ''' The page-flip effect over the window: the overlay fades in over it, with the flip sound when
+    ''' playSound is 1; finishAfter 1 then starts the window's timer.
+    ''' </summary>
     Friend Sub AnimatePageFlip(ByVal playSound As Integer, ByVal finishAfter As Integer)
+        If RefreshOverlay.Instance Is Nothing OrElse RefreshOverlay.Instance.Visible Then Return
+        RefreshOverlay.Instance.PrepareFade()
+        RefreshOverlay.Instance.Visible = True
+        For stepIndex As Integer = 1 To 10
+            RefreshOverlay.Instance.SetFade(Me, stepIndex / 10.0F)
+            RefreshOverlay.Instance.Update()
+        Next
+        If playSound = 1 Then SoundModule.Play(RefreshOverlay.Instance.FlipSound)
+        If finishAfter = 1 Then StartTimer()
     End Sub
+
+    ''' <summary>
+    ''' True while the window is not repainted at once (between two ToggleRedraw calls).
+    ''' </summary>
+    Friend RedrawSuspended As Boolean
 
     Friend Sub ToggleRedraw()
+        RedrawSuspended = Not RedrawSuspended
+        If Not RedrawSuspended Then Refresh()
     End Sub
 
-    Friend Sub UpdateCommands(ByVal refreshing As Boolean, ByVal page As Integer, ByVal updateTexts As Boolean, ByVal updateMessages As Boolean)
-    End Sub
-
+    ''' <summary>
+    ''' Refreshes the list of the lesson's pages: its titles again with updateTexts (or when the
+    ''' lesson's page count changed), the row of page selected when page is one, the status line with
+    ''' updateMessages; refreshing repaints at once rather than later.
+    ''' </summary>
     Friend Sub RefreshList(ByVal refreshing As Boolean, ByVal page As Integer, ByVal updateTexts As Boolean, ByVal updateMessages As Boolean)
+        If updateTexts OrElse ItemList.Items.Count <> GameBoard.PageCount Then
+            ItemList.Items.Clear()
+            For index As Integer = 1 To GameBoard.PageCount
+                ItemList.Items.Add(PageTexts.Titles(index))
+            Next
+        End If
+        If page >= 1 AndAlso page <= ItemList.Items.Count Then ItemList.SelectedIndex = page - 1
+        If updateMessages Then UpdateStatus()
+        If refreshing AndAlso Not RedrawSuspended Then
+            ItemList.Refresh()
+        Else
+            ItemList.Invalidate()
+        End If
     End Sub
 
 End Class

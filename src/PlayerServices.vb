@@ -430,7 +430,13 @@ Friend Module GridNavigator
 End Module
 
 Friend Module PlaybackController
+    ''' <summary>
+    ''' Auto-advance after a page is opened: playback runs on from that page (the session's tag
+    ''' screen plays it).
+    ''' </summary>
     Friend Sub Advance()
+        PlaybackState.IsRunning = True
+        ToolbarState.SetState(2)
     End Sub
 End Module
 

@@ -74,8 +74,22 @@ Friend Module AudioErrors
     End Sub
 End Module
 
+''' <summary>
+''' Keeps the music (LevelData.MusicHandle) going: every half second a music device that no longer
+''' plays is started again.
+''' </summary>
 Friend Module MusicMonitor
+    Friend WithEvents Watch As Timer
+
     Friend Sub Begin()
+        If Watch Is Nothing Then Watch = New Timer With {.Interval = 500}
+        Watch.Start()
+    End Sub
+
+    Private Sub OnWatch(ByVal sender As Object, ByVal e As EventArgs) Handles Watch.Tick
+        Dim status, result As Integer
+        ChannelStatus.GetStatus(LevelData.MusicHandle, status)
+        If status <> 526 AndAlso status <> 529 Then AudioChannel.Start(LevelData.MusicHandle, -1, -1, result)
     End Sub
 End Module
 
