@@ -513,7 +513,16 @@ Friend Module LastHeight
 End Module
 
 Friend Module ImageHelpers
+    ''' <summary>
+    ''' The room the player window's frame takes around the board: the side panel on the left, the
+    ''' scroll bar on the right and the navigation bar below, each only while shown.
+    ''' </summary>
     Friend Sub GetImageSizes(ByRef leftWidth As Integer, ByRef rightWidth As Integer, ByRef bottomHeight As Integer)
+        With FormRegistry.PlayerForm
+            leftWidth = If(.SidePanel.Visible, .SidePanel.Width, 0)
+            rightWidth = If(.SideScrollBar.Visible, .SideScrollBar.Width, 0)
+            bottomHeight = If(.NavigationPanel.Visible, .NavigationPanel.Height, 0)
+        End With
     End Sub
 
     ''' <summary>
@@ -552,9 +561,37 @@ End Module
 ' Clip playback (General.PlayNamedClip)
 
 Friend Module MediaPlayback
+    ''' <summary>
+    ''' The device of the segment last played without waiting; Integer.MinValue when none.
+    ''' </summary>
+    Friend Handle As Integer = Integer.MinValue
+
+    ''' <summary>
+    ''' Plays the segment of a clip file from startPosition (moved by offset) to endPosition, in
+    ''' milliseconds, on a device of its own; with wait the call returns once the segment has played.
+    ''' played tells whether it started, message holds the MCI error text when it did not.
+    ''' </summary>
     Friend Sub PlaySegment(ByVal player As AudioPlayerForm, ByVal device As Integer, ByVal wait As Boolean, ByVal fade As Boolean, ByVal offset As Long, ByVal reserved As Integer, ByVal fileName As String, ByVal endPosition As Integer, ByVal loops As Integer, ByVal startPosition As Integer, ByVal length As Integer, ByVal fadeLength As Integer, ByVal volume As Integer, ByRef played As Boolean, ByRef message As String)
+        Dim result As Integer
         played = False
         message = ""
+        AudioLoader.Close(Handle)
+        AudioLoader.Load(fileName, 1, Handle)
+        If Handle = Integer.MinValue Then Return
+        MciParams.PlayParms.dwFrom = startPosition + CInt(offset)
+        MciParams.PlayParms.dwTo = endPosition
+        ' MCI_PLAY with MCI_FROM Or MCI_TO.
+        result = CanvasTools.mciSendCommandPlay(Handle, &H806, 12, MciParams.PlayParms)
+        If result <> 0 Then
+            message = Space(128)
+            NativeMethods.mciGetErrorString(result, message, Len(message))
+            message = Split(message, vbNullChar)(0)
+            AudioLoader.Close(Handle)
+            Handle = Integer.MinValue
+            Return
+        End If
+        played = True
+        If wait Then PageFlusher.Flush(Handle)
     End Sub
 End Module
 

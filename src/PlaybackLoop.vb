@@ -273,10 +273,23 @@ Friend Module PageRange
 End Module
 
 Friend Module LayerRenderer
+    ''' <summary>
+    ''' Draws the layers again: the board is repainted.
+    ''' </summary>
     Friend Sub Render()
+        ScreenPainter.Redraw()
     End Sub
 
+    ''' <summary>
+    ''' Plays length milliseconds from startPosition on the open device channel; finished is True
+    ''' when nothing could be played.
+    ''' </summary>
     Friend Sub Render(ByVal channel As Integer, ByVal bank As Integer, ByVal startPosition As Long, ByVal length As Long, ByRef finished As Boolean)
+        finished = True
+        If Not AudioLoader.IsValid(channel) OrElse length <= 0 Then Return
+        MciParams.PlayParms.dwFrom = CInt(startPosition)
+        MciParams.PlayParms.dwTo = CInt(startPosition + length)
+        finished = CanvasTools.mciSendCommandPlay(channel, &H806, 12, MciParams.PlayParms) <> 0
     End Sub
 
     ''' <summary>

@@ -272,4 +272,27 @@ Public Class PageTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub LoopingSoundStartsAgainUntilThePageIsLeft()
+        Dim sound As String = TestMedia.WriteWave(100)
+        Dim result As Integer
+        Try
+            TestMedia.StartLesson(1)
+            PageMedia.SoundFiles(1) = sound
+            GameBoard.SoundSync = True
+            SoundLoop.Enabled = True
+            GameBoard.SoundLooped = False
+            Using timer As Timer = TestMedia.After(400, Sub() NavState.EscapePressed = True)
+                General.RunPage(1, 1, 0, -1, result)
+            End Using
+            Assert.Equal(3, result)
+            Assert.True(GameBoard.SoundLooped)
+        Finally
+            SoundLoop.Enabled = False
+            GameBoard.SoundLooped = False
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
 End Class
