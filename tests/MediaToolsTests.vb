@@ -177,4 +177,27 @@ Public Class MediaToolsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PlaylistRestartPlaysThePickedTrack()
+        Dim track As String = TestMedia.WriteWave(1000)
+        Dim status As Integer
+        Try
+            GameBoard.PlayMode = 3
+            GameBoard.TransitionModes = New Integer(0) {}
+            GameBoard.TrackFiles(0) = track
+            MediaTools.RestartPlayback()
+            Assert.Equal(track, MusicPlayer.Player.CurrentPath)
+            ChannelStatus.GetStatus(MusicPlayer.Player.Handle, status)
+            Assert.Equal(526, status)
+            Assert.False(BusyState.IsBusy)
+        Finally
+            AudioLoader.Close(MusicPlayer.Player.Handle)
+            MusicPlayer.Player = New MusicPlayer.TrackPlayer
+            GameBoard.PlayMode = 0
+            GameBoard.TransitionModes = Nothing
+            GameBoard.TrackFiles(0) = Nothing
+            File.Delete(track)
+        End Try
+    End Sub
+
 End Class
