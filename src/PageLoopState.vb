@@ -140,7 +140,7 @@ Friend Module MediaStarter
             VideoSettings.MediaHandle = VideoState.VideoPlayer.Handle
             If Not hasSound Then Unused.Handle = VideoSettings.MediaHandle
             AudioPlayer.Play(VideoSettings.MediaHandle, 3, -1, result)
-                GameBoard.VideoPlaying = result = 0
+            GameBoard.VideoPlaying = result = 0
         End If
         Clock.GetTicks(FormRegistry.PlayerForm.StartTicks2)
     End Sub
@@ -197,8 +197,8 @@ Friend Module VideoFlag
 End Module
 
 ''' <summary>
-''' The states of the status area's items (panel 6 the pointer, 13 the clip, ...), shown by the
-''' main window's status line.
+''' The states of the status area's items (the page loop sets items 2, 6 and 13), kept for the
+''' status line, which UpdateStatus repaints.
 ''' </summary>
 Friend Module StatusDisplay
     Friend States(20) As Integer

@@ -81,10 +81,9 @@ Friend Module MediaCatalog
     ''' </summary>
     Friend ClipNames(0) As String
     ''' <summary>
-    ''' The file HasMedia found last, and the items whose media changed (MarkDirty).
+    ''' The file HasMedia found last.
     ''' </summary>
     Friend CurrentFile As String = ""
-    Friend DirtyItems As New Dictionary(Of Integer, Integer)
 
     Friend Sub HasMedia(ByVal itemId As Integer, ByVal kind As Integer, ByRef hasMedia As Boolean)
         CurrentFile = ""
@@ -116,11 +115,12 @@ Friend Module MediaCatalog
     End Sub
 
     ''' <summary>
-    ''' Records that the item's media must be shown again (the region changed under it).
+    ''' The region under the item changed: with a state other than 0 its page is shown again by
+    ''' the refresh timer (PageFlusher.Flush); the region is taken as the active one.
     ''' </summary>
     Friend Sub MarkDirty(ByVal itemId As Integer, ByVal state As Integer)
-        DirtyItems(itemId) = state
         PlaybackClock.ActiveRegion = RegionHolder.CurrentRegion
+        If state = 0 Then Return
         GameBoard.NeedsRefresh = True
         PageFlags.Pending = True
     End Sub

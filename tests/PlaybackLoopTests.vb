@@ -19,13 +19,21 @@ Public Class PlaybackLoopTests
         Try
             TestMedia.StartLesson(2)
             AddItemSound(sound, 1)
+            RegionHolder.CurrentRegion = 3
+            PageFlags.Pending = False
             MediaPlayerHelpers.RunPlaybackLoop(1, 1, Integer.MinValue, 5, nextAction, outcome)
             Assert.Equal(4, outcome)
             Assert.InRange(MediaState.AudioPosition, 150, 200)
+            Assert.InRange(AudioMarks.ShownPosition, 1, 200)
+            Assert.Equal(3, PlaybackClock.ActiveRegion)
+            Assert.True(PageFlags.Pending)
             outcome = 0
             MediaPlayerHelpers.RunPlaybackLoop(1, 1, Integer.MinValue, 7, nextAction, outcome)
             Assert.Equal(4, outcome)
         Finally
+            RegionHolder.CurrentRegion = 0
+            PlaybackClock.ActiveRegion = 0
+            PageFlags.Pending = False
             TestMedia.EndLesson()
             File.Delete(sound)
         End Try
