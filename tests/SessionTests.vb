@@ -14,9 +14,12 @@ Public Class SessionTests
             GameBoard.SoundSync = True
             AppSettings.LayoutMode = 3
             PlaybackState.IsRunning = True
+            PlaybackState.ResumePending = True
             MainHost.Main.Show()
             MainWindowLauncher.ShowMainWindow()
             Assert.False(PlaybackState.IsRunning)
+            Assert.False(PlaybackState.ResumePending)
+            Assert.True(FormRegistry.PlayerForm.StopButton.Enabled)
             Assert.Equal(2, GameBoard.CurrentPage)
             Assert.True(ViewMode.MainWindowActive)
             Assert.True(MainHost.Main.Visible)
