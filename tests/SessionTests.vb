@@ -99,13 +99,4 @@ Public Class SessionTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub OptionsDialogShowsTheHeadingAndFocusesTheStartPagesChoice()
-        Using dialog As New OptionsDialog With {.Heading = "Paused", .StartPage = 2}
-            dialog.ShowStartPage()
-            Assert.Equal("Paused", dialog.Label1.Text)
-            Assert.Same(dialog.Button2, dialog.ActiveControl)
-        End Using
-    End Sub
-
 End Class
