@@ -126,8 +126,7 @@ Friend Module PlaybackProfile
         End If
         If KeyFlags.Pressed(31) Then level -= 1
         If KeyFlags.Pressed(32) Then level += 1
-        level = Math.Max(1, Math.Min(21, level))
-        If level <> GameBoard.Level Then MediaTools.SetLevel(level)
+        If level <> GameBoard.Level Then MediaTools.SetLevel(Math.Max(1, Math.Min(21, level)))
         KeyFlags.Pressed(31) = False
         KeyFlags.Pressed(32) = False
         KeyFlags.Pressed(33) = False
