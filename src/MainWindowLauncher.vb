@@ -23,13 +23,13 @@ Module MainWindowLauncher
         PlaybackState.Seeking = False
         EditState.Modified = False
         SelectionState.HasSelection = False
-        StatusBar.SetPanel(6, 0)
+        StatusDisplay.SetState(6, 0)
         DragState.IsDragging = False
         SessionDefaults.AutoAdvance = False
         MenuFlags.DialogRequested = False
         Display.Update()
         If AppSettings.LayoutMode = 3 Then
-            FormRegistry.PlayerForm.DockPanel(LayoutHost.SidePanel)
+            FormRegistry.PlayerForm.DockPanel(OpenForms.SidePanel.ScrollPanel)
             FormRegistry.PlayerForm.SetView(1)
         End If
         If AppSettings.LayoutMode = 3 Then
@@ -97,41 +97,7 @@ Module MainWindowLauncher
                 ColorDefaults.DialogChoice = OptionForms.OptionsDialog.Choice
                 OptionForms.OptionsDialog.Dispose()
                 OptionForms.OptionsDialog = Nothing
-                If ColorDefaults.DialogChoice = 1 Then
-                    ColorDefaults.DialogChoice = -1
-                    ListActions.Rebuild()
-                    Display.Update()
-                    Continue Do
-                End If
-                If ColorDefaults.DialogChoice = 2 Or ColorDefaults.DialogChoice = 3 Then
-                    'Turn off flag
-                    ColorDefaults.DialogChoice = -1
-                    'Reset menu
-                    OpenForms.SidePanel.ClearSelection()
-                    If PlaybackState.IsRunning Then
-                        MediaTools.ShowTags()
-                        Display.Update()
-                        If AppSettings.LayoutMode = 3 Then
-                            FormRegistry.PlayerForm.SetView(1)
-                        End If
-                        If KeyFlags.Pressed(31) Then Continue Do
-                        If KeyFlags.Pressed(32) Then Continue Do
-                        If KeyFlags.Pressed(33) Then Continue Do
-                    End If
-                End If
-                If ColorDefaults.DialogChoice = 4 OrElse ColorDefaults.DialogChoice = 5 Then
-                    Effects.Trigger(21)
-                    If PlaybackState.IsRunning Then
-                        MediaTools.ShowTags()
-                        Display.Update()
-                        If AppSettings.LayoutMode = 3 Then
-                            FormRegistry.PlayerForm.SetView(1)
-                        End If
-                        If KeyFlags.Pressed(31) Then Continue Do
-                        If KeyFlags.Pressed(32) Then Continue Do
-                        If KeyFlags.Pressed(33) Then Continue Do
-                    End If
-                End If
+                If RunDialogChoice() Then Continue Do
             End If
             Exit Do
         Loop
@@ -143,7 +109,7 @@ Module MainWindowLauncher
         End If
         Display.Update()
         If AppSettings.LayoutMode = 3 Then
-            FormRegistry.PlayerForm.AdjustHeight(LayoutHost.SidePanel.Height)
+            FormRegistry.PlayerForm.AdjustHeight(OpenForms.SidePanel.ScrollPanel.Height)
             FormRegistry.PlayerForm.SetView(7)
         End If
         If AppSettings.LayoutMode = 3 Then
@@ -186,6 +152,49 @@ Module MainWindowLauncher
             PanelHelpers.ToggleSidePanel()
         End If
     End Sub
+
+    ''' <summary>
+    ''' What the options dialog's choice (ColorDefaults.DialogChoice) does in the session loop;
+    ''' True when the loop must run again.
+    ''' </summary>
+    Friend Function RunDialogChoice() As Boolean
+        If ColorDefaults.DialogChoice = 1 Then
+            ColorDefaults.DialogChoice = -1
+            ListActions.Rebuild()
+            Display.Update()
+            Return True
+        End If
+        If ColorDefaults.DialogChoice = 2 Or ColorDefaults.DialogChoice = 3 Then
+            'Turn off flag
+            ColorDefaults.DialogChoice = -1
+            'Reset menu
+            OpenForms.SidePanel.ClearSelection()
+            If PlaybackState.IsRunning Then
+                MediaTools.ShowTags()
+                Display.Update()
+                If AppSettings.LayoutMode = 3 Then
+                    FormRegistry.PlayerForm.SetView(1)
+                End If
+                If KeyFlags.Pressed(31) Then Return True
+                If KeyFlags.Pressed(32) Then Return True
+                If KeyFlags.Pressed(33) Then Return True
+            End If
+        End If
+        If ColorDefaults.DialogChoice = 4 OrElse ColorDefaults.DialogChoice = 5 Then
+            Effects.Trigger(21)
+            If PlaybackState.IsRunning Then
+                MediaTools.ShowTags()
+                Display.Update()
+                If AppSettings.LayoutMode = 3 Then
+                    FormRegistry.PlayerForm.SetView(1)
+                End If
+                If KeyFlags.Pressed(31) Then Return True
+                If KeyFlags.Pressed(32) Then Return True
+                If KeyFlags.Pressed(33) Then Return True
+            End If
+        End If
+        Return False
+    End Function
 
     Friend Sub ExpandDashCaps(ByRef caps() As System.Drawing.Drawing2D.DashCap, ByVal upperBound As Integer)
         ReDim Preserve caps(upperBound)

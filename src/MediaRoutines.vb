@@ -34,17 +34,17 @@ Partial Friend Module AudioTrimmer
     End Sub
 
     ''' <summary>
-    ''' Sends MCI command number command (1 play, 2 stop, 3 pause, 4 resume) to the device with the
-    ''' flags in target; a failure is reported under the command's name. Integer.MinValue means
-    ''' there is no device, so nothing is sent.
+    ''' Sends an MCI command to the target device and to deviceId when that is another open
+    ''' device: 1 pause, 2 resume, 3 stop.
     ''' </summary>
     Friend Sub SendCommand(ByVal command As Integer, ByVal target As Integer, ByVal deviceId As Integer)
-        Dim messages() As Integer = {0, &H806, &H808, &H809, &H855}
-        If deviceId = Integer.MinValue Then Exit Sub
-        Dim result As Integer = PageState.mciSendCommandGeneric(deviceId, messages(command), target, MciParams.GenericParams)
-        If result <> 0 Then
-            MciErrors.Report(deviceId, MediaState.CommandNames(command), result)
-        End If
+        Dim message As Integer
+        If command = 1 Then message = &H809
+        If command = 2 Then message = &H855
+        If command = 3 Then message = &H808
+        If message = 0 Then Return
+        If AudioLoader.IsValid(target) Then PageState.mciSendCommandGeneric(target, message, 2, MciParams.GenericParams)
+        If deviceId <> target AndAlso AudioLoader.IsValid(deviceId) Then PageState.mciSendCommandGeneric(deviceId, message, 2, MciParams.GenericParams)
     End Sub
 End Module
 
@@ -60,7 +60,43 @@ Partial Friend Module MediaTools
     Friend Sub DrawCaption(ByVal canvas As Graphics, ByVal area As Rectangle)
     End Sub
 
+    ''' <summary>
+    ''' The tag screen: while playback runs, plays the current page (General.RunPage), then its
+    ''' item phases 5, 7, 9 and 11 (MediaPlayerHelpers.RunPlaybackLoop), and goes on as the page
+    ''' ended: the next page after an ended page (playback stops after the last), the page moved to,
+    ''' the same page again on replay; Escape, Quit and Exit stop playback. It returns to the
+    ''' session loop when playback stops, pauses, a dialog is asked for or key 31, 32 or 33 is
+    ''' pressed.
+    ''' </summary>
     Friend Sub ShowTags()
+        Dim page, result, outcome, nextAction As Integer
+        Dim startMode As Integer = -1
+        Dim quit As Boolean
+        Do While PlaybackState.IsRunning
+            page = GameBoard.CurrentPage
+            General.RunPage(page, page, PageControl.PageDuration, startMode, result)
+            If result = 4 Then
+                nextAction = -1
+                For Each phase As Integer In New Integer() {5, 7, 9, 11}
+                    MediaPlayerHelpers.RunPlaybackLoop(page, page, Unused.Handle, phase, nextAction, outcome)
+                    If outcome <> 4 Then Exit For
+                Next
+                result = outcome
+            End If
+            quit = QuitKey.Pressed OrElse ExitState.ExitRequested
+            InputBuffer.Clear(1)
+            InputBuffer.Clear(2)
+            If result = 3 OrElse quit Then PlaybackState.IsRunning = False
+            If result = 4 Then
+                If page >= GameBoard.PageCount Then
+                    PlaybackState.IsRunning = False
+                Else
+                    Navigator.GoToPage(page + 1, True)
+                End If
+            End If
+            If GraphicsState2.IsPaused OrElse MenuFlags.DialogRequested Then Exit Do
+            If KeyFlags.Pressed(31) OrElse KeyFlags.Pressed(32) OrElse KeyFlags.Pressed(33) Then Exit Do
+        Loop
     End Sub
 
     Friend Sub OpenSolution()
@@ -91,23 +127,45 @@ End Module
 
 Friend Module SoundExporter
     ''' <summary>
-    ''' Exports the sound library to the folder in the recording's format (AudioFormat.FormatType).
+    ''' Exports the sound library (a sound file, or a folder of them) to the folder in the
+    ''' recording's format (AudioFormat.FormatType): format 1 keeps WAV files only, any other
+    ''' format every file. Files already in the folder are replaced.
     ''' </summary>
     Friend Sub Export(ByVal library As String, ByVal folder As String, ByVal format As Integer)
-    End Sub
-End Module
-
-Friend Module WaveformView
-    Friend Sub Render()
+        Dim files() As String
+        If IO.Directory.Exists(library) Then
+            files = IO.Directory.GetFiles(library)
+        ElseIf IO.File.Exists(library) Then
+            files = New String() {library}
+        Else
+            Return
+        End If
+        IO.Directory.CreateDirectory(folder)
+        For Each file As String In files
+            If format = 1 AndAlso Not file.EndsWith(".wav", StringComparison.OrdinalIgnoreCase) Then Continue For
+            IO.File.Copy(file, IO.Path.Combine(folder, IO.Path.GetFileName(file)), True)
+        Next
     End Sub
 End Module
 
 Friend Module BatchConverter
+    ''' <summary>
+    ''' Converts each track's file of the play list to a playable WAV (WaveConverter.Convert).
+    ''' </summary>
     Friend Sub Run()
+        For Each trackFile As String In GameBoard.TrackFiles
+            If Not String.IsNullOrEmpty(trackFile) Then WaveConverter.Convert(trackFile)
+        Next
     End Sub
 End Module
 
 Friend Module TrackLoader
+    ''' <summary>
+    ''' Makes the track the play list picked the current one and plays its file.
+    ''' </summary>
     Friend Sub Load(ByVal trackNumber As Integer)
+        GameBoard.CurrentTrack = trackNumber
+        GameBoard.TrackIndex = trackNumber
+        MusicPlayer.Player.Play(GameBoard.TrackFiles(trackNumber), MusicPlayer.Volume)
     End Sub
 End Module

@@ -51,13 +51,6 @@ Friend Module RefreshView
         clipRegion.MakeEmpty()
     End Sub
 
-    ''' <summary>
-    ''' A time in milliseconds as m:ss.
-    ''' </summary>
-    Friend Function FormatTime(ByVal value As Long) As String
-        Return TimeSpan.FromMilliseconds(value).ToString("m\:ss")
-    End Function
-
     Friend Sub Advance(ByVal steps As Integer, ByVal stepSize As Integer, ByVal scale As Single, ByRef advanced As Integer)
         advanced = CInt(steps * stepSize * scale)
     End Sub
@@ -226,6 +219,24 @@ Friend Module ChannelStatus
     ''' </summary>
     Friend Sub GetStatus(ByVal handle As Integer, ByRef status As Integer)
         status = 0
+        If Not AudioLoader.IsValid(handle) Then Return
+        ' MCI_STATUS (&H814) with MCI_WAIT Or MCI_STATUS_ITEM (&H102), item MCI_STATUS_MODE (4).
+        MciData.StatusParams.Item = 4
+        If MciStatusGlobals.mciSendCommandStatus(handle, &H814, &H102, MciData.StatusParams) = 0 Then
+            status = MciData.StatusParams.ReturnValue
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The play position of a sound handle in milliseconds (MCI_STATUS_POSITION); 0 when none.
+    ''' </summary>
+    Friend Sub GetPosition(ByVal handle As Integer, ByRef position As Integer)
+        position = 0
+        If Not AudioLoader.IsValid(handle) Then Return
+        MciData.StatusParams.Item = 2
+        If MciStatusGlobals.mciSendCommandStatus(handle, &H814, &H102, MciData.StatusParams) = 0 Then
+            position = MciData.StatusParams.ReturnValue
+        End If
     End Sub
 End Module
 
@@ -499,7 +510,13 @@ Friend Module GridNavigator
 End Module
 
 Friend Module PlaybackController
+    ''' <summary>
+    ''' Auto-advance after a page is opened: playback runs on from that page (the session's tag
+    ''' screen plays it).
+    ''' </summary>
     Friend Sub Advance()
+        PlaybackState.IsRunning = True
+        ToolbarState.SetState(2)
     End Sub
 End Module
 

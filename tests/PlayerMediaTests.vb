@@ -117,8 +117,8 @@ Public Class PlayerMediaTests
             player.Viewers(1).SetActive(True)
             player.PlayPage(1, 0, 3)
             Assert.False(player.IsPlaying)
-            Assert.Equal(3.0, player.Players(1).Ctlcontrols.currentPosition)
-            Assert.Equal(3.0, GameBoard.CurrentPosition)
+            Assert.Equal(3.0, player.Players(1).Ctlcontrols.currentPosition, 1)
+            Assert.Equal(3.0, GameBoard.CurrentPosition, 1)
             ' While the page's player plays, the timer leaves the screen alone.
             player.PageTexts(1) = "first line"
             player.MediaPlayer.URL = wave

@@ -43,6 +43,7 @@ Public Class PlayerWindowTests
             GameBoard.RegionTargets(i) = CStr(i)
         Next
         GameBoard.PageCount = n
+        RegionLayout.GrowPageArrays(n)
         GameBoard.ItemCount = n
         GameBoard.EntryTags = Enumerable.Repeat("", n + 1).ToArray()
         GameBoard.ItemLinks = Enumerable.Repeat("", n + 1).ToArray()

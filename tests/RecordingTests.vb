@@ -157,7 +157,9 @@ Public Class RecordingTests
         Try
             StartUp.CreateWindows()
             ListForms.PagedList = New PagedListForm()
-            MainHost.Main.ItemList.Items.AddRange(New Object() {"one", "two", "three"})
+            GameBoard.PageCount = 3
+            RegionLayout.GrowPageArrays(3)
+            MainHost.Main.RefreshList(False, 0, True, False)
             GameBoard.IsGrouped = False
             GameBoard.ViewMode = 1
             GameBoard.SelectedIndex = 2
@@ -179,6 +181,7 @@ Public Class RecordingTests
             FormRegistry.PlayerForm = Nothing
             StatusWindow.StatusPanel = Nothing
             GameBoard.ViewMode = 0
+            GameBoard.PageCount = 0
         End Try
     End Sub
 

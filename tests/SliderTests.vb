@@ -55,7 +55,7 @@ Public Class SliderTests
             ' Hovering the bar shows the value under the mouse; leaving the slider clears it.
             LookupTables.BlockSize = 1001
             slider.Surface_MouseMove(slider.Surface, Mouse(slider.BarRect.Right - 1, y))
-            Assert.Equal(RefreshView.FormatTime(1001), slider.Label)
+            Assert.Equal(TrackTimeline.FormatTime(1001), slider.Label)
             slider.Surface_MouseLeave(slider.Surface, EventArgs.Empty)
             Assert.Equal("", slider.Label)
 
