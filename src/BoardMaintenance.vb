@@ -259,7 +259,7 @@ Module BoardMaintenance
             GameBoard.CachedCursorRegion.Dispose()
             GameBoard.CachedCursorRegion = Nothing
         End If
-        BitmapCache.ResolveBitmapSlots(1)
+        GameRoutines.ResolveBitmapSlots(1)
         PieceBuilder.BuildPieces()
         ' Anything still -1 was not found in the cache, or it was a duplicate that read a slot
         ' already handed over. Those images are loaded here.

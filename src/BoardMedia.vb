@@ -16,6 +16,10 @@ Partial Friend Module GameBoard
     Friend UseLargeImages As Boolean
     Friend SplitScreen As Boolean
     Friend ScreenLayers() As Integer
+    ''' <summary>
+    ''' Board bounds of each layer, in board units.
+    ''' </summary>
+    Friend LayerBounds() As Rectangle
     Friend ShowControls As Boolean
     Friend ShowMarkers As Boolean
     Friend ShowMarks As Boolean

@@ -178,7 +178,16 @@ Friend Module SelectionPainter
     Friend Sub ClearSelection()
     End Sub
 
+    ''' <summary>
+    ''' A frame in the highlight colour around the layer's slot.
+    ''' </summary>
     Friend Sub DrawSelection(ByVal layer As Integer)
+        Dim slotRect As Rectangle
+        BoardLayout.GetInnerBounds(5, layer, slotRect)
+        Using frame As New Pen(SystemColors.Highlight, 2)
+            frame.Alignment = Drawing2D.PenAlignment.Inset
+            GameBoard.Canvas.DrawRectangle(frame, slotRect)
+        End Using
     End Sub
 End Module
 
@@ -187,7 +196,14 @@ Friend Module LayerDrawer
     Friend Sub DrawLayers(ByVal firstLayer As Integer, ByVal lastLayer As Integer, ByVal redraw As Boolean)
     End Sub
 
+    ''' <summary>
+    ''' The footer of a slot: the panel colour under a line in the style's line colour.
+    ''' </summary>
     Friend Sub DrawFooter(ByVal layer As Integer, ByVal footerRect As Rectangle)
+        Using back As New SolidBrush(PanelStyle.BackColor), line As New Pen(StyleState.LineColor)
+            GameBoard.Canvas.FillRectangle(back, footerRect)
+            GameBoard.Canvas.DrawLine(line, footerRect.Left, footerRect.Top, footerRect.Right - 1, footerRect.Top)
+        End Using
     End Sub
 End Module
 
@@ -214,7 +230,22 @@ End Module
 
 
 Friend Module LabelRenderer
+    ''' <summary>
+    ''' An image of label index: its caption drawn in a box the size of its clip region.
+    ''' </summary>
     Friend Sub RenderLabel(ByVal index As Integer, ByRef image As Image)
+        Dim bounds As RectangleF
+        Dim caption As String = ""
+        Dim sourceId, variantId As Integer
+        ShadingHelpers.LookupKindInfo(GameBoard.LabelKinds(index), GameBoard.LabelIds(index), caption, sourceId, variantId)
+        Using measure As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(measure)
+            bounds = GameBoard.LabelRegions(index).GetBounds(g)
+        End Using
+        Dim picture As New Bitmap(Math.Max(1, CInt(Math.Ceiling(bounds.Width))), Math.Max(1, CInt(Math.Ceiling(bounds.Height))))
+        Using g As Graphics = Graphics.FromImage(picture)
+            If caption <> "" Then g.DrawString(caption, SystemFonts.DefaultFont, SystemBrushes.WindowText, 0, 0)
+        End Using
+        image = picture
     End Sub
 
     Friend Sub Reset(ByVal mode As Integer)
@@ -223,8 +254,12 @@ End Module
 
 
 Friend Module SnapshotMaker
+    ''' <summary>
+    ''' A copy of the board's back buffer as it is now, or Nothing when there is none.
+    ''' </summary>
     Friend Function TakeSnapshot() As Bitmap
-        Return Nothing
+        If IconColumns.CanvasBitmap Is Nothing Then Return Nothing
+        Return CType(IconColumns.CanvasBitmap.Clone(), Bitmap)
     End Function
 End Module
 

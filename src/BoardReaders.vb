@@ -42,10 +42,29 @@ Friend Module LabelPainter
         Return BoardWindows.BoardView IsNot Nothing AndAlso BoardWindows.BoardView.Visible
     End Function
 
+    ''' <summary>
+    ''' The item's place on the board (ShadingHelpers.ComputeOffset) and its size.
+    ''' </summary>
     Friend Sub GetLabelBounds(ByVal zone As Integer, ByVal item As Integer, ByRef left As Single, ByRef top As Single, ByRef width As Single, ByRef height As Single)
+        Dim size As Size
+        ShadingHelpers.ComputeOffset(zone, item, left, top)
+        BoardMaintenance.GetItemSize(zone, item, size)
+        width = size.Width
+        height = size.Height
     End Sub
 
+    ''' <summary>
+    ''' The header of a layer slot: the panel colour, and the caption (the layer's own when
+    ''' caption is Nothing) in the style's fore colour.
+    ''' </summary>
     Friend Sub DrawLabel(ByVal layer As Integer, ByVal caption As String, ByVal bounds As Rectangle)
+        If caption Is Nothing Then caption = LayerTable.Layers(layer).Caption
+        Using back As New SolidBrush(PanelStyle.BackColor), fore As New SolidBrush(ColorState.ForeColor), format As New StringFormat()
+            GameBoard.Canvas.FillRectangle(back, bounds)
+            format.Alignment = StringAlignment.Center
+            format.LineAlignment = StringAlignment.Center
+            If caption <> "" Then GameBoard.Canvas.DrawString(caption, SystemFonts.DefaultFont, fore, bounds, format)
+        End Using
     End Sub
 
     Friend Sub ActivateDirectory(ByVal active As Boolean, ByVal refresh As Boolean)

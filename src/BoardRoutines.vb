@@ -36,7 +36,7 @@ Friend Module BoardRoutines
             If layerKind <> 7 Then
                 ' Integer division puts the remainder in the footer: a height of 100 gives a
                 ' header of 66 and a footer of 34.
-                headerRect = New Rectangle(slotRect.Left, slotRect.Top, slotRect.Width, slotRect.Height \ 3 * 2)
+                headerRect = New Rectangle(slotRect.Left, slotRect.Top, slotRect.Width, (slotRect.Height \ 3) * 2)
                 footerRect = New Rectangle(slotRect.Left, slotRect.Top + headerRect.Height, slotRect.Width, slotRect.Height - headerRect.Height)
             End If
             If layerKind = 7 Then

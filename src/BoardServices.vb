@@ -15,6 +15,13 @@ Friend Module RegionState
     ''' mode 2 gives the rectangle the item is then drawn in.
     ''' </summary>
     Friend Sub AdjustRectangle(ByVal mode As Integer, ByRef bounds As Rectangle)
+        ' Board units are divided by the zoom to give pixels; mode 2 turns them back.
+        If mode = 1 Then
+            bounds = Rectangle.Round(New RectangleF(bounds.X / GameBoard.Zoom, bounds.Y / GameBoard.Zoom, bounds.Width / GameBoard.Zoom, bounds.Height / GameBoard.Zoom))
+        End If
+        If mode = 2 Then
+            bounds = Rectangle.Round(New RectangleF(bounds.X * GameBoard.Zoom, bounds.Y * GameBoard.Zoom, bounds.Width * GameBoard.Zoom, bounds.Height * GameBoard.Zoom))
+        End If
     End Sub
 
     Friend Sub LoadLayout(ByVal entry As PieceTypes.SoundEntry, ByRef layout As LayoutTypes.ItemLayout)
@@ -120,47 +127,175 @@ End Module
 
 
 Friend Module ResourceCache
+    ''' <summary>
+    ''' Sizes the live handle, image and region lists to the new board's counts and marks every
+    ''' entry as not yet resolved (-1 image, Nothing region), so RefreshBoardResources can hand
+    ''' the cached ones over and load or compute the rest.
+    ''' </summary>
     Friend Sub BeginReload()
+        ReDim Preserve GameBoard.PieceHandles(GameBoard.PieceCount)
+        ReDim Preserve GameBoard.PieceTextHandles(GameBoard.PieceCount)
+        ReDim GameBoard.SpriteImageIds(GameBoard.SpriteCount)
+        ReDim GameBoard.SpriteRegions(GameBoard.SpriteCount)
+        ReDim GameBoard.LabelImages(GameBoard.LabelCount)
+        For index As Integer = 1 To GameBoard.LabelCount
+            GameBoard.LabelRegions(index) = Nothing
+        Next
+        ReDim GameBoard.PanelRegions(GameBoard.PanelCount)
+        For index As Integer = 1 To GameBoard.SpriteCount
+            GameBoard.SpriteImageIds(index) = -1
+        Next
+        GameBoard.CursorImageId = -1
+        GameBoard.CursorRegion = Nothing
     End Sub
 End Module
 
 Friend Module SpriteCache
+    ''' <summary>
+    ''' Mode 1 drops the cached sprites whose image and region have both been handed over, so
+    ''' only leftovers stay for the release loops.
+    ''' </summary>
     Friend Sub Flush(ByVal mode As Integer)
-    End Sub
-End Module
-
-Friend Module BitmapCache
-    Friend Sub ResolveBitmapSlots(ByVal mode As Integer)
+        Dim kept As Integer
+        If mode <> 1 Then Exit Sub
+        For e As Integer = 1 To GameBoard.CachedSpriteCount
+            If GameBoard.CachedSpriteImageIds(e) <> -1 OrElse GameBoard.CachedSpriteRegions(e) IsNot Nothing Then
+                kept += 1
+                GameBoard.CachedSpriteKinds(kept) = GameBoard.CachedSpriteKinds(e)
+                GameBoard.CachedSpriteIds(kept) = GameBoard.CachedSpriteIds(e)
+                GameBoard.CachedSpriteImageIds(kept) = GameBoard.CachedSpriteImageIds(e)
+                GameBoard.CachedSpriteRegions(kept) = GameBoard.CachedSpriteRegions(e)
+            End If
+        Next
+        GameBoard.CachedSpriteCount = kept
     End Sub
 End Module
 
 Friend Module PieceBuilder
+    ''' <summary>
+    ''' Kind 1 pieces that found no cached handle (-2) get a new one, one past the highest in use.
+    ''' </summary>
     Friend Sub BuildPieces()
+        Dim nextHandle As Integer
+        For index As Integer = 1 To GameBoard.PieceCount
+            If GameBoard.PieceHandles(index) > nextHandle Then nextHandle = GameBoard.PieceHandles(index)
+        Next
+        For index As Integer = 1 To GameBoard.PieceCount
+            If GameBoard.PieceKinds(index) = 1 AndAlso GameBoard.PieceHandles(index) = -2 Then
+                nextHandle += 1
+                GameBoard.PieceHandles(index) = nextHandle
+            End If
+        Next
     End Sub
 End Module
 
 Friend Module PieceStyles
+    ''' <summary>
+    ''' The language index from which the piece's secondary text is used.
+    ''' </summary>
     Friend Sub GetTextVariant(ByVal kind As Integer, ByVal id As Integer, ByRef textVariant As Integer)
+        Dim caption As String = ""
+        Dim sourceId As Integer
+        ShadingHelpers.LookupKindInfo(kind, id, caption, sourceId, textVariant)
     End Sub
 End Module
 
 Friend Module PieceTexts
+    ''' <summary>
+    ''' Kind 3 pieces without a cached text (-2 primary, -3 secondary) get their text formatted
+    ''' and stored as a new entry of GameBoard.HandleTexts.
+    ''' </summary>
     Friend Sub Rebuild(ByVal pieceCount As Integer)
+        Dim text As String = ""
+        Dim id, last As Integer
+        If GameBoard.HandleTexts Is Nothing Then ReDim GameBoard.HandleTexts(0)
+        For index As Integer = 1 To pieceCount
+            If GameBoard.PieceKinds(index) = 3 AndAlso (GameBoard.PieceTextHandles(index) = -2 OrElse GameBoard.PieceTextHandles(index) = -3) Then
+                id = GameBoard.PieceIds(index)
+                If GameBoard.PieceTextHandles(index) = -2 Then
+                    TextFormatter.FormatText(id, TitleColumns.Entries(id).PrimaryText, text)
+                Else
+                    TextFormatter.FormatText(id, TitleColumns.Entries(id).SecondaryText, text)
+                End If
+                last = UBound(GameBoard.HandleTexts) + 1
+                ReDim Preserve GameBoard.HandleTexts(last)
+                GameBoard.HandleTexts(last) = text
+                GameBoard.PieceTextHandles(index) = last
+            End If
+        Next
     End Sub
 End Module
 
 Friend Module SpriteLoader
+    ''' <summary>
+    ''' Draws the text lines of entry group (kind, id) into a new image of the group's bounds and
+    ''' stores it in the first free slot of ImageCache.Items.
+    ''' </summary>
     Friend Sub LoadImage(ByVal kind As Integer, ByVal id As Integer, ByRef imageId As Integer)
+        Dim area As Region = Nothing
+        Dim bounds As RectangleF
+        Dim group As Integer
+        RegionLayout.ComputeClipRegion(kind, id, area)
+        Using measure As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(measure)
+            bounds = area.GetBounds(g)
+        End Using
+        area.Dispose()
+        For slot As Integer = 1 To GameBoard.GroupCount
+            If GameBoard.GroupZones(slot) = kind AndAlso GameBoard.GroupItems(slot) = id Then
+                group = GameBoard.GroupIndexes(slot)
+                Exit For
+            End If
+        Next
+        If group = 0 AndAlso GameBoard.CurrentZone = kind AndAlso GameBoard.CurrentItem = id Then group = GameBoard.CurrentIndex
+        Dim picture As New Bitmap(Math.Max(1, CInt(bounds.Width)), Math.Max(1, CInt(bounds.Height)))
+        Using g As Graphics = Graphics.FromImage(picture)
+            For line As Integer = GameBoard.EntryFirstLine(group) To GameBoard.EntryLastLine(group)
+                If line > 0 AndAlso GameBoard.LineTexts(line) <> "" Then
+                    g.DrawString(GameBoard.LineTexts(line), SystemFonts.DefaultFont, SystemBrushes.WindowText, GameBoard.LineBounds(line).X - bounds.X, GameBoard.LineBounds(line).Y - bounds.Y)
+                End If
+            Next
+        End Using
+        If ImageCache.Items Is Nothing Then ImageCache.Items = New List(Of Image)
+        imageId = ImageCache.Items.IndexOf(Nothing)
+        If imageId = -1 Then
+            ImageCache.Items.Add(picture)
+            imageId = ImageCache.Items.Count - 1
+        Else
+            ImageCache.Items(imageId) = picture
+        End If
     End Sub
 End Module
 
 Friend Module BoardRebuilder
+    ''' <summary>
+    ''' Rebuilds the board's cached resources for the current board and, with redraw, shows it.
+    ''' </summary>
     Friend Sub Rebuild(ByVal keepSelection As Boolean, ByVal keepScroll As Boolean, ByVal keepZoom As Boolean, ByVal redraw As Boolean)
+        BoardMaintenance.RefreshBoardResources(0)
+        If redraw Then BoardView.Redraw()
     End Sub
 End Module
 
 Friend Module BoardScaler
+    ''' <summary>
+    ''' Puts GameBoard.ScaledZoom into effect and computes the clip regions of the sprites, labels
+    ''' and panels again at the new zoom.
+    ''' </summary>
     Friend Sub ApplyZoom()
+        GameBoard.Zoom = GameBoard.ScaledZoom
+        GameBoard.ZoomFactor = GameBoard.ScaledZoom
+        For index As Integer = 1 To GameBoard.SpriteCount
+            If GameBoard.SpriteRegions(index) IsNot Nothing Then GameBoard.SpriteRegions(index).Dispose()
+            RegionLayout.ComputeClipRegion(GameBoard.SpriteKinds(index), GameBoard.SpriteIds(index), GameBoard.SpriteRegions(index))
+        Next
+        For index As Integer = 1 To GameBoard.LabelCount
+            If GameBoard.LabelRegions(index) IsNot Nothing Then GameBoard.LabelRegions(index).Dispose()
+            RegionLayout.ComputeClipRegion(GameBoard.LabelKinds(index), GameBoard.LabelIds(index), GameBoard.LabelRegions(index))
+        Next
+        For index As Integer = 1 To GameBoard.PanelCount
+            If GameBoard.PanelRegions(index) IsNot Nothing Then GameBoard.PanelRegions(index).Dispose()
+            RegionLayout.ComputeClipRegion(GameBoard.PanelKinds(index), GameBoard.PanelIds(index), GameBoard.PanelRegions(index))
+        Next
     End Sub
 End Module
 
@@ -198,7 +333,18 @@ Friend Module HistoryList
 End Module
 
 Friend Module UndoHistory
+    ''' <summary>
+    ''' Empties the 50-step history that RegionLayout.InitializeNames fills.
+    ''' </summary>
     Friend Sub Reset()
+        For index As Integer = 1 To 50
+            RecentHistory.Names(index) = Nothing
+            If RecentSnapshots.Snapshots(index) IsNot Nothing Then RecentSnapshots.Snapshots(index).Dispose()
+            RecentSnapshots.Snapshots(index) = Nothing
+            If RecentImages.Images(index) IsNot Nothing Then RecentImages.Images(index).Dispose()
+            RecentImages.Images(index) = Nothing
+        Next
+        HistoryList.UpdateList()
     End Sub
 End Module
 

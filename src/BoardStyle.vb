@@ -106,7 +106,15 @@ End Module
 ''' mode 2; the region form limits it to that region.
 ''' </summary>
 Friend Module BoardPainter
+    ''' <summary>
+    ''' Paints every slot of the board onto GameBoard.Canvas within its current clip.
+    ''' </summary>
     Friend Sub Draw()
+        Dim area As Region = GameBoard.Canvas.Clip
+        For slot As Integer = 1 To GameBoard.SlotCount
+            BoardRoutines.DrawSlot(slot, area)
+        Next
+        GameBoard.Canvas.Clip = area
     End Sub
 
     Friend Sub Repaint(ByVal area As Region)

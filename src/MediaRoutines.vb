@@ -24,10 +24,25 @@ Partial Friend Module AudioTrimmer
 End Module
 
 Partial Friend Module MediaPlayerHelpers
+    ''' <summary>
+    ''' Board bounds of an item: kind 1 a cell frame, kinds 2 and 5 a layer (screen or slot).
+    ''' </summary>
     Friend Sub GetItemBounds(ByVal kind As Integer, ByVal itemIndex As Integer, ByRef area As Rectangle)
+        Select Case kind
+            Case 1
+                With CellTable.Frames(itemIndex)
+                    area = New Rectangle(.Left, .Top, .Width, .Height)
+                End With
+            Case 2, 5
+                area = GameBoard.LayerBounds(itemIndex)
+        End Select
     End Sub
 
+    ''' <summary>
+    ''' The whole area of a layer, border included; GetInnerBounds gives the part inside it.
+    ''' </summary>
     Friend Sub GetLayerBounds(ByVal kind As Integer, ByVal layer As Integer, ByRef bounds As Rectangle)
+        GetItemBounds(kind, layer, bounds)
     End Sub
 End Module
 

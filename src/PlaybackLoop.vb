@@ -153,7 +153,13 @@ Friend Module LayerRenderer
         Return ""
     End Function
 
+    ''' <summary>
+    ''' The board background around a slot, in the style's panel colour.
+    ''' </summary>
     Friend Sub DrawBackground(ByVal area As Rectangle)
+        Using back As New SolidBrush(PanelStyle.BackColor)
+            GameBoard.Canvas.FillRectangle(back, area)
+        End Using
     End Sub
 
     Friend Sub OpenExplanation()

@@ -6,6 +6,10 @@ Partial Friend Module BoardLayout
     ''' Frees a sprite image the rebuilt board no longer uses.
     ''' </summary>
     Friend Sub ReleaseImage(ByVal imageId As Integer)
+        If ImageCache.Items Is Nothing OrElse imageId < 0 OrElse imageId >= ImageCache.Items.Count Then Exit Sub
+        If ImageCache.Items(imageId) IsNot Nothing Then ImageCache.Items(imageId).Dispose()
+        ' The slot is left in place so the ids of the other images do not change.
+        ImageCache.Items(imageId) = Nothing
     End Sub
 
     ''' <summary>

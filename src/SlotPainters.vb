@@ -2,7 +2,22 @@
 ''' Painters for the parts of a board slot, and slot placement. They draw on GameBoard.Canvas.
 ''' </summary>
 Friend Module ContentPainter
+    ''' <summary>
+    ''' A content layer's header: its slot captions, one line each, under one another.
+    ''' </summary>
     Friend Sub DrawContent(ByVal layer As Integer, ByVal bounds As Rectangle)
+        Dim top As Single = bounds.Top
+        Dim captions() As String = LayerTable.Layers(layer).Captions
+        Using back As New SolidBrush(PanelStyle.BackColor), fore As New SolidBrush(ColorState.ForeColor)
+            GameBoard.Canvas.FillRectangle(back, bounds)
+            If captions Is Nothing Then Exit Sub
+            For slot As Integer = 1 To UBound(captions)
+                If captions(slot) <> "" Then
+                    GameBoard.Canvas.DrawString(captions(slot), SystemFonts.DefaultFont, fore, bounds.Left, top)
+                    top += SystemFonts.DefaultFont.GetHeight(GameBoard.Canvas)
+                End If
+            Next
+        End Using
     End Sub
 
     Friend Sub ResizeFrames(ByVal count As Integer)
@@ -15,7 +30,18 @@ Friend Module ContentPainter
 End Module
 
 Friend Module TitlePainter
+    ''' <summary>
+    ''' A title layer's header: the caption in bold, centred, over a line in the style's line
+    ''' colour.
+    ''' </summary>
     Friend Sub DrawTitle(ByVal layer As Integer, ByVal bounds As Rectangle)
+        Using back As New SolidBrush(PanelStyle.BackColor), fore As New SolidBrush(ColorState.ForeColor), line As New Pen(StyleState.LineColor), titleFont As New Font(SystemFonts.DefaultFont, FontStyle.Bold), format As New StringFormat()
+            GameBoard.Canvas.FillRectangle(back, bounds)
+            format.Alignment = StringAlignment.Center
+            format.LineAlignment = StringAlignment.Center
+            If LayerTable.Layers(layer).Caption <> "" Then GameBoard.Canvas.DrawString(LayerTable.Layers(layer).Caption, titleFont, fore, bounds, format)
+            GameBoard.Canvas.DrawLine(line, bounds.Left, bounds.Bottom - 1, bounds.Right - 1, bounds.Bottom - 1)
+        End Using
     End Sub
 
     Friend Sub Repaint()
@@ -23,7 +49,21 @@ Friend Module TitlePainter
 End Module
 
 Friend Module MiddlePainter
+    ''' <summary>
+    ''' The middle third of a kind 7 slot: its captions (the Alt set of kind 7) side by side.
+    ''' </summary>
     Friend Sub DrawMiddle(ByVal layer As Integer, ByVal bounds As Rectangle)
+        Dim text As String = ""
+        Dim captions() As String = LayerTable.Layers(layer).AltCaptions
+        If captions IsNot Nothing Then
+            For slot As Integer = 1 To UBound(captions)
+                If captions(slot) <> "" Then text = text & IIf(text = "", "", " ").ToString() & captions(slot)
+            Next
+        End If
+        Using back As New SolidBrush(PanelStyle.BackColor), fore As New SolidBrush(ColorState.ForeColor)
+            GameBoard.Canvas.FillRectangle(back, bounds)
+            GameBoard.Canvas.DrawString(text, SystemFonts.DefaultFont, fore, bounds)
+        End Using
     End Sub
 End Module
 
