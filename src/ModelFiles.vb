@@ -251,6 +251,17 @@ Friend Module PieceFactory
     ''' Creates the piece for one layer slot inside region (ModelReader.BuildRegions).
     ''' </summary>
     Friend Sub Place(ByVal typeId As Integer, ByVal subId As Integer, ByVal id As Integer, ByVal region As Region, ByVal kind As Integer, ByVal level As Integer, ByVal width As Integer, ByVal height As Integer, ByVal pieceName As String, ByVal caption As String, ByVal tip As String, ByVal note As String, ByVal tags As String, ByVal owner As Integer, ByVal facing As Integer)
+        ' The piece is added after the last one, with its type as its kind, as the board rebuild
+        ' reads it back (BoardMaintenance.RefreshBoardResources).
+        Dim index As Integer = GameBoard.PieceCount + 1
+        ReDim Preserve GameBoard.PieceKinds(index)
+        ReDim Preserve GameBoard.PieceIds(index)
+        ReDim Preserve GameBoard.PieceRegions(index)
+        ReDim Preserve GameBoard.Pieces(index)
+        GameBoard.PieceKinds(index) = typeId
+        GameBoard.PieceIds(index) = id
+        GameBoard.PieceRegions(index) = region
+        GameBoard.PieceCount = index
     End Sub
 End Module
 

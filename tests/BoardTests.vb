@@ -70,4 +70,234 @@ Public Class BoardTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Shape 1 (zone 21) placed on page 1 at offset (100, 50), page scale 1.
+    ''' </summary>
+    Private Shared Sub FillShape()
+        ShapeTable.Shapes = New ShapeRecord(1) {}
+        ShapeTable.Shapes(1).Placement = 1
+        ShapeTable.Shapes(1).PageIndex = 1
+        ShapeTable.Shapes(1).OffsetX = 100
+        ShapeTable.Shapes(1).OffsetY = 50
+        CellTable.Frames = New PieceTypes.FrameRecord(1) {}
+        CellTable.Frames(1).Scale = 1
+        PieceLayout.Pieces = New PieceTransform(1) {}
+    End Sub
+
+    <Fact>
+    Public Sub ZoomIsClampedAndMovesTheLabelRegions()
+        Dim savedScale As Single = ZoomSettings.BaseScale
+        Try
+            FillShape()
+            GameBoard.LabelCount = 1
+            GameBoard.LabelKinds(1) = 21
+            GameBoard.LabelIds = New Integer() {0, 1}
+            ZoomSettings.BaseScale = 0.5F
+            BoardMaintenance.SetZoom(4)
+            Assert.Equal(2.0F, GameBoard.Zoom)
+            Using bitmap As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bitmap)
+                Assert.Equal(New PointF(50, 25), GameBoard.LabelRegions(1).GetBounds(g).Location)
+            End Using
+            ' The scaled zoom is kept between 1 and 21.
+            BoardMaintenance.SetZoom(60)
+            Assert.Equal(21.0F, GameBoard.ScaledZoom)
+            BoardMaintenance.SetZoom(1)
+            Assert.Equal(1.0F, GameBoard.Zoom)
+        Finally
+            ZoomSettings.BaseScale = savedScale
+            GameBoard.LabelCount = 0
+            GameBoard.LabelRegions(1) = Nothing
+            GameBoard.Zoom = 1
+            GameBoard.ZoomFactor = 0
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RotatedItemIsClippedToItsTurnedBounds()
+        Dim area As Region = Nothing
+        Try
+            FillShape()
+            GameBoard.ZoomFactor = 1
+            PieceLayout.Pieces(1).Rotated = True
+            PieceLayout.Pieces(1).Angle = 45
+            RegionLayout.ComputeClipRegion(21, 1, area)
+            ' A 6 x 6 label at (100, 50) turned about its centre (103, 53) becomes a diamond.
+            Assert.True(area.IsVisible(103.0F, 48.9F))
+            Assert.False(area.IsVisible(100.3F, 50.3F))
+            area.Dispose()
+            PieceLayout.Pieces(1).Rotated = False
+            RegionLayout.ComputeClipRegion(21, 1, area)
+            Assert.True(area.IsVisible(100.3F, 50.3F))
+        Finally
+            If area IsNot Nothing Then area.Dispose()
+            GameBoard.ZoomFactor = 0
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SlotIsPaintedWithHeaderAndFooter()
+        Using picture As New Bitmap(200, 200)
+            Try
+                GameBoard.Canvas = Graphics.FromImage(picture)
+                GameBoard.SlotCount = 1
+                GameBoard.SlotLayers = New Integer() {0, 1}
+                LayerTable.Layers = New LayerRecord(1) {}
+                LayerTable.Layers(1).Kind = 4
+                LayerTable.Layers(1).Caption = ""
+                GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 120, 90)}
+                PanelStyle.BackColor = Color.Blue
+                StyleState.LineColor = Color.Red
+
+                BoardPainter.Draw()
+
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
+                ' The header takes two thirds of the 90 pixels; the title line closes it.
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 69).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 70).ToArgb())
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(50, 80).ToArgb())
+                Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
+            Finally
+                GameBoard.Canvas.Dispose()
+                GameBoard.Canvas = Nothing
+                GameBoard.SlotCount = 0
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProgressBarIsPaintedOnTheCanvas()
+        Dim main As New MainWindow()
+        Try
+            MainHost.Main = main
+            main.ClientSize = New Size(300, 200)
+            CanvasHelpers.CreateCanvas()
+            Assert.Equal(New Size(300, 200), IconColumns.CanvasBitmap.Size)
+            Using bar As New Panel()
+                bar.Size = New Size(200, 10)
+                bar.BackColor = Color.White
+                CanvasHelpers.DrawProgressBar(2, 3, 7, bar, CanvasState.CanvasGraphics)
+            End Using
+            ' 3 of 7 is 42 percent: 84 pixels in the first colour of set 2, the rest background.
+            Assert.Equal(Color.FromArgb(240, 0, 0).ToArgb(), IconColumns.CanvasBitmap.GetPixel(83, 5).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), IconColumns.CanvasBitmap.GetPixel(84, 5).ToArgb())
+        Finally
+            CanvasReset.ReleaseCanvas()
+            MainHost.Main = Nothing
+            main.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LayerSlotsBecomePiecesWithTheirRegions()
+        Dim unitRegion As New Region(New Rectangle(1, 2, 30, 40))
+        Try
+            GameBoard.PieceCount = 0
+            GameBoard.CurrentLayer = 1
+            LayerTable.Layers = New LayerRecord(1) {}
+            With LayerTable.Layers(1)
+                .Kind = 1
+                .TypeIds = New Integer(80) {}
+                .SubIds = New Integer(80) {}
+                .Levels = New Integer(80) {}
+                .Names = New String(80) {}
+                .Captions = New String(80) {}
+                .Tips = New String(80) {}
+                .Notes = New String(80) {}
+                .Tags = New String(80) {}
+                .Owners = New Integer(80) {}
+                .Facings = New Integer(80) {}
+                .TypeIds(3) = 21
+                .SubIds(3) = 2
+                .TypeIds(5) = 21
+                .SubIds(5) = 9
+            End With
+            GameBoard.UnitCount = 1
+            GameBoard.UnitTypes = New Integer() {0, 21}
+            GameBoard.UnitSubTypes = New Integer() {0, 2}
+            GameBoard.UnitRegions = New Region() {Nothing, unitRegion}
+
+            ModelReader.BuildRegions()
+
+            ' Slot 3 matches unit 1; slot 5 matches nothing and is not the base.
+            Assert.Equal(1, GameBoard.PieceCount)
+            Assert.Equal(21, GameBoard.PieceKinds(1))
+            Assert.Equal(1, GameBoard.PieceIds(1))
+            Assert.NotSame(unitRegion, GameBoard.PieceRegions(1))
+            Using bitmap As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bitmap)
+                Assert.Equal(New RectangleF(1, 2, 30, 40), GameBoard.PieceRegions(1).GetBounds(g))
+            End Using
+        Finally
+            GameBoard.PieceCount = 0
+            GameBoard.UnitCount = 0
+            unitRegion.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HistoryKeepsTheLastFiftyStepsUntilEditModeClearsIt()
+        Dim savedForm As BoardWindow = AppForms.BoardForm
+        Try
+            CurrentPage.Image = New Bitmap(2, 2)
+            ResourceTables.Pages = New ResourceTables.PageEntry(0) {}
+            PageSelection.PageNumber = 0
+            For stepNumber As Integer = 1 To 52
+                RegionLayout.InitializeNames("step" & stepNumber)
+            Next
+            Assert.Equal("step52", RecentHistory.Names(1))
+            Assert.Equal("step3", RecentHistory.Names(50))
+            Assert.NotNull(RecentImages.Images(50))
+
+            AppForms.BoardForm = New BoardWindow()
+            BoardMaintenance.SetEditMode(1)
+            Assert.True(EditState.IsEditing)
+            Assert.Equal(1, AppForms.BoardForm.Mode)
+            Assert.Null(RecentHistory.Names(1))
+            Assert.Null(RecentImages.Images(50))
+        Finally
+            UndoHistory.Reset()
+            CurrentPage.Image.Dispose()
+            CurrentPage.Image = Nothing
+            EditState.IsEditing = False
+            If AppForms.BoardForm IsNot Nothing Then AppForms.BoardForm.Dispose()
+            AppForms.BoardForm = savedForm
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReturnInThePlayerAdvancesTheStep()
+        Dim player As New AudioPlayerForm()
+        Dim first As New Bitmap(1, 1)
+        Dim second As New Bitmap(1, 1)
+        Try
+            QuickMode.IsActive = True
+            GameBoard.ItemCount = 2
+            GameBoard.FilledCount = 1
+            Playback.SceneIndex = 1
+            ScreenLayout.StepIndex = 1
+            GameBoard.LastStep = New Integer() {0, 2, 3}
+            GameBoard.StepPieces = New Integer() {0, 1, 2, 1}
+            GameBoard.PieceImages = New Image() {Nothing, first, second}
+            GameBoard.SceneCaptions = New String() {"", "first scene", "second scene"}
+
+            player.HandleKeyDown(player, New KeyEventArgs(Keys.Return))
+            Assert.Equal(2, ScreenLayout.StepIndex)
+            Assert.Same(second, RefreshOverlay.CurrentImage)
+            Assert.Equal("first scene", SceneInfo.Caption)
+            ' Past the scene's last step the next scene begins.
+            player.HandleKeyDown(player, New KeyEventArgs(Keys.Return))
+            Assert.Equal(2, Playback.SceneIndex)
+            Assert.Same(first, RefreshOverlay.CurrentImage)
+            Assert.Equal("second scene", SceneInfo.Caption)
+        Finally
+            QuickMode.IsActive = False
+            GameBoard.ItemCount = 0
+            GameBoard.FilledCount = 0
+            RefreshOverlay.CurrentImage = Nothing
+            DisplayConfig.ShownImage = Nothing
+            player.Dispose()
+            first.Dispose()
+            second.Dispose()
+        End Try
+    End Sub
+
 End Class
