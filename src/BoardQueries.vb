@@ -3,7 +3,17 @@ Partial Module AppHelpers
         selectedIndex = RegionPainter.SelectedIndex
     End Sub
 
+    ''' <summary>
+    ''' Makes sure the back-buffer canvas exists, points the board's drawing surfaces at it and
+    ''' lets the main window's picture box show it.
+    ''' </summary>
     Friend Sub PrepareRedraw()
+        If CanvasState.CanvasGraphics Is Nothing Then CanvasHelpers.CreateCanvas()
+        GameBoard.Canvas = CanvasState.CanvasGraphics
+        GameBoard.Surface = CanvasState.CanvasGraphics
+        LineCounters.Surface = CanvasState.CanvasGraphics
+        GameBoard.BoardImage = IconColumns.CanvasBitmap
+        MainHost.Main.picVideo.Image = IconColumns.CanvasBitmap
     End Sub
 End Module
 

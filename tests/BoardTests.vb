@@ -135,33 +135,46 @@ Public Class BoardTests
     End Sub
 
     <Fact>
-    Public Sub SlotIsPaintedWithHeaderAndFooter()
-        Using picture As New Bitmap(200, 200)
-            Try
-                GameBoard.Canvas = Graphics.FromImage(picture)
-                GameBoard.SlotCount = 1
-                GameBoard.SlotLayers = New Integer() {0, 1}
-                LayerTable.Layers = New LayerRecord(1) {}
-                LayerTable.Layers(1).Kind = 4
-                LayerTable.Layers(1).Caption = ""
-                GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 120, 90)}
-                PanelStyle.BackColor = Color.Blue
-                StyleState.LineColor = Color.Red
+    Public Sub RedrawPaintsTheSlotsIntoTheMainWindow()
+        Dim main As New MainWindow()
+        Dim view As New CanvasView()
+        Try
+            MainHost.Main = main
+            main.ClientSize = New Size(300, 200)
+            TitleColumns.MainView = view
+            view.Canvas.BackColor = Color.Green
+            GameBoard.SlotCount = 1
+            GameBoard.SlotLayers = New Integer() {0, 1}
+            LayerTable.Layers = New LayerRecord(1) {}
+            LayerTable.Layers(1).Kind = 4
+            LayerTable.Layers(1).Caption = ""
+            GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 120, 90)}
+            PanelStyle.BackColor = Color.Blue
+            StyleState.LineColor = Color.Red
 
-                BoardPainter.Draw()
+            CoreRoutines.RedrawBoard(2)
 
-                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
-                ' The header takes two thirds of the 90 pixels; the title line closes it.
-                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 69).ToArgb())
-                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 70).ToArgb())
-                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(50, 80).ToArgb())
-                Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
-            Finally
-                GameBoard.Canvas.Dispose()
-                GameBoard.Canvas = Nothing
-                GameBoard.SlotCount = 0
-            End Try
-        End Using
+            Dim picture As Bitmap = IconColumns.CanvasBitmap
+            Assert.Same(picture, main.picVideo.Image)
+            Assert.Equal(Color.Green.ToArgb(), picture.GetPixel(5, 5).ToArgb())
+            Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
+            ' The header takes two thirds of the 90 pixels; the title line closes it and the
+            ' footer line follows.
+            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 69).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 70).ToArgb())
+            Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(50, 80).ToArgb())
+        Finally
+            CanvasReset.ReleaseCanvas()
+            GameBoard.Canvas = Nothing
+            GameBoard.Surface = Nothing
+            LineCounters.Surface = Nothing
+            GameBoard.BoardImage = Nothing
+            GameBoard.SlotCount = 0
+            TitleColumns.MainView = Nothing
+            MainHost.Main = Nothing
+            view.Dispose()
+            main.Dispose()
+        End Try
     End Sub
 
     <Fact>
