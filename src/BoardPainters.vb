@@ -130,7 +130,15 @@ Friend Module BackgroundPainter
     Friend Sub DrawBackground(ByVal itemBounds As Rectangle, ByVal clipBounds As Rectangle)
     End Sub
 
+    ''' <summary>
+    ''' A layer's background: the panel colour, ruled as the layer's style says
+    ''' (AppRoutines.DrawBorderStyle).
+    ''' </summary>
     Friend Sub PaintBackground(ByVal layer As Integer, ByVal layerRect As Rectangle)
+        Using back As New SolidBrush(PanelStyle.BackColor)
+            GameBoard.Surface.FillRectangle(back, layerRect)
+        End Using
+        AppRoutines.DrawBorderStyle(layer, layerRect)
     End Sub
 End Module
 

@@ -37,22 +37,46 @@ Friend Module TextPainter
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Region kind 5: the caption of the text box the region stands for, in its font, inside the
+    ''' region.
+    ''' </summary>
     Friend Sub PaintText(ByVal regionIndex As Integer, ByVal target As Region)
+        Dim bounds As RectangleF = target.GetBounds(GameBoard.Surface)
+        With DisplayConfig.TextBoxes(GameBoard.RegionPositions(regionIndex))
+            If .Caption = "" Then Exit Sub
+            GameBoard.Surface.SetClip(target, Drawing2D.CombineMode.Replace)
+            Using textFont As New Font(If(.FontName = "", SystemFonts.DefaultFont.Name, .FontName), If(.FontSize > 0, .FontSize, SystemFonts.DefaultFont.Size)), fore As New SolidBrush(ColorState.ForeColor)
+                GameBoard.Surface.DrawString(.Caption, textFont, fore, bounds)
+            End Using
+        End With
     End Sub
 End Module
 
 Friend Module ShapePainter
+    ''' <summary>
+    ''' Region kind 1: the region filled with its shape's colour.
+    ''' </summary>
     Friend Sub PaintShape(ByVal regionIndex As Integer, ByVal target As Region)
+        CanvasHelpers.FillRegionWithColor(ShapeTable.Shapes(GameBoard.RegionPositions(regionIndex)).FillColor, target)
     End Sub
 End Module
 
 Friend Module ImagePainter
+    ''' <summary>
+    ''' Region kind 3: the region filled with its image's tint.
+    ''' </summary>
     Friend Sub PaintImage(ByVal regionIndex As Integer, ByVal target As Region)
+        CanvasHelpers.FillRegionWithColor(ImageTable.Images(GameBoard.RegionPositions(regionIndex)).TintColor, target)
     End Sub
 End Module
 
 Friend Module SoundPainter
+    ''' <summary>
+    ''' Region kind 6: the sound entry's fill (BoardMaintenance.FillSoundRegion).
+    ''' </summary>
     Friend Sub PaintSound(ByVal regionIndex As Integer, ByVal target As Region)
+        BoardMaintenance.FillSoundRegion(GameBoard.RegionPositions(regionIndex), target, target)
     End Sub
 End Module
 

@@ -102,7 +102,15 @@ Friend Module FramePainter
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Region kind 7: the bevelled edge of the cell frame the region stands for, inside the
+    ''' region.
+    ''' </summary>
     Friend Sub PaintFrame(ByVal regionIndex As Integer, ByVal targetRegion As Region)
+        Dim frame As Rectangle
+        MediaPlayerHelpers.GetItemBounds(1, GameBoard.RegionPositions(regionIndex), frame)
+        GameBoard.Canvas.SetClip(targetRegion, Drawing2D.CombineMode.Replace)
+        DrawBorder(HighlightColors.Highlight, GameBoard.ShadowColor, frame)
     End Sub
 
     Friend Sub Build(ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single, ByVal alignLeft As Boolean, ByVal alignRight As Boolean, ByVal stretch As Boolean, ByVal style As Integer, ByRef outerPoints() As Point, ByRef innerPoints() As Point)

@@ -313,4 +313,45 @@ Public Class BoardTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub RegionsArePaintedByTheirKind()
+        Using picture As New Bitmap(100, 60)
+            Dim soundRegion As New Region(New Rectangle(0, 0, 20, 20))
+            Dim layerRegion As New Region(New Rectangle(40, 0, 50, 50))
+            Try
+                GameBoard.Canvas = Graphics.FromImage(picture)
+                GameBoard.Surface = GameBoard.Canvas
+                GameBoard.RegionKinds = New Integer() {0, 6, 2}
+                GameBoard.RegionPositions = New Integer() {0, 1, 1}
+                SessionAudioSettings.SoundEntries = New PieceTypes.SoundEntry(1) {}
+                SessionAudioSettings.SoundEntries(1).FillColor = Color.Green
+                GameBoard.ScreenLayers = New Integer() {0, 0, 1}
+                GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(40, 0, 50, 50)}
+                SlotPanels.Panels = New SlotPanel(1) {}
+                LayerStore.Layers = New LayerStyle(1) {}
+                LayerStore.Layers(1).BorderStyle = 1
+                LayerStore.Layers(1).BorderColor = Color.Red
+                LayerStore.Layers(1).CellHeight = 10
+                LayerStore.Layers(1).UseCellSize = True
+                PanelStyle.BackColor = Color.Blue
+
+                ShadingHelpers.DispatchRegionOp(1, soundRegion)
+                ShadingHelpers.DispatchRegionOp(2, layerRegion)
+
+                Assert.Equal(Color.Green.ToArgb(), picture.GetPixel(5, 5).ToArgb())
+                Assert.Equal(0, picture.GetPixel(25, 5).ToArgb())
+                ' The layer is filled and ruled every 10 pixels, the first line at 9.
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(45, 5).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 9).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 19).ToArgb())
+            Finally
+                GameBoard.Canvas.Dispose()
+                GameBoard.Canvas = Nothing
+                GameBoard.Surface = Nothing
+                soundRegion.Dispose()
+                layerRegion.Dispose()
+            End Try
+        End Using
+    End Sub
+
 End Class
