@@ -201,7 +201,22 @@ End Module
 
 
 Friend Module LayerDrawer
+    ''' <summary>
+    ''' Paints screens firstLayer to lastLayer, each within its layer's bounds, and with redraw
+    ''' shows the board view again.
+    ''' </summary>
     Friend Sub DrawLayers(ByVal firstLayer As Integer, ByVal lastLayer As Integer, ByVal redraw As Boolean)
+        Dim bounds As Rectangle
+        If GameBoard.ScreenLayers Is Nothing Then Exit Sub
+        For screen As Integer = firstLayer To Math.Min(lastLayer, UBound(GameBoard.ScreenLayers))
+            If GameBoard.ScreenLayers(screen) > 0 Then
+                MediaPlayerHelpers.GetLayerBounds(2, GameBoard.ScreenLayers(screen), bounds)
+                Using area As New Region(bounds)
+                    RenderQueue.PaintScreen(screen, area)
+                End Using
+            End If
+        Next
+        If redraw Then BoardView.Redraw()
     End Sub
 
     ''' <summary>

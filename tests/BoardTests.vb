@@ -354,4 +354,42 @@ Public Class BoardTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PlayModeDrawsTheLayersAndLocksTheTools()
+        Dim savedForm As BoardWindow = AppForms.BoardForm
+        Dim savedPlayer As AudioPlayerForm = FormRegistry.PlayerForm
+        Using picture As New Bitmap(100, 60)
+            Try
+                AppForms.BoardForm = New BoardWindow()
+                FormRegistry.PlayerForm = New AudioPlayerForm()
+                GameBoard.Canvas = Graphics.FromImage(picture)
+                GameBoard.Surface = GameBoard.Canvas
+                GameBoard.ScreenLayers = New Integer() {0, 1}
+                GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 30, 30)}
+                SlotPanels.Panels = New SlotPanel(1) {}
+                LayerStore.Layers = New LayerStyle(1) {}
+                PanelStyle.BackColor = Color.Blue
+                EditState.IsEditing = True
+
+                BoardMaintenance.SetEditMode(2)
+
+                Assert.Equal(2, AppForms.BoardForm.Mode)
+                Assert.False(EditState.IsEditing)
+                Assert.False(ToolBar.Enabled)
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(20, 20).ToArgb())
+                Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
+            Finally
+                ToolBar.Enabled = True
+                GameBoard.Canvas.Dispose()
+                GameBoard.Canvas = Nothing
+                GameBoard.Surface = Nothing
+                GameBoard.ScreenLayers = Nothing
+                AppForms.BoardForm.Dispose()
+                AppForms.BoardForm = savedForm
+                FormRegistry.PlayerForm.Dispose()
+                FormRegistry.PlayerForm = savedPlayer
+            End Try
+        End Using
+    End Sub
+
 End Class
