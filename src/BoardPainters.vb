@@ -40,7 +40,11 @@ End Module
 
 
 Friend Module WindowSizing
+    ''' <summary>
+    ''' Makes the board's back buffer again at the main window's new size.
+    ''' </summary>
     Friend Sub UpdateBounds()
+        CanvasHelpers.CreateCanvas()
     End Sub
 End Module
 
@@ -184,6 +188,7 @@ End Module
 
 Friend Module SelectionPainter
     Friend Sub ClearSelection()
+        SelectionState.Clear()
     End Sub
 
     ''' <summary>
@@ -306,7 +311,11 @@ End Module
 
 
 Friend Module StatusReporter
+    ''' <summary>
+    ''' Shows status message message; detail is the step of the work it reports.
+    ''' </summary>
     Friend Sub Report(ByVal message As Integer, ByVal detail As Integer)
+        StatusBar.ShowMessage(message)
     End Sub
 End Module
 

@@ -12,6 +12,8 @@ Partial Module AppHelpers
         GameBoard.Canvas = CanvasState.CanvasGraphics
         GameBoard.Surface = CanvasState.CanvasGraphics
         LineCounters.Surface = CanvasState.CanvasGraphics
+        RegionFlags.Canvas = CanvasState.CanvasGraphics
+        RegionFlags.MeasureGraphics = CanvasState.CanvasGraphics
         GameBoard.BoardImage = IconColumns.CanvasBitmap
         MainHost.Main.picVideo.Image = IconColumns.CanvasBitmap
     End Sub

@@ -213,12 +213,24 @@ Friend Module BoardLoader
 End Module
 
 Friend Module ThemeLoader
+    ''' <summary>
+    ''' Makes theme themeIndex the board's style and redraws the board in it.
+    ''' </summary>
     Friend Sub Apply(ByVal themeIndex As Integer)
+        GameBoard.SelectedStyleIndex = themeIndex
+        BoardDisplay.ApplySelectedStyle()
     End Sub
 End Module
 
 Friend Module PreviewRenderer
+    ''' <summary>
+    ''' Shows the board as drawn in the preview view, when there is one.
+    ''' </summary>
     Friend Sub Render()
+        If DisplayConfig.PreviewView Is Nothing Then Exit Sub
+        DisplayConfig.PreviewView.Canvas.SizeMode = PictureBoxSizeMode.Zoom
+        DisplayConfig.PreviewView.Canvas.Image = GameBoard.BoardImage
+        DisplayConfig.PreviewView.Redraw()
     End Sub
 End Module
 

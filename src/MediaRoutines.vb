@@ -61,7 +61,11 @@ Partial Friend Module MediaTools
 End Module
 
 Partial Friend Module WaveTableState
+    ''' <summary>
+    ''' Empties the board's slot, item, cell and link tables.
+    ''' </summary>
     Friend Sub Reset()
+        ClearBoard()
     End Sub
 
     Friend Sub Refresh()

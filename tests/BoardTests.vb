@@ -392,4 +392,66 @@ Public Class BoardTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ReloadResetsTheBoardAndRedrawsItInItsTheme()
+        Dim main As New MainWindow()
+        Dim view As New CanvasView()
+        Try
+            MainHost.Main = main
+            main.ClientSize = New Size(300, 200)
+            TitleColumns.MainView = view
+            view.Canvas.BackColor = Color.Green
+            GameBoard.SlotCount = 0
+            GameBoard.PieceCount = 2
+            GameBoard.Pieces = New Image(2) {}
+            StyleTable.Entries = New StyleTable.StyleEntry(2) {}
+            StyleTable.Entries(2).PanelBackColor = Color.Navy
+            GameBoard.ThemeIndex = 2
+            CryptoSettings2.IsLocked = True
+
+            ' A locked board is emptied but not loaded again.
+            BoardMaintenance.ReloadBoard()
+            Assert.Equal(0, GameBoard.PieceCount)
+            Assert.Null(IconColumns.CanvasBitmap)
+
+            CryptoSettings2.IsLocked = False
+            BoardMaintenance.ReloadBoard()
+            Assert.Equal(Color.Navy.ToArgb(), PanelStyle.BackColor.ToArgb())
+            Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
+        Finally
+            CryptoSettings2.IsLocked = False
+            CanvasReset.ReleaseCanvas()
+            GameBoard.Canvas = Nothing
+            GameBoard.Surface = Nothing
+            LineCounters.Surface = Nothing
+            RegionFlags.Canvas = Nothing
+            RegionFlags.MeasureGraphics = Nothing
+            GameBoard.BoardImage = Nothing
+            TitleColumns.MainView = Nothing
+            MainHost.Main = Nothing
+            view.Dispose()
+            main.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MaximisingTheWindowRemakesTheCanvasAtItsSize()
+        Dim main As New MainWindow()
+        Dim savedPlayer As AudioPlayerForm = FormRegistry.PlayerForm
+        Try
+            MainHost.Main = main
+            FormRegistry.PlayerForm = Nothing
+            main.ClientSize = New Size(120, 80)
+            CanvasHelpers.CreateCanvas()
+            main.ClientSize = New Size(260, 140)
+            CoreRoutines.HandleWindowStateChange(FormWindowState.Maximized)
+            Assert.Equal(New Size(260, 140), IconColumns.CanvasBitmap.Size)
+        Finally
+            CanvasReset.ReleaseCanvas()
+            FormRegistry.PlayerForm = savedPlayer
+            MainHost.Main = Nothing
+            main.Dispose()
+        End Try
+    End Sub
+
 End Class
