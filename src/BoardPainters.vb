@@ -246,14 +246,31 @@ Friend Module StyleHelpers
     Friend Sub ApplyStyle(ByVal label As Label)
     End Sub
 
+    ''' <summary>
+    ''' Length of the outline from point fromPoint to point toPoint, along the points between.
+    ''' </summary>
     Friend Sub MeasureSpan(ByVal fromPoint As Integer, ByVal toPoint As Integer, ByRef length As Single)
+        length = 0
+        For point As Integer = fromPoint To toPoint - 1
+            length += SegmentMeasure.Distance(point, point + 1)
+        Next
     End Sub
 End Module
 
 
 Friend Module SegmentMeasure
+    ''' <summary>
+    ''' Adds the closing stretch of segment, from its last point back to its first, to length.
+    ''' </summary>
     Friend Sub MeasureClosing(ByVal segment As Integer, ByRef length As Single)
+        length += Distance(GameBoard.Segments.EndIndex(segment), GameBoard.Segments.StartIndex(segment))
     End Sub
+
+    Friend Function Distance(ByVal firstPoint As Integer, ByVal secondPoint As Integer) As Single
+        Dim dx As Single = GameBoard.PointX(secondPoint) - GameBoard.PointX(firstPoint)
+        Dim dy As Single = GameBoard.PointY(secondPoint) - GameBoard.PointY(firstPoint)
+        Return CSng(Math.Sqrt(dx * dx + dy * dy))
+    End Function
 End Module
 
 

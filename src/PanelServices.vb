@@ -96,7 +96,11 @@ Friend Module ClipCache
 End Module
 
 Friend Module DrawingState
+    ''' <summary>
+    ''' Starts a paint pass of the board from an unclipped surface.
+    ''' </summary>
     Friend Sub BeginUpdate()
+        GameBoard.Surface.ResetClip()
     End Sub
 End Module
 

@@ -454,4 +454,85 @@ Public Class BoardTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub RestoringTheViewRepaintsTheMarkedItems()
+        Dim main As New MainWindow()
+        Dim savedForm As BoardWindow = AppForms.BoardForm
+        Dim soundRegion As New Region(New Rectangle(0, 0, 20, 20))
+        Dim otherRegion As New Region(New Rectangle(30, 0, 20, 20))
+        Try
+            MainHost.Main = main
+            main.ClientSize = New Size(300, 200)
+            AppForms.BoardForm = New BoardWindow()
+            AppHelpers.PrepareRedraw()
+            GameBoard.RegionCount = 2
+            GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion}
+            GameBoard.RegionKinds = New Integer() {0, 6, 6}
+            GameBoard.RegionPositions = New Integer() {0, 1, 2}
+            SessionAudioSettings.SoundEntries = New PieceTypes.SoundEntry(2) {}
+            SessionAudioSettings.SoundEntries(1).FillColor = Color.Green
+            SessionAudioSettings.SoundEntries(2).FillColor = Color.Red
+            GameBoard.ItemCount = 2
+            GameBoard.ItemRegions = New Region() {Nothing, soundRegion, otherRegion}
+            GameBoard.ItemKinds = New Integer() {0, 6, 6}
+            GameBoard.ItemMarked = New Boolean() {False, True, False}
+            RegionPainter.SelectedIndex = 0
+
+            BoardMaintenance.RestoreBoardView(False, False)
+
+            ' Only the marked item's region is painted again.
+            Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
+            Assert.NotEqual(Color.Red.ToArgb(), IconColumns.CanvasBitmap.GetPixel(35, 5).ToArgb())
+            Assert.True(AppForms.BoardForm.IsUpdating)
+        Finally
+            GameBoard.RegionCount = 0
+            GameBoard.ItemCount = 0
+            CanvasReset.ReleaseCanvas()
+            GameBoard.Canvas = Nothing
+            GameBoard.Surface = Nothing
+            LineCounters.Surface = Nothing
+            RegionFlags.Canvas = Nothing
+            RegionFlags.MeasureGraphics = Nothing
+            GameBoard.BoardImage = Nothing
+            AppForms.BoardForm.Dispose()
+            AppForms.BoardForm = savedForm
+            MainHost.Main = Nothing
+            main.Dispose()
+            soundRegion.Dispose()
+            otherRegion.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DashPatternFollowsTheOutlineLengths()
+        Try
+            ' An open run (0,0)-(3,4)-(3,10) and a closed 10 x 10 square.
+            GameBoard.PointX(1) = 0 : GameBoard.PointY(1) = 0
+            GameBoard.PointX(2) = 3 : GameBoard.PointY(2) = 4
+            GameBoard.PointX(3) = 3 : GameBoard.PointY(3) = 10
+            GameBoard.PointX(4) = 0 : GameBoard.PointY(4) = 0
+            GameBoard.PointX(5) = 10 : GameBoard.PointY(5) = 0
+            GameBoard.PointX(6) = 10 : GameBoard.PointY(6) = 10
+            GameBoard.PointX(7) = 0 : GameBoard.PointY(7) = 10
+            GameBoard.Segments.Kinds = New Integer() {0, 1, 2}
+            GameBoard.Segments.StartIndex = New Integer() {0, 1, 4}
+            GameBoard.Segments.EndIndex = New Integer() {0, 3, 7}
+            GameBoard.Segments.Flags = New Integer(7) {}
+            GameBoard.Segments.PointTypes = New Integer() {0, 1, 1, 1, 1, 1, 1, 1}
+
+            LabelStyler.ComputeDashPattern(1, 1, 0)
+
+            ' 5 + 6 = 11 and 30 + 10 closing = 40, each plus 1.
+            Assert.Equal(12, ItemValues.Pattern(1))
+            Assert.Equal(41, ItemValues.Pattern(2))
+            Assert.Equal(1.0F, GameBoard.PatternScale)
+        Finally
+            For point As Integer = 1 To 7
+                GameBoard.PointX(point) = 0
+                GameBoard.PointY(point) = 0
+            Next
+            GameBoard.Segments = Nothing
+        End Try
+    End Sub
+
 End Class
