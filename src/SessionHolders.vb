@@ -293,7 +293,29 @@ Friend Module TextFormatter
         text = source
     End Sub
 
+    ''' <summary>
+    ''' Grows the entry arrays to entryCount and the line arrays to lineCount, keeping their
+    ''' contents; arrays already large enough are left as they are.
+    ''' </summary>
     Friend Sub EnsureCapacity(ByVal entryCount As Integer, ByVal lineCount As Integer)
+        If GameBoard.EntryZones Is Nothing OrElse UBound(GameBoard.EntryZones) < entryCount Then
+            ReDim Preserve GameBoard.EntryZones(entryCount)
+            ReDim Preserve GameBoard.EntryItems(entryCount)
+            ReDim Preserve GameBoard.EntryKinds(entryCount)
+            ReDim Preserve GameBoard.EntryRegions(entryCount)
+            ReDim Preserve GameBoard.EntryRtf(entryCount)
+            ReDim Preserve GameBoard.EntryLinks(entryCount)
+            ReDim Preserve GameBoard.EntryX(entryCount)
+            ReDim Preserve GameBoard.EntryY(entryCount)
+            ReDim Preserve GameBoard.EntryTexts(entryCount)
+            ReDim Preserve GameBoard.EntryFirstLine(entryCount)
+            ReDim Preserve GameBoard.EntryLastLine(entryCount)
+        End If
+        If GameBoard.LineTexts Is Nothing OrElse UBound(GameBoard.LineTexts) < lineCount Then
+            ReDim Preserve GameBoard.LineTexts(lineCount)
+            ReDim Preserve GameBoard.LineStyles(lineCount)
+            ReDim Preserve GameBoard.LineBounds(lineCount)
+        End If
     End Sub
 
     Friend Sub ProcessDataFromByteRange(ByVal stream As Stream, ByVal reader As BinaryReader, ByVal firstFlag As Boolean, ByVal secondFlag As Boolean, ByVal offset As Long, ByVal length As Integer, ByVal position As Long, ByVal location As Integer, ByVal headerSize As Integer, ByVal dataLength As Integer, ByVal headerBlocks As Integer, ByVal streamCount As Integer, ByVal mode As Integer, ByRef success As Boolean, ByRef text As String)

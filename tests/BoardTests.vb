@@ -535,4 +535,70 @@ Public Class BoardTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CursorKindFollowsToolCellAndLock()
+        Dim kind As Integer
+        Try
+            ToolState.Enabled = True
+            Workspace.CellKinds = New Integer() {0, 6}
+            RangeStart.Index = 1
+            EditSession.ToolKind = 3
+            CanvasTools.GetCursorKind(kind)
+            Assert.Equal(4, kind)
+            CanvasState.AltMode = True
+            CanvasTools.GetCursorKind(kind)
+            Assert.Equal(3, kind)
+            ' A locked board overrides every tool.
+            CryptoSettings2.Locked = True
+            CanvasTools.GetCursorKind(kind)
+            Assert.Equal(10, kind)
+            ToolState.Enabled = False
+            CanvasTools.GetCursorKind(kind)
+            Assert.Equal(-1, kind)
+        Finally
+            ToolState.Enabled = False
+            CanvasState.AltMode = False
+            CryptoSettings2.Locked = False
+            EditSession.ToolKind = 0
+            RangeStart.Index = 0
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EntriesGrowTheEntryAndLineTables()
+        Dim area As New Region(New Rectangle(0, 0, 4, 4))
+        Try
+            GameBoard.EntryCount = 0
+            GameBoard.EntryZones = Nothing
+            RenderCycle.AddEntry(22, 1, 5, area, "", "first", 3, 4)
+            RenderCycle.AddEntry(22, 2, 6, area, "", "second", 7, 8)
+            Assert.Equal(2, GameBoard.EntryCount)
+            Assert.Equal("first", GameBoard.EntryLinks(1))
+            Assert.Equal(8, GameBoard.EntryY(2))
+            Assert.Equal(0, GameBoard.EntryFirstLine(2))
+        Finally
+            GameBoard.EntryCount = 0
+            area.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ScrollResetBringsTheTopMarkerUp()
+        Dim editor As New EditorMainForm()
+        Dim savedEditor As EditorMainForm = FormInstances.EditorForm
+        Try
+            FormInstances.EditorForm = editor
+            RegionPainter.EditMode = False
+            SelectionState.HasSelection = True
+            EncodingOptions.NeedsRefresh = False
+            RegionLayout.ResetScrollPosition()
+            Assert.False(SelectionState.HasSelection)
+            Assert.True(EncodingOptions.NeedsRefresh)
+        Finally
+            EncodingOptions.NeedsRefresh = False
+            FormInstances.EditorForm = savedEditor
+            editor.Dispose()
+        End Try
+    End Sub
+
 End Class
