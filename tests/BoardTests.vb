@@ -601,4 +601,44 @@ Public Class BoardTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ConfirmAndBackButtonsTakeThePiecesStyle()
+        Dim savedForm As BoardWindow = AppForms.BoardForm
+        Dim savedPage As PageView = RefreshOverlay.Page
+        Try
+            AppForms.BoardForm = New BoardWindow()
+            RefreshOverlay.Page = New PageView()
+            GameBoard.PieceCount = 2
+            GameBoard.PieceKinds = New Integer() {0, 3, 6}
+            GameBoard.PieceValues = New Integer() {0, 0, 1}
+            StyleTable.Entries = New StyleTable.StyleEntry(1) {}
+            StyleTable.Entries(1).FontName = "Arial"
+            StyleTable.Entries(1).FontBold = True
+            StyleTable.Entries(1).ButtonBackColor = Color.Yellow
+            StyleTable.Entries(1).ButtonForeColor = Color.Maroon
+            GameBoard.ButtonFontSize = 12
+            GameBoard.ConfirmBounds = New Rectangle(5, 6, 70, 20)
+            ButtonCaptions.ConfirmCaption = "OK"
+
+            BoardDisplay.ShowStyleButtons()
+
+            Assert.Equal(1, GameBoard.SelectedStyleIndex)
+            With AppForms.BoardForm.ConfirmButton
+                Assert.Equal(New Rectangle(5, 6, 70, 20), .Bounds)
+                Assert.Equal(Color.Yellow, .BackColor)
+                Assert.Equal(Color.Maroon, .ForeColor)
+                Assert.True(.Font.Bold)
+                Assert.Equal("OK", .Text)
+            End With
+            Assert.Equal(Color.Yellow, AppForms.BoardForm.BackButton.BackColor)
+        Finally
+            GameBoard.PieceCount = 0
+            GameBoard.SelectedStyleIndex = 0
+            AppForms.BoardForm.Dispose()
+            AppForms.BoardForm = savedForm
+            RefreshOverlay.Page.Dispose()
+            RefreshOverlay.Page = savedPage
+        End Try
+    End Sub
+
 End Class
