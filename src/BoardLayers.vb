@@ -116,8 +116,23 @@ Friend Module PageClipper
 End Module
 
 Friend Module TransformBuilder
+    ''' <summary>
+    ''' The item's label bounds, and the matrix that mirrors it and turns it about its centre the
+    ''' way RegionLayout.ComputeClipRegion turns its clip region (by the opposite of angle).
+    ''' </summary>
     Friend Function Build(ByVal itemType As Integer, ByVal index As Integer, ByRef bounds As Rectangle, ByVal mirrorX As Boolean, ByVal mirrorY As Boolean, ByVal rotated As Boolean, ByVal angle As Integer) As Drawing2D.Matrix
-        Return New Drawing2D.Matrix()
+        Dim left, top, width, height As Single
+        Dim transform As New Drawing2D.Matrix()
+        LabelPainter.GetLabelBounds(itemType, index, left, top, width, height)
+        bounds = Rectangle.Round(New RectangleF(left, top, width, height))
+        Dim center As New PointF(left + width / 2, top + height / 2)
+        If rotated AndAlso angle <> 0 Then transform.RotateAt(-angle, center)
+        If mirrorX OrElse mirrorY Then
+            transform.Translate(center.X, center.Y)
+            transform.Scale(If(mirrorX, -1.0F, 1.0F), If(mirrorY, -1.0F, 1.0F))
+            transform.Translate(-center.X, -center.Y)
+        End If
+        Return transform
     End Function
 End Module
 

@@ -78,6 +78,8 @@ Friend Module ZoneInfo
     ''' neither.
     ''' </summary>
     Friend Sub GetZoneSources(ByVal zone As Integer, ByRef useSoundEntry As Boolean, ByRef useOverlay As Boolean)
+        ' Sound kinds take theirs from the sound entries, the panel kind from the overlays.
+        KindInfo.GetKindFlags(zone, useSoundEntry, useOverlay)
     End Sub
 End Module
 
@@ -131,7 +133,13 @@ Friend Module BackgroundPainter
     Friend Sub Paint(ByVal target As Bitmap, ByVal surface As Graphics, ByVal mode As Integer)
     End Sub
 
+    ''' <summary>
+    ''' The panel colour over an item's whole bounds; the caller's clip keeps it off the item.
+    ''' </summary>
     Friend Sub DrawBackground(ByVal itemBounds As Rectangle, ByVal clipBounds As Rectangle)
+        Using back As New SolidBrush(PanelStyle.BackColor)
+            GameBoard.Surface.FillRectangle(back, itemBounds)
+        End Using
     End Sub
 
     ''' <summary>
@@ -161,6 +169,7 @@ End Module
 
 Friend Module ItemGeometry
     Friend Sub GetBounds(ByVal kind As Integer, ByVal itemId As Integer, ByRef bounds As Rectangle)
+        MediaPlayerHelpers.GetItemBounds(kind, itemId, bounds)
     End Sub
 
     Friend Sub GetItemBounds(ByVal shape As Integer, ByVal surface As Graphics, ByRef bounds As Rectangle)
@@ -169,13 +178,35 @@ End Module
 
 
 Friend Module ItemPainter
+    ''' <summary>
+    ''' A board item in its colour, framed in the highlight colour while CombineClipRegions has it
+    ''' highlighted.
+    ''' </summary>
     Friend Sub DrawItem(ByVal itemId As Integer, ByVal clipBounds As Rectangle)
+        Using fill As New SolidBrush(GameBoard.ItemColor(itemId))
+            GameBoard.Surface.FillRectangle(fill, clipBounds)
+        End Using
+        If itemId <= UBound(HighlightState.Highlighted) AndAlso HighlightState.Highlighted(itemId) Then
+            Using frame As New Pen(SystemColors.Highlight, 2)
+                frame.Alignment = Drawing2D.PenAlignment.Inset
+                GameBoard.Surface.DrawRectangle(frame, clipBounds)
+            End Using
+        End If
     End Sub
 End Module
 
 
 Friend Module ItemLabels
+    ''' <summary>
+    ''' A board item's text, centred in it.
+    ''' </summary>
     Friend Sub DrawLabel(ByVal itemId As Integer, ByVal clipBounds As Rectangle)
+        If GameBoard.ItemText(itemId) = "" Then Exit Sub
+        Using fore As New SolidBrush(ColorState.ForeColor), format As New StringFormat()
+            format.Alignment = StringAlignment.Center
+            format.LineAlignment = StringAlignment.Center
+            GameBoard.Surface.DrawString(GameBoard.ItemText(itemId), SystemFonts.DefaultFont, fore, clipBounds, format)
+        End Using
     End Sub
 End Module
 

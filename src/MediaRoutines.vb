@@ -25,7 +25,8 @@ End Module
 
 Partial Friend Module MediaPlayerHelpers
     ''' <summary>
-    ''' Board bounds of an item: kind 1 a cell frame, kinds 2 and 5 a layer (screen or slot).
+    ''' Board bounds of an item: kind 1 a cell frame, kinds 2 and 5 a layer (screen or slot),
+    ''' kind 4 a board item.
     ''' </summary>
     Friend Sub GetItemBounds(ByVal kind As Integer, ByVal itemIndex As Integer, ByRef area As Rectangle)
         Select Case kind
@@ -35,6 +36,8 @@ Partial Friend Module MediaPlayerHelpers
                 End With
             Case 2, 5
                 area = GameBoard.LayerBounds(itemIndex)
+            Case 4
+                area = GameBoard.ItemBounds(itemIndex)
         End Select
     End Sub
 

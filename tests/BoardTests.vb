@@ -641,4 +641,61 @@ Public Class BoardTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ItemIsPaintedInsideItsClipAndHighlighted()
+        Using picture As New Bitmap(100, 60)
+            Dim clip As New Region(New Rectangle(0, 0, 30, 60))
+            Try
+                GameBoard.Surface = Graphics.FromImage(picture)
+                GameBoard.RegionKinds = New Integer() {0, 4}
+                GameBoard.QueueIds = New Integer() {0, 1}
+                GameBoard.ItemBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 40, 30)}
+                GameBoard.ItemColor = New Color() {Color.Empty, Color.Orange}
+                GameBoard.ItemText = New String() {"", ""}
+                HighlightState.Highlighted = New Boolean() {False, True}
+
+                ShadingHelpers.DispatchRegionOp(1, clip)
+
+                ' The item is painted only where the clip covers it, and framed as highlighted.
+                Assert.Equal(Color.Orange.ToArgb(), picture.GetPixel(20, 20).ToArgb())
+                Assert.Equal(SystemColors.Highlight.ToArgb(), picture.GetPixel(10, 20).ToArgb())
+                Assert.Equal(0, picture.GetPixel(35, 20).ToArgb())
+                Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
+            Finally
+                HighlightState.Reset()
+                GameBoard.Surface.Dispose()
+                GameBoard.Surface = Nothing
+                clip.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FlippedAndTurnedPieceGetsItsTransform()
+        Dim bounds As Rectangle
+        Dim mirrorX, mirrorY, rotated, transformed As Boolean
+        Dim angle As Integer
+        Try
+            FillShape()
+            GameBoard.ZoomFactor = 1
+            PieceLayout.Pieces(1).FlipHorizontal = True
+            RegionLayout.ResolveFlags(21, 1, mirrorX, mirrorY, rotated, angle, transformed)
+            Assert.True(transformed)
+            Using transform As Drawing2D.Matrix = TransformBuilder.Build(21, 1, bounds, mirrorX, mirrorY, rotated, angle)
+                ' Mirrored across the centre of the label at (100, 50).
+                Dim points() As PointF = {New PointF(104, 52)}
+                transform.TransformPoints(points)
+                Assert.Equal(New PointF(96, 52), points(0))
+            End Using
+            Assert.Equal(New Rectangle(100, 50, 0, 0), bounds)
+            ' A turn of 0 degrees is no transform.
+            PieceLayout.Pieces(1).FlipHorizontal = False
+            PieceLayout.Pieces(1).Rotated = True
+            RegionLayout.ResolveFlags(21, 1, mirrorX, mirrorY, rotated, angle, transformed)
+            Assert.False(transformed)
+        Finally
+            GameBoard.ZoomFactor = 0
+        End Try
+    End Sub
+
 End Class
