@@ -306,7 +306,11 @@ End Module
 
 
 Friend Module LayoutManager
+    ''' <summary>
+    ''' Lays the main window's controls out again, so positions read after it are current.
+    ''' </summary>
     Friend Sub Rebuild()
+        MainHost.Main.PerformLayout()
     End Sub
 End Module
 
