@@ -274,7 +274,12 @@ End Module
 
 
 Friend Module StyleHelpers
+    ''' <summary>
+    ''' Gives the label the board style's panel colours.
+    ''' </summary>
     Friend Sub ApplyStyle(ByVal label As Label)
+        label.BackColor = PanelStyle.BackColor
+        label.ForeColor = ColorState.ForeColor
     End Sub
 
     ''' <summary>

@@ -197,7 +197,7 @@ Module GameBoard
     Friend CellScales() As Single
     Friend CellRects() As Rectangle
     Friend CellColors() As Integer
-    Friend CellValues() As Integer
+    Friend CellValues(4112) As Integer
     Friend PieceCount As Integer
     Friend PieceTypes() As Integer
     Friend PieceRects() As Rectangle
@@ -317,9 +317,9 @@ Module GameBoard
     Friend AreaWidths() As Integer
     Friend AreaHeights() As Integer
     Friend AreaLayers() As Integer
-    Friend ItemNames() As String
+    Friend ItemNames(6000) As String
     Friend ItemCaptions() As String
-    Friend ItemValues() As Integer
+    Friend ItemValues(6000) As Integer
     Friend ItemNotes() As String
     Friend ItemLinks() As String
     Friend ItemTags() As String
@@ -575,7 +575,7 @@ Module GameBoard
     ''' </summary>
     Friend SlotRects(40) As Rectangle
     Friend SlotLabelRects(40) As Rectangle
-    Friend SlotValues(40) As Integer
+    Friend SlotValues(122) As Integer
     Friend SlotUsed(40) As Boolean
     Friend ZoomValues(10) As Integer
     ''' <summary>

@@ -698,4 +698,29 @@ Public Class BoardTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub BorderStyleMakesTheNoteLabelActiveInThePanelColours()
+        Dim savedList As PagedListForm = ListForms.PagedList
+        Try
+            ListForms.PagedList = New PagedListForm()
+            PanelStyle.BackColor = Color.Navy
+            LabelStyler.ApplyBorderStyle(2)
+            Assert.Same(ListForms.PagedList.NoteLabel, ListForms.PagedList.ActiveLabel)
+            Assert.Equal(Color.Navy, ListForms.PagedList.NoteLabel.BackColor)
+        Finally
+            ListForms.PagedList.Dispose()
+            ListForms.PagedList = savedList
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WaveTableResetEmptiesTheBoardTables()
+        GameBoard.SlotCount = 3
+        GameBoard.SlotNames(1) = "slot"
+        WaveTableState.Reset()
+        Assert.Equal(0, GameBoard.SlotCount)
+        Assert.Null(GameBoard.SlotNames(1))
+        Assert.Equal(-1, GameBoard.ActiveSlot)
+    End Sub
+
 End Class
