@@ -97,9 +97,10 @@ End Module
 
 Friend Module DrawingState
     ''' <summary>
-    ''' Starts a paint pass of the board from an unclipped surface.
+    ''' Starts a paint pass of the board: the back buffer ready and its surface unclipped.
     ''' </summary>
     Friend Sub BeginUpdate()
+        AppHelpers.PrepareRedraw()
         GameBoard.Surface.ResetClip()
     End Sub
 End Module

@@ -464,7 +464,6 @@ Public Class BoardTests
             MainHost.Main = main
             main.ClientSize = New Size(300, 200)
             AppForms.BoardForm = New BoardWindow()
-            AppHelpers.PrepareRedraw()
             GameBoard.RegionCount = 2
             GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion}
             GameBoard.RegionKinds = New Integer() {0, 6, 6}
