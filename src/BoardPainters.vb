@@ -124,7 +124,18 @@ End Module
 
 
 Friend Module RegionFill
+    ''' <summary>
+    ''' The area filled with the item's own colour: a shape's fill, an image's tint or a sound
+    ''' entry's fill.
+    ''' </summary>
     Friend Sub FillRegion(ByVal kind As Integer, ByVal index As Integer, ByVal area As Region)
+        Dim isSoundKind, isPanelKind As Boolean
+        Dim fillColor As Color
+        KindInfo.GetKindFlags(kind, isSoundKind, isPanelKind)
+        If kind = 11 OrElse kind = 21 Then fillColor = ShapeTable.Shapes(index).FillColor
+        If kind = 22 Then fillColor = ImageTable.Images(index).TintColor
+        If isSoundKind Then fillColor = SessionAudioSettings.SoundEntries(index).FillColor
+        CanvasHelpers.FillRegionWithColor(fillColor, area)
     End Sub
 End Module
 
@@ -168,10 +179,6 @@ End Module
 
 
 Friend Module ItemGeometry
-    Friend Sub GetBounds(ByVal kind As Integer, ByVal itemId As Integer, ByRef bounds As Rectangle)
-        MediaPlayerHelpers.GetItemBounds(kind, itemId, bounds)
-    End Sub
-
     Friend Sub GetItemBounds(ByVal shape As Integer, ByVal surface As Graphics, ByRef bounds As Rectangle)
     End Sub
 End Module

@@ -74,7 +74,7 @@ Module ClipRegionHelpers
 
         Dim itemBounds As Rectangle
         Dim itemId As Integer = GameBoard.QueueIds(index)
-        ItemGeometry.GetBounds(4, itemId, itemBounds)
+        MediaPlayerHelpers.GetItemBounds(4, itemId, itemBounds)
 
         Dim clipBounds As Rectangle
         BoardLayout.GetInnerBounds(4, itemId, clipBounds)
