@@ -118,7 +118,14 @@ End Module
 
 
 Friend Module ColorPainter
+    ''' <summary>
+    ''' A layer's overlay: its colour over the outer bounds; the caller's clip keeps it off the
+    ''' layer rectangle (targetBounds).
+    ''' </summary>
     Friend Sub DrawColor(ByVal itemColor As Color, ByVal sourceBounds As Rectangle, ByVal targetBounds As Rectangle)
+        Using fill As New SolidBrush(itemColor)
+            GameBoard.Surface.FillRectangle(fill, sourceBounds)
+        End Using
     End Sub
 End Module
 
