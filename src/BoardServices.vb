@@ -268,12 +268,42 @@ End Module
 
 Friend Module BoardRebuilder
     ''' <summary>
-    ''' Rebuilds the board's cached resources for the current board and, with redraw, shows it.
+    ''' Rebuilds the current board's resources: what it holds now becomes the cache, so every
+    ''' item keeps its own handles, images and regions and only missing ones are made. With
+    ''' redraw the board view is shown again.
     ''' </summary>
     Friend Sub Rebuild(ByVal keepSelection As Boolean, ByVal keepScroll As Boolean, ByVal keepZoom As Boolean, ByVal redraw As Boolean)
+        GameBoard.CachedPieceCount = GameBoard.PieceCount
+        GameBoard.CachedPieceKinds = Copy(GameBoard.PieceKinds)
+        GameBoard.CachedPieceIds = Copy(GameBoard.PieceIds)
+        GameBoard.CachedPieceHandles = Copy(GameBoard.PieceHandles)
+        GameBoard.CachedTextHandles = Copy(GameBoard.PieceTextHandles)
+        GameBoard.CachedSpriteCount = GameBoard.SpriteCount
+        GameBoard.CachedSpriteKinds = Copy(GameBoard.SpriteKinds)
+        GameBoard.CachedSpriteIds = Copy(GameBoard.SpriteIds)
+        GameBoard.CachedSpriteImageIds = Copy(GameBoard.SpriteImageIds)
+        GameBoard.CachedSpriteRegions = Copy(GameBoard.SpriteRegions)
+        GameBoard.CachedCursorKind = GameBoard.CursorKind
+        GameBoard.CachedCursorId = GameBoard.CursorId
+        GameBoard.CachedCursorImageId = GameBoard.CursorImageId
+        GameBoard.CachedCursorRegion = GameBoard.CursorRegion
+        GameBoard.CachedLabelCount = GameBoard.LabelCount
+        GameBoard.CachedLabelKinds = Copy(GameBoard.LabelKinds)
+        GameBoard.CachedLabelIds = Copy(GameBoard.LabelIds)
+        GameBoard.CachedLabelRegions = Copy(GameBoard.LabelRegions)
+        GameBoard.CachedLabelImages = Copy(GameBoard.LabelImages)
+        GameBoard.CachedPanelCount = GameBoard.PanelCount
+        GameBoard.CachedPanelKinds = Copy(GameBoard.PanelKinds)
+        GameBoard.CachedPanelIds = Copy(GameBoard.PanelIds)
+        GameBoard.CachedPanelRegions = Copy(GameBoard.PanelRegions)
         BoardMaintenance.RefreshBoardResources(0)
         If redraw Then BoardView.Redraw()
     End Sub
+
+    Private Function Copy(Of T)(ByVal values() As T) As T()
+        If values Is Nothing Then Return Nothing
+        Return CType(values.Clone(), T())
+    End Function
 End Module
 
 Friend Module BoardScaler

@@ -476,6 +476,11 @@ Public Class BoardTests
             GameBoard.ItemKinds = New Integer() {0, 6, 6}
             GameBoard.ItemMarked = New Boolean() {False, True, False}
             RegionPainter.SelectedIndex = 0
+            GameBoard.SpriteCount = 1
+            GameBoard.SpriteKinds = New Integer() {0, 11}
+            GameBoard.SpriteIds = New Integer() {0, 1}
+            GameBoard.SpriteImageIds = New Integer() {0, -1}
+            GameBoard.SpriteRegions = New Region() {Nothing, otherRegion}
 
             BoardMaintenance.RestoreBoardView(False, False)
 
@@ -483,7 +488,11 @@ Public Class BoardTests
             Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
             Assert.NotEqual(Color.Red.ToArgb(), IconColumns.CanvasBitmap.GetPixel(35, 5).ToArgb())
             Assert.True(AppForms.BoardForm.IsUpdating)
+            ' The rebuild keeps the sprite's own region.
+            Assert.Same(otherRegion, GameBoard.SpriteRegions(1))
         Finally
+            GameBoard.SpriteCount = 0
+            GameBoard.CachedSpriteCount = 0
             GameBoard.RegionCount = 0
             GameBoard.ItemCount = 0
             CanvasReset.ReleaseCanvas()
