@@ -731,4 +731,36 @@ Public Class BoardTests
         Assert.Equal(-1, GameBoard.ActiveSlot)
     End Sub
 
+    Private Declare Function OpenDevice Lib "libwinapi.so" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal message As Integer, ByVal flags As Integer, ByRef params As MciCommands.OpenParams) As Integer
+
+    <Fact>
+    Public Sub FramesPlayOnTheMciDevice()
+        Dim path As String = System.IO.Path.GetTempFileName()
+        Dim device As MciCommands.OpenParams
+        Dim result As Integer = -5
+        Try
+            ' One second of 8-bit mono sound, 1000 bytes a second.
+            Using writer As New BinaryWriter(File.Create(path))
+                writer.Write("RIFF".ToCharArray()) : writer.Write(1036) : writer.Write("WAVEfmt ".ToCharArray()) : writer.Write(16)
+                writer.Write(CShort(1)) : writer.Write(CShort(1)) : writer.Write(1000) : writer.Write(1000) : writer.Write(CShort(1)) : writer.Write(CShort(8))
+                writer.Write("data".ToCharArray()) : writer.Write(1000) : writer.Write(New Byte(999) {})
+            End Using
+            device.lpstrElementName = path
+            Assert.Equal(0, OpenDevice(0, &H803, &H200, device))
+            CryptoSettings.PlaybackEnabled = True
+            ' A reversed range sends nothing.
+            CanvasTools.PlayFrames(device.wDeviceID, 400, 100, result)
+            Assert.Equal(-5, result)
+            CanvasTools.PlayFrames(device.wDeviceID, 100, 400, result)
+            Assert.Equal(0, result)
+            MciData.StatusParams.Item = 4
+            MciStatusGlobals.mciSendCommandStatus(device.wDeviceID, &H814, &H100, MciData.StatusParams)
+            Assert.Equal(526, MciData.StatusParams.ReturnValue)
+        Finally
+            CryptoSettings.PlaybackEnabled = False
+            PageState.mciSendCommandGeneric(device.wDeviceID, &H804, 0, MciParams.GenericParams)
+            File.Delete(path)
+        End Try
+    End Sub
+
 End Class
