@@ -39,10 +39,29 @@ Friend Module LabelPainter
         Return BoardWindows.BoardView IsNot Nothing AndAlso BoardWindows.BoardView.Visible
     End Function
 
+    ''' <summary>
+    ''' The item's place on the board (ShadingHelpers.ComputeOffset) and its size.
+    ''' </summary>
     Friend Sub GetLabelBounds(ByVal zone As Integer, ByVal item As Integer, ByRef left As Single, ByRef top As Single, ByRef width As Single, ByRef height As Single)
+        Dim size As Size
+        ShadingHelpers.ComputeOffset(zone, item, left, top)
+        BoardMaintenance.GetItemSize(zone, item, size)
+        width = size.Width
+        height = size.Height
     End Sub
 
+    ''' <summary>
+    ''' The header of a layer slot: the panel colour, and the caption (the layer's own when
+    ''' caption is Nothing) in the style's fore colour.
+    ''' </summary>
     Friend Sub DrawLabel(ByVal layer As Integer, ByVal caption As String, ByVal bounds As Rectangle)
+        If caption Is Nothing Then caption = LayerTable.Layers(layer).Caption
+        Using back As New SolidBrush(PanelStyle.BackColor), fore As New SolidBrush(ColorState.ForeColor), format As New StringFormat()
+            GameBoard.Canvas.FillRectangle(back, bounds)
+            format.Alignment = StringAlignment.Center
+            format.LineAlignment = StringAlignment.Center
+            If caption <> "" Then GameBoard.Canvas.DrawString(caption, SystemFonts.DefaultFont, fore, bounds, format)
+        End Using
     End Sub
 
     ''' <summary>
@@ -201,12 +220,24 @@ Friend Module BoardLoader
 End Module
 
 Friend Module ThemeLoader
+    ''' <summary>
+    ''' Makes theme themeIndex the board's style and redraws the board in it.
+    ''' </summary>
     Friend Sub Apply(ByVal themeIndex As Integer)
+        GameBoard.SelectedStyleIndex = themeIndex
+        BoardDisplay.ApplySelectedStyle()
     End Sub
 End Module
 
 Friend Module PreviewRenderer
+    ''' <summary>
+    ''' Shows the board as drawn in the preview view, when there is one.
+    ''' </summary>
     Friend Sub Render()
+        If DisplayConfig.PreviewView Is Nothing Then Exit Sub
+        DisplayConfig.PreviewView.Canvas.SizeMode = PictureBoxSizeMode.Zoom
+        DisplayConfig.PreviewView.Canvas.Image = GameBoard.BoardImage
+        DisplayConfig.PreviewView.Redraw()
     End Sub
 End Module
 
