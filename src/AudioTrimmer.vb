@@ -186,6 +186,7 @@ Module AudioTrimmer
         SizeColumns.Total = previousCount + CInt(previousSeconds)
         StatusBar.ShowMessage(19)
         RegionState.Open(1, fileName, index, title, leftEdge, topEdge)
+        HistoryModule.AddToHistory(fileName)
         If RecorderState.IsActive Then
             With FormInstances.NavigatorWindow
                 .FindLastNode(.NodeTree.Nodes, True, lastNode)

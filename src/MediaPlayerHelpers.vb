@@ -350,6 +350,7 @@ Module MediaPlayerHelpers
     Friend Sub StartPlayback(ByVal fileName As String, ByVal itemType As Integer, ByVal caption As String, ByVal positionX As Integer, ByVal positionY As Integer, ByVal targetPage As Integer, ByVal soundIndex As Integer)
         CursorManager.SetCursor(17)
         RegionState.Open(1, fileName, itemType, caption, positionX, positionY)
+        HistoryModule.AddToHistory(fileName)
         If RecorderState.IsActive Then
             SoundPlayer.Play(soundIndex)
             If targetPage < LookupTables.RecordCount Then

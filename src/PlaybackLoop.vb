@@ -214,22 +214,60 @@ End Module
 
 Friend Module SegmentPlayer
     ''' <summary>
-    ''' Plays the recording open in the player window from sample rangeStart; the samples per second
-    ''' come from the WAV header of EncodingOptions.WaveFilePath. A new recording not yet written
-    ''' has nothing to play.
+    ''' The time in seconds where the range being played ends; EndTimer stops the player there.
+    ''' </summary>
+    Friend StopAt As Double
+    Friend WithEvents EndTimer As New System.Windows.Forms.Timer With {.Interval = 50}
+
+    ''' <summary>
+    ''' Plays samples rangeStart to rangeEnd of the recording open in the player window; the samples
+    ''' per second come from the WAV header of EncodingOptions.WaveFilePath. A new recording not yet
+    ''' written has nothing to play.
     ''' </summary>
     Friend Sub PlayRange(ByVal rangeStart As Integer, ByVal rangeEnd As Integer)
         Dim samplesPerSecond As Integer
         If Not System.IO.File.Exists(EncodingOptions.WaveFilePath) Then Exit Sub
-        Using reader As New System.IO.BinaryReader(System.IO.File.OpenRead(EncodingOptions.WaveFilePath))
-            reader.BaseStream.Position = 24
-            samplesPerSecond = reader.ReadInt32()
-        End Using
+        samplesPerSecond = ReadSamplesPerSecond()
         With FormRegistry.PlayerForm.MediaPlayer.Ctlcontrols
             .currentPosition = rangeStart / samplesPerSecond
             .play()
         End With
+        StopAt = (rangeEnd + 1) / samplesPerSecond
+        EndTimer.Start()
     End Sub
+
+    ''' <summary>
+    ''' The player stops once it passes the end of the range; a pause keeps the end waiting, and a
+    ''' player stopped otherwise ends the wait.
+    ''' </summary>
+    Friend Sub OnEndTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EndTimer.Tick
+        With FormRegistry.PlayerForm.MediaPlayer
+            If .playState = WMPLib.WMPPlayState.wmppsPaused Then Exit Sub
+            If .playState = WMPLib.WMPPlayState.wmppsPlaying Then
+                If .Ctlcontrols.currentPosition < StopAt Then Exit Sub
+                PlaybackControl.StopPlayback()
+            End If
+        End With
+        EndTimer.Stop()
+    End Sub
+
+    ''' <summary>
+    ''' Samples per second of the recording, from its WAV header.
+    ''' </summary>
+    Friend Function ReadSamplesPerSecond() As Integer
+        Using reader As New System.IO.BinaryReader(System.IO.File.OpenRead(EncodingOptions.WaveFilePath))
+            reader.BaseStream.Position = 24
+            Return reader.ReadInt32()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The time, in milliseconds, of sample samples of the recording; 0 while no recording is written.
+    ''' </summary>
+    Friend Function ToMilliseconds(ByVal samples As Integer) As Integer
+        If Not System.IO.File.Exists(EncodingOptions.WaveFilePath) Then Return 0
+        Return CInt(CLng(samples) * 1000 \ ReadSamplesPerSecond())
+    End Function
 End Module
 
 Friend Module WaveConverter

@@ -54,10 +54,6 @@ Friend Module RefreshView
     ''' <summary>
     ''' A time in milliseconds as m:ss.
     ''' </summary>
-    Friend Function FormatTime(ByVal value As Long) As String
-        Return TimeSpan.FromMilliseconds(value).ToString("m\:ss")
-    End Function
-
     Friend Sub Advance(ByVal steps As Integer, ByVal stepSize As Integer, ByVal scale As Single, ByRef advanced As Integer)
         advanced = CInt(steps * stepSize * scale)
     End Sub

@@ -65,7 +65,7 @@ Partial Friend Class StatusPanel
                 Label = NumberFormat.FormatValue(flSchaal)
 
             Case LineTypeRange
-                Label = RefreshView.FormatTime(CurrentValue)
+                Label = TrackTimeline.FormatTime(SegmentPlayer.ToMilliseconds(CurrentValue))
 
         End Select
 
@@ -333,7 +333,7 @@ Partial Friend Class StatusPanel
         End If
 
         If iType = LineTypeRange AndAlso LookupTables.BlockSize > 0 Then
-            sTekst = RefreshView.FormatTime(RangeEditor.Current.Position) & " / " & RefreshView.FormatTime(LookupTables.BlockSize)
+            sTekst = TrackTimeline.FormatTime(SegmentPlayer.ToMilliseconds(RangeEditor.Current.Position)) & " / " & TrackTimeline.FormatTime(SegmentPlayer.ToMilliseconds(LookupTables.BlockSize))
             fontTekst = New Font("Arial", 8.0F, FontStyle.Regular)
             sizeTekst = BufferGraphics.MeasureString(sTekst, fontTekst)
             iBreedte = CInt(sizeTekst.Width)

@@ -112,6 +112,14 @@ Public Class RecordingTests
                 Assert.Equal(1.0, .Duration, 3)
                 Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, .playState)
                 Assert.InRange(.Ctlcontrols.currentPosition, 0.25, 0.5)
+                ' It stops after the range's last sample, 0.75 s in.
+                .Ctlcontrols.currentPosition = 0.7
+                SegmentPlayer.OnEndTick(SegmentPlayer.EndTimer, EventArgs.Empty)
+                Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, .playState)
+                .Ctlcontrols.currentPosition = 0.76
+                SegmentPlayer.OnEndTick(SegmentPlayer.EndTimer, EventArgs.Empty)
+                Assert.Equal(WMPLib.WMPPlayState.wmppsStopped, .playState)
+                Assert.False(SegmentPlayer.EndTimer.Enabled)
             End With
         Finally
             RemoveRecording(folder)

@@ -52,10 +52,17 @@ Public Class SliderTests
             End Using
             Assert.Equal(1, slider.CurrentValue)
 
-            ' Hovering the bar shows the value under the mouse; leaving the slider clears it.
+            ' Hovering the bar shows the time of the sample under the mouse, at the recording's 100
+            ' samples a second; leaving the slider clears it.
+            EncodingOptions.WaveFilePath = Path.GetTempFileName()
+            Using writer As New BinaryWriter(System.IO.File.Create(EncodingOptions.WaveFilePath))
+                writer.Write(New Byte(23) {})
+                writer.Write(100)
+                writer.Write(New Byte(15) {})
+            End Using
             LookupTables.BlockSize = 1001
             slider.Surface_MouseMove(slider.Surface, Mouse(slider.BarRect.Right - 1, y))
-            Assert.Equal(RefreshView.FormatTime(1001), slider.Label)
+            Assert.Equal("00:10.0", slider.Label)
             slider.Surface_MouseLeave(slider.Surface, EventArgs.Empty)
             Assert.Equal("", slider.Label)
 
@@ -69,6 +76,8 @@ Public Class SliderTests
             FormRegistry.PlayerForm = Nothing
             StatusWindow.StatusPanel = Nothing
             LookupTables.BlockSize = 0
+            If EncodingOptions.WaveFilePath IsNot Nothing Then System.IO.File.Delete(EncodingOptions.WaveFilePath)
+            EncodingOptions.WaveFilePath = Nothing
             ColorPalette.Options(29) = False
             RangeEditor.Current = New SliderTarget
         End Try
