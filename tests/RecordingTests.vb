@@ -54,6 +54,7 @@ Public Class RecordingTests
     End Function
 
     Private Shared Sub RemoveRecording(ByVal folder As String)
+        SegmentPlayer.EndTimer.Stop()
         FormRegistry.PlayerForm.Dispose()
         FormRegistry.PlayerForm = Nothing
         RecorderState.IsActive = False
