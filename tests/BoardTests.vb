@@ -395,10 +395,11 @@ Public Class BoardTests
 
     <Fact>
     Public Sub ReloadResetsTheBoardAndRedrawsItInItsTheme()
-        Dim main As New MainWindow()
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        Dim main As MainWindow = MainHost.Main
         Dim view As New CanvasView()
         Try
-            MainHost.Main = main
             main.ClientSize = New Size(300, 200)
             TitleColumns.MainView = view
             view.Canvas.BackColor = Color.Green
@@ -432,6 +433,11 @@ Public Class BoardTests
             MainHost.Main = Nothing
             view.Dispose()
             main.Dispose()
+            FormRegistry.PlayerForm.Dispose()
+            ListForms.PagedList.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            ListForms.PagedList = Nothing
+            StatusWindow.StatusPanel = Nothing
         End Try
     End Sub
 
