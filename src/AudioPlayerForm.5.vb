@@ -263,6 +263,7 @@ Partial Friend Class AudioPlayerForm
         PlaySound()
         GameBoard.IsReady = True
         ListForms.PagedList.Display()
+        PaletteWindows.ShowBesidePlayer()
     End Sub
 
     Friend Sub MoveToCell(ByVal keyCode As System.Windows.Forms.Keys)

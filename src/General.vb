@@ -367,6 +367,7 @@ Module General
 			End If
 			If HelpKey.Pressed Then
 				PageRenderer.StopPage(hasSound, hasAnimation, hasVideo)
+				HelpScreen.Open()
 				' Events keep being pumped until the help screen closes. The page then returns 1
 				' without moving.
 				Do

@@ -235,10 +235,6 @@ Friend Module MenuKey
     Friend Pressed As Boolean
 End Module
 
-Friend Module HelpScreen
-    Friend Visible As Boolean
-End Module
-
 Friend Module Navigator
     Friend Sub GoToPage(ByVal page As Integer, ByVal show As Boolean)
     End Sub

@@ -67,3 +67,21 @@ Partial Friend Class PageViewerForm
     End Sub
 
 End Class
+
+''' <summary>
+''' The help screen the page loop waits on: the page tour (ElapsedSeconds.PageViewer), shown
+''' modeless over the main window; the loop pumps events while it is visible, and its Close
+''' button ends it.
+''' </summary>
+Friend Module HelpScreen
+    Friend Sub Open()
+        ElapsedSeconds.PageViewer = New PageViewerForm()
+        ElapsedSeconds.PageViewer.Show(MainHost.Main)
+    End Sub
+
+    Friend ReadOnly Property Visible() As Boolean
+        Get
+            Return ElapsedSeconds.PageViewer IsNot Nothing AndAlso ElapsedSeconds.PageViewer.Visible
+        End Get
+    End Property
+End Module

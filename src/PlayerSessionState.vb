@@ -120,12 +120,14 @@ End Module
 
 Friend Module FormEffects
     ''' <summary>
-    ''' Fades form in from transparent.
+    ''' Fades form in from transparent; its content area (the player's view, the main window's
+    ''' content) is painted at every step, so the content shows while the window fades in.
     ''' </summary>
     Friend Sub FadeIn(ByVal form As Form, ByVal area As Control)
         For stepIndex As Integer = 1 To 10
             form.Opacity = stepIndex / 10
             form.Update()
+            area.Refresh()
             Threading.Thread.Sleep(15)
         Next
     End Sub

@@ -57,8 +57,8 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
-    ''' Creates the main and player windows, the track list beside them and the paged list that the
-    ''' player's session opens, once, and joins them to their holders.
+    ''' Creates the main and player windows, the track list beside them and the paged list and the
+    ''' two palettes that the player's session opens, once, and joins them to their holders.
     ''' </summary>
     Friend Sub CreateWindows()
         If MainHost.Main IsNot Nothing Then Return
@@ -72,6 +72,8 @@ Friend Module StartUp
         FormRegistry.PlayerForm = New AudioPlayerForm()
         OpenForms.SidePanel = New SidePanelForm()
         ListForms.PagedList = New PagedListForm()
+        DocumentForms.ConfirmForm = New MainForm3()
+        NavigationHolder.Navigation = New NavigationForm()
     End Sub
 
     ''' <summary>

@@ -66,4 +66,48 @@ Public Class HintPaletteTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub BothPalettesOpenBesideThePlayerWithItsSession()
+        StartUp.CreateWindows()
+        Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+        If player.ViewHost Is Nothing Then
+            player.ViewHost = New CanvasPanel(2, False, False)
+            player.Controls.Add(player.ViewHost)
+        End If
+        GameBoard.ItemCount = 0
+        GameBoard.CurrentBoxIndex = 1
+        CallCounter.RecentSymbols = Nothing
+        Dim symbols As MainForm3 = DocumentForms.ConfirmForm
+        Dim hints As NavigationForm = NavigationHolder.Navigation
+        ' Both palettes as the language step leaves them, then what their Load does next.
+        RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
+        AddHandler symbols.Load, Sub() symbols.PreparePalette()
+        RemoveHandler hints.Load, AddressOf hints.OnFormShown
+        AddHandler hints.Load, Sub() hints.PreparePalette()
+        Try
+            PaletteWindows.ShowBesidePlayer()
+            Assert.True(symbols.Visible)
+            Assert.True(hints.Visible)
+            Assert.Same(player, symbols.Owner)
+            Assert.Same(player, hints.Owner)
+            ' Each at the place its first activation gives it, the symbol palette on the left.
+            Assert.Equal(DialogBounds.SymbolWindow.Location, symbols.DesktopLocation)
+            Assert.Equal(GameBoard.PanelBounds.Location, hints.DesktopLocation)
+            Assert.True(symbols.Left < hints.Left)
+        Finally
+            symbols.Dispose()
+            hints.Dispose()
+            DocumentForms.ConfirmForm = Nothing
+            NavigationHolder.Navigation = Nothing
+            CallCounter.RecentSymbols = Nothing
+            DialogBounds.SymbolWindow = Rectangle.Empty
+            GameBoard.PanelBounds = Rectangle.Empty
+            GameBoard.CurrentBoxIndex = 0
+            player.Dispose()
+            MainHost.Main.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            MainHost.Main = Nothing
+        End Try
+    End Sub
+
 End Class

@@ -4,7 +4,7 @@
 Public Class PageTourTests
 
     <Fact>
-    Public Sub PagesOutlineTheMainWindowAndCloseTakesTheShadeAway()
+    Public Sub PagesOutlineTheMainWindowAndCloseEndsTheHelpScreen()
         StartUp.CreateWindows()
         MainHost.Main.Bounds = New Rectangle(40, 30, 800, 600)
         MainHost.Main.PerformLayout()
@@ -18,7 +18,12 @@ Public Class PageTourTests
                 .Page4Text = text : .Page5Text = text : .Page6Text = text : .Page7Text = text
                 .PageTextK = text : .PageTextJ = text : .PageTextN = text
             End With
-            tour.PrepareTour()
+            ' The tour as the language step leaves it, shown as the help screen the page loop
+            ' waits on.
+            RemoveHandler tour.Load, AddressOf tour.HandleLoad
+            AddHandler tour.Load, Sub() tour.PrepareTour()
+            tour.Show(MainHost.Main)
+            Assert.True(HelpScreen.Visible)
             Dim shade As Form = OverlayHost.ShadeForm
             Assert.NotNull(shade)
             Assert.Equal(0, tour.CurrentPage)
@@ -43,6 +48,7 @@ Public Class PageTourTests
             Assert.Equal(DialogResult.Cancel, tour.DialogResult)
             Assert.Null(OverlayHost.ShadeForm)
             Assert.True(shade.IsDisposed)
+            Assert.False(HelpScreen.Visible)
         Finally
             tour.Dispose()
             ElapsedSeconds.PageViewer = Nothing
