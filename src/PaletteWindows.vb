@@ -8,5 +8,15 @@ Friend Module PaletteWindows
     Friend Sub ShowBesidePlayer()
         DocumentForms.ConfirmForm.Show(FormRegistry.PlayerForm)
         NavigationHolder.Navigation.Show(FormRegistry.PlayerForm)
+        AddHandler FormRegistry.PlayerForm.VisibleChanged, AddressOf FollowPlayer
+    End Sub
+
+    ''' <summary>
+    ''' The palettes are seen only with the player: hidden when the session hides it, shown again
+    ''' when it comes back.
+    ''' </summary>
+    Friend Sub FollowPlayer(ByVal sender As Object, ByVal e As System.EventArgs)
+        DocumentForms.ConfirmForm.Visible = FormRegistry.PlayerForm.Visible
+        NavigationHolder.Navigation.Visible = FormRegistry.PlayerForm.Visible
     End Sub
 End Module

@@ -94,7 +94,12 @@ Public Class HintPaletteTests
             Assert.Equal(DialogBounds.SymbolWindow.Location, symbols.DesktopLocation)
             Assert.Equal(GameBoard.PanelBounds.Location, hints.DesktopLocation)
             Assert.True(symbols.Left < hints.Left)
+            ' The player hidden at the end of its session takes them away.
+            PaletteWindows.FollowPlayer(player, EventArgs.Empty)
+            Assert.False(symbols.Visible)
+            Assert.False(hints.Visible)
         Finally
+            RemoveHandler player.VisibleChanged, AddressOf PaletteWindows.FollowPlayer
             symbols.Dispose()
             hints.Dispose()
             DocumentForms.ConfirmForm = Nothing
