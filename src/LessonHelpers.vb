@@ -26,7 +26,8 @@ Friend Module Session
 
     Friend Shortcuts As New ShortcutKeys
     ''' <summary>
-    ''' Caption of the hint palette's Solution button; the count of solutions used follows it.
+    ''' Caption of the hint palette's Solution button as the language step leaves it; the page
+    ''' progress follows it.
     ''' </summary>
     Friend SolutionCaption As String = ""
 End Module

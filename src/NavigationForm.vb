@@ -306,6 +306,9 @@ Friend Class NavigationForm
     ''' What Load does after the language step: layout, button states and the first activation.
     ''' </summary>
     Friend Sub PreparePalette()
+        ' The Solution caption the language step gave is kept; UpdateCaption puts the page
+        ' progress after it.
+        Session.SolutionCaption = SolutionButton.Text
         SetupForm()
         UpdateCaption()
         ' Before this flag is set, Activated does nothing. The explicit call below runs the

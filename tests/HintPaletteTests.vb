@@ -15,11 +15,12 @@ Public Class HintPaletteTests
         For i As Integer = 0 To 5
             ColorPalette.Options(49 + i) = available(i)
         Next
-        Session.SolutionCaption = "S"
         GameBoard.CurrentPage = 2
         GameBoard.PageCount = 5
         NavigationHolder.Navigation = New NavigationForm()
         Dim palette As NavigationForm = NavigationHolder.Navigation
+        ' The Solution caption as the language step leaves it.
+        palette.SolutionButton.Text = "S"
         Try
             palette.PreparePalette()
             Assert.Equal("S 3/5", palette.SolutionButton.Text)
