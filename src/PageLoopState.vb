@@ -411,10 +411,6 @@ Friend Module MenuKey
     Friend Pressed As Boolean
 End Module
 
-Friend Module HelpScreen
-    Friend Visible As Boolean
-End Module
-
 ''' <summary>
 ''' The lesson's pages are numbered 1 to GameBoard.PageCount.
 ''' </summary>

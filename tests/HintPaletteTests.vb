@@ -15,11 +15,12 @@ Public Class HintPaletteTests
         For i As Integer = 0 To 5
             ColorPalette.Options(49 + i) = available(i)
         Next
-        Session.SolutionCaption = "S"
         GameBoard.CurrentPage = 2
         GameBoard.PageCount = 5
         NavigationHolder.Navigation = New NavigationForm()
         Dim palette As NavigationForm = NavigationHolder.Navigation
+        ' The Solution caption as the language step leaves it.
+        palette.SolutionButton.Text = "S"
         Try
             palette.PreparePalette()
             Assert.Equal("S 3/5", palette.SolutionButton.Text)
@@ -60,6 +61,55 @@ Public Class HintPaletteTests
             GameBoard.PageCount = 0
             GameBoard.PanelBounds = Rectangle.Empty
             FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            MainHost.Main = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BothPalettesOpenBesideThePlayerWithItsSession()
+        StartUp.CreateWindows()
+        Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+        If player.ViewHost Is Nothing Then
+            player.ViewHost = New CanvasPanel(2, False, False)
+            player.Controls.Add(player.ViewHost)
+        End If
+        GameBoard.ItemCount = 0
+        GameBoard.CurrentBoxIndex = 1
+        CallCounter.RecentSymbols = Nothing
+        Dim symbols As MainForm3 = DocumentForms.ConfirmForm
+        Dim hints As NavigationForm = NavigationHolder.Navigation
+        ' Both palettes as the language step leaves them, then what their Load does next.
+        RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
+        AddHandler symbols.Load, Sub() symbols.PreparePalette()
+        RemoveHandler hints.Load, AddressOf hints.OnFormShown
+        AddHandler hints.Load, Sub() hints.PreparePalette()
+        Try
+            PaletteWindows.ShowBesidePlayer()
+            Assert.True(symbols.Visible)
+            Assert.True(hints.Visible)
+            Assert.Same(player, symbols.Owner)
+            Assert.Same(player, hints.Owner)
+            ' Each at the place its first activation gives it, the symbol palette on the left.
+            Assert.Equal(DialogBounds.SymbolWindow.Location, symbols.DesktopLocation)
+            Assert.Equal(GameBoard.PanelBounds.Location, hints.DesktopLocation)
+            Assert.True(symbols.Left < hints.Left)
+            ' The player hidden at the end of its session takes them away.
+            PaletteWindows.FollowPlayer(player, EventArgs.Empty)
+            Assert.False(symbols.Visible)
+            Assert.False(hints.Visible)
+        Finally
+            RemoveHandler player.VisibleChanged, AddressOf PaletteWindows.FollowPlayer
+            symbols.Dispose()
+            hints.Dispose()
+            DocumentForms.ConfirmForm = Nothing
+            NavigationHolder.Navigation = Nothing
+            CallCounter.RecentSymbols = Nothing
+            DialogBounds.SymbolWindow = Rectangle.Empty
+            GameBoard.PanelBounds = Rectangle.Empty
+            GameBoard.CurrentBoxIndex = 0
+            player.Dispose()
             MainHost.Main.Dispose()
             FormRegistry.PlayerForm = Nothing
             MainHost.Main = Nothing

@@ -139,10 +139,13 @@ Public Class PageTests
     <Fact>
     Public Sub HelpWaitsWhileTheHelpScreenShows()
         Dim started, ended As Long
+        Dim tour As New PageViewerForm()
         Try
             TestMedia.StartLesson(4)
-            HelpScreen.Visible = True
-            Using timer As Timer = TestMedia.After(300, Sub() HelpScreen.Visible = False)
+            ' The tour as the language step leaves it; the help key shows it and it closes later.
+            ElapsedSeconds.PageViewer = tour
+            RemoveHandler tour.Load, AddressOf tour.HandleLoad
+            Using timer As Timer = TestMedia.After(300, Sub() tour.Close())
                 Clock.GetTicks(started)
                 Assert.Equal(1, RunPageTwo(Sub() HelpKey.Pressed = True))
                 Clock.GetTicks(ended)
@@ -150,7 +153,8 @@ Public Class PageTests
             Assert.InRange(ended - started, 250, 3000)
             Assert.Equal(2, GameBoard.CurrentPage)
         Finally
-            HelpScreen.Visible = False
+            tour.Dispose()
+            ElapsedSeconds.PageViewer = Nothing
             TestMedia.EndLesson()
         End Try
     End Sub
