@@ -474,10 +474,10 @@ Partial Friend Class AudioPlayerForm
 		
 		If bounds.Contains(x, y) Then
 			
-			ProbeTop(zone, x, y, hit, hitId)
+			FindShapeAt(zone, x, y, hit, hitId)
 			If hit <> 0 Then Exit Sub
 			
-			ProbeMiddle(zone, x, y, hit, hitId)
+			FindButtonAt(zone, x, y, hit, hitId)
 			If hit <> 0 Then Exit Sub
 			
 			ProbeBottom(zone, x, y, hit, hitId)

@@ -68,14 +68,6 @@ Partial Friend Class AudioPlayerForm
         hitId = target
     End Sub
 
-    Friend Sub ProbeTop(ByVal zone As Integer, ByVal x As Integer, ByVal y As Integer, ByRef hit As Integer, ByRef hitId As Integer)
-        hit = 0
-    End Sub
-
-    Friend Sub ProbeMiddle(ByVal zone As Integer, ByVal x As Integer, ByVal y As Integer, ByRef hit As Integer, ByRef hitId As Integer)
-        hit = 0
-    End Sub
-
     Friend Sub ProbeBottom(ByVal zone As Integer, ByVal x As Integer, ByVal y As Integer, ByRef hit As Integer, ByRef hitId As Integer)
         hit = 0
     End Sub
@@ -84,7 +76,11 @@ Partial Friend Class AudioPlayerForm
         hit = 0
     End Sub
 
+    ''' <summary>
+    ''' The place of the click goes to the remote end of the pointer link, when there is one.
+    ''' </summary>
     Friend Sub ShowClickFeedback(ByVal kind As Integer, ByVal target As Integer, ByVal x As Integer, ByVal y As Integer)
+        If RemoteLink.Client IsNot Nothing Then SendPosition(x, y)
     End Sub
 
     Friend Sub SimulateClick(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
@@ -105,7 +101,19 @@ Partial Friend Class AudioPlayerForm
         RestoreCursor(True)
     End Sub
 
+    ''' <summary>
+    ''' A held press (or a flip under way) drags: the first move starts the drag where the pointer
+    ''' is, the later ones follow it, until StopDragging ends it.
+    ''' </summary>
     Friend Sub HandleFlipMouse(ByVal x As Integer, ByVal y As Integer)
+        With DragTracker.Current
+            If .StartX = -10000 Then
+                .StartX = x
+                .StartY = y
+                DragStartY = y
+            End If
+            .Update(1, x, y)
+        End With
     End Sub
 
     Friend Sub ClearPageHighlight(ByVal resetCursor As Boolean)
@@ -129,7 +137,11 @@ Partial Friend Class AudioPlayerForm
         GameBoard.IsDirty = dirty
     End Sub
 
+    ''' <summary>
+    ''' The popup of an earlier edit closes before the next cell is edited.
+    ''' </summary>
     Friend Sub PrepareEdit()
+        HidePopup(False)
     End Sub
 
     ''' <summary>
@@ -181,8 +193,13 @@ Partial Friend Class AudioPlayerForm
         Return Cursor Is Cursors.Help
     End Function
 
+    ''' <summary>
+    ''' True while one of the sound channels a timed page started still plays (MCI mode 526).
+    ''' </summary>
     Friend Function IsMixing() As Boolean
-        Return False
+        Dim allStopped As Boolean
+        AppRoutines.ValidateEntries(allStopped)
+        Return Not allStopped
     End Function
 
     Friend Function TrimInProgress() As Boolean
@@ -274,7 +291,16 @@ Partial Friend Class AudioPlayerForm
         PaintPanel.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' The start-up sound is over: its handle is released and closed and its temp file deleted.
+    ''' </summary>
     Friend Sub UpdateNowPlaying()
+        If Unused.Handle = Integer.MinValue Then Exit Sub
+        ColorReader.Release(Unused.Handle)
+        PageFlusher.Close(Unused.Handle)
+        Unused.Handle = Integer.MinValue
+        MediaUtilities.DeleteFileIfExists(LineCounters.CurrentFile)
+        LineCounters.CurrentFile = ""
     End Sub
 
     ''' <summary>
@@ -372,10 +398,17 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub StopDragging(ByVal redraw As Boolean)
         SplitterDragging = False
+        DragTracker.Current.StartX = -10000
         If redraw Then Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' The menu panel by stage (UpdateButtonsForStage) and the name panel by its mode
+    ''' (ShowNamePanel); 2 hides either.
+    ''' </summary>
     Friend Sub SetMode(ByVal mode As Integer, ByVal subMode As Integer)
+        UpdateButtonsForStage(mode)
+        ShowNamePanel(subMode)
     End Sub
 
     Friend Sub ApplyTitle(ByVal title As String)
@@ -390,10 +423,20 @@ Partial Friend Class AudioPlayerForm
         panel.Parent = Me
     End Sub
 
+    ''' <summary>
+    ''' Before the window is shown: the board starts afresh.
+    ''' </summary>
     Friend Sub PrepareDisplay()
+        RestartBoard()
     End Sub
 
+    ''' <summary>
+    ''' The media panel the load left disabled takes input, with the track list in front.
+    ''' </summary>
     Friend Sub ShowTracks()
+        MediaPanel.Enabled = True
+        TrackList.Visible = True
+        TrackList.BringToFront()
     End Sub
 
     Friend Sub RestoreView()
@@ -401,23 +444,42 @@ Partial Friend Class AudioPlayerForm
         If WindowState = FormWindowState.Minimized Then WindowState = FormWindowState.Normal
     End Sub
 
+    ''' <summary>
+    ''' With active, the window becomes the active one, in front.
+    ''' </summary>
     Friend Sub SetActive(ByVal active As Boolean)
+        If active Then Activate()
     End Sub
 
     Friend Sub SetState(ByVal state As Integer)
     End Sub
 
+    ''' <summary>
+    ''' The fade into the next track: the overlay fades in over the window, then hides after
+    ''' HideDelay.
+    ''' </summary>
     Friend Sub BeginFade()
+        FadeInOverlay(1, 1)
     End Sub
 
     Friend Sub Redraw(ByVal mode As Integer, ByVal area As Integer)
         RepaintView()
     End Sub
 
+    ''' <summary>
+    ''' The page's sound starts now (GetSoundPosition, CheckStatus follow it).
+    ''' </summary>
     Friend Sub StartSound(ByVal mode As Integer)
+        Clock.GetTicks(StartTicks2)
+        PlaySound()
     End Sub
 
+    ''' <summary>
+    ''' Mode 1, the step mode: the button panel is shown even when the controls are off.
+    ''' </summary>
     Friend Sub ShowStepButtons(ByVal mode As Integer)
+        ScreenOptions.ForceControls = mode = 1
+        PositionButtonPanel()
     End Sub
 
     ''' <summary>
@@ -452,9 +514,11 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     ''' <summary>
-    ''' The controls, the window's size and place, the inner layout and the timers.
+    ''' The controls, the window's size and place, the inner layout, the timers and the command
+    ''' player the keys of the learn and acquire modes reach.
     ''' </summary>
     Friend Sub SetUpWindow()
+        PlayerHost.Current = New CommandPlayer
         HideOptionalControls()
         InitializeLayout()
         If DisplayDefaults.SavedBounds.IsEmpty Then

@@ -101,5 +101,7 @@ Friend Module ModelInitializer
                 End If
             End If
         Next
+        ' The player's PlayTimer advances the screen once none of the channels plays any more.
+        FormRegistry.PlayerForm.PlayTimer.Enabled = True
     End Sub
 End Module

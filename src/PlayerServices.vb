@@ -136,11 +136,15 @@ Friend Module SessionState
     Friend IsReset As Boolean
 End Module
 
+''' <summary>
+''' Plays the commands of the learn and acquire modes; created when the player's session starts.
+''' </summary>
 Friend Class CommandPlayer
-    Friend SkipRequested As Boolean
-
+    ''' <summary>
+    ''' Skips the command playing: the page loop ends the page, stops its media and goes on.
+    ''' </summary>
     Friend Sub Skip()
-        SkipRequested = True
+        PageControl.EndRequested = True
     End Sub
 End Class
 
@@ -149,7 +153,15 @@ Friend Module PlayerHost
 End Module
 
 Friend Class BoardOverlay
+    ''' <summary>
+    ''' The overlay window over the board is hidden and cleared to transparent, and its hide
+    ''' timer stopped.
+    ''' </summary>
     Friend Sub Reset()
+        FormRegistry.PlayerForm.StopScrollTimer()
+        If RefreshOverlay.Instance Is Nothing Then Exit Sub
+        RefreshOverlay.Instance.Visible = False
+        RefreshOverlay.Instance.PrepareFade()
     End Sub
 End Class
 
@@ -158,8 +170,13 @@ Friend Module Overlays
 End Module
 
 Friend Class LayerMapper
+    ''' <summary>
+    ''' The colours (and images) come in groups of five, one entry a layer: the offset of the
+    ''' current layer's entry in its group; 0 without a layer.
+    ''' </summary>
     Friend Function GetOffset() As Integer
-        Return 0
+        If GameBoard.CurrentLayer < 1 Then Return 0
+        Return (GameBoard.CurrentLayer - 1) Mod 5
     End Function
 End Class
 
@@ -312,7 +329,13 @@ Friend Module MinSizeHelper
 End Module
 
 Friend Module ResizeHelper
+    ''' <summary>
+    ''' After the player window was resized: its inner layout and the button panel follow the new
+    ''' size.
+    ''' </summary>
     Friend Sub Prepare()
+        FormRegistry.PlayerForm.ArrangeLayout(False)
+        FormRegistry.PlayerForm.PositionButtonPanel()
     End Sub
 End Module
 
@@ -334,12 +357,23 @@ Friend Module ScrollHelper
 End Module
 
 Friend Module FocusHelper
+    ''' <summary>
+    ''' target becomes the player's focus host: the control whose mark is drawn again when an
+    ''' option control loses the focus (OnOptionLostFocus).
+    ''' </summary>
     Friend Sub Prepare(ByVal target As Control)
+        FormRegistry.PlayerForm.FocusHost = target
     End Sub
 End Module
 
 Friend Module FocusTracker
+    ''' <summary>
+    ''' The focus mark around the player's focused control is drawn again.
+    ''' </summary>
     Friend Sub Refresh()
+        With FormRegistry.PlayerForm
+            FocusAnimator.Animate(1, .FocusedControl, .HoveredControl, .FocusedControl)
+        End With
     End Sub
 End Module
 
@@ -411,8 +445,15 @@ Friend Module BoardRenderer
     End Sub
 End Module
 
+''' <summary>
+''' View mode 3 shows the pages as the player's page boxes.
+''' </summary>
 Friend Module GridRenderer
+    ''' <summary>
+    ''' The page boxes are coloured again, the selected page highlighted.
+    ''' </summary>
     Friend Sub Refresh()
+        FormRegistry.PlayerForm.HighlightPageBoxes(2)
     End Sub
 End Module
 
@@ -449,7 +490,19 @@ Friend Module ForwardAction
 End Module
 
 Friend Module ExtraActions
+    ''' <summary>
+    ''' The extra button shows the extra tool bar window (DisplayConfig.ExtraBar, whose texts the
+    ''' fourth language step gives) under the button, above the player.
+    ''' </summary>
     Friend Sub Run()
+        Dim button As Control = FormRegistry.PlayerForm.ExtraButton
+        With DisplayConfig.ExtraBar
+            .Owner = FormRegistry.PlayerForm
+            .StartPosition = FormStartPosition.Manual
+            .Location = button.PointToScreen(New Point(0, button.Height))
+            .Show()
+            .BringToFront()
+        End With
     End Sub
 End Module
 
@@ -464,7 +517,13 @@ Friend Module LayoutModule
 End Module
 
 Friend Module SelectionModule
+    ''' <summary>
+    ''' index becomes the selected page and the page boxes show it (HighlightPageBoxes mode 1 by
+    ''' focus, 2 by the selected page).
+    ''' </summary>
     Friend Sub SetSelection(ByVal mode As Integer, ByVal index As Integer)
+        GameBoard.SelectedPage = index
+        FormRegistry.PlayerForm.HighlightPageBoxes(mode)
     End Sub
 End Module
 
@@ -479,7 +538,18 @@ Friend Module CellEditor
 End Module
 
 Friend Module CellMenu
+    ''' <summary>
+    ''' The player's popup panel comes up with its bottom centre at (x, y) of the page box; the
+    ''' board takes no press while it is shown (HidePopup closes it).
+    ''' </summary>
     Friend Sub ShowAt(ByVal mode As Integer, ByVal cell As Integer, ByVal x As Integer, ByVal y As Integer)
+        Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+        Dim anchor As Point = player.PointToClient(player.PageBoxes(cell).Parent.PointToScreen(New Point(x, y)))
+        With player.PopupPanel
+            .Location = New Point(anchor.X - .Width \ 2, anchor.Y - .Height)
+            .Visible = True
+            .BringToFront()
+        End With
     End Sub
 End Module
 
@@ -488,13 +558,32 @@ Friend Module PlaylistView
     End Sub
 End Module
 
+''' <summary>
+''' The up key on the main menu: the focus goes to the menu button above.
+''' </summary>
 Friend Module ListNavigator
     Friend Sub MoveUp()
+        With FormRegistry.PlayerForm
+            If .FocusedControl Is .MenuButton2 Then
+                .MenuButton1.Select()
+                .MarkFocused(.MenuButton1)
+            End If
+        End With
     End Sub
 End Module
 
+''' <summary>
+''' The up key on the mode menu (level 3): the focus goes to the mode button above.
+''' </summary>
 Friend Module GridNavigator
     Friend Sub MoveUp()
+        With FormRegistry.PlayerForm
+            Dim buttons() As Control = {.ModeButton1, .ModeButton2, .ModeButton3}
+            Dim index As Integer = Array.IndexOf(buttons, .FocusedControl)
+            If index < 1 Then Exit Sub
+            buttons(index - 1).Select()
+            .MarkFocused(buttons(index - 1))
+        End With
     End Sub
 End Module
 

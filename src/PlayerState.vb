@@ -166,7 +166,10 @@ Friend Module PageTable
     Friend Structure Entry
         Friend Kind As Integer
     End Structure
-    Friend Entries() As Entry
+    ''' <summary>
+    ''' Entry 0 (kind 0) stands for no page entry.
+    ''' </summary>
+    Friend Entries() As Entry = New Entry(0) {}
 End Module
 
 ''' <summary>

@@ -57,8 +57,9 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
-    ''' Creates the main and player windows, the track list beside them and the paged list that the
-    ''' player's session opens, once, and joins them to their holders.
+    ''' Creates the main and player windows, the track list beside them, the paged list that the
+    ''' player's session opens and the player's extra tool bar, once, and joins them to their
+    ''' holders.
     ''' </summary>
     Friend Sub CreateWindows()
         If MainHost.Main IsNot Nothing Then Return
@@ -72,6 +73,7 @@ Friend Module StartUp
         FormRegistry.PlayerForm = New AudioPlayerForm()
         OpenForms.SidePanel = New SidePanelForm()
         ListForms.PagedList = New PagedListForm()
+        DisplayConfig.ExtraBar = New ToolBarWindow()
     End Sub
 
     ''' <summary>

@@ -127,7 +127,12 @@ Public Class PlayerMediaTests
             player.MediaPlayer.Ctlcontrols.stop()
             player.OnTimerTick(player.PlayTimer, EventArgs.Empty)
             Assert.Equal("first line", player.InfoBox.Text)
-            ' Outside page mode the sound channels decide; none is open here.
+            ' Outside page mode the sound channels decide; none is open here. Starting them starts
+            ' the timer.
+            GameBoard.SoundIndices = New Integer() {0, -1, -1, -1, -1, -1}
+            ModelInitializer.ProcessIndices(Nothing)
+            Assert.True(player.PlayTimer.Enabled)
+            Assert.False(player.IsMixing())
             GameBoard.Mode = 1
             player.PageTexts(1) = "second line"
             player.OnTimerTick(player.PlayTimer, EventArgs.Empty)
@@ -135,7 +140,8 @@ Public Class PlayerMediaTests
         Finally
             GameBoard.Mode = 0
             GameBoard.CurrentPosition = 0
-            PageTable.Entries = Nothing
+            PageTable.Entries = New PageTable.Entry(0) {}
+            GameBoard.SoundIndices = New Integer(5) {}
             CloseWindows()
             File.Delete(wave)
         End Try
@@ -161,7 +167,22 @@ Public Class PlayerMediaTests
             player.ReleaseSample()
             Assert.False(File.Exists(temp))
             Assert.Equal("", TempFiles.CurrentPath)
+            ' The reset ends the start-up sound: handle and temp file go.
+            File.WriteAllText(temp, "")
+            Unused.Handle = 3
+            LineCounters.CurrentFile = temp
+            player.ResetBoard()
+            Assert.Equal(Integer.MinValue, Unused.Handle)
+            Assert.False(File.Exists(temp))
+            Assert.Equal("", LineCounters.CurrentFile)
+            ' The page's sound is timed from its start.
+            player.StartTicks2 = 0
+            player.StartSound(1)
+            Dim position As Long
+            player.GetSoundPosition(position)
+            Assert.NotEqual(0L, position)
         Finally
+            Unused.Handle = Integer.MinValue
             LookupTables.ChecksumSeed = Integer.MinValue
             TempFiles.CurrentPath = ""
             CloseWindows()
@@ -188,8 +209,10 @@ Public Class PlayerMediaTests
             player.OnHideTimerTick(player.HideTimer, EventArgs.Empty)
             Assert.False(RefreshOverlay.Instance.Visible)
             Assert.False(player.HideTimer.Enabled)
-            player.FadeInOverlay(1, 0)
+            ' The fade into the next track fades the overlay in and hides it after the delay.
+            player.BeginFade()
             Assert.True(RefreshOverlay.Instance.Visible)
+            Assert.True(player.HideTimer.Enabled)
             player.RequestFlip(player.PageLabels(1), EventArgs.Empty)
             Assert.NotNull(player.AnimationTimer)
             player.HandleFormLoad(player.AnimationTimer, EventArgs.Empty)
@@ -228,15 +251,19 @@ Public Class PlayerMediaTests
             Assert.Equal("", player.PageTexts(1))
             Assert.Equal("", player.LyricsText)
             Assert.False(GameBoard.NeedsRedraw)
+            ' Each layer has one entry in every group of five: layer 2's, the second, takes the
+            ' colour of layer 1's.
             player.SetLayer(2)
             Assert.Equal(Color.Blue, GameBoard.Colors(1))
             Assert.Equal(Color.Blue, GameBoard.Colors(6))
-            Assert.Equal(Color.Red, GameBoard.Colors(2))
+            Assert.Equal(Color.Blue, GameBoard.Colors(2))
+            Assert.Equal(Color.Red, GameBoard.Colors(3))
             Assert.Equal(Color.Red, GameBoard.SavedColorsA(1))
             GameBoard.Colors(1) = Color.Green
+            GameBoard.Colors(2) = Color.White
             player.SetLayer(1)
-            Assert.Equal(Color.Red, GameBoard.Colors(1))
             Assert.Equal(Color.Green, GameBoard.SavedColorsB(1))
+            Assert.Equal(Color.White, GameBoard.Colors(1))
         Finally
             GameBoard.ColorCount = 0
             GameBoard.CurrentLayer = 0

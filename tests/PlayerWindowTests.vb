@@ -83,6 +83,27 @@ Public Class PlayerWindowTests
         target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {e.GetType()}, Nothing).Invoke(target, New Object() {e})
     End Sub
 
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Shared Function XSetInputFocus(ByVal display As IntPtr, ByVal window As IntPtr, ByVal revertTo As Integer, ByVal time As IntPtr) As Integer
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Shared Function XSync(ByVal display As IntPtr, ByVal discard As Boolean) As Integer
+    End Function
+
+    ''' <summary>
+    ''' Shows the window and gives it the X input focus, which is what makes it Form.ActiveForm
+    ''' when no window manager runs (as under xvfb).
+    ''' </summary>
+    Private Shared Sub ShowActive(ByVal target As Form)
+        target.Show()
+        Application.DoEvents()
+        Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+        Dim display As IntPtr = CType(x11.GetField("DisplayHandle", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), IntPtr)
+        XSetInputFocus(display, target.Handle, 2, IntPtr.Zero)
+        XSync(display, False)
+    End Sub
+
     Private Shared Function Mouse(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer) As MouseEventArgs
         Return New MouseEventArgs(button, 1, x, y, 0)
     End Function
@@ -105,11 +126,13 @@ Public Class PlayerWindowTests
             Assert.Equal(player.TitleStrip.Bottom, player.InfoBox.Top)
             Assert.True(player.PaintTimer.Enabled)
             Assert.True(player.IsFlipEnabled)
+            Assert.NotNull(PlayerHost.Current)
             player.ZoomBar.Value = 4
             Assert.Equal(2.0F, player.InfoBox.ZoomFactor)
         Finally
             ViewSettings.LayoutMode = 0
             DisplayDefaults.SavedBounds = Rectangle.Empty
+            PlayerHost.Current = Nothing
             CloseWindows()
         End Try
     End Sub
@@ -124,6 +147,43 @@ Public Class PlayerWindowTests
             Raise(player.SplitBar, "OnMouseUp", Mouse(MouseButtons.Left, 2, 40))
             Assert.False(player.SplitterDragging)
         Finally
+            CloseWindows()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The drag moves the splitter only while the player is the active window, as shown.
+    ''' </summary>
+    <Fact>
+    Public Sub SplitterDragKeepsTheInfoBoxAndTheBoardWithinTheirLimits()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        ' The session starts on the first activation; here the window is only dragged in.
+        player.FlipPhase = 1
+        LoadCounter.FixedLayout = True
+        Try
+            ShowActive(player)
+            Assert.Same(player, Form.ActiveForm)
+            player.MinimumSize = Size.Empty
+            player.ClientSize = New Size(800, 1000)
+            Raise(player.SplitBar, "OnMouseDown", Mouse(MouseButtons.Left, 2, 2))
+            ' Far up the info box stops at 300 px, far down at 80 px.
+            Raise(player.SplitBar, "OnMouseMove", Mouse(MouseButtons.Left, 2, -3000))
+            Assert.Equal(300, player.InfoBox.Height)
+            Raise(player.SplitBar, "OnMouseMove", Mouse(MouseButtons.Left, 2, 3000))
+            Assert.Equal(80, player.InfoBox.Height)
+            ' The board keeps at least 400 px (4 px margins, an 8 px bar), the box the rest ...
+            player.ClientSize = New Size(800, 700)
+            Raise(player.SplitBar, "OnMouseMove", Mouse(MouseButtons.Left, 2, -3000))
+            Assert.Equal(4 + 400, player.SplitBar.Top)
+            Assert.Equal(700 - 8 - 400 - 8, player.InfoBox.Height)
+            ' ... and at most 2048 px.
+            player.ClientSize = New Size(800, 2400)
+            Raise(player.SplitBar, "OnMouseMove", Mouse(MouseButtons.Left, 2, 3000))
+            Assert.Equal(4 + 2048, player.SplitBar.Top)
+            Assert.Equal(2400 - 8 - 2048 - 8, player.InfoBox.Height)
+            Assert.Equal(player.SplitBar.Bottom, player.InfoBox.Top)
+        Finally
+            LoadCounter.FixedLayout = False
             CloseWindows()
         End Try
     End Sub
@@ -213,6 +273,29 @@ Public Class PlayerWindowTests
     End Sub
 
     <Fact>
+    Public Sub AHeldPressDragsUntilTheDragStops()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50))
+        Try
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.Left, 10, 10))
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.Left, 12, 12))
+            Assert.True(GameBoard.IsPressed)
+            Assert.Equal(-10000, DragTracker.Current.StartX)
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.Left, 15, 16))
+            Assert.Equal(New Point(15, 16), New Point(DragTracker.Current.StartX, DragTracker.Current.StartY))
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.None, 20, 21))
+            Assert.Equal(New Point(20, 21), New Point(DragTracker.Current.LastX, DragTracker.Current.LastY))
+            player.EndDrag()
+            Assert.Equal(-10000, DragTracker.Current.StartX)
+        Finally
+            GameBoard.IsPressed = False
+            DragTracker.Current = New PointerDrag
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub HitsAreTakenFromTheTopDown()
         Dim player As AudioPlayerForm = CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(20, 20, 50, 50))
@@ -242,7 +325,15 @@ Public Class PlayerWindowTests
             ' The top button is of no button kind, so the one under it is found.
             player.FindButtonAt(1, 30, 30, kind, id)
             Assert.Equal(21, id)
+            ' With click feedback on, the place of a click goes to the remote client.
+            ClickOptions.ShowFeedback = True
+            RemoteLink.Client = New RemoteClient
+            player.HandleClick(30, 40)
+            Dim sent As RemoteClient.Command = RemoteLink.Client.Sent.Dequeue()
+            Assert.Equal(New Point(30, 40), New Point(sent.X, sent.Y))
         Finally
+            ClickOptions.ShowFeedback = False
+            RemoteLink.Client = Nothing
             GameBoard.ShapeCount = 0
             GameBoard.ButtonCount = 0
             ClearBoard()
@@ -281,6 +372,7 @@ Public Class PlayerWindowTests
         EditOptions.AllowInsert = True
         GameBoard.EditState = 3
         GameBoard.LastIndex = 2
+        GameBoard.ActiveBox = 2
         Try
             Dim e As New KeyPressEventArgs(ChrW(13))
             Raise(player, "OnKeyPress", e)
@@ -289,7 +381,14 @@ Public Class PlayerWindowTests
             Assert.Equal("a b", player.PageBoxes(1).Text)
             Assert.Equal(3, player.PageBoxes(1).SelectionStart)
             Assert.True(player.IsShuffled)
+            Assert.Same(player.PageBoxes(2), player.FocusHost)
+            ' The popup stands centred 20 px above the box.
+            Dim box As TextBox = player.PageBoxes(1)
+            Dim anchor As Point = player.PointToClient(box.Parent.PointToScreen(New Point(box.Left + box.Width \ 2, box.Top - 20)))
+            Assert.Equal(anchor.Y, player.PopupPanel.Bottom)
+            Assert.Equal(anchor.X, player.PopupPanel.Left + player.PopupPanel.Width \ 2)
         Finally
+            GameBoard.ActiveBox = 0
             ViewGlobals.Tracks = Nothing
             EditOptions.AllowInsert = False
             GameBoard.EditState = 0
@@ -321,16 +420,26 @@ Public Class PlayerWindowTests
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         MenuState.Level = 1
         ColorPalette.Options(AudioPlayerForm.ForwardOptionIndex) = True
+        ColorPalette.Options(35) = True
+        ColorPalette.Options(37) = True
         PlayerHost.Current = New CommandPlayer
         Try
             Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Right))
             Assert.Equal(2, GameBoard.ActivePage)
-            ' B skips the command only in the learn and acquire modes.
+            ' Up goes to the menu button above, on level 3 to the mode button above.
+            player.MarkFocused(player.MenuButton2)
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Up))
+            Assert.Same(player.MenuButton1, player.FocusedControl)
+            MenuState.Level = 3
+            player.MarkFocused(player.ModeButton3)
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Up))
+            Assert.Same(player.ModeButton2, player.FocusedControl)
+            ' B skips the command, which ends the page, only in the learn and acquire modes.
             Raise(player, "OnKeyDown", New KeyEventArgs(Keys.B))
-            Assert.False(PlayerHost.Current.SkipRequested)
+            Assert.False(PageControl.EndRequested)
             LearnMode.IsActive = True
             Raise(player, "OnKeyDown", New KeyEventArgs(Keys.B))
-            Assert.True(PlayerHost.Current.SkipRequested)
+            Assert.True(PageControl.EndRequested)
             ' A window that is not enabled takes no keys.
             LearnMode.IsActive = False
             player.Enabled = False
@@ -340,6 +449,9 @@ Public Class PlayerWindowTests
         Finally
             MenuState.Level = 0
             ColorPalette.Options(AudioPlayerForm.ForwardOptionIndex) = False
+            ColorPalette.Options(35) = False
+            ColorPalette.Options(37) = False
+            PageControl.EndRequested = False
             LearnMode.IsActive = False
             PlayerHost.Current = Nothing
             ClearBoard()
@@ -395,9 +507,14 @@ Public Class PlayerWindowTests
             player.OnItemSelected(player.PageBoxes(2), EventArgs.Empty)
             Assert.Equal(2, GameBoard.CurrentPage)
             Assert.Equal(1, GameBoard.ViewMode)
-            GameBoard.SelectedPage = 2
-            player.HighlightPageBoxes(2)
-            Assert.Equal(GameBoard.HighlightColor, player.PageBoxes(2).BackColor)
+            ' Leaving a page on the board selects it; in view mode 3 the page boxes show it.
+            GameBoard.HighlightColor = Color.Yellow
+            GameBoard.ViewMode = 3
+            GameBoard.HoverIndex = 2
+            GameBoard.PageStatus(2) = 1
+            Raise(player.BoardCanvas, "OnMouseUp", Mouse(MouseButtons.Left, 90, 90))
+            Assert.Equal(2, GameBoard.SelectedPage)
+            Assert.Equal(Color.Yellow, player.PageBoxes(2).BackColor)
             Assert.Equal(GameBoard.NormalColor, player.PageBoxes(1).BackColor)
             player.UpdateButtonsForStage(1)
             Assert.True(player.MenuPanel.Controls.Contains(player.MenuButton2))
@@ -411,9 +528,51 @@ Public Class PlayerWindowTests
             Assert.Equal(GameBoard.StartTicks, GameBoard.LastTicks)
         Finally
             GameBoard.SelectedPage = 0
+            GameBoard.HighlightColor = Color.Empty
+            GameBoard.HoverIndex = 0
             GameBoard.SlotCount = 0
             GameBoard.ViewMode = 0
             ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheSessionStartSetsUpThePanelsAndTheBoard()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        player.FlipPhase = 1
+        RefreshOverlay.Instance = New OverlayForm
+        Try
+            player.Show()
+            player.UpdateButtonsForStage(1)
+            player.NamePanel.Visible = True
+            player.SetMode(2, 2)
+            Assert.False(player.MenuPanel.Visible)
+            Assert.False(player.NamePanel.Visible)
+            player.ShowTracks()
+            Assert.True(player.MediaPanel.Enabled)
+            Assert.True(player.TrackList.Visible)
+            ' The step mode shows the button panel even with the controls off.
+            player.ButtonPanel.Visible = False
+            player.ShowStepButtons(1)
+            Assert.True(player.ButtonPanel.Visible)
+            Assert.Equal(player.ViewHost.Right, player.ButtonPanel.Right)
+            ' Before the window is shown the board starts afresh, the overlay hidden.
+            RefreshOverlay.Instance.Show()
+            GameBoard.IsDirty = True
+            player.PrepareDisplay()
+            Assert.False(GameBoard.IsDirty)
+            Assert.False(RefreshOverlay.Instance.Visible)
+            ' The extra button brings up the extra tool bar under it.
+            player.ExtraButton_Click(player.ExtraButton, EventArgs.Empty)
+            Assert.True(DisplayConfig.ExtraBar.Visible)
+            Assert.Equal(player.ExtraButton.PointToScreen(New Point(0, player.ExtraButton.Height)), DisplayConfig.ExtraBar.Location)
+        Finally
+            ScreenOptions.ForceControls = False
+            RefreshOverlay.Instance.Dispose()
+            RefreshOverlay.Instance = Nothing
+            DisplayConfig.ExtraBar.Dispose()
+            PlayerHost.Current = Nothing
             CloseWindows()
         End Try
     End Sub
