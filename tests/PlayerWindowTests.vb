@@ -361,6 +361,42 @@ Public Class PlayerWindowTests
     End Sub
 
     <Fact>
+    Public Sub ToggleEntrySelectsAndDeselectsTheEntryUnderTheLastPress()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        GameBoard.EntrySelected = New Boolean(2) {}
+        ' The paged list as the session shows it: set up as its Load does after the language step.
+        GameBoard.GroupNames = New String() {"", "Group 1"}
+        GameBoard.ItemPaths = New String() {"", "item1.dat"}
+        ListForms.PagedList.Dispose()
+        ListForms.PagedList = New PagedListForm()
+        ListForms.PagedList.Enabled = False
+        ListForms.PagedList._loadStarted = True
+        ListForms.PagedList.SetUpList()
+        Try
+            Raise(player.BoardCanvas, "OnMouseDown", Mouse(MouseButtons.Left, 110, 10))
+            player.ToggleEntry()
+            Assert.True(GameBoard.EntrySelected(2))
+            Assert.False(GameBoard.EntrySelected(1))
+            EntryMarker.Update(2, True)
+            player.ToggleEntry()
+            Assert.False(GameBoard.EntrySelected(2))
+            Assert.DoesNotContain(2, EntryMarker.Marked)
+            Assert.True(GameBoard.IsDirty)
+        Finally
+            GameBoard.EntrySelected = Nothing
+            GameBoard.GroupNames = Nothing
+            GameBoard.ItemPaths = Nothing
+            ListForms.PagedList.StopResizeTimer()
+            ListForms.PagedList.Dispose()
+            ListForms.PagedList = Nothing
+            EntryMarker.Marked.Clear()
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EnterEditsTheSelectedCellWithItsNormalisedText()
         Dim player As AudioPlayerForm = CreatePlayer()
         Dim track As New PieceTypes.TrackRecord
