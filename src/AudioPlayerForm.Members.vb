@@ -467,9 +467,11 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     ''' <summary>
-    ''' The page's sound starts now (GetSoundPosition, CheckStatus follow it).
+    ''' The page's sound starts now, in place of the one before (GetSoundPosition and CheckStatus
+    ''' follow it).
     ''' </summary>
     Friend Sub StartSound(ByVal mode As Integer)
+        UpdateNowPlaying()
         Clock.GetTicks(StartTicks2)
         PlaySound()
     End Sub

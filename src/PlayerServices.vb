@@ -137,7 +137,7 @@ Friend Module SessionState
 End Module
 
 ''' <summary>
-''' Plays the commands of the learn and acquire modes; created when the player's session starts.
+''' Plays the commands of the learn and acquire modes; created by the player window's set-up.
 ''' </summary>
 Friend Class CommandPlayer
     ''' <summary>

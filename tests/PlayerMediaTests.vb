@@ -175,9 +175,11 @@ Public Class PlayerMediaTests
             Assert.Equal(Integer.MinValue, Unused.Handle)
             Assert.False(File.Exists(temp))
             Assert.Equal("", LineCounters.CurrentFile)
-            ' The page's sound is timed from its start.
+            ' The page's sound takes the place of the one before and is timed from its start.
             player.StartTicks2 = 0
+            Unused.Handle = 4
             player.StartSound(1)
+            Assert.Equal(Integer.MinValue, Unused.Handle)
             Dim position As Long
             player.GetSoundPosition(position)
             Assert.NotEqual(0L, position)
