@@ -129,6 +129,11 @@ Public Class PlayerWindowTests
             Assert.NotNull(PlayerHost.Current)
             player.ZoomBar.Value = 4
             Assert.Equal(2.0F, player.InfoBox.ZoomFactor)
+            ' A resize waiting on the ready window lays the view out again.
+            player.PendingResize = True
+            player.ClientSize = New Size(player.ClientSize.Width + 40, player.ClientSize.Height)
+            Assert.False(player.PendingResize)
+            Assert.Equal((player.ClientSize.Width - player.ViewHost.Width) \ 2, player.ViewHost.Left)
         Finally
             ViewSettings.LayoutMode = 0
             DisplayDefaults.SavedBounds = Rectangle.Empty
