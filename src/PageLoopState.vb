@@ -237,6 +237,12 @@ Friend Module VideoControl
     ''' </summary>
     Friend Sub PlayClip()
         Dim result As Integer
+        If Not AudioLoader.IsValid(VideoSettings.MediaHandle) Then
+            ' The board reset after the opening clip released its device: the clip opens again.
+            AudioLoader.Load(PageFlusher.VideoFile, 3, VideoSettings.MediaHandle)
+            If VideoState.VideoPlayer IsNot Nothing Then VideoState.VideoPlayer.Handle = VideoSettings.MediaHandle
+        End If
+        If Unused.Handle = Integer.MinValue Then Unused.Handle = VideoSettings.MediaHandle
         AudioPlayer.Play(VideoSettings.MediaHandle, 3, -1, result)
         GameBoard.VideoPlaying = result = 0
         GameBoard.VideoPhase = 2

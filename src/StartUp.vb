@@ -57,8 +57,9 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
-    ''' Creates the main and player windows, the track list beside them and the paged list and the
-    ''' two palettes that the player's session opens, once, and joins them to their holders.
+    ''' Creates the main and player windows, the track list beside them, the paged list and the two
+    ''' palettes that the player's session opens and the player's extra tool bar, once, and joins
+    ''' them to their holders.
     ''' </summary>
     Friend Sub CreateWindows()
         If MainHost.Main IsNot Nothing Then Return
@@ -74,6 +75,7 @@ Friend Module StartUp
         ListForms.PagedList = New PagedListForm()
         DocumentForms.ConfirmForm = New MainForm3()
         NavigationHolder.Navigation = New NavigationForm()
+        DisplayConfig.ExtraBar = New ToolBarWindow()
     End Sub
 
     ''' <summary>
