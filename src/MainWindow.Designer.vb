@@ -94,7 +94,8 @@ Partial Friend Class MainWindow
         Me.ClientSize = New System.Drawing.Size(792, 566)
         Me.Controls.Add(Me.ContentArea)
         Me.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Menu = Me.MainMenu1
+        ' MainMenu1 is the template the windows wear copies of (MainWindowLauncher).
+        Me.Menu = Me.MainMenu1.CloneMenu()
         Me.Name = "MainWindow"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = ""

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The main window (MainHost.Main): the lesson list, the picture box the board and video are
-''' drawn in, and the main menu, which MainWindowLauncher also clones onto the player window. The
-''' player window takes its place while a lesson plays.
+''' drawn in, and the main menu template (MainMenu1), of which MainWindowLauncher gives a copy to
+''' the window it shows. The player window takes its place while a lesson plays.
 ''' </summary>
 Partial Friend Class MainWindow
 
@@ -44,12 +44,14 @@ Partial Friend Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' The page menu is usable with a lesson, and its item of the current page is checked.
+    ''' The page menu of the menu the window wears (the template's while it wears none) is usable
+    ''' with a lesson, and its item of the current page is checked.
     ''' </summary>
     Friend Sub UpdateMenus()
-        PageMenu.Enabled = GameBoard.PageCount > 0
-        For index As Integer = 0 To PageMenu.MenuItems.Count - 1
-            PageMenu.MenuItems(index).Checked = index + 1 = GameBoard.CurrentPage
+        Dim pages As MenuItem = If(Menu Is Nothing, PageMenu, Menu.MenuItems(PageMenu.Index))
+        pages.Enabled = GameBoard.PageCount > 0
+        For index As Integer = 0 To pages.MenuItems.Count - 1
+            pages.MenuItems(index).Checked = index + 1 = GameBoard.CurrentPage
         Next
     End Sub
 

@@ -38,7 +38,7 @@ Module MainWindowLauncher
             WaveTableState.Reset()
         End If
         FormRegistry.PlayerForm.ShowTracks()
-        MainHost.Main.Menu = MainHost.Main.MainMenu1.CloneMenu()
+        FormRegistry.PlayerForm.Menu = MainHost.Main.MainMenu1.CloneMenu()
         FormRegistry.PlayerForm.PrepareDisplay()
         FormRegistry.PlayerForm.Visible = True
         With MainHost.Main
@@ -118,7 +118,7 @@ Module MainWindowLauncher
             WaveTableState.Reset()
         End If
         MainHost.Main.RestoreLayout()
-        FormRegistry.PlayerForm.Menu = MainHost.Main.MainMenu1.CloneMenu()
+        MainHost.Main.Menu = MainHost.Main.MainMenu1.CloneMenu()
         MainHost.Main.ShowContent()
         MainHost.Main.Visible = True
         With FormRegistry.PlayerForm

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The modal options dialog the player session shows when the menu asks for it
-''' (MenuFlags.DialogRequested). Choice holds the button the user picked, 1 to 6, or -1 when the
-''' dialog was closed without a choice. Texts come from the language file (LocalizeOptionsWindow).
+''' (MenuFlags.DialogRequested). Choice holds the button the user picked, 1 to 3, or the check
+''' box, 4 or 5; -1 when the dialog was closed without a choice. Texts come from the language
+''' file (LocalizeOptionsWindow).
 ''' </summary>
 Friend Class OptionsDialog
     Inherits System.Windows.Forms.Form
@@ -68,10 +69,12 @@ Friend Class OptionsDialog
         If StartPage >= 1 AndAlso StartPage <= 3 Then ActiveControl = buttons(StartPage - 1)
     End Sub
 
-    Friend Sub OnChoiceClick(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click, Button2.Click, Button3.Click
+    Friend Sub OnChoiceClick(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click, Button2.Click, Button3.Click, CheckBox1.Click, CheckBox2.Click
         If sender Is Button1 Then Choice = 1
         If sender Is Button2 Then Choice = 2
         If sender Is Button3 Then Choice = 3
+        If sender Is CheckBox1 Then Choice = 4
+        If sender Is CheckBox2 Then Choice = 5
         DialogResult = DialogResult.OK
     End Sub
 End Class

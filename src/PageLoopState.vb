@@ -18,9 +18,11 @@ End Module
 
 Friend Module SyncLimits
     ''' <summary>
-    ''' Drift in milliseconds between the sound position and the clock that forces a resync.
+    ''' Drift in milliseconds between the sound position and the clock that forces a resync (and
+    ''' ends a playing video). None by default: a sound or video goes on until its device reports
+    ''' its end.
     ''' </summary>
-    Friend MaxDrift As Long
+    Friend MaxDrift As Long = Long.MaxValue
 End Module
 
 Friend Module PageControl
@@ -157,7 +159,17 @@ Friend Module PageRenderer
         If hasVideo Then VideoState.Active = False
     End Sub
 
+    ''' <summary>
+    ''' Shows a page of the player window (kind 1) from the point page, row of the last click: the
+    ''' page lineIndex that the item hit there names becomes the active page and is drawn, its
+    ''' title shows in the info box, and with animate the page turns with the flip effect (the
+    ''' overlay fades in over the window, with the flip sound). With lineIndex -1 nothing was hit:
+    ''' the page stays and the info box is cleared.
+    ''' </summary>
     Friend Sub ShowPage(ByVal kind As Integer, ByVal page As Integer, ByVal row As Integer, ByVal lineIndex As Integer, ByVal title As String, ByVal animate As Boolean)
+        If lineIndex <> -1 Then PageNavigator.OpenPage(lineIndex, True)
+        FormRegistry.PlayerForm.InfoBox.Text = title
+        If animate Then FormRegistry.PlayerForm.AnimatePageFlip(1, 1)
     End Sub
 
     Friend Sub DrawFrame(ByVal imageIndex As Integer, ByVal itemRect As Rectangle, ByVal area As Rectangle)

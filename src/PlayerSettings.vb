@@ -121,7 +121,12 @@ Friend Module ModeState
 End Module
 
 Friend Module ModeSwitcher
+    ''' <summary>
+    ''' Switches the player to mode (ModeState.CurrentMode; 2 = autoplay, set at the end of the
+    ''' set-up).
+    ''' </summary>
     Friend Sub SetMode(ByVal mode As Integer)
+        ModeState.CurrentMode = mode
     End Sub
 End Module
 

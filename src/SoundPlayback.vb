@@ -134,12 +134,23 @@ Friend Module PlaybackOptions
     Friend AutoShow As Boolean
 End Module
 
+''' <summary>
+''' The progress bar of the player window (GameBoard.CurrentPosition, drawn by its PaintPanel)
+''' following the sound or clip the playback loop plays.
+''' </summary>
 Friend Module ProgressDisplay
     Friend Class PositionTracker
         Friend Active As Boolean
         Friend Held As Boolean
 
+        ''' <summary>
+        ''' Moves the progress bar to the position the playback loop published last (the clip's
+        ''' frame in a clip phase, otherwise the sound's position); a held bar stays.
+        ''' </summary>
         Friend Sub UpdatePosition()
+            If Held Then Return
+            GameBoard.CurrentPosition = If(TimeColumns.CurrentKind = 11, FrameCounter.CurrentFrame, MediaState.AudioPosition)
+            FormRegistry.PlayerForm.UpdateProgress()
         End Sub
 
         Friend Sub SetHold(ByVal hold As Boolean)
@@ -149,8 +160,15 @@ Friend Module ProgressDisplay
 
     Friend Tracker As PositionTracker
 
+    ''' <summary>
+    ''' The bar follows the media again (the playback loop starts a sound or clip, or its shown
+    ''' position changed): the tracker is active, no longer held, and moves to the position.
+    ''' </summary>
     Friend Sub Reset()
-        If Tracker IsNot Nothing Then Tracker.Held = False
+        If Tracker Is Nothing Then Tracker = New PositionTracker
+        Tracker.Active = True
+        Tracker.Held = False
+        Tracker.UpdatePosition()
     End Sub
 End Module
 

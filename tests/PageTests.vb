@@ -216,7 +216,6 @@ Public Class PageTests
             GameBoard.VideoLoops = 1
             GameBoard.StopAtEnd = True
             GameBoard.VideoStatus = -1
-            SyncLimits.MaxDrift = 10000
             Clock.GetTicks(started)
             General.RunPage(1, 1, 0, -1, result)
             Clock.GetTicks(ended)
@@ -225,7 +224,6 @@ Public Class PageTests
             Assert.Equal(3, GameBoard.VideoPhase)
             Assert.False(AudioLoader.IsValid(VideoSettings.MediaHandle))
         Finally
-            SyncLimits.MaxDrift = 0
             TestMedia.EndLesson()
             File.Delete(clip)
         End Try
@@ -292,6 +290,30 @@ Public Class PageTests
             GameBoard.SoundLooped = False
             TestMedia.EndLesson()
             File.Delete(sound)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ShowPageOpensTheHitPageWithItsTitleAndTurnsIt()
+        Try
+            TestMedia.StartLesson(3)
+            RefreshOverlay.Instance = New OverlayForm
+            PageRenderer.ShowPage(1, 40, 30, 2, "Two", True)
+            Assert.Equal(2, GameBoard.ActivePage)
+            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.Equal("Two", FormRegistry.PlayerForm.InfoBox.Text)
+            Assert.True(RefreshOverlay.Instance.Visible)
+            RefreshOverlay.Instance.Visible = False
+            ' Nothing hit: the page stays, without a turn.
+            PageRenderer.ShowPage(1, 0, 0, -1, "", False)
+            Assert.Equal(2, GameBoard.ActivePage)
+            Assert.Equal("", FormRegistry.PlayerForm.InfoBox.Text)
+            Assert.False(RefreshOverlay.Instance.Visible)
+        Finally
+            RefreshOverlay.Instance.Dispose()
+            RefreshOverlay.Instance = Nothing
+            GameBoard.ActivePage = 0
+            TestMedia.EndLesson()
         End Try
     End Sub
 

@@ -25,6 +25,8 @@ Public Class PlaybackLoopTests
             Assert.Equal(4, outcome)
             Assert.InRange(MediaState.AudioPosition, 150, 200)
             Assert.InRange(AudioMarks.ShownPosition, 1, 200)
+            Assert.True(ProgressDisplay.Tracker.Active)
+            Assert.Equal(AudioMarks.ShownPosition, GameBoard.CurrentPosition)
             Assert.Equal(3, PlaybackClock.ActiveRegion)
             Assert.True(PageFlags.Pending)
             outcome = 0
@@ -34,6 +36,8 @@ Public Class PlaybackLoopTests
             RegionHolder.CurrentRegion = 0
             PlaybackClock.ActiveRegion = 0
             PageFlags.Pending = False
+            ProgressDisplay.Tracker = Nothing
+            GameBoard.CurrentPosition = 0
             TestMedia.EndLesson()
             File.Delete(sound)
         End Try

@@ -15,8 +15,10 @@ Public Class PlayerSessionTests
             AppSettings.LayoutMode = 3
             PlaybackState.IsRunning = True
             PlaybackState.ResumePending = True
+            ColorDefaults.DialogChoice = 6
             MainHost.Main.Show()
             MainWindowLauncher.ShowMainWindow()
+            Assert.Equal(-1, ColorDefaults.DialogChoice)
             Assert.False(PlaybackState.IsRunning)
             Assert.False(PlaybackState.ResumePending)
             Assert.True(FormRegistry.PlayerForm.StopButton.Enabled)
@@ -26,6 +28,7 @@ Public Class PlayerSessionTests
             Assert.False(FormRegistry.PlayerForm.Visible)
             Assert.Same(FormRegistry.PlayerForm, OpenForms.SidePanel.ScrollPanel.Parent)
             Assert.Null(FormRegistry.PlayerForm.Menu)
+            Assert.Equal(2, MainHost.Main.Menu.MenuItems.Count)
         Finally
             AppSettings.LayoutMode = 0
             TestMedia.EndLesson()
@@ -96,6 +99,33 @@ Public Class PlayerSessionTests
         Finally
             ColorDefaults.DialogChoice = -1
             TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OptionsCheckBoxesGiveChoicesFourAndFiveWhichPlayEffectTwentyOne()
+        Dim sound As String = TestMedia.WriteWave(50)
+        Dim names() As String = SoundAssets.FileNames
+        Dim dialog As New OptionsDialog
+        Dim click As Reflection.MethodInfo = GetType(CheckBox).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Try
+            TestMedia.StartLesson(1)
+            SoundAssets.FileNames = New String(21) {}
+            SoundAssets.FileNames(21) = sound
+            For Each box As CheckBox In {dialog.CheckBox1, dialog.CheckBox2}
+                click.Invoke(box, {EventArgs.Empty})
+                ColorDefaults.DialogChoice = dialog.Choice
+                MediaQueue.Clear()
+                Assert.False(MainWindowLauncher.RunDialogChoice())
+                Assert.True(AudioLoader.IsValid(ClickSound.Handle))
+            Next
+            Assert.Equal(5, dialog.Choice)
+        Finally
+            dialog.Dispose()
+            SoundAssets.FileNames = names
+            ColorDefaults.DialogChoice = -1
+            TestMedia.EndLesson()
+            File.Delete(sound)
         End Try
     End Sub
 

@@ -61,6 +61,8 @@ Public Class StartTests
             If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
             If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
             If ListForms.PagedList IsNot Nothing Then ListForms.PagedList.Dispose()
+            If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
+            OpenForms.SidePanel = Nothing
             ListForms.PagedList = Nothing
             MainHost.Main = Nothing
             FormRegistry.PlayerForm = Nothing
