@@ -16,8 +16,12 @@ Public Class PlayerSessionTests
             PlaybackState.IsRunning = True
             PlaybackState.ResumePending = True
             ColorDefaults.DialogChoice = 6
+            Dim playerMenuItems As Integer = -1
             MainHost.Main.Show()
-            MainWindowLauncher.ShowMainWindow()
+            Using timer As Timer = TestMedia.After(50, Sub() playerMenuItems = FormRegistry.PlayerForm.Menu.MenuItems.Count)
+                MainWindowLauncher.ShowMainWindow()
+            End Using
+            Assert.Equal(2, playerMenuItems)
             Assert.Equal(-1, ColorDefaults.DialogChoice)
             Assert.False(PlaybackState.IsRunning)
             Assert.False(PlaybackState.ResumePending)
