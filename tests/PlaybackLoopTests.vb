@@ -138,7 +138,10 @@ Public Class PlaybackLoopTests
             MediaPlayerHelpers.RunPlaybackLoop(1, 1, Integer.MinValue, 11, nextAction, outcome)
             Assert.Equal(4, outcome)
             Assert.InRange(FrameCounter.CurrentFrame, 150, 200)
+            Assert.Equal(VideoSettings.ShownFrame, GameBoard.CurrentPosition)
         Finally
+            ProgressDisplay.Tracker = Nothing
+            GameBoard.CurrentPosition = 0
             TestMedia.EndLesson()
             File.Delete(clip)
         End Try
