@@ -12,20 +12,19 @@ Friend Module LabelPainter
             text = ""
             Exit Sub
         End If
-        text = System.Text.Encoding.Unicode.GetString(reader.ReadBytes(length))
+        Dim bytes() As Byte = reader.ReadBytes(length)
+        ' A short read raises 3003, as ProgramFileHelpers.ReadString does.
+        If bytes.Length <> length Then
+            Err.Raise(3003)
+        End If
+        text = System.Text.Encoding.Unicode.GetString(bytes)
     End Sub
 
     ''' <summary>
-    ''' Reads a text written by MediaTools.WriteString: an Int32 byte count, then that many
-    ''' ASCII bytes.
+    ''' Reads a text written by MediaTools.WriteString (ProgramFileHelpers.ReadString).
     ''' </summary>
     Friend Sub ReadString(ByVal reader As BinaryReader, ByRef text As String)
-        Dim length As Integer = reader.ReadInt32()
-        If length <= 0 Then
-            text = ""
-            Exit Sub
-        End If
-        text = System.Text.Encoding.ASCII.GetString(reader.ReadBytes(length))
+        ProgramFileHelpers.ReadString(reader, text)
     End Sub
 
     ''' <summary>
@@ -140,6 +139,13 @@ Friend Module ChartStorage
     ''' Copies one section of a package, length bytes plus extra, from source into destination.
     ''' </summary>
     Friend Sub CopySection(ByVal source As FileStream, ByVal sectionId As Integer, ByVal offset As Long, ByVal length As Integer, ByVal extra As Short, ByRef destination As Stream)
+        Dim data() As Byte = New Byte(length + extra - 1) {}
+        ' The stored section is read whole; its extra bytes after length are not part of the
+        ' content.
+        If source.Read(data, 0, data.Length) < data.Length Then
+            Err.Raise(1001)
+        End If
+        destination.Write(data, 0, length)
     End Sub
 
 End Module

@@ -296,8 +296,35 @@ Friend Module TextFormatter
     Friend Sub EnsureCapacity(ByVal entryCount As Integer, ByVal lineCount As Integer)
     End Sub
 
+    ''' <summary>
+    ''' Reads a byte range of a file. Without firstFlag the range is length bytes at offset (a
+    ''' whole plain file). With it the range is the signed entry at position of a container:
+    ''' location is its kind, dataLength and headerBlocks its stored part and padding, headerSize
+    ''' its raw part, copied with secondFlag. Mode 1 writes the bytes to a new temp file and gives
+    ''' its path; mode 2 gives the bytes as text. Errors go to the caller's handler.
+    ''' </summary>
     Friend Sub ProcessDataFromByteRange(ByVal stream As Stream, ByVal reader As BinaryReader, ByVal firstFlag As Boolean, ByVal secondFlag As Boolean, ByVal offset As Long, ByVal length As Integer, ByVal position As Long, ByVal location As Integer, ByVal headerSize As Integer, ByVal dataLength As Integer, ByVal headerBlocks As Integer, ByVal streamCount As Integer, ByVal mode As Integer, ByRef success As Boolean, ByRef text As String)
+        Dim bytes() As Byte
         success = False
         text = ""
+        If firstFlag Then
+            Dim entry As Stream = New MemoryStream()
+            CoreRoutines.ExtractPackage(CType(stream, FileStream), 0, 1, If(secondFlag, 1, 0), -1, location, position, 0, dataLength, headerSize, 0, CShort(headerBlocks), entry)
+            bytes = CType(entry, MemoryStream).ToArray()
+            entry.Close()
+        Else
+            stream.Position = offset
+            bytes = reader.ReadBytes(length)
+            If bytes.Length <> length Then
+                Err.Raise(3003)
+            End If
+        End If
+        If mode = 1 Then
+            text = Path.GetTempFileName()
+            File.WriteAllBytes(text, bytes)
+        Else
+            text = System.Text.Encoding.Default.GetString(bytes)
+        End If
+        success = True
     End Sub
 End Module
