@@ -37,13 +37,49 @@ Friend Module RecordCopier
     End Sub
 End Module
 
+''' <summary>
+''' The 40 slots of a track record in files of version 1 or less: a used byte, then the slot's
+''' text and file. The record kind was not stored yet.
+''' </summary>
 Friend Module LegacySlotReader
     Friend Sub Read(ByVal reader As System.IO.BinaryReader, ByRef record As PieceTypes.TrackRecord)
+        record.Kind = 0
+        For j As Integer = 1 To 40
+            record.SlotUsed(j) = reader.ReadByte() <> 0
+            LabelPainter.ReadText(reader, record.SlotTexts(j))
+            LabelPainter.ReadText(reader, record.SlotFiles(j))
+            record.SlotIds(j) = -1
+            record.SlotStarts(j) = -1
+            record.SlotEnds(j) = -1
+        Next
     End Sub
 End Module
 
+''' <summary>
+''' The record kind and the 40 slots of a track record (version 2 on): per slot a used byte, its
+''' text, file, start and end (sound slots), value, id and position (picture slots) and note;
+''' from version 11, when slot 40 stopped being moved, also its label.
+''' </summary>
 Friend Module SlotReader
     Friend Sub Read(ByVal reader As System.IO.BinaryReader, ByVal version As Integer, ByRef record As PieceTypes.TrackRecord)
+        record.Kind = reader.ReadByte()
+        For j As Integer = 1 To 40
+            record.SlotUsed(j) = reader.ReadByte() <> 0
+            LabelPainter.ReadText(reader, record.SlotTexts(j))
+            LabelPainter.ReadText(reader, record.SlotFiles(j))
+            record.SlotStarts(j) = reader.ReadInt32()
+            record.SlotEnds(j) = reader.ReadInt32()
+            record.SlotValues(j) = reader.ReadInt32()
+            record.SlotIds(j) = reader.ReadInt16()
+            record.SlotX(j) = reader.ReadInt16()
+            record.SlotY(j) = reader.ReadInt16()
+            LabelPainter.ReadText(reader, record.SlotNotes(j))
+            If version >= 11 Then
+                LabelPainter.ReadText(reader, record.SlotLabels(j))
+            Else
+                record.SlotLabels(j) = ""
+            End If
+        Next
     End Sub
 End Module
 

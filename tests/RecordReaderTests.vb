@@ -317,6 +317,50 @@ Public Class RecordReaderTests
     End Sub
 
     <Fact>
+    Public Sub TrackRecordsVersion10MoveSlot40()
+        Dim r As BinaryReader = Reader(Sub(w)
+                                           w.Write(CShort(2))
+                                           For i As Integer = 1 To 2
+                                               w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(CShort(3)) : w.Write(CShort(4))
+                                               Col(w, Color.White)
+                                               Txt(w, "Pagina " & i) : Txt(w, "desc")
+                                               w.Write(CByte(1)) : w.Write(CByte(1)) : w.Write(CShort(30))
+                                               Col(w, Color.Black)
+                                               For j As Integer = 1 To 5
+                                                   Txt(w, "x" & j)
+                                               Next
+                                               w.Write(CByte(0))
+                                               w.Write(CByte(3))
+                                               For j As Integer = 1 To 40
+                                                   Dim used As Boolean = j <= 11 OrElse j = 40
+                                                   w.Write(CByte(If(used, 1, 0)))
+                                                   Txt(w, If(used, "t" & j, "")) : Txt(w, If(used, "f" & j & ".wav", ""))
+                                                   w.Write(j * 10) : w.Write(j * 10 + 5) : w.Write(0)
+                                                   w.Write(CShort(-1)) : w.Write(CShort(0)) : w.Write(CShort(0))
+                                                   Txt(w, "")
+                                               Next
+                                               For j As Integer = 1 To 5
+                                                   Txt(w, "c" & j)
+                                               Next
+                                           Next
+                                       End Sub)
+        MediaPlayerHelpers.ReadTrackRecords(r, 10, -1)
+        Assert.Equal(r.BaseStream.Length, r.BaseStream.Position)
+        With ViewGlobals.Tracks(2)
+            Assert.Equal("Pagina 2", .Title)
+            Assert.Equal(3, .Kind)
+            Assert.Equal("x5", .ExtraTexts(5))
+            ' Slot 40 of an old file goes to the highest unused slot.
+            Assert.Equal("f40.wav", .SlotFiles(39))
+            Assert.Equal(400, .SlotStarts(39))
+            Assert.Equal("", .SlotFiles(40))
+            Assert.Equal(-1, .SlotEnds(40))
+            Assert.Equal("c5", .Comments(5))
+        End With
+        Assert.Equal(4008, ErrorOf(Sub() MediaPlayerHelpers.ReadTrackRecords(Reader(Sub(w) w.Write(CShort(101))), 10, -1)))
+    End Sub
+
+    <Fact>
     Public Sub StatisticsRows()
         Dim r As BinaryReader = Reader(Sub(w)
                                            w.Write(2)
