@@ -209,17 +209,109 @@ End Module
 ''' name catalogue (section 9) and per-program positions.
 ''' </summary>
 Friend Module FileSections
+    ''' <summary>
+    ''' Extracts signed section number section (its block at PageState.SectionOffsets(section), as
+    ''' CoreRoutines.WriteHeaderSection reads section 1) into data, then loads part offset of it.
+    ''' </summary>
     Friend Sub ReadSection(ByVal source As FileStream, ByVal section As Integer, ByVal offset As Integer, ByRef data As MemoryStream, ByRef reader As BinaryReader)
+        ReaderHelpers.CloseReader(reader)
+        ShadingHelpers.CloseStream(data)
+        data = New MemoryStream()
+        ArchiveReader.ReadEntry(source, 0, 1, 1, -1, 10, PageState.SectionOffsets(section), 0, GameBoard.SectionSizes(section), SectionKeys.Lengths(section), 0, SectionFlags.Values(section), data)
+        data.Position = 0
+        reader = New BinaryReader(data)
+        LoadSection(reader, section, offset)
+    End Sub
+
+    ''' <summary>
+    ''' What follows the signature check. Section 1 is the table: an Int16 section count, each
+    ''' section's Int64 position, Int32 size, Int32 raw size and Int16 padding, then an Int16
+    ''' catalogue count and each catalogue's Int32 start in section 3. Section 3 holds, from byte
+    ''' offset, a name catalogue: an Int32 count and the sorted names. Section 9 holds one record
+    ''' per name (offset is the name's index): an Int16 program count, then per program its Int64
+    ''' position, Int32 location, Int32 header size, Int32 length, Int16 header blocks and Int16
+    ''' stream count.
+    ''' </summary>
+    Friend Sub LoadSection(ByVal reader As BinaryReader, ByVal section As Integer, ByVal offset As Integer)
+        Dim count As Integer
+        Dim i As Integer
+        If section = 1 Then
+            count = reader.ReadInt16()
+            ReDim PageState.SectionOffsets(count)
+            ReDim GameBoard.SectionSizes(count)
+            ReDim SectionKeys.Lengths(count)
+            ReDim SectionFlags.Values(count)
+            For i = 1 To count
+                PageState.SectionOffsets(i) = reader.ReadInt64()
+                GameBoard.SectionSizes(i) = reader.ReadInt32()
+                SectionKeys.Lengths(i) = reader.ReadInt32()
+                SectionFlags.Values(i) = reader.ReadInt16()
+            Next
+            count = reader.ReadInt16()
+            ReDim SectionIndex.Offsets(count)
+            For i = 1 To count
+                SectionIndex.Offsets(i) = reader.ReadInt32()
+            Next
+        End If
+        If section = 3 Then
+            reader.BaseStream.Position = offset
+            count = reader.ReadInt32()
+            ReDim ProgramNames.SortedNames(count)
+            For i = 1 To count
+                LabelPainter.ReadText(reader, ProgramNames.SortedNames(i))
+            Next
+        End If
+        If section = 9 Then
+            ' Records before the name's own are read past.
+            For record As Integer = 1 To offset
+                count = reader.ReadInt16()
+                If record = offset Then
+                    ReDim ScreenLayout.ProgramLengths(count)
+                    ReDim ProgramIndex.Positions(count)
+                    ReDim ProgramIndex.Locations(count)
+                    ReDim ProgramIndex.HeaderSizes(count)
+                    ReDim RangeEnd.StreamCounts(count)
+                End If
+                For i = 1 To count
+                    If record = offset Then
+                        ProgramIndex.Positions(i) = reader.ReadInt64()
+                        ProgramIndex.Locations(i) = reader.ReadInt32()
+                        ProgramIndex.HeaderSizes(i) = reader.ReadInt32()
+                        ScreenLayout.ProgramLengths(i) = reader.ReadInt32()
+                        RefreshOverlay.HeaderBlocks(i) = reader.ReadInt16()
+                        RangeEnd.StreamCounts(i) = reader.ReadInt16()
+                    Else
+                        reader.ReadBytes(24)
+                    End If
+                Next
+            Next
+        End If
     End Sub
 End Module
 
 Friend Module SectionIndex
+    ''' <summary>
+    ''' Start of each name catalogue in section 3, by section id (section 1 fills it).
+    ''' </summary>
+    Friend Offsets() As Integer
+
     Friend Sub GetSectionOffset(ByVal sectionId As Integer, ByRef offset As Integer)
+        offset = Offsets(sectionId)
     End Sub
 End Module
 
+''' <summary>
+''' Where each program of the name last looked up lies in the container (section 9).
+''' </summary>
 Friend Module ProgramIndex
+    Friend Positions() As Long
+    Friend Locations() As Integer
+    Friend HeaderSizes() As Integer
+
     Friend Sub GetProgramLocation(ByVal index As Integer, ByRef startPosition As Long, ByRef location As Integer, ByRef headerSize As Integer)
+        startPosition = Positions(index)
+        location = Locations(index)
+        headerSize = HeaderSizes(index)
     End Sub
 End Module
 

@@ -299,9 +299,10 @@ Friend Module TextFormatter
     ''' <summary>
     ''' Reads a byte range of a file. Without firstFlag the range is length bytes at offset (a
     ''' whole plain file). With it the range is the signed entry at position of a container:
-    ''' location is its kind, dataLength and headerBlocks its stored part and padding, headerSize
-    ''' its raw part, copied with secondFlag. Mode 1 writes the bytes to a new temp file and gives
-    ''' its path; mode 2 gives the bytes as text. Errors go to the caller's handler.
+    ''' location is its kind; its header (headerSize bytes) is passed over, its data (dataLength
+    ''' bytes and headerBlocks of padding) is taken, and its streamCount raw bytes with secondFlag.
+    ''' Mode 1 writes the bytes to a new temp file and gives its path; mode 2 gives the bytes as
+    ''' text. Errors go to the caller's handler.
     ''' </summary>
     Friend Sub ProcessDataFromByteRange(ByVal stream As Stream, ByVal reader As BinaryReader, ByVal firstFlag As Boolean, ByVal secondFlag As Boolean, ByVal offset As Long, ByVal length As Integer, ByVal position As Long, ByVal location As Integer, ByVal headerSize As Integer, ByVal dataLength As Integer, ByVal headerBlocks As Integer, ByVal streamCount As Integer, ByVal mode As Integer, ByRef success As Boolean, ByRef text As String)
         Dim bytes() As Byte
@@ -309,7 +310,7 @@ Friend Module TextFormatter
         text = ""
         If firstFlag Then
             Dim entry As Stream = New MemoryStream()
-            CoreRoutines.ExtractPackage(CType(stream, FileStream), 0, 1, If(secondFlag, 1, 0), -1, location, position, 0, dataLength, headerSize, 0, CShort(headerBlocks), entry)
+            CoreRoutines.ExtractPackage(CType(stream, FileStream), 0, 1, If(secondFlag, 1, 0), -1, location, position, headerSize, dataLength, streamCount, 0, CShort(headerBlocks), entry)
             bytes = CType(entry, MemoryStream).ToArray()
             entry.Close()
         Else
