@@ -315,16 +315,6 @@ Friend Module ProgramIndex
     End Sub
 End Module
 
-Friend Module LoadCleanup
-    Friend Sub ReleaseBuffers()
-    End Sub
-End Module
-
-Friend Module CacheCleanup
-    Friend Sub ReleaseCache()
-    End Sub
-End Module
-
 Friend Module ReaderHelpers
     ''' <summary>
     ''' Errors from Close are ignored; the caller's variable is cleared.

@@ -75,8 +75,8 @@ CleanUp:
         ' Resume Next lets every release step run even if an earlier one fails.
         On Error Resume Next
         MediaTools.CloseReader(fileStream, reader)
-        LoadCleanup.ReleaseBuffers()
-        CacheCleanup.ReleaseCache()
+        GameRoutines.ReleaseBuffers()
+        ClearSettingsCache()
         ReaderHelpers.CloseReader(sectionReader)
         ShadingHelpers.CloseStream(sectionData)
         GoTo ReturnFailure
