@@ -508,7 +508,7 @@ Module BoardMaintenance
     Friend Sub LoadBoardEntry(ByVal entryIndex As Integer, ByRef stream As MemoryStream, ByRef reader As BinaryReader)
         Dim loadCount As Integer = LoadCounter.Count
         LoadCounter.Count = loadCount + 1
-        ArchiveReader.ReadBlock(ArchiveInfo.FilePath, ResourceTables.Offsets(entryIndex), 128, SessionDefaults.TrackOrder(entryIndex), stream)
+        ArchiveReader.ReadBlock(ArchiveInfo.FilePath, EntryOffsets.Items(entryIndex), 128, entryIndex, stream)
         LabelRenderer.Reset(1)
         StreamDecoder.Decode(stream)
         reader = New BinaryReader(SoundAssets.DecodedStream)

@@ -100,6 +100,14 @@ Friend Module ArchiveReader
     ''' headerSize-byte signature.
     ''' </summary>
     Friend Sub ReadBlock(ByVal filePath As String, ByVal offset As Long, ByVal headerSize As Integer, ByVal key As Integer, ByRef stream As MemoryStream)
+        ' key is the block's catalogue entry (BoardMaintenance.ReadCatalog), which gives its size
+        ' and kind; the block is checked as a signed entry.
+        Dim source As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
+        Try
+            ReadEntry(source, 0, 1, 0, -1, CatalogView.EntryTypes(key), offset, 0, ViewOptions.EntrySizes(key), 0, 0, 0, stream)
+        Finally
+            source.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -175,12 +183,29 @@ End Module
 
 
 Friend Module StreamDecoder
+    ''' <summary>
+    ''' The entry is read as stored: the decoded stream is the block's own stream, which
+    ''' BoardMaintenance.LoadBoardEntry rewinds.
+    ''' </summary>
     Friend Sub Decode(ByVal stream As MemoryStream)
+        SoundAssets.DecodedStream = stream
     End Sub
 End Module
 
 Friend Module BoardSerializer
+    ''' <summary>
+    ''' Reads a board entry: its Int16 file version, then each record table, count first, with the
+    ''' reader of that table: frames (pages), masks, charts, labels, tiles, shapes and tracks.
+    ''' </summary>
     Friend Sub ReadBoard(ByVal reader As BinaryReader)
+        Dim version As Integer = reader.ReadInt16()
+        RecordLoader.LoadFrames(reader, version, -1)
+        WindowLayoutHelpers.ReadMasks(reader, -1)
+        CoreRoutines.ReadCharts(reader, version, -1)
+        RegionLayout.LoadEntries(reader, -1)
+        RenderQueue.LoadTileData(reader, version, -1)
+        GameRoutines.ReadShapeData(reader, version, -1)
+        MediaPlayerHelpers.ReadTrackRecords(reader, version, -1)
     End Sub
 End Module
 

@@ -20,7 +20,38 @@ Friend Module RegionState
     Friend Sub LoadLayout(ByVal entry As PieceTypes.SoundEntry, ByRef layout As LayoutTypes.ItemLayout)
     End Sub
 
+    ''' <summary>
+    ''' Opens the board entry named caption in the archive fileName: its catalogue first, then the
+    ''' entry. Mode 1 keeps the arguments, which AudioTrimmer.ReloadRegion passes back with mode 2.
+    ''' RecorderState.IsActive tells whether the entry was loaded.
+    ''' </summary>
     Friend Sub Open(ByVal mode As Integer, ByVal fileName As String, ByVal index As Integer, ByVal caption As String, ByVal left As Integer, ByVal top As Integer)
+        Dim source As IO.FileStream = Nothing
+        Dim reader As IO.BinaryReader = Nothing
+        Dim entry As IO.MemoryStream = Nothing
+        Dim found As Boolean
+        Dim entryIndex As Integer
+        SoundAssets.FileName = fileName
+        ViewState.Index = index
+        WaveApi.DeviceName = caption
+        ColorState.LeftEdge = left
+        WindowPlacement.TopEdge = top
+        RecorderState.IsActive = False
+        On Error GoTo Failed
+        ArchiveInfo.FilePath = fileName
+        source = New IO.FileStream(fileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+        reader = New IO.BinaryReader(source)
+        BoardMaintenance.ReadCatalog(reader)
+        MediaTools.CloseReader(source, reader)
+        MediaUtilities.FindSortedIndex(EntryNames.Items, caption, found, entryIndex)
+        If found Then
+            BoardMaintenance.LoadBoardEntry(entryIndex, entry, reader)
+            RecorderState.IsActive = True
+        End If
+        Exit Sub
+Failed:
+        LineBuffer.Report()
+        MediaTools.CloseReader(source, reader)
     End Sub
 
     ''' <summary>

@@ -114,7 +114,7 @@ Public Class RecordReaderTests
         Assert.Equal(3003, ErrorOf(Sub() ModelReader.ReadSingles(r, 2, values)))
     End Sub
 
-    Private Shared Sub WriteFrame(ByVal w As BinaryWriter, ByVal caption As String, ByVal link As String)
+    Friend Shared Sub WriteFrame(ByVal w As BinaryWriter, ByVal caption As String, ByVal link As String)
         w.Write(CShort(10)) : w.Write(CShort(20)) : w.Write(CShort(300)) : w.Write(CShort(200))
         w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CByte(0)) : w.Write(CShort(2))
         w.Write(CByte(1))
