@@ -114,7 +114,13 @@ End Module
 
 
 Friend Module LoadScreen
+    ''' <summary>
+    ''' Starts a slice of the staged load: the costs charged in the last slice are forgotten, and
+    ''' a load that starts anew (stage 2) starts its progress at 0.
+    ''' </summary>
     Friend Sub Begin()
+        LoadPosition.Elapsed = 0
+        If FrameCounter.LoadStage = 2 Then ProgressBar.Value = 0
     End Sub
 End Module
 
@@ -136,11 +142,6 @@ End Module
 
 Friend Module Margins
     Friend Sub Recalculate()
-    End Sub
-End Module
-
-Friend Module TempBuffers
-    Friend Sub Release()
     End Sub
 End Module
 

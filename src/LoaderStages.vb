@@ -12,7 +12,14 @@ Friend Module LoadProgress
 End Module
 
 Friend Module Preloader
+    ''' <summary>
+    ''' A picture slot that never held a picture gets an empty path, which marks it free for
+    ''' GameRoutines.ResolveBitmapSlots.
+    ''' </summary>
     Friend Sub Prepare()
+        For picture As Integer = 1 To 12
+            If GameBoard.PicturePaths(picture) Is Nothing Then GameBoard.PicturePaths(picture) = ""
+        Next
     End Sub
 End Module
 

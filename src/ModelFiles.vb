@@ -70,9 +70,11 @@ Friend Module ImageLoader
 
     ''' <summary>
     ''' One step of the staged page load, within the remaining time budget; stepDone tells
-    ''' whether the images are all loaded.
+    ''' whether the page pictures are all loaded.
     ''' </summary>
     Friend Sub LoadStep(ByRef remaining As Integer, ByRef stepDone As Boolean)
+        ' The pictures of the slots still waiting for one (-2) are loaded in one step.
+        GameRoutines.ResolveBitmapSlots(1)
         stepDone = True
     End Sub
 End Module

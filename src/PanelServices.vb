@@ -6,9 +6,16 @@ Friend Class ImageCache
     Friend Shared Items As List(Of Image)
 
     ''' <summary>
-    ''' Frees cached images that are no longer needed.
+    ''' Frees the board pictures (GameRoutines.ResolveBitmapSlots' 12 slots) no slot shows.
     ''' </summary>
     Friend Shared Sub Trim()
+        For picture As Integer = 1 To 12
+            If GameBoard.Pictures(picture) IsNot Nothing AndAlso Array.IndexOf(GameBoard.SlotBitmapIndex, picture, 1, GameBoard.SlotCount) = -1 Then
+                GameBoard.Pictures(picture).Dispose()
+                GameBoard.Pictures(picture) = Nothing
+                GameBoard.PicturePaths(picture) = ""
+            End If
+        Next
     End Sub
 End Class
 

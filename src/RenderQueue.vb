@@ -460,7 +460,7 @@ Module RenderQueue
 
         ' Caches are trimmed only when the load ends through stage 10.
         If SizeColumns.EndStage = 10 Then
-            TempBuffers.Release()
+            GameRoutines.ReleaseBuffers()
             ImageCache.Trim()
             SoundCache.Trim()
         End If
