@@ -33,8 +33,11 @@ Friend Module LabelPainter
     Friend Sub ReadValue(ByVal reader As BinaryReader, ByRef text As String)
     End Sub
 
+    ''' <summary>
+    ''' The data file fileName in the user's data folder (TeacherPlayerState.InitializePaths).
+    ''' </summary>
     Friend Function GetDataPath(ByVal fileName As String) As String
-        Return System.IO.Path.Combine(Application.StartupPath, fileName)
+        Return ActivePaths.CurrentDataFolder & PathSettings.Separator & fileName
     End Function
 
     Friend Function IsBoardVisible() As Boolean
@@ -100,11 +103,11 @@ Friend Module ArchiveReader
     ''' headerSize-byte signature.
     ''' </summary>
     Friend Sub ReadBlock(ByVal filePath As String, ByVal offset As Long, ByVal headerSize As Integer, ByVal key As Integer, ByRef stream As MemoryStream)
-        ' key is the block's catalogue entry (BoardMaintenance.ReadCatalog), which gives its size
-        ' and kind; the block is checked as a signed entry.
+        ' key is the block's catalogue entry (BoardMaintenance.ReadCatalog), whose size, raw part
+        ' and padding are read as MediaUtilities.ConvertRtfToText reads an entry of its catalogue.
         Dim source As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
         Try
-            ReadEntry(source, 0, 1, 0, -1, CatalogView.EntryTypes(key), offset, 0, ViewOptions.EntrySizes(key), 0, 0, 0, stream)
+            ReadEntry(source, 0, 1, 1, -1, 10, offset, 0, ViewOptions.EntrySizes(key), EntryChecksums.Items(key), 0, CatalogView.EntryTypes(key), stream)
         Finally
             source.Close()
         End Try
