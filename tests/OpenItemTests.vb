@@ -35,6 +35,8 @@ Public Class OpenItemTests
             GameBoard.ItemNames = savedNames
             SoundAssets.FileName = ""
             ArchiveInfo.FilePath = ""
+            WaveApi.DeviceName = Nothing
+            Catalog.EntryCount = 0 : EntryNames.Items = Nothing : EntryOffsets.Items = Nothing
             File.Delete(path)
         End Try
     End Sub
@@ -71,6 +73,7 @@ Public Class OpenItemTests
             CellTable.Frames = saved
             RecordHeader.FrameCount = If(saved Is Nothing, 0, saved.Length - 1)
             SoundAssets.DecodedStream = Nothing
+            ChartState.ChartCount = 0 : ScreenLayout.MaskCount = 0
         End Try
     End Sub
 

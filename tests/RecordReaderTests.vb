@@ -3,6 +3,22 @@
 ''' one mistake the reader checks for.
 ''' </summary>
 Public Class RecordReaderTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Each test leaves the record tables and their counts empty.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        FrameCounter.Masks = Nothing : ScreenLayout.MaskCount = 0
+        LayerTable.Charts = Nothing : ChartState.ChartCount = 0
+        LabelStore.Labels = Nothing : LabelCounts.Total = 0
+        TileStore.Tiles = Nothing : CryptoSettings.TileCount = 0
+        LevelData.Tiles = Nothing : TileSet.Count = 0 : FormSettings.BackColor = 0
+        ShapeStore.Shapes = Nothing : TitleColumns.ShapeCount = 0
+        Catalog.EntryCount = 0 : EntryNames.Items = Nothing : EntryOffsets.Items = Nothing
+        ViewGlobals.Tracks = Nothing : DisplayDefaults.ActiveIndex = 0
+        StatTable.RowCount = 0 : StatNames.Names = Nothing
+    End Sub
 
     Private Shared Function Reader(ByVal write As Action(Of BinaryWriter)) As BinaryReader
         Dim data As New MemoryStream()
