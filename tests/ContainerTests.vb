@@ -20,34 +20,34 @@ Public Class ContainerTests
     Public Sub ProgramIsFoundByName()
         Try
             FileSections.LoadSection(Section(Sub(w)
-                                                 w.Write(CShort(9))
-                                                 For i As Integer = 1 To 9
-                                                     w.Write(1000L * i) : w.Write(100) : w.Write(0) : w.Write(CShort(4))
-                                                 Next
-                                                 w.Write(CShort(2)) : w.Write(0) : w.Write(30)
-                                             End Sub), 1, 0)
+                w.Write(CShort(9))
+                For i As Integer = 1 To 9
+                    w.Write(1000L * i) : w.Write(100) : w.Write(0) : w.Write(CShort(4))
+                Next
+                w.Write(CShort(2)) : w.Write(0) : w.Write(30)
+            End Sub), 1, 0)
             Assert.Equal(3000L, PageState.SectionOffsets(3))
             Dim offset As Integer
             SectionIndex.GetSectionOffset(2, offset)
             Assert.Equal(30, offset)
             ' Catalogue 2 of section 3 starts at byte 30, after catalogue 1.
             FileSections.LoadSection(Section(Sub(w)
-                                                 w.Write(New Byte(29) {})
-                                                 w.Write(3)
-                                                 CanvasTools.WriteUnicodeString(w, "Animali")
-                                                 CanvasTools.WriteUnicodeString(w, "Colori")
-                                                 CanvasTools.WriteUnicodeString(w, "Verbi")
-                                             End Sub), 3, offset)
+                w.Write(New Byte(29) {})
+                w.Write(3)
+                CanvasTools.WriteUnicodeString(w, "Animali")
+                CanvasTools.WriteUnicodeString(w, "Colori")
+                CanvasTools.WriteUnicodeString(w, "Verbi")
+            End Sub), 3, offset)
             Dim found As Boolean
             Dim index As Integer
             MediaUtilities.FindSortedIndex(ProgramNames.SortedNames, "colori", found, index)
             Assert.True(found)
             Assert.Equal(2, index)
             FileSections.LoadSection(Section(Sub(w)
-                                                 w.Write(CShort(1)) : WriteProgram(w, 500, 7)
-                                                 w.Write(CShort(2)) : WriteProgram(w, 800, 40) : WriteProgram(w, 900, 60)
-                                                 w.Write(CShort(1)) : WriteProgram(w, 990, 5)
-                                             End Sub), 9, index)
+                w.Write(CShort(1)) : WriteProgram(w, 500, 7)
+                w.Write(CShort(2)) : WriteProgram(w, 800, 40) : WriteProgram(w, 900, 60)
+                w.Write(CShort(1)) : WriteProgram(w, 990, 5)
+            End Sub), 9, index)
             Dim start As Long
             Dim location, headerSize As Integer
             ProgramIndex.GetProgramLocation(2, start, location, headerSize)

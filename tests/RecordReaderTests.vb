@@ -49,51 +49,51 @@ Public Class RecordReaderTests
     Public Sub TextsAndStringsCheckTheirLength()
         Dim text As String = Nothing
         Dim r As BinaryReader = Reader(Sub(w)
-                                           Txt(w, "Perché")
-                                           Str(w, "Unit")
-                                           w.Write(CShort(10))
-                                           w.Write(New Byte(3) {})
-                                       End Sub)
+            Txt(w, "Perché")
+            Str(w, "Unit")
+            w.Write(CShort(10))
+            w.Write(New Byte(3) {})
+        End Sub)
         LabelPainter.ReadText(r, text)
         Assert.Equal("Perché", text)
         LabelPainter.ReadString(r, text)
         Assert.Equal("Unit", text)
         Assert.Equal(3003, ErrorOf(Sub() LabelPainter.ReadText(r, text)))
         r = Reader(Sub(w)
-                       w.Write(20)
-                       w.Write(New Byte(3) {})
-                   End Sub)
+            w.Write(20)
+            w.Write(New Byte(3) {})
+        End Sub)
         Assert.Equal(3003, ErrorOf(Sub() LabelPainter.ReadString(r, text)))
     End Sub
 
     <Fact>
     Public Sub ModelHeaderVersion2()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           Str(w, "Lezione")
-                                           w.Write(2)
-                                           Str(w, "k1") : Str(w, "v1") : Str(w, "k2") : Str(w, "v2")
-                                           For Each s As String In {"Cap", "Sub", "Cat", "1.0", "Desc", "Notes", "Com", "Key", "Info", "Extra", "Res"}
-                                               Str(w, s)
-                                           Next
-                                           For i As Integer = 1 To 27
-                                               Str(w, "c" & i)
-                                           Next
-                                           w.Write(1)
-                                           Str(w, "e1") : Str(w, "e2") : Str(w, "e3")
-                                           w.Write(0) : Str(w, "img1")
-                                           w.Write(0) : Str(w, "img2")
-                                           w.Write(7)
-                                           For i As Integer = 0 To 7
-                                               Str(w, "s" & i)
-                                           Next
-                                           w.Write(3)
-                                           For i As Integer = 1 To 9
-                                               w.Write(CSng(i))
-                                           Next
-                                           w.Write(99L)
-                                           w.Write(1.0F) : w.Write(2.0F) : w.Write(3.0F)
-                                           w.Write(True)
-                                       End Sub)
+            Str(w, "Lezione")
+            w.Write(2)
+            Str(w, "k1") : Str(w, "v1") : Str(w, "k2") : Str(w, "v2")
+            For Each s As String In {"Cap", "Sub", "Cat", "1.0", "Desc", "Notes", "Com", "Key", "Info", "Extra", "Res"}
+                Str(w, s)
+            Next
+            For i As Integer = 1 To 27
+                Str(w, "c" & i)
+            Next
+            w.Write(1)
+            Str(w, "e1") : Str(w, "e2") : Str(w, "e3")
+            w.Write(0) : Str(w, "img1")
+            w.Write(0) : Str(w, "img2")
+            w.Write(7)
+            For i As Integer = 0 To 7
+                Str(w, "s" & i)
+            Next
+            w.Write(3)
+            For i As Integer = 1 To 9
+                w.Write(CSng(i))
+            Next
+            w.Write(99L)
+            w.Write(1.0F) : w.Write(2.0F) : w.Write(3.0F)
+            w.Write(True)
+        End Sub)
         Dim header As ModelHeader
         Dim extras As ModelExtras
         ModelReader.ReadHeader(r, 2, header, extras)
@@ -113,9 +113,9 @@ Public Class RecordReaderTests
         Assert.Equal(r.BaseStream.Length, r.BaseStream.Position)
         ' An item count larger than the bytes left is refused.
         r = Reader(Sub(w)
-                       Str(w, "T")
-                       w.Write(50)
-                   End Sub)
+            Str(w, "T")
+            w.Write(50)
+        End Sub)
         Assert.Equal(3003, ErrorOf(Sub() ModelReader.ReadHeader(r, 1, header, extras)))
     End Sub
 
@@ -123,8 +123,8 @@ Public Class RecordReaderTests
     Public Sub SinglesAndShortRead()
         Dim values(3) As Single
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(1.5F) : w.Write(-2.0F) : w.Write(7.0F)
-                                       End Sub)
+            w.Write(1.5F) : w.Write(-2.0F) : w.Write(7.0F)
+        End Sub)
         ModelReader.ReadSingles(r, 2, values)
         Assert.Equal({0.0F, 1.5F, -2.0F, 0.0F}, values)
         Assert.Equal(3003, ErrorOf(Sub() ModelReader.ReadSingles(r, 2, values)))
@@ -154,10 +154,10 @@ Public Class RecordReaderTests
         Try
             Dim marked As String = "Giel che scompare - 9 intermedi, fino 128 e poi ancora"
             Dim r As BinaryReader = Reader(Sub(w)
-                                               w.Write(CShort(2))
-                                               WriteFrame(w, "Pagina", "p2")
-                                               WriteFrame(w, marked, "p3")
-                                           End Sub)
+                w.Write(CShort(2))
+                WriteFrame(w, "Pagina", "p2")
+                WriteFrame(w, marked, "p3")
+            End Sub)
             RecordLoader.LoadFrames(r, 18, -1)
             Assert.Equal(2, RecordHeader.FrameCount)
             With CellTable.Frames(1)
@@ -182,10 +182,10 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub MasksByType()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(CShort(2))
-                                           w.Write(CByte(1)) : w.Write(CShort(5)) : w.Write(CByte(1)) : w.Write(CShort(7)) : Col(w, Color.Green)
-                                           w.Write(CByte(0)) : w.Write(CShort(6)) : w.Write(CByte(4)) : w.Write(0.5F) : w.Write(2.5F)
-                                       End Sub)
+            w.Write(CShort(2))
+            w.Write(CByte(1)) : w.Write(CShort(5)) : w.Write(CByte(1)) : w.Write(CShort(7)) : Col(w, Color.Green)
+            w.Write(CByte(0)) : w.Write(CShort(6)) : w.Write(CByte(4)) : w.Write(0.5F) : w.Write(2.5F)
+        End Sub)
         WindowLayoutHelpers.ReadMasks(r, -1)
         Assert.Equal(2S, ScreenLayout.MaskCount)
         Assert.Equal(7, FrameCounter.Masks(1).ImageIndex)
@@ -199,24 +199,24 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub ChartsOfKindFiveAndSix()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(CShort(2))
-                                           For kind As Integer = 5 To 6
-                                               w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(CShort(3)) : w.Write(CShort(4))
-                                               w.Write(CByte(1))
-                                               Txt(w, "chart" & kind) : Txt(w, "caption")
-                                               w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CShort(0))
-                                               Col(w, Color.Black) : Col(w, Color.White)
-                                               w.Write(CByte(kind))
-                                               If kind = 5 Then
-                                                   w.Write(CShort(12))
-                                               Else
-                                                   For e As Integer = 1 To 80
-                                                       w.Write(CByte(0)) : w.Write(CShort(-1))
-                                                   Next
-                                                   w.Write(CByte(3))
-                                               End If
-                                           Next
-                                       End Sub)
+            w.Write(CShort(2))
+            For kind As Integer = 5 To 6
+                w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(CShort(3)) : w.Write(CShort(4))
+                w.Write(CByte(1))
+                Txt(w, "chart" & kind) : Txt(w, "caption")
+                w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CShort(0))
+                Col(w, Color.Black) : Col(w, Color.White)
+                w.Write(CByte(kind))
+                If kind = 5 Then
+                    w.Write(CShort(12))
+                Else
+                    For e As Integer = 1 To 80
+                        w.Write(CByte(0)) : w.Write(CShort(-1))
+                    Next
+                    w.Write(CByte(3))
+                End If
+            Next
+        End Sub)
         CoreRoutines.ReadCharts(r, 17, -1)
         Assert.Equal(2, ChartState.ChartCount)
         Assert.Equal("chart5", LayerTable.Charts(1).Name)
@@ -230,17 +230,17 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub LabelEntries()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(CShort(2))
-                                           For i As Integer = 1 To 2
-                                               w.Write(CShort(i)) : w.Write(CShort(2)) : w.Write(CShort(30)) : w.Write(CShort(40))
-                                               Txt(w, "label" & i) : Txt(w, "Arial")
-                                               w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CShort(12))
-                                               Col(w, Color.Black) : Col(w, Color.Yellow)
-                                               w.Write(CByte(2))
-                                               Txt(w, "a.bmp") : w.Write(CShort(0)) : w.Write(CShort(0))
-                                               Txt(w, "a.wav") : w.Write(CShort(80)) : w.Write(CShort(i * 100))
-                                           Next
-                                       End Sub)
+            w.Write(CShort(2))
+            For i As Integer = 1 To 2
+                w.Write(CShort(i)) : w.Write(CShort(2)) : w.Write(CShort(30)) : w.Write(CShort(40))
+                Txt(w, "label" & i) : Txt(w, "Arial")
+                w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CShort(12))
+                Col(w, Color.Black) : Col(w, Color.Yellow)
+                w.Write(CByte(2))
+                Txt(w, "a.bmp") : w.Write(CShort(0)) : w.Write(CShort(0))
+                Txt(w, "a.wav") : w.Write(CShort(80)) : w.Write(CShort(i * 100))
+            Next
+        End Sub)
         RegionLayout.LoadEntries(r, -1)
         Assert.Equal(2, LabelCounts.Total)
         Assert.Equal("label2", LabelStore.Labels(2).Caption)
@@ -253,19 +253,19 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub TileRecordsOldAndNewLinks()
         Dim write As Action(Of BinaryWriter, Integer) = Sub(w, version)
-                                                             w.Write(CShort(2))
-                                                             For i As Integer = 1 To 2
-                                                                 w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(CShort(10)) : w.Write(CShort(10))
-                                                                 w.Write(CByte(1)) : Col(w, Color.Black) : Col(w, Color.White) : Txt(w, "tile" & i)
-                                                                 w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(0.5) : w.Write(CShort(3)) : w.Write(CShort(4)) : w.Write(1.5) : w.Write(2.0)
-                                                                 If version <= 14 Then
-                                                                     Txt(w, If(i = 1, "", "wall"))
-                                                                 Else
-                                                                     w.Write(CByte(5)) : Txt(w, "piece") : Txt(w, "sound") : Txt(w, "wall") : Txt(w, "alt")
-                                                                 End If
-                                                                 Txt(w, "note") : w.Write(CShort(7)) : w.Write(CShort(i))
-                                                             Next
-                                                         End Sub
+            w.Write(CShort(2))
+            For i As Integer = 1 To 2
+                w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(CShort(10)) : w.Write(CShort(10))
+                w.Write(CByte(1)) : Col(w, Color.Black) : Col(w, Color.White) : Txt(w, "tile" & i)
+                w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(0.5) : w.Write(CShort(3)) : w.Write(CShort(4)) : w.Write(1.5) : w.Write(2.0)
+                If version <= 14 Then
+                    Txt(w, If(i = 1, "", "wall"))
+                Else
+                    w.Write(CByte(5)) : Txt(w, "piece") : Txt(w, "sound") : Txt(w, "wall") : Txt(w, "alt")
+                End If
+                Txt(w, "note") : w.Write(CShort(7)) : w.Write(CShort(i))
+            Next
+        End Sub
         RenderQueue.LoadTileData(Reader(Sub(w) write(w, 14)), 14, -1)
         Assert.Equal(2, CryptoSettings.TileCount)
         Assert.Equal(0, TileStore.Tiles(1).Kind)
@@ -282,17 +282,17 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub LevelTilesAndShapes()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(CShort(2))
-                                           For i As Integer = 1 To 2
-                                               w.Write(CByte(1)) : w.Write(&HFF) : w.Write(0) : w.Write(CByte(1)) : w.Write(CByte(2))
-                                               For Each v As Short In New Short() {1, 2, 30, 40, 12, 3, 4, 5}
-                                                   w.Write(v)
-                                               Next
-                                               w.Write(CShort(3))
-                                               w.Write(CByte(1))
-                                           Next
-                                           w.Write(&H123456)
-                                       End Sub)
+            w.Write(CShort(2))
+            For i As Integer = 1 To 2
+                w.Write(CByte(1)) : w.Write(&HFF) : w.Write(0) : w.Write(CByte(1)) : w.Write(CByte(2))
+                For Each v As Short In New Short() {1, 2, 30, 40, 12, 3, 4, 5}
+                    w.Write(v)
+                Next
+                w.Write(CShort(3))
+                w.Write(CByte(1))
+            Next
+            w.Write(&H123456)
+        End Sub)
         GameRoutines.ReadTileData(r, 9)
         Assert.Equal(2, TileSet.Count)
         Assert.Equal(30, LevelData.Tiles(2).Width)
@@ -300,15 +300,15 @@ Public Class RecordReaderTests
         Assert.Equal(4006, ErrorOf(Sub() GameRoutines.ReadTileData(Reader(Sub(w) w.Write(CShort(0))), 9)))
 
         r = Reader(Sub(w)
-                       w.Write(CShort(2))
-                       For i As Integer = 1 To 2
-                           w.Write(CByte(i)) : w.Write(CShort(i)) : w.Write(1.0F) : w.Write(2.0F) : w.Write(3.0F) : w.Write(4.0F)
-                           w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CByte(0)) : w.Write(CShort(10))
-                           w.Write(CByte(1)) : Col(w, Color.Red) : Col(w, Color.Blue)
-                           w.Write(CByte(2)) : Str(w, "go") : Str(w, "page2") : Str(w, "s.wav") : Str(w, "t.wav")
-                           Str(w, "shape" & i) : w.Write(CShort(1)) : w.Write(CShort(0))
-                       Next
-                   End Sub)
+            w.Write(CShort(2))
+            For i As Integer = 1 To 2
+                w.Write(CByte(i)) : w.Write(CShort(i)) : w.Write(1.0F) : w.Write(2.0F) : w.Write(3.0F) : w.Write(4.0F)
+                w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CByte(0)) : w.Write(CShort(10))
+                w.Write(CByte(1)) : Col(w, Color.Red) : Col(w, Color.Blue)
+                w.Write(CByte(2)) : Str(w, "go") : Str(w, "page2") : Str(w, "s.wav") : Str(w, "t.wav")
+                Str(w, "shape" & i) : w.Write(CShort(1)) : w.Write(CShort(0))
+            Next
+        End Sub)
         GameRoutines.ReadShapeData(r, 15, -1)
         Assert.Equal(2, TitleColumns.ShapeCount)
         Assert.Equal("shape2", ShapeStore.Shapes(2).Caption)
@@ -319,10 +319,10 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub CatalogEntries()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(2)
-                                           Txt(w, "alfa") : w.Write(512L) : w.Write(100) : w.Write(77) : w.Write(CShort(10))
-                                           Txt(w, "beta") : w.Write(740L) : w.Write(60) : w.Write(78) : w.Write(CShort(11))
-                                       End Sub)
+            w.Write(2)
+            Txt(w, "alfa") : w.Write(512L) : w.Write(100) : w.Write(77) : w.Write(CShort(10))
+            Txt(w, "beta") : w.Write(740L) : w.Write(60) : w.Write(78) : w.Write(CShort(11))
+        End Sub)
         BoardMaintenance.ReadCatalog(r)
         Assert.Equal(2, Catalog.EntryCount)
         Assert.Equal("beta", EntryNames.Items(2))
@@ -335,31 +335,31 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub TrackRecordsVersion10MoveSlot40()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(CShort(2))
-                                           For i As Integer = 1 To 2
-                                               w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(CShort(3)) : w.Write(CShort(4))
-                                               Col(w, Color.White)
-                                               Txt(w, "Pagina " & i) : Txt(w, "desc")
-                                               w.Write(CByte(1)) : w.Write(CByte(1)) : w.Write(CShort(30))
-                                               Col(w, Color.Black)
-                                               For j As Integer = 1 To 5
-                                                   Txt(w, "x" & j)
-                                               Next
-                                               w.Write(CByte(0))
-                                               w.Write(CByte(3))
-                                               For j As Integer = 1 To 40
-                                                   Dim used As Boolean = j <= 11 OrElse j = 40
-                                                   w.Write(CByte(If(used, 1, 0)))
-                                                   Txt(w, If(used, "t" & j, "")) : Txt(w, If(used, "f" & j & ".wav", ""))
-                                                   w.Write(j * 10) : w.Write(j * 10 + 5) : w.Write(0)
-                                                   w.Write(CShort(-1)) : w.Write(CShort(0)) : w.Write(CShort(0))
-                                                   Txt(w, "")
-                                               Next
-                                               For j As Integer = 1 To 5
-                                                   Txt(w, "c" & j)
-                                               Next
-                                           Next
-                                       End Sub)
+            w.Write(CShort(2))
+            For i As Integer = 1 To 2
+                w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(CShort(3)) : w.Write(CShort(4))
+                Col(w, Color.White)
+                Txt(w, "Pagina " & i) : Txt(w, "desc")
+                w.Write(CByte(1)) : w.Write(CByte(1)) : w.Write(CShort(30))
+                Col(w, Color.Black)
+                For j As Integer = 1 To 5
+                    Txt(w, "x" & j)
+                Next
+                w.Write(CByte(0))
+                w.Write(CByte(3))
+                For j As Integer = 1 To 40
+                    Dim used As Boolean = j <= 11 OrElse j = 40
+                    w.Write(CByte(If(used, 1, 0)))
+                    Txt(w, If(used, "t" & j, "")) : Txt(w, If(used, "f" & j & ".wav", ""))
+                    w.Write(j * 10) : w.Write(j * 10 + 5) : w.Write(0)
+                    w.Write(CShort(-1)) : w.Write(CShort(0)) : w.Write(CShort(0))
+                    Txt(w, "")
+                Next
+                For j As Integer = 1 To 5
+                    Txt(w, "c" & j)
+                Next
+            Next
+        End Sub)
         MediaPlayerHelpers.ReadTrackRecords(r, 10, -1)
         Assert.Equal(r.BaseStream.Length, r.BaseStream.Position)
         With ViewGlobals.Tracks(2)
@@ -379,16 +379,16 @@ Public Class RecordReaderTests
     <Fact>
     Public Sub StatisticsRows()
         Dim r As BinaryReader = Reader(Sub(w)
-                                           w.Write(2)
-                                           For i As Integer = 1 To 2
-                                               Txt(w, "Anna" & i)
-                                               w.Write(1000L * i) : w.Write(i) : w.Write(0) : w.Write(CShort(1)) : w.Write(0L)
-                                               w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(0L)
-                                               w.Write(0) : w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0)) : w.Write(CShort(0))
-                                               w.Write(CByte(0)) : w.Write(0) : w.Write(0) : w.Write(0) : w.Write(0) : w.Write(0) : w.Write(0)
-                                               w.Write(CByte(i))
-                                           Next
-                                       End Sub)
+            w.Write(2)
+            For i As Integer = 1 To 2
+                Txt(w, "Anna" & i)
+                w.Write(1000L * i) : w.Write(i) : w.Write(0) : w.Write(CShort(1)) : w.Write(0L)
+                w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(0L)
+                w.Write(0) : w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0)) : w.Write(CShort(0))
+                w.Write(CByte(0)) : w.Write(0) : w.Write(0) : w.Write(0) : w.Write(0) : w.Write(0) : w.Write(0)
+                w.Write(CByte(i))
+            Next
+        End Sub)
         MediaPlayerHelpers.ReadStatisticsTable(r)
         Assert.Equal(2, StatTable.RowCount)
         Assert.Equal("Anna2", StatNames.Names(2))
