@@ -207,8 +207,8 @@ Friend Module ArrayTrimmer
 End Module
 
 ''' <summary>
-''' The sectioned container read by ProgramFileHelpers.LoadProgramFile: a section table, a sorted
-''' name catalogue (section 9) and per-program positions.
+''' The sectioned container read by ProgramFileHelpers.LoadProgramFile: a section table (1),
+''' sorted name catalogues (3) and the positions of each name's programs (9).
 ''' </summary>
 Friend Module FileSections
     ''' <summary>

@@ -9,8 +9,13 @@ Friend Class ImageCache
     ''' Frees the board pictures (GameRoutines.ResolveBitmapSlots' 12 slots) no slot shows.
     ''' </summary>
     Friend Shared Sub Trim()
+        Dim shown As Boolean
         For picture As Integer = 1 To 12
-            If GameBoard.Pictures(picture) IsNot Nothing AndAlso Array.IndexOf(GameBoard.SlotBitmapIndex, picture, 1, GameBoard.SlotCount) = -1 Then
+            shown = False
+            For slot As Integer = 1 To GameBoard.SlotCount
+                If GameBoard.SlotBitmapIndex(slot) = picture Then shown = True
+            Next
+            If GameBoard.Pictures(picture) IsNot Nothing AndAlso Not shown Then
                 GameBoard.Pictures(picture).Dispose()
                 GameBoard.Pictures(picture) = Nothing
                 GameBoard.PicturePaths(picture) = ""
