@@ -12,20 +12,19 @@ Friend Module LabelPainter
             text = ""
             Exit Sub
         End If
-        text = System.Text.Encoding.Unicode.GetString(reader.ReadBytes(length))
+        Dim bytes() As Byte = reader.ReadBytes(length)
+        ' A short read raises 3003, as ProgramFileHelpers.ReadString does.
+        If bytes.Length <> length Then
+            Err.Raise(3003)
+        End If
+        text = System.Text.Encoding.Unicode.GetString(bytes)
     End Sub
 
     ''' <summary>
-    ''' Reads a text written by MediaTools.WriteString: an Int32 byte count, then that many
-    ''' ASCII bytes.
+    ''' Reads a text written by MediaTools.WriteString (ProgramFileHelpers.ReadString).
     ''' </summary>
     Friend Sub ReadString(ByVal reader As BinaryReader, ByRef text As String)
-        Dim length As Integer = reader.ReadInt32()
-        If length <= 0 Then
-            text = ""
-            Exit Sub
-        End If
-        text = System.Text.Encoding.ASCII.GetString(reader.ReadBytes(length))
+        ProgramFileHelpers.ReadString(reader, text)
     End Sub
 
     ''' <summary>
@@ -127,6 +126,14 @@ Friend Module ArchiveReader
     ''' headerSize-byte signature.
     ''' </summary>
     Friend Sub ReadBlock(ByVal filePath As String, ByVal offset As Long, ByVal headerSize As Integer, ByVal key As Integer, ByRef stream As MemoryStream)
+        ' key is the block's catalogue entry (BoardMaintenance.ReadCatalog), whose size, raw part
+        ' and padding are read as MediaUtilities.ConvertRtfToText reads an entry of its catalogue.
+        Dim source As New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
+        Try
+            ReadEntry(source, 0, 1, 1, -1, 10, offset, 0, ViewOptions.EntrySizes(key), EntryChecksums.Items(key), 0, CatalogView.EntryTypes(key), stream)
+        Finally
+            source.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -166,6 +173,13 @@ Friend Module ChartStorage
     ''' Copies one section of a package, length bytes plus extra, from source into destination.
     ''' </summary>
     Friend Sub CopySection(ByVal source As FileStream, ByVal sectionId As Integer, ByVal offset As Long, ByVal length As Integer, ByVal extra As Short, ByRef destination As Stream)
+        Dim data() As Byte = New Byte(length + extra - 1) {}
+        ' The stored section is read whole; its extra bytes after length are not part of the
+        ' content.
+        If source.Read(data, 0, data.Length) < data.Length Then
+            Err.Raise(1001)
+        End If
+        destination.Write(data, 0, length)
     End Sub
 
 End Module
@@ -180,8 +194,11 @@ Friend Module LabelCounts
 End Module
 
 Friend Module LabelStorage
+    ''' <summary>
+    ''' Room for count labels, and at least for the entries 1 to 5 that the global reset clears.
+    ''' </summary>
     Friend Sub Allocate(ByVal count As Integer)
-        ReDim LabelStore.Labels(count)
+        ReDim LabelStore.Labels(Math.Max(count, 5))
     End Sub
 End Module
 
@@ -195,12 +212,29 @@ End Module
 
 
 Friend Module StreamDecoder
+    ''' <summary>
+    ''' The entry is read as stored: the decoded stream is the block's own stream, which
+    ''' BoardMaintenance.LoadBoardEntry rewinds.
+    ''' </summary>
     Friend Sub Decode(ByVal stream As MemoryStream)
+        SoundAssets.DecodedStream = stream
     End Sub
 End Module
 
 Friend Module BoardSerializer
+    ''' <summary>
+    ''' Reads a board entry: its Int16 file version, then each record table, count first, with the
+    ''' reader of that table: frames (pages), masks, charts, labels, tiles, shapes and tracks.
+    ''' </summary>
     Friend Sub ReadBoard(ByVal reader As BinaryReader)
+        Dim version As Integer = reader.ReadInt16()
+        RecordLoader.LoadFrames(reader, version, -1)
+        WindowLayoutHelpers.ReadMasks(reader, -1)
+        CoreRoutines.ReadCharts(reader, version, -1)
+        RegionLayout.LoadEntries(reader, -1)
+        RenderQueue.LoadTileData(reader, version, -1)
+        GameRoutines.ReadShapeData(reader, version, -1)
+        MediaPlayerHelpers.ReadTrackRecords(reader, version, -1)
     End Sub
 End Module
 

@@ -27,7 +27,38 @@ Friend Module RegionState
     Friend Sub LoadLayout(ByVal entry As PieceTypes.SoundEntry, ByRef layout As LayoutTypes.ItemLayout)
     End Sub
 
+    ''' <summary>
+    ''' Opens the board entry named caption in the archive fileName: its catalogue first, then the
+    ''' entry. Mode 1 keeps the arguments, which AudioTrimmer.ReloadRegion passes back with mode 2.
+    ''' RecorderState.IsActive tells whether the entry was loaded.
+    ''' </summary>
     Friend Sub Open(ByVal mode As Integer, ByVal fileName As String, ByVal index As Integer, ByVal caption As String, ByVal left As Integer, ByVal top As Integer)
+        Dim source As IO.FileStream = Nothing
+        Dim reader As IO.BinaryReader = Nothing
+        Dim entry As IO.MemoryStream = Nothing
+        Dim found As Boolean
+        Dim entryIndex As Integer
+        SoundAssets.FileName = fileName
+        ViewState.Index = index
+        WaveApi.DeviceName = caption
+        ColorState.LeftEdge = left
+        WindowPlacement.TopEdge = top
+        RecorderState.IsActive = False
+        On Error GoTo Failed
+        ArchiveInfo.FilePath = fileName
+        source = New IO.FileStream(fileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+        reader = New IO.BinaryReader(source)
+        BoardMaintenance.ReadCatalog(reader)
+        MediaTools.CloseReader(source, reader)
+        MediaUtilities.FindSortedIndex(EntryNames.Items, caption, found, entryIndex)
+        If found Then
+            BoardMaintenance.LoadBoardEntry(entryIndex, entry, reader)
+            RecorderState.IsActive = True
+        End If
+        Exit Sub
+Failed:
+        LineBuffer.Report()
+        MediaTools.CloseReader(source, reader)
     End Sub
 
     ''' <summary>
@@ -90,7 +121,13 @@ End Module
 
 
 Friend Module LoadScreen
+    ''' <summary>
+    ''' Starts a slice of the staged load: the costs charged in the last slice are forgotten, and
+    ''' a load that starts anew (stage 2) starts its progress at 0.
+    ''' </summary>
     Friend Sub Begin()
+        LoadPosition.Elapsed = 0
+        If FrameCounter.LoadStage = 2 Then ProgressBar.Value = 0
     End Sub
 End Module
 
@@ -112,11 +149,6 @@ End Module
 
 Friend Module Margins
     Friend Sub Recalculate()
-    End Sub
-End Module
-
-Friend Module TempBuffers
-    Friend Sub Release()
     End Sub
 End Module
 

@@ -6,9 +6,21 @@ Friend Class ImageCache
     Friend Shared Items As List(Of Image)
 
     ''' <summary>
-    ''' Frees cached images that are no longer needed.
+    ''' Frees the board pictures (GameRoutines.ResolveBitmapSlots' 12 slots) no slot shows.
     ''' </summary>
     Friend Shared Sub Trim()
+        Dim shown As Boolean
+        For picture As Integer = 1 To 12
+            shown = False
+            For slot As Integer = 1 To GameBoard.SlotCount
+                If GameBoard.SlotBitmapIndex(slot) = picture Then shown = True
+            Next
+            If GameBoard.Pictures(picture) IsNot Nothing AndAlso Not shown Then
+                GameBoard.Pictures(picture).Dispose()
+                GameBoard.Pictures(picture) = Nothing
+                GameBoard.PicturePaths(picture) = ""
+            End If
+        Next
     End Sub
 End Class
 

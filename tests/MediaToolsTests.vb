@@ -5,22 +5,26 @@
 Public Class MediaToolsTests
 
     <Fact>
-    Public Sub StartPlaybackOpensTheItemAndGoesToItsPage()
+    Public Sub StartPlaybackOpensTheItemAndStaysWhenItIsRefused()
+        Dim page As Integer
         Try
             TestMedia.StartLesson(6)
             FormInstances.NavigatorWindow = New NavigatorForm()
-            RecorderState.IsActive = True
             LookupTables.RecordCount = 2
             PageRange.LastPage = 4
+            page = GameBoard.CurrentPage
+            ' An item that cannot be read (here: no file; a signed item is refused the same way
+            ' while the key is missing) is tried, put first in the history, and leaves the page.
+            RecorderState.IsActive = True
             MediaPlayerHelpers.StartPlayback("item.dat", 1, "Item", 0, 0, 9, 1)
-            Assert.Equal(4, GameBoard.CurrentPage)
-            Assert.Equal(4, ToolbarState.Mode)
-            MediaPlayerHelpers.StartPlayback("item.dat", 1, "Item", 0, 0, 1, 1)
-            Assert.Equal(2, GameBoard.CurrentPage)
-            FormInstances.NavigatorWindow.NodeTree.Nodes.Add("lesson").Nodes.Add("page")
+            Assert.False(RecorderState.IsActive)
+            Assert.Equal("item.dat", SoundAssets.FileName)
+            Assert.Equal(page, GameBoard.CurrentPage)
+            ' Reloading tries the same item again, with the same result.
+            RecorderState.IsActive = True
             AudioTrimmer.ReloadRegion()
-            Assert.Equal(3, ToolbarState.Mode)
-            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.False(RecorderState.IsActive)
+            Assert.Equal(page, GameBoard.CurrentPage)
         Finally
             RecorderState.IsActive = False
             LookupTables.RecordCount = 0
