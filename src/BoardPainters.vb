@@ -44,7 +44,7 @@ Friend Module WindowSizing
     ''' Makes the board's back buffer again at the main window's new size.
     ''' </summary>
     Friend Sub UpdateBounds()
-        CanvasHelpers.CreateCanvas()
+        CanvasHelpers.Reset()
     End Sub
 End Module
 
@@ -85,7 +85,11 @@ End Module
 
 
 Friend Module BorderSettings
+    ''' <summary>
+    ''' Width of the border of a bordered item of any kind: the board's border size.
+    ''' </summary>
     Friend Sub GetBorderWidth(ByVal kind As Integer, ByRef width As Integer)
+        width = DisplayDefaults.BorderSize
     End Sub
 End Module
 
@@ -174,13 +178,34 @@ End Module
 
 
 Friend Module TilePainter
+    ''' <summary>
+    ''' The tiles read by RenderQueue.LoadTileData that lie on the layer: each filled in its back
+    ''' colour with its caption in its fore colour. The caller's clip keeps them inside the layer.
+    ''' </summary>
     Friend Sub PaintTiles(ByVal layer As Integer, ByVal layerRect As Rectangle)
+        Dim tileRect As Rectangle
+        For index As Integer = 1 To CryptoSettings.TileCount
+            With TileStore.Tiles(index)
+                tileRect = Rectangle.FromLTRB(.Left, .Top, .Right, .Bottom)
+                If tileRect.IntersectsWith(layerRect) Then
+                    Using back As New SolidBrush(.BackColor), fore As New SolidBrush(.ForeColor)
+                        GameBoard.Surface.FillRectangle(back, tileRect)
+                        If .Caption <> "" Then GameBoard.Surface.DrawString(.Caption, SystemFonts.DefaultFont, fore, New RectangleF(tileRect.X, tileRect.Y, tileRect.Width, tileRect.Height))
+                    End Using
+                End If
+            End With
+        Next
     End Sub
 End Module
 
 
 Friend Module ScreenPresenter
+    ''' <summary>
+    ''' Shows the screen just painted into the back buffer: its area of the main window's picture
+    ''' is repainted.
+    ''' </summary>
     Friend Sub Present(ByVal screenIndex As Integer, ByVal area As Region)
+        RegionUtilities.InvalidateRegion(area)
     End Sub
 End Module
 
@@ -226,7 +251,11 @@ End Module
 
 
 Friend Module ItemState
+    ''' <summary>
+    ''' Notes that the board has items painted on it (cleared again by TeacherPlayerState.ResetAll).
+    ''' </summary>
     Friend Sub MarkPainted(ByVal itemId As Integer)
+        RegionPainter.RegionsPainted = True
     End Sub
 End Module
 

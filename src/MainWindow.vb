@@ -37,6 +37,13 @@ Partial Friend Class MainWindow
     End Sub
 
     ''' <summary>
+    ''' The board's page offset, for the view's marks (CoreRoutines.ApplyTransparency).
+    ''' </summary>
+    Friend Function PageOffset() As Integer
+        Return GameBoard.PageOffset
+    End Function
+
+    ''' <summary>
     ''' Starts the 100 ms refresh timer of the windows (MediaTools.StartRefreshTimer).
     ''' </summary>
     Friend Sub StartTimer()

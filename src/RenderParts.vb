@@ -23,7 +23,13 @@ End Module
 
 Partial Friend Module CanvasHelpers
 
+    ''' <summary>
+    ''' Makes the back buffer again, empty and at the main window's size, with the board's
+    ''' surfaces and the main window's picture on it.
+    ''' </summary>
     Friend Sub Reset()
+        CanvasReset.ReleaseCanvas()
+        AppHelpers.PrepareRedraw()
     End Sub
 
 End Module

@@ -57,6 +57,21 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
+    ''' The main window's state when it was last resized.
+    ''' </summary>
+    Private LastWindowState As FormWindowState
+
+    ''' <summary>
+    ''' A resize that maximises or restores the main window lays the board out again at its new
+    ''' size (a minimised window has no size to lay out).
+    ''' </summary>
+    Friend Sub ChangeWindowState(ByVal sender As Object, ByVal e As EventArgs)
+        Dim state As FormWindowState = MainHost.Main.WindowState
+        If state <> LastWindowState AndAlso state <> FormWindowState.Minimized Then CoreRoutines.HandleWindowStateChange(state)
+        LastWindowState = state
+    End Sub
+
+    ''' <summary>
     ''' Creates the main and player windows, the track list beside them and the paged list that the
     ''' player's session opens, once, and joins them to their holders.
     ''' </summary>
@@ -64,6 +79,9 @@ Friend Module StartUp
         If MainHost.Main IsNot Nothing Then Return
         MainHost.Main = New MainWindow()
         AddHandler MainHost.Main.FormClosed, AddressOf EndProgram
+        ' The main window is the view laid out again when it is restored.
+        SheetViews.ActiveView = MainHost.Main
+        AddHandler MainHost.Main.Resize, AddressOf ChangeWindowState
         ' The range slider of the recording fills the information bar.
         StatusWindow.StatusPanel = New StatusPanel(StatusPanel.LineTypeRange, MainHost.Main.InfoBar.ClientRectangle)
         StatusWindow.StatusPanel.Dock = DockStyle.Fill

@@ -31,7 +31,7 @@ Friend Module CatalogView
 End Module
 
 Friend Module SheetViews
-    Friend ActiveView As SheetView
+    Friend ActiveView As MainWindow
 End Module
 
 Friend Module ControlPanels
@@ -429,25 +429,6 @@ Friend Class CatalogWindow
         LockCheck.SetBounds(8, 8, 160, 20)
         Controls.Add(LockCheck)
     End Sub
-End Class
-
-
-''' <summary>
-''' The sheet view shown while the window is not scaled.
-''' </summary>
-Friend Class SheetView
-    Inherits Panel
-
-    Friend FirstPage As Integer
-
-    Friend Sub RestoreLayout()
-        PerformLayout()
-        Invalidate()
-    End Sub
-
-    Friend Function PageOffset() As Integer
-        Return FirstPage
-    End Function
 End Class
 
 

@@ -159,10 +159,10 @@ Public Class BoardTests
             Assert.Same(picture, main.picVideo.Image)
             Assert.Equal(Color.Green.ToArgb(), picture.GetPixel(5, 5).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
-            ' The header takes two thirds of the 90 pixels; the title line closes it and the
-            ' footer line follows.
-            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 69).ToArgb())
-            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 70).ToArgb())
+            ' Inside the 2-pixel border the header takes two thirds of the 86 pixels; the title
+            ' line closes it and the footer line follows.
+            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 67).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 68).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(50, 80).ToArgb())
         Finally
             CanvasReset.ReleaseCanvas()
@@ -335,6 +335,13 @@ Public Class BoardTests
                 LayerStore.Layers(1).CellHeight = 10
                 LayerStore.Layers(1).UseCellSize = True
                 PanelStyle.BackColor = Color.Blue
+                ' A tile on the layer, as the tile reader leaves it.
+                CryptoSettings.TileCount = 1
+                TileStore.Tiles = New TileTypes.TileRecord(1) {}
+                TileStore.Tiles(1).Left = 60 : TileStore.Tiles(1).Top = 30
+                TileStore.Tiles(1).Right = 80 : TileStore.Tiles(1).Bottom = 45
+                TileStore.Tiles(1).BackColor = Color.Yellow
+                MainHost.Main = New MainWindow()
 
                 ShadingHelpers.DispatchRegionOp(1, soundRegion)
                 ShadingHelpers.DispatchRegionOp(2, layerRegion)
@@ -345,7 +352,13 @@ Public Class BoardTests
                 Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(45, 5).ToArgb())
                 Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 9).ToArgb())
                 Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 19).ToArgb())
+                ' The tile lies over the ruled background.
+                Assert.Equal(Color.Yellow.ToArgb(), picture.GetPixel(70, 39).ToArgb())
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(85, 35).ToArgb())
             Finally
+                CryptoSettings.TileCount = 0
+                MainHost.Main.Dispose()
+                MainHost.Main = Nothing
                 GameBoard.Canvas.Dispose()
                 GameBoard.Canvas = Nothing
                 GameBoard.Surface = Nothing
@@ -371,6 +384,7 @@ Public Class BoardTests
                 LayerStore.Layers = New LayerStyle(1) {}
                 PanelStyle.BackColor = Color.Blue
                 EditState.IsEditing = True
+                MainHost.Main = New MainWindow()
 
                 BoardMaintenance.SetEditMode(2)
 
@@ -381,6 +395,8 @@ Public Class BoardTests
                 Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
             Finally
                 ToolBar.Enabled = True
+                MainHost.Main.Dispose()
+                MainHost.Main = Nothing
                 GameBoard.Canvas.Dispose()
                 GameBoard.Canvas = Nothing
                 GameBoard.Surface = Nothing
@@ -443,21 +459,41 @@ Public Class BoardTests
 
     <Fact>
     Public Sub MaximisingTheWindowRemakesTheCanvasAtItsSize()
-        Dim main As New MainWindow()
-        Dim savedPlayer As AudioPlayerForm = FormRegistry.PlayerForm
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        Dim main As MainWindow = MainHost.Main
         Try
-            MainHost.Main = main
-            FormRegistry.PlayerForm = Nothing
             main.ClientSize = New Size(120, 80)
             CanvasHelpers.CreateCanvas()
             main.ClientSize = New Size(260, 140)
-            CoreRoutines.HandleWindowStateChange(FormWindowState.Maximized)
-            Assert.Equal(New Size(260, 140), IconColumns.CanvasBitmap.Size)
+            main.WindowState = FormWindowState.Maximized
+            StartUp.ChangeWindowState(main, EventArgs.Empty)
+            Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
+            Assert.NotEqual(New Size(120, 80), IconColumns.CanvasBitmap.Size)
+            Assert.Same(IconColumns.CanvasBitmap, main.picVideo.Image)
+            ' Restored, the window is laid out again as the active view.
+            main.WindowState = FormWindowState.Normal
+            StartUp.ChangeWindowState(main, EventArgs.Empty)
+            Assert.Same(main, SheetViews.ActiveView)
+            Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
         Finally
             CanvasReset.ReleaseCanvas()
-            FormRegistry.PlayerForm = savedPlayer
+            GameBoard.Canvas = Nothing
+            GameBoard.Surface = Nothing
+            LineCounters.Surface = Nothing
+            RegionFlags.Canvas = Nothing
+            RegionFlags.MeasureGraphics = Nothing
+            GameBoard.BoardImage = Nothing
+            SheetViews.ActiveView = Nothing
             MainHost.Main = Nothing
             main.Dispose()
+            FormRegistry.PlayerForm.Dispose()
+            ListForms.PagedList.Dispose()
+            OpenForms.SidePanel.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            ListForms.PagedList = Nothing
+            OpenForms.SidePanel = Nothing
+            StatusWindow.StatusPanel = Nothing
         End Try
     End Sub
 
@@ -668,16 +704,22 @@ Public Class BoardTests
                 GameBoard.ItemColor = New Color() {Color.Empty, Color.Orange}
                 GameBoard.ItemText = New String() {"", ""}
                 HighlightState.Highlighted = New Boolean() {False, True}
+                PanelStyle.BackColor = Color.Blue
+                RegionPainter.RegionsPainted = False
 
                 ShadingHelpers.DispatchRegionOp(1, clip)
 
-                ' The item is painted only where the clip covers it, and framed as highlighted.
+                ' The item is painted only where the clip covers it, inside its 2-pixel border,
+                ' and framed as highlighted.
                 Assert.Equal(Color.Orange.ToArgb(), picture.GetPixel(20, 20).ToArgb())
-                Assert.Equal(SystemColors.Highlight.ToArgb(), picture.GetPixel(10, 20).ToArgb())
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(11, 20).ToArgb())
+                Assert.Equal(SystemColors.Highlight.ToArgb(), picture.GetPixel(12, 20).ToArgb())
+                Assert.True(RegionPainter.RegionsPainted)
                 Assert.Equal(0, picture.GetPixel(35, 20).ToArgb())
                 Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
             Finally
                 HighlightState.Reset()
+                RegionPainter.RegionsPainted = False
                 GameBoard.Surface.Dispose()
                 GameBoard.Surface = Nothing
                 clip.Dispose()
@@ -744,12 +786,10 @@ Public Class BoardTests
         End Try
     End Sub
 
-    Private Declare Function OpenDevice Lib "libwinapi.so" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal message As Integer, ByVal flags As Integer, ByRef params As MciCommands.OpenParams) As Integer
-
     <Fact>
     Public Sub FramesPlayOnTheMciDevice()
         Dim path As String = System.IO.Path.GetTempFileName()
-        Dim device As MciCommands.OpenParams
+        Dim device As Integer
         Dim result As Integer = -5
         Try
             ' One second of 8-bit mono sound, 1000 bytes a second.
@@ -758,20 +798,21 @@ Public Class BoardTests
                 writer.Write(CShort(1)) : writer.Write(CShort(1)) : writer.Write(1000) : writer.Write(1000) : writer.Write(CShort(1)) : writer.Write(CShort(8))
                 writer.Write("data".ToCharArray()) : writer.Write(1000) : writer.Write(New Byte(999) {})
             End Using
-            device.lpstrElementName = path
-            Assert.Equal(0, OpenDevice(0, &H803, &H200, device))
+            ' The device is opened as the program opens a sound.
+            AudioLoader.Load(path, 1, device)
+            Assert.True(AudioLoader.IsValid(device))
             CryptoSettings.PlaybackEnabled = True
             ' A reversed range sends nothing.
-            CanvasTools.PlayFrames(device.wDeviceID, 400, 100, result)
+            CanvasTools.PlayFrames(device, 400, 100, result)
             Assert.Equal(-5, result)
-            CanvasTools.PlayFrames(device.wDeviceID, 100, 400, result)
+            CanvasTools.PlayFrames(device, 100, 400, result)
             Assert.Equal(0, result)
             MciData.StatusParams.Item = 4
-            MciStatusGlobals.mciSendCommandStatus(device.wDeviceID, &H814, &H100, MciData.StatusParams)
+            MciStatusGlobals.mciSendCommandStatus(device, &H814, &H100, MciData.StatusParams)
             Assert.Equal(526, MciData.StatusParams.ReturnValue)
         Finally
             CryptoSettings.PlaybackEnabled = False
-            PageState.mciSendCommandGeneric(device.wDeviceID, &H804, 0, MciParams.GenericParams)
+            AudioLoader.Close(device)
             File.Delete(path)
         End Try
     End Sub
