@@ -211,7 +211,11 @@ End Module
 
 
 Friend Module ItemGeometry
+    ''' <summary>
+    ''' Bounds of the item's shape region, measured on surface.
+    ''' </summary>
     Friend Sub GetItemBounds(ByVal shape As Integer, ByVal surface As Graphics, ByRef bounds As Rectangle)
+        RegionBounds.Measure(GameBoard.ShapeRegions(shape), surface, bounds)
     End Sub
 End Module
 

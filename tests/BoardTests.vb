@@ -329,7 +329,11 @@ Public Class BoardTests
                 GameBoard.ScreenLayers = New Integer() {0, 0, 1}
                 GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(40, 0, 50, 50)}
                 SlotPanels.Panels = New SlotPanel(1) {}
+                SlotPanels.Panels(1).HasBorder = True
                 LayerStore.Layers = New LayerStyle(1) {}
+                LayerStore.Layers(1).HasOverlay = True
+                ColorTable.Entries = New ColorEntry(1) {}
+                ColorTable.Entries(1).ItemColor = Color.Magenta
                 LayerStore.Layers(1).BorderStyle = 1
                 LayerStore.Layers(1).BorderColor = Color.Red
                 LayerStore.Layers(1).CellHeight = 10
@@ -348,10 +352,13 @@ Public Class BoardTests
 
                 Assert.Equal(Color.Green.ToArgb(), picture.GetPixel(5, 5).ToArgb())
                 Assert.Equal(0, picture.GetPixel(25, 5).ToArgb())
-                ' The layer is filled and ruled every 10 pixels, the first line at 9.
+                ' The overlay colour fills the layer's 2-pixel border; inside it the layer is
+                ' filled and ruled every 10 pixels, the first line at 2 + 9.
+                Assert.Equal(Color.Magenta.ToArgb(), picture.GetPixel(41, 20).ToArgb())
+                Assert.Equal(Color.Magenta.ToArgb(), picture.GetPixel(60, 1).ToArgb())
                 Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(45, 5).ToArgb())
-                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 9).ToArgb())
-                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 19).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 11).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 21).ToArgb())
                 ' The tile lies over the ruled background.
                 Assert.Equal(Color.Yellow.ToArgb(), picture.GetPixel(70, 39).ToArgb())
                 Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(85, 35).ToArgb())
@@ -503,21 +510,31 @@ Public Class BoardTests
         Dim savedForm As BoardWindow = AppForms.BoardForm
         Dim soundRegion As New Region(New Rectangle(0, 0, 20, 20))
         Dim otherRegion As New Region(New Rectangle(30, 0, 20, 20))
+        Dim layerRegion As New Region(New Rectangle(60, 0, 20, 20))
+        Dim shapeRegion As New Region(New Rectangle(60, 0, 5, 20))
         Try
             MainHost.Main = main
             main.ClientSize = New Size(300, 200)
             AppForms.BoardForm = New BoardWindow()
-            GameBoard.RegionCount = 2
-            GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion}
-            GameBoard.RegionKinds = New Integer() {0, 6, 6}
-            GameBoard.RegionPositions = New Integer() {0, 1, 2}
+            GameBoard.RegionCount = 3
+            GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
+            GameBoard.RegionKinds = New Integer() {0, 6, 6, 2}
+            GameBoard.RegionPositions = New Integer() {0, 1, 2, 1}
             SessionAudioSettings.SoundEntries = New PieceTypes.SoundEntry(2) {}
             SessionAudioSettings.SoundEntries(1).FillColor = Color.Green
             SessionAudioSettings.SoundEntries(2).FillColor = Color.Red
-            GameBoard.ItemCount = 2
-            GameBoard.ItemRegions = New Region() {Nothing, soundRegion, otherRegion}
-            GameBoard.ItemKinds = New Integer() {0, 6, 6}
-            GameBoard.ItemMarked = New Boolean() {False, True, False}
+            ' A marked picture item on a layer region is repainted only within its shape.
+            GameBoard.ScreenLayers = New Integer() {0, 0, 0, 1}
+            GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(60, 0, 20, 20)}
+            SlotPanels.Panels = New SlotPanel(1) {}
+            LayerStore.Layers = New LayerStyle(1) {}
+            PanelStyle.BackColor = Color.Navy
+            GameBoard.ShapeRegions = New Region() {Nothing, shapeRegion}
+            GameBoard.ItemShapes = New Integer() {0, 0, 0, 1}
+            GameBoard.ItemCount = 3
+            GameBoard.ItemRegions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
+            GameBoard.ItemKinds = New Integer() {0, 6, 6, 22}
+            GameBoard.ItemMarked = New Boolean() {False, True, False, True}
             RegionPainter.SelectedIndex = 0
             GameBoard.SpriteCount = 1
             GameBoard.SpriteKinds = New Integer() {0, 11}
@@ -530,6 +547,8 @@ Public Class BoardTests
             ' Only the marked item's region is painted again.
             Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
             Assert.NotEqual(Color.Red.ToArgb(), IconColumns.CanvasBitmap.GetPixel(35, 5).ToArgb())
+            Assert.Equal(Color.Navy.ToArgb(), IconColumns.CanvasBitmap.GetPixel(62, 5).ToArgb())
+            Assert.NotEqual(Color.Navy.ToArgb(), IconColumns.CanvasBitmap.GetPixel(70, 5).ToArgb())
             Assert.True(AppForms.BoardForm.IsUpdating)
             ' The rebuild keeps the sprite's own region.
             Assert.Same(otherRegion, GameBoard.SpriteRegions(1))
@@ -549,8 +568,11 @@ Public Class BoardTests
             AppForms.BoardForm = savedForm
             MainHost.Main = Nothing
             main.Dispose()
+            GameBoard.ScreenLayers = Nothing
             soundRegion.Dispose()
             otherRegion.Dispose()
+            layerRegion.Dispose()
+            shapeRegion.Dispose()
         End Try
     End Sub
 
