@@ -715,6 +715,38 @@ Public Class BoardTests
     End Sub
 
     <Fact>
+    Public Sub PiecesGoInKindOrderAndCellsTakeTheirMarkColours()
+        Try
+            GameBoard.PieceCount = 3
+            GameBoard.PieceKinds = New Integer() {0, 4, 6, 2}
+            GameBoard.PieceValues = New Integer() {0, 40, 60, 20}
+            ' Without mode 1 the kind-4 piece is dropped.
+            BoardDisplay.OrderPieces(0)
+            Assert.Equal(New Integer() {0, 2, 6, 0}, GameBoard.PieceKinds)
+            Assert.Equal(New Integer() {0, 20, 60, 0}, GameBoard.PieceValues)
+            GameBoard.PieceKinds = New Integer() {0, 4, 6, 2}
+            BoardDisplay.OrderPieces(1)
+            Assert.Equal(New Integer() {0, 2, 4, 6}, GameBoard.PieceKinds)
+
+            GameBoard.CellCount = 3
+            GameBoard.Marked = New Boolean() {False, True, True, False}
+            ColorMode.Enabled = True
+            RenderFlags.ShowMarks = True
+            ItemValues.SelectedBack = Color.Yellow
+            OrderColumns.MarkedBackColor = Color.Gray
+            NormalColors.BackColor = Color.White
+            ' The selected cell keeps the selection colour even when marked.
+            BoardDisplay.ApplyCellColors(1)
+            Assert.Equal(New Color() {Color.Empty, Color.Yellow, Color.Gray, Color.White}, CellTable.BackColors)
+        Finally
+            GameBoard.PieceCount = 0
+            GameBoard.CellCount = 0
+            ColorMode.Enabled = False
+            RenderFlags.ShowMarks = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ItemIsPaintedInsideItsClipAndHighlighted()
         Using picture As New Bitmap(100, 60)
             Dim clip As New Region(New Rectangle(0, 0, 30, 60))
