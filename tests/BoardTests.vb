@@ -104,6 +104,18 @@ Public Class BoardTests
             Assert.Equal(21.0F, GameBoard.ScaledZoom)
             BoardMaintenance.SetZoom(1)
             Assert.Equal(1.0F, GameBoard.Zoom)
+            ' A view's zoom: its scale, times its layout's factor for a page view (kind 1), at
+            ' 96 dpi.
+            Dim viewZoom As Single
+            ViewData.Views = New ViewEntry(2) {}
+            ViewData.Views(1).Kind = 1 : ViewData.Views(1).Scale = 1.5F : ViewData.Views(1).LayoutIndex = 1
+            ViewData.Views(2).Kind = 2 : ViewData.Views(2).Scale = 1.5F : ViewData.Views(2).LayoutIndex = 1
+            CellTable.Layouts = New CellTable.LayoutEntry(1) {}
+            CellTable.Layouts(1).Factor = 2
+            CoreRoutines.GetZoomLevel(1, viewZoom)
+            Assert.Equal(3.0F, viewZoom)
+            CoreRoutines.GetZoomLevel(2, viewZoom)
+            Assert.Equal(1.5F, viewZoom)
         Finally
             ZoomSettings.BaseScale = savedScale
             GameBoard.LabelCount = 0
