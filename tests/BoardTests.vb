@@ -376,6 +376,7 @@ Public Class BoardTests
                 Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(85, 35).ToArgb())
             Finally
                 CryptoSettings.TileCount = 0
+                ColorTable.Entries = Nothing
                 MainHost.Main.Dispose()
                 MainHost.Main = Nothing
                 GameBoard.Canvas.Dispose()
@@ -581,6 +582,7 @@ Public Class BoardTests
             MainHost.Main = Nothing
             main.Dispose()
             GameBoard.ScreenLayers = Nothing
+            GameBoard.ShapeRegions = Nothing
             soundRegion.Dispose()
             otherRegion.Dispose()
             layerRegion.Dispose()
