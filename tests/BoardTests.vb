@@ -104,6 +104,18 @@ Public Class BoardTests
             Assert.Equal(21.0F, GameBoard.ScaledZoom)
             BoardMaintenance.SetZoom(1)
             Assert.Equal(1.0F, GameBoard.Zoom)
+            ' A view's zoom: its scale, times its layout's factor for a page view (kind 1), at
+            ' 96 dpi.
+            Dim viewZoom As Single
+            ViewData.Views = New ViewEntry(2) {}
+            ViewData.Views(1).Kind = 1 : ViewData.Views(1).Scale = 1.5F : ViewData.Views(1).LayoutIndex = 1
+            ViewData.Views(2).Kind = 2 : ViewData.Views(2).Scale = 1.5F : ViewData.Views(2).LayoutIndex = 1
+            CellTable.Layouts = New CellTable.LayoutEntry(1) {}
+            CellTable.Layouts(1).Factor = 2
+            CoreRoutines.GetZoomLevel(1, viewZoom)
+            Assert.Equal(3.0F, viewZoom)
+            CoreRoutines.GetZoomLevel(2, viewZoom)
+            Assert.Equal(1.5F, viewZoom)
         Finally
             ZoomSettings.BaseScale = savedScale
             GameBoard.LabelCount = 0
@@ -159,10 +171,10 @@ Public Class BoardTests
             Assert.Same(picture, main.picVideo.Image)
             Assert.Equal(Color.Green.ToArgb(), picture.GetPixel(5, 5).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
-            ' The header takes two thirds of the 90 pixels; the title line closes it and the
-            ' footer line follows.
-            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 69).ToArgb())
-            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 70).ToArgb())
+            ' Inside the 2-pixel border the header takes two thirds of the 86 pixels; the title
+            ' line closes it and the footer line follows.
+            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 67).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 68).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(50, 80).ToArgb())
         Finally
             CanvasReset.ReleaseCanvas()
@@ -329,23 +341,44 @@ Public Class BoardTests
                 GameBoard.ScreenLayers = New Integer() {0, 0, 1}
                 GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(40, 0, 50, 50)}
                 SlotPanels.Panels = New SlotPanel(1) {}
+                SlotPanels.Panels(1).HasBorder = True
                 LayerStore.Layers = New LayerStyle(1) {}
+                LayerStore.Layers(1).HasOverlay = True
+                ColorTable.Entries = New ColorEntry(1) {}
+                ColorTable.Entries(1).ItemColor = Color.Magenta
                 LayerStore.Layers(1).BorderStyle = 1
                 LayerStore.Layers(1).BorderColor = Color.Red
                 LayerStore.Layers(1).CellHeight = 10
                 LayerStore.Layers(1).UseCellSize = True
                 PanelStyle.BackColor = Color.Blue
+                ' A tile on the layer, as the tile reader leaves it.
+                CryptoSettings.TileCount = 1
+                TileStore.Tiles = New TileTypes.TileRecord(1) {}
+                TileStore.Tiles(1).Left = 60 : TileStore.Tiles(1).Top = 30
+                TileStore.Tiles(1).Right = 80 : TileStore.Tiles(1).Bottom = 45
+                TileStore.Tiles(1).BackColor = Color.Yellow
+                MainHost.Main = New MainWindow()
 
                 ShadingHelpers.DispatchRegionOp(1, soundRegion)
                 ShadingHelpers.DispatchRegionOp(2, layerRegion)
 
                 Assert.Equal(Color.Green.ToArgb(), picture.GetPixel(5, 5).ToArgb())
                 Assert.Equal(0, picture.GetPixel(25, 5).ToArgb())
-                ' The layer is filled and ruled every 10 pixels, the first line at 9.
+                ' The overlay colour fills the layer's 2-pixel border; inside it the layer is
+                ' filled and ruled every 10 pixels, the first line at 2 + 9.
+                Assert.Equal(Color.Magenta.ToArgb(), picture.GetPixel(41, 20).ToArgb())
+                Assert.Equal(Color.Magenta.ToArgb(), picture.GetPixel(60, 1).ToArgb())
                 Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(45, 5).ToArgb())
-                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 9).ToArgb())
-                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 19).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 11).ToArgb())
+                Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(45, 21).ToArgb())
+                ' The tile lies over the ruled background.
+                Assert.Equal(Color.Yellow.ToArgb(), picture.GetPixel(70, 39).ToArgb())
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(85, 35).ToArgb())
             Finally
+                CryptoSettings.TileCount = 0
+                ColorTable.Entries = Nothing
+                MainHost.Main.Dispose()
+                MainHost.Main = Nothing
                 GameBoard.Canvas.Dispose()
                 GameBoard.Canvas = Nothing
                 GameBoard.Surface = Nothing
@@ -371,6 +404,7 @@ Public Class BoardTests
                 LayerStore.Layers = New LayerStyle(1) {}
                 PanelStyle.BackColor = Color.Blue
                 EditState.IsEditing = True
+                MainHost.Main = New MainWindow()
 
                 BoardMaintenance.SetEditMode(2)
 
@@ -381,6 +415,8 @@ Public Class BoardTests
                 Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
             Finally
                 ToolBar.Enabled = True
+                MainHost.Main.Dispose()
+                MainHost.Main = Nothing
                 GameBoard.Canvas.Dispose()
                 GameBoard.Canvas = Nothing
                 GameBoard.Surface = Nothing
@@ -443,21 +479,41 @@ Public Class BoardTests
 
     <Fact>
     Public Sub MaximisingTheWindowRemakesTheCanvasAtItsSize()
-        Dim main As New MainWindow()
-        Dim savedPlayer As AudioPlayerForm = FormRegistry.PlayerForm
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        Dim main As MainWindow = MainHost.Main
         Try
-            MainHost.Main = main
-            FormRegistry.PlayerForm = Nothing
             main.ClientSize = New Size(120, 80)
             CanvasHelpers.CreateCanvas()
             main.ClientSize = New Size(260, 140)
-            CoreRoutines.HandleWindowStateChange(FormWindowState.Maximized)
-            Assert.Equal(New Size(260, 140), IconColumns.CanvasBitmap.Size)
+            main.WindowState = FormWindowState.Maximized
+            StartUp.ChangeWindowState(main, EventArgs.Empty)
+            Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
+            Assert.NotEqual(New Size(120, 80), IconColumns.CanvasBitmap.Size)
+            Assert.Same(IconColumns.CanvasBitmap, main.picVideo.Image)
+            ' Restored, the window is laid out again as the active view.
+            main.WindowState = FormWindowState.Normal
+            StartUp.ChangeWindowState(main, EventArgs.Empty)
+            Assert.Same(main, SheetViews.ActiveView)
+            Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
         Finally
             CanvasReset.ReleaseCanvas()
-            FormRegistry.PlayerForm = savedPlayer
+            GameBoard.Canvas = Nothing
+            GameBoard.Surface = Nothing
+            LineCounters.Surface = Nothing
+            RegionFlags.Canvas = Nothing
+            RegionFlags.MeasureGraphics = Nothing
+            GameBoard.BoardImage = Nothing
+            SheetViews.ActiveView = Nothing
             MainHost.Main = Nothing
             main.Dispose()
+            FormRegistry.PlayerForm.Dispose()
+            ListForms.PagedList.Dispose()
+            OpenForms.SidePanel.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            ListForms.PagedList = Nothing
+            OpenForms.SidePanel = Nothing
+            StatusWindow.StatusPanel = Nothing
         End Try
     End Sub
 
@@ -467,21 +523,31 @@ Public Class BoardTests
         Dim savedForm As BoardWindow = AppForms.BoardForm
         Dim soundRegion As New Region(New Rectangle(0, 0, 20, 20))
         Dim otherRegion As New Region(New Rectangle(30, 0, 20, 20))
+        Dim layerRegion As New Region(New Rectangle(60, 0, 20, 20))
+        Dim shapeRegion As New Region(New Rectangle(60, 0, 5, 20))
         Try
             MainHost.Main = main
             main.ClientSize = New Size(300, 200)
             AppForms.BoardForm = New BoardWindow()
-            GameBoard.RegionCount = 2
-            GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion}
-            GameBoard.RegionKinds = New Integer() {0, 6, 6}
-            GameBoard.RegionPositions = New Integer() {0, 1, 2}
+            GameBoard.RegionCount = 3
+            GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
+            GameBoard.RegionKinds = New Integer() {0, 6, 6, 2}
+            GameBoard.RegionPositions = New Integer() {0, 1, 2, 1}
             SessionAudioSettings.SoundEntries = New PieceTypes.SoundEntry(2) {}
             SessionAudioSettings.SoundEntries(1).FillColor = Color.Green
             SessionAudioSettings.SoundEntries(2).FillColor = Color.Red
-            GameBoard.ItemCount = 2
-            GameBoard.ItemRegions = New Region() {Nothing, soundRegion, otherRegion}
-            GameBoard.ItemKinds = New Integer() {0, 6, 6}
-            GameBoard.ItemMarked = New Boolean() {False, True, False}
+            ' A marked picture item on a layer region is repainted only within its shape.
+            GameBoard.ScreenLayers = New Integer() {0, 0, 0, 1}
+            GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(60, 0, 20, 20)}
+            SlotPanels.Panels = New SlotPanel(1) {}
+            LayerStore.Layers = New LayerStyle(1) {}
+            PanelStyle.BackColor = Color.Navy
+            GameBoard.ShapeRegions = New Region() {Nothing, shapeRegion}
+            GameBoard.ItemShapes = New Integer() {0, 0, 0, 1}
+            GameBoard.ItemCount = 3
+            GameBoard.ItemRegions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
+            GameBoard.ItemKinds = New Integer() {0, 6, 6, 22}
+            GameBoard.ItemMarked = New Boolean() {False, True, False, True}
             RegionPainter.SelectedIndex = 0
             GameBoard.SpriteCount = 1
             GameBoard.SpriteKinds = New Integer() {0, 11}
@@ -494,6 +560,8 @@ Public Class BoardTests
             ' Only the marked item's region is painted again.
             Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
             Assert.NotEqual(Color.Red.ToArgb(), IconColumns.CanvasBitmap.GetPixel(35, 5).ToArgb())
+            Assert.Equal(Color.Navy.ToArgb(), IconColumns.CanvasBitmap.GetPixel(62, 5).ToArgb())
+            Assert.NotEqual(Color.Navy.ToArgb(), IconColumns.CanvasBitmap.GetPixel(70, 5).ToArgb())
             Assert.True(AppForms.BoardForm.IsUpdating)
             ' The rebuild keeps the sprite's own region.
             Assert.Same(otherRegion, GameBoard.SpriteRegions(1))
@@ -513,8 +581,12 @@ Public Class BoardTests
             AppForms.BoardForm = savedForm
             MainHost.Main = Nothing
             main.Dispose()
+            GameBoard.ScreenLayers = Nothing
+            GameBoard.ShapeRegions = Nothing
             soundRegion.Dispose()
             otherRegion.Dispose()
+            layerRegion.Dispose()
+            shapeRegion.Dispose()
         End Try
     End Sub
 
@@ -657,6 +729,38 @@ Public Class BoardTests
     End Sub
 
     <Fact>
+    Public Sub PiecesGoInKindOrderAndCellsTakeTheirMarkColours()
+        Try
+            GameBoard.PieceCount = 3
+            GameBoard.PieceKinds = New Integer() {0, 4, 6, 2}
+            GameBoard.PieceValues = New Integer() {0, 40, 60, 20}
+            ' Without mode 1 the kind-4 piece is dropped.
+            BoardDisplay.OrderPieces(0)
+            Assert.Equal(New Integer() {0, 2, 6, 0}, GameBoard.PieceKinds)
+            Assert.Equal(New Integer() {0, 20, 60, 0}, GameBoard.PieceValues)
+            GameBoard.PieceKinds = New Integer() {0, 4, 6, 2}
+            BoardDisplay.OrderPieces(1)
+            Assert.Equal(New Integer() {0, 2, 4, 6}, GameBoard.PieceKinds)
+
+            GameBoard.CellCount = 3
+            GameBoard.Marked = New Boolean() {False, True, True, False}
+            ColorMode.Enabled = True
+            RenderFlags.ShowMarks = True
+            ItemValues.SelectedBack = Color.Yellow
+            OrderColumns.MarkedBackColor = Color.Gray
+            NormalColors.BackColor = Color.White
+            ' The selected cell keeps the selection colour even when marked.
+            BoardDisplay.ApplyCellColors(1)
+            Assert.Equal(New Color() {Color.Empty, Color.Yellow, Color.Gray, Color.White}, CellTable.BackColors)
+        Finally
+            GameBoard.PieceCount = 0
+            GameBoard.CellCount = 0
+            ColorMode.Enabled = False
+            RenderFlags.ShowMarks = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ItemIsPaintedInsideItsClipAndHighlighted()
         Using picture As New Bitmap(100, 60)
             Dim clip As New Region(New Rectangle(0, 0, 30, 60))
@@ -668,16 +772,22 @@ Public Class BoardTests
                 GameBoard.ItemColor = New Color() {Color.Empty, Color.Orange}
                 GameBoard.ItemText = New String() {"", ""}
                 HighlightState.Highlighted = New Boolean() {False, True}
+                PanelStyle.BackColor = Color.Blue
+                RegionPainter.RegionsPainted = False
 
                 ShadingHelpers.DispatchRegionOp(1, clip)
 
-                ' The item is painted only where the clip covers it, and framed as highlighted.
+                ' The item is painted only where the clip covers it, inside its 2-pixel border,
+                ' and framed as highlighted.
                 Assert.Equal(Color.Orange.ToArgb(), picture.GetPixel(20, 20).ToArgb())
-                Assert.Equal(SystemColors.Highlight.ToArgb(), picture.GetPixel(10, 20).ToArgb())
+                Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(11, 20).ToArgb())
+                Assert.Equal(SystemColors.Highlight.ToArgb(), picture.GetPixel(12, 20).ToArgb())
+                Assert.True(RegionPainter.RegionsPainted)
                 Assert.Equal(0, picture.GetPixel(35, 20).ToArgb())
                 Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
             Finally
                 HighlightState.Reset()
+                RegionPainter.RegionsPainted = False
                 GameBoard.Surface.Dispose()
                 GameBoard.Surface = Nothing
                 clip.Dispose()
@@ -744,12 +854,10 @@ Public Class BoardTests
         End Try
     End Sub
 
-    Private Declare Function OpenDevice Lib "libwinapi.so" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal message As Integer, ByVal flags As Integer, ByRef params As MciCommands.OpenParams) As Integer
-
     <Fact>
     Public Sub FramesPlayOnTheMciDevice()
         Dim path As String = System.IO.Path.GetTempFileName()
-        Dim device As MciCommands.OpenParams
+        Dim device As Integer
         Dim result As Integer = -5
         Try
             ' One second of 8-bit mono sound, 1000 bytes a second.
@@ -758,20 +866,21 @@ Public Class BoardTests
                 writer.Write(CShort(1)) : writer.Write(CShort(1)) : writer.Write(1000) : writer.Write(1000) : writer.Write(CShort(1)) : writer.Write(CShort(8))
                 writer.Write("data".ToCharArray()) : writer.Write(1000) : writer.Write(New Byte(999) {})
             End Using
-            device.lpstrElementName = path
-            Assert.Equal(0, OpenDevice(0, &H803, &H200, device))
+            ' The device is opened as the program opens a sound.
+            AudioLoader.Load(path, 1, device)
+            Assert.True(AudioLoader.IsValid(device))
             CryptoSettings.PlaybackEnabled = True
             ' A reversed range sends nothing.
-            CanvasTools.PlayFrames(device.wDeviceID, 400, 100, result)
+            CanvasTools.PlayFrames(device, 400, 100, result)
             Assert.Equal(-5, result)
-            CanvasTools.PlayFrames(device.wDeviceID, 100, 400, result)
+            CanvasTools.PlayFrames(device, 100, 400, result)
             Assert.Equal(0, result)
             MciData.StatusParams.Item = 4
-            MciStatusGlobals.mciSendCommandStatus(device.wDeviceID, &H814, &H100, MciData.StatusParams)
+            MciStatusGlobals.mciSendCommandStatus(device, &H814, &H100, MciData.StatusParams)
             Assert.Equal(526, MciData.StatusParams.ReturnValue)
         Finally
             CryptoSettings.PlaybackEnabled = False
-            PageState.mciSendCommandGeneric(device.wDeviceID, &H804, 0, MciParams.GenericParams)
+            AudioLoader.Close(device)
             File.Delete(path)
         End Try
     End Sub
