@@ -63,6 +63,14 @@ Partial Class PrintPreviewForm
         ActiveForms.Current = Me
         LanguageHolder.Language.ApplyLanguage(5)
         ActiveForms.Current = Nothing
+        PrepareDialog()
+    End Sub
+
+    ''' <summary>
+    ''' What Load does after the language step: the settings window, the skinned buttons, the
+    ''' printer, the sheet and the default picture.
+    ''' </summary>
+    Friend Sub PrepareDialog()
         WidthLabelPrefix = DetailsGroupBox.Text
         HeightLabelPrefix = HoverGroup.Text
         _versionText = SecondaryButton.Text
@@ -93,7 +101,7 @@ Partial Class PrintPreviewForm
             Dim maxBox As Integer = Math.Max(HostControl.Width, HostControl.Height)
             Dim maxCtl As Integer = Math.Max(Bounds.Width, Bounds.Height)
             Dim deltaWidth As Integer = maxCtl * (x - _dragOriginX) \ maxBox
-            Dim deltaHeight As Integer = maxCtl * (y - _x) \ maxBox
+            Dim deltaHeight As Integer = maxCtl * (y - _y) \ maxBox
             UpdateMarginOffsets(deltaWidth, deltaHeight)
         End If
     End Sub
@@ -176,9 +184,10 @@ Partial Class PrintPreviewForm
     End Sub
 
     Friend Sub HandlePrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Document.EndPrint
+        GameBoard.CurrentLayer = _keptLayer
     End Sub
 
-    Friend Sub HandleButtonMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviousButton.MouseDown, CloseButton2.MouseDown, ZoomButton.MouseDown, PrintButton.MouseDown
+    Friend Sub HandleButtonMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviousButton.MouseDown, CloseButton2.MouseDown, ZoomButton.MouseDown, PrintButton.MouseDown, NextButton.MouseDown, FitButton.MouseDown
         _pageButton = CType(sender, Button)
         _pressedButton = CType(sender, Button)
         _pageButton.Invalidate()

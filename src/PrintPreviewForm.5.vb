@@ -377,7 +377,7 @@ L4:
 		TextPainter.DrawText(g, sFormText, stext, New SolidBrush(Color.Black), lTextLeft, lTextTop)
 	End Sub
 
-	Friend Sub StepButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NextButton.MouseUp, FitButton.MouseUp
+	Friend Sub StepButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NextButton.MouseUp, FitButton.MouseUp, PreviousButton.MouseUp, CloseButton2.MouseUp, ZoomButton.MouseUp, PrintButton.MouseUp
 		ReleasePageButton()
 	End Sub
 
@@ -401,6 +401,8 @@ L4:
 	End Sub
 
 	Friend Sub Document_QueryPageSettings(ByVal sender As Object, ByVal e As System.Drawing.Printing.QueryPageSettingsEventArgs) Handles Document.QueryPageSettings
+		' Every page gets the paper, source and resolution chosen in the dialog.
+		e.PageSettings = CType(Document.DefaultPageSettings.Clone(), PageSettings)
 	End Sub
 
 	Friend Sub Control_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeComboBox.LostFocus, ActionButton.LostFocus, SecondaryButton.LostFocus, ConfirmButton.LostFocus, PrimaryComboBox.LostFocus, SecondaryComboBox.LostFocus, FirstRadioButton.LostFocus, SecondRadioButton.LostFocus, ThirdRadioButton.LostFocus, FourthRadioButton.LostFocus, PrinterCombo.LostFocus, FourthComboBox.LostFocus, PreviousButton.LostFocus, NextButton.LostFocus, CloseButton2.LostFocus, ZoomButton.LostFocus, FitButton.LostFocus, PrintButton.LostFocus, SettingsButton.LostFocus

@@ -19,7 +19,7 @@ Partial Friend Class PrintPreviewForm
     Friend Sub ReadPrinterMetrics()
         Dim g As Graphics
         Dim dpiY As Integer
-        g = Document.PrinterSettings.CreateMeasurementGraphics()
+        g = MeasurementGraphics.Create(Document.PrinterSettings)
         Dim hdc As IntPtr
         Dim dpiX As Integer = CInt(g.DpiX)
         dpiY = CInt(g.DpiY)
@@ -154,6 +154,9 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     Friend Sub OnPrintPage(ByVal sender As Object, ByVal e As PrintEventArgs) Handles Document.BeginPrint
+        ' Pages are counted from the first; the board's layer is given back at EndPrint.
+        _pageNumber = 0
+        _keptLayer = GameBoard.CurrentLayer
     End Sub
 
     Friend Sub OnMouseMoveCursor(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)

@@ -51,6 +51,10 @@ Partial Friend Class PrintPreviewForm
     Friend _warningText As String
     Friend _errorText As String
     Friend _helpText As String
+    ''' <summary>
+    ''' The board's current layer while the pages are printed.
+    ''' </summary>
+    Friend _keptLayer As Integer
 
     ''' <summary>
     ''' Puts a new skinned button, named buttonName, in the place and tab position of placeholder
@@ -74,9 +78,19 @@ Partial Friend Class PrintPreviewForm
         placeholder = Nothing
     End Sub
 
+    ''' <summary>
+    ''' A print job on the current printer, the printer list with that printer chosen. The page's
+    ''' own margins are set to nothing: the dialog keeps its margins itself, and Bounds is then the
+    ''' whole sheet under Mono too (Mono takes those margins off Bounds).
+    ''' </summary>
     Friend Sub PrepareDocument(ByRef cancel As Boolean)
         Document = New PrintDocument
+        Document.DefaultPageSettings.Margins = New Printing.Margins(0, 0, 0, 0)
         FillPrinterList(cancel)
+        If cancel Then Return
+        _isReadOnly = False
+        PrinterCombo.SelectedIndex = PrinterCombo.Items.IndexOf(Document.PrinterSettings.PrinterName)
+        _isReadOnly = True
     End Sub
 
     ''' <summary>
@@ -139,15 +153,126 @@ Partial Friend Class PrintPreviewForm
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Prints the page picture of every page (Document_PrintPage). An error offers Retry (the
+    ''' dialog opens again) or Cancel; both end the dialog.
+    ''' </summary>
     Friend Sub PrintAllPages(ByRef abort As Boolean)
+        abort = False
+        SetBusyState(1)
+        Try
+            Document.Print()
+        Catch ex As Exception
+            abort = True
+            If MsgBox(ErrorText.Describe(_helpText, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
+                _retryCount = 2
+            Else
+                _retryCount = 3
+            End If
+        End Try
+        SetBusyState(2)
     End Sub
 
     ''' <summary>
-    ''' The default picture size for an allowed area of maxWidth x maxHeight.
+    ''' The default picture size for an allowed area of maxWidth x maxHeight: as large as fits,
+    ''' with the page picture's proportions.
     ''' </summary>
     Friend Sub ScaleMargins(ByVal maxWidth As Integer, ByVal maxHeight As Integer, ByRef width As Integer, ByRef height As Integer)
+        Dim extent As RectangleF = PictureExtent()
         width = maxWidth
-        height = maxHeight
+        height = CInt(maxWidth * extent.Height / extent.Width)
+        If height > maxHeight Then
+            height = maxHeight
+            width = CInt(maxHeight * extent.Width / extent.Height)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The board area the page picture shows: the bounds of all board pieces, or the 4:3 of the
+    ''' resize steps while the board has none.
+    ''' </summary>
+    Friend Function PictureExtent() As RectangleF
+        Dim extent As New RectangleF(0, 0, MinPictureWidth, MinPictureHeight)
+        For index As Integer = 1 To GameBoard.PieceCount
+            If index = 1 Then
+                extent = GameBoard.PieceRegions(index).GetBounds(_canvas)
+            Else
+                extent = RectangleF.Union(extent, GameBoard.PieceRegions(index).GetBounds(_canvas))
+            End If
+        Next
+        Return extent
+    End Function
+
+    ''' <summary>
+    ''' Paints the current layer's page picture into area of target: the board's background, then
+    ''' the board regions of the layer's slots (ShadeMatchingRegions), scaled from the board to area.
+    ''' </summary>
+    Friend Sub PaintPagePicture(ByVal target As Graphics, ByVal area As Rectangle)
+        Dim extent As RectangleF = PictureExtent()
+        Dim kept As Drawing2D.GraphicsState = target.Save()
+        Dim keptSurface As Graphics = GameBoard.Surface
+        Dim keptCanvas As Graphics = GameBoard.Canvas
+        Dim keptGraphics As Graphics = GameBoard.BoardGraphics
+        Using background As New SolidBrush(GameBoard.BackgroundColor)
+            target.FillRectangle(background, area)
+        End Using
+        target.SetClip(area)
+        target.TranslateTransform(area.X, area.Y)
+        target.ScaleTransform(CSng(area.Width / extent.Width), CSng(area.Height / extent.Height))
+        target.TranslateTransform(-extent.X, -extent.Y)
+        GameBoard.Surface = target
+        GameBoard.Canvas = target
+        GameBoard.BoardGraphics = target
+        _layerSlotCount = UBound(LayerTable.Layers(GameBoard.CurrentLayer).Columns)
+        Try
+            ShadeMatchingRegions()
+        Finally
+            GameBoard.Surface = keptSurface
+            GameBoard.Canvas = keptCanvas
+            GameBoard.BoardGraphics = keptGraphics
+            target.Restore(kept)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The layer of the page-th page to print (the items CountTargetControls counts).
+    ''' </summary>
+    Friend Function TargetLayer(ByVal page As Integer) As Integer
+        Dim count As Integer
+        For index As Integer = 1 To LanguageSettings.ItemCount
+            If StorageTable.ItemKinds(index) = 5 AndAlso LayerTable.Layers(ItemTable.LayerIndexes(index)).Kind = 4 Then
+                count += 1
+                If count = page Then Return ItemTable.LayerIndexes(index)
+            End If
+        Next
+        Return GameBoard.CurrentLayer
+    End Function
+
+    ''' <summary>
+    ''' One printed page: the page picture at the chosen place and size. Page units are hundredths
+    ''' of an inch from the printable corner, which lies HardMarginX/Y inside the sheet.
+    ''' </summary>
+    Friend Sub Document_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles Document.PrintPage
+        _pageNumber += 1
+        If _targetCount > 0 Then GameBoard.CurrentLayer = TargetLayer(_pageNumber)
+        PaintPagePicture(e.Graphics, New Rectangle(LeftMargin - CInt(e.PageSettings.HardMarginX), ScaledOffsetY - CInt(e.PageSettings.HardMarginY), RightMargin, BottomMargin))
+        e.HasMorePages = _pageNumber < _targetCount
+    End Sub
+
+    ''' <summary>
+    ''' Starts dragging the picture when the button goes down on it (ResizeOnMouse follows the
+    ''' mouse from there).
+    ''' </summary>
+    Friend Sub HostControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseDown
+        Dim hit As Boolean
+        HitTestRegion(e.X, e.Y, hit)
+        If hit AndAlso e.Button = MouseButtons.Left Then
+            _dragOriginX = e.X
+            _y = e.Y
+            _printCopies = LeftMargin
+            _tabOrder = ScaledOffsetY
+            _isVisible = True
+        End If
     End Sub
 
     Friend Sub ApplyMargins()
@@ -199,11 +324,13 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     ''' <summary>
-    ''' A move button was pressed: one small step. The held-button repeat (RefreshTimer and
-    ''' RestartTimer) is not started, since the move buttons have no MouseUp handler to stop it.
+    ''' A move or resize button was pressed: one small step, then RefreshTimer repeats the step
+    ''' every RowHeight ms (RestartTimer) until the button is released or can act no more.
     ''' </summary>
     Friend Sub RepeatPageAction()
         RepeatButtonAction(False)
+        RefreshTimer.Interval = RowHeight
+        RefreshTimer.Enabled = _pressedButton.Enabled
     End Sub
 
     Friend Sub StopButtonRepeat()

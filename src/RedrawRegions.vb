@@ -54,7 +54,19 @@ Friend Module PageRegionPrinter
         target.Union(source)
     End Sub
 
+    ''' <summary>
+    ''' Paints the page picture of the print layout dialog (DialogHost.Preview) into its preview
+    ''' picture (PreviewImage, the board's image while the dialog is open) and shows it.
+    ''' </summary>
     Friend Sub AdvancePage()
+        With DialogHost.Preview
+            .DisposeImages()
+            .CreatePreviewImage()
+            .PaintPagePicture(._backgroundCanvas, New Rectangle(0, 0, .PreviewImage.Width, .PreviewImage.Height))
+            GameBoard.BoardImage = .PreviewImage
+            GameBoard.BoardGraphics = ._backgroundCanvas
+            .RedrawPreview(1)
+        End With
     End Sub
 
     Friend Sub CountFilledRows(ByRef count As Integer)

@@ -1,0 +1,155 @@
+Imports System.ComponentModel
+Imports System.Drawing.Printing
+
+''' <summary>
+''' The print layout dialog (PrintPreviewForm): printer and paper, placing the picture, printing
+''' and its kept settings. They need the stand-in printer of the README (a CUPS queue).
+''' </summary>
+Public Class PrintLayoutTests
+
+    ''' <summary>
+    ''' A lesson as the loader leaves it: layer 1 (kind 4) with one slot, one board piece in that
+    ''' slot (a 400 x 300 region of kind 0, which paints nothing), and pages items of kind 5 on it.
+    ''' </summary>
+    Private Shared Sub LoadLesson(ByVal pages As Integer)
+        LayerTable.Layers = New LayerRecord(1) {}
+        LayerTable.Layers(1).Kind = 4
+        LayerTable.Layers(1).Columns = New Integer() {0, 2}
+        LayerTable.Layers(1).Rows = New Integer() {0, 3}
+        GameBoard.CurrentLayer = 1
+        GameBoard.PieceCount = 1
+        GameBoard.PieceColumns = New Integer() {0, 2}
+        GameBoard.PieceRows = New Integer() {0, 3}
+        GameBoard.PieceRegions = New Region() {Nothing, New Region(New Rectangle(0, 0, 400, 300))}
+        GameBoard.RegionKinds = New Integer(1) {}
+        ResourceTables.Entries = New ResourceTables.EntryRecord(0) {}
+        SelectionState.CurrentIndex = 0
+        LanguageSettings.ItemCount = pages
+        StorageTable.ItemKinds = New Integer(pages) {}
+        ItemTable.LayerIndexes = New Integer(pages) {}
+        For index As Integer = 1 To pages
+            StorageTable.ItemKinds(index) = 5
+            ItemTable.LayerIndexes(index) = 1
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The dialog as General.RunPage creates it, after what its Load runs past the language step.
+    ''' </summary>
+    Private Shared Function OpenDialog() As PrintPreviewForm
+        Assert.True(PrinterSettings.InstalledPrinters.Count > 0, "No printer: the tests need the stand-in printer (README).")
+        If MainHost.Main Is Nothing Then MainHost.Main = New MainWindow()
+        DialogHost.Preview = New PrintPreviewForm()
+        DialogHost.Preview.IsPreviewInitialized = True
+        DialogHost.Preview.PrepareDialog()
+        Return DialogHost.Preview
+    End Function
+
+    Private Shared Sub CloseDialog()
+        If DialogHost.Preview IsNot Nothing Then DialogHost.Preview.Dispose()
+        If StateMap.SettingsWindow IsNot Nothing Then StateMap.SettingsWindow.Dispose()
+        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+        DialogHost.Preview = Nothing
+        StateMap.SettingsWindow = Nothing
+        MainHost.Main = Nothing
+        LayerTable.Layers = Nothing
+        GameBoard.CurrentLayer = 0
+        GameBoard.PieceCount = 0
+        GameBoard.PieceColumns = Nothing
+        GameBoard.PieceRows = Nothing
+        GameBoard.PieceRegions = Nothing
+        GameBoard.RegionKinds = Nothing
+        GameBoard.BoardImage = Nothing
+        GameBoard.BoardGraphics = Nothing
+        GameBoard.BackgroundColor = Color.White
+        ResourceTables.Entries = Nothing
+        LanguageSettings.ItemCount = 0
+        StorageTable.ItemKinds = Nothing
+        ItemTable.LayerIndexes = Nothing
+        AppState.CurrentFile = ""
+        PrinterNameStore.PrinterName = ""
+    End Sub
+
+    Private Shared Function PaperIndex(ByVal dialog As PrintPreviewForm, ByVal kind As PaperKind) As Integer
+        Dim sizes As PrinterSettings.PaperSizeCollection = dialog.Document.PrinterSettings.PaperSizes
+        For index As Integer = 0 To sizes.Count - 1
+            If sizes(index).Kind = kind Then Return index
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>
+    ''' Holds button down for a while (the repeat runs on RefreshTimer), then lets it go.
+    ''' </summary>
+    Private Shared Sub HoldButton(ByVal dialog As PrintPreviewForm, ByVal button As Button, ByVal milliseconds As Integer)
+        Dim press As Object() = {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)}
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(Control).GetMethod("OnMouseDown", flags).Invoke(button, press)
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do While watch.ElapsedMilliseconds < milliseconds
+            Application.DoEvents()
+        Loop
+        GetType(Control).GetMethod("OnMouseUp", flags).Invoke(button, press)
+        Assert.False(dialog.RefreshTimer.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ChoosingAnotherPaperChangesTheSheet()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.A4)
+            Dim a4 As Size = dialog.Bounds.Size
+            Dim a4Preview As Size = dialog.HostControl.Size
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.Letter)
+            Assert.Equal(New Size(827, 1169), a4)
+            Assert.Equal(New Size(850, 1100), dialog.Bounds.Size)
+            Assert.NotEqual(a4Preview, dialog.HostControl.Size)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BiggerThenSmallerKeepsTheSizeAndCentringCentres()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            HoldButton(dialog, dialog.NextButton, 0)
+            Dim width As Integer = dialog.RightMargin
+            Dim height As Integer = dialog.BottomMargin
+            HoldButton(dialog, dialog.NextButton, 0)
+            HoldButton(dialog, dialog.FitButton, 0)
+            Assert.Equal(width, dialog.RightMargin)
+            Assert.Equal(height, dialog.BottomMargin)
+            HoldButton(dialog, dialog.CloseButton2, 0)
+            dialog.HandleShown(dialog.SettingsButton, EventArgs.Empty)
+            Assert.InRange(dialog.LeftMargin + dialog.RightMargin \ 2 - (dialog._handledCount + dialog._lastIndex \ 2), -1, 1)
+            Assert.InRange(dialog.ScaledOffsetY + dialog.BottomMargin \ 2 - (dialog._startIndex + dialog._pendingCount \ 2), -1, 1)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HeldButtonRepeatsUntilReleased()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            HoldButton(dialog, dialog.NextButton, 0)
+            dialog.HandleShown(dialog.SettingsButton, EventArgs.Empty)
+            Dim left As Integer = dialog.LeftMargin
+            HoldButton(dialog, dialog.PreviousButton, 0)
+            Assert.Equal(left + 4, dialog.LeftMargin)
+            HoldButton(dialog, dialog.NextButton, 200)
+            Dim width As Integer = dialog.RightMargin
+            Assert.True(width < dialog._lastIndex - 8 - 24, "held 'smaller' made one step only")
+            System.Threading.Thread.Sleep(100)
+            Application.DoEvents()
+            Assert.Equal(width, dialog.RightMargin)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+End Class
