@@ -101,7 +101,7 @@ Partial Class PrintPreviewForm
             Dim maxBox As Integer = Math.Max(HostControl.Width, HostControl.Height)
             Dim maxCtl As Integer = Math.Max(Bounds.Width, Bounds.Height)
             Dim deltaWidth As Integer = maxCtl * (x - _dragOriginX) \ maxBox
-            Dim deltaHeight As Integer = maxCtl * (y - _y) \ maxBox
+            Dim deltaHeight As Integer = maxCtl * (y - _x) \ maxBox
             UpdateMarginOffsets(deltaWidth, deltaHeight)
         End If
     End Sub

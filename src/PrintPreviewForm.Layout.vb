@@ -260,15 +260,15 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     ''' <summary>
-    ''' Starts dragging the picture when the button goes down on it (ResizeOnMouse follows the
-    ''' mouse from there).
+    ''' Starts dragging the picture when the button goes down on it: ResizeOnMouse follows the
+    ''' mouse from the origin (_dragOriginX, _x) and the picture's place (_printCopies, _tabOrder).
     ''' </summary>
     Friend Sub HostControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseDown
         Dim hit As Boolean
         HitTestRegion(e.X, e.Y, hit)
         If hit AndAlso e.Button = MouseButtons.Left Then
             _dragOriginX = e.X
-            _y = e.Y
+            _x = e.Y
             _printCopies = LeftMargin
             _tabOrder = ScaledOffsetY
             _isVisible = True

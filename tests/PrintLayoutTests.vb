@@ -41,6 +41,7 @@ Public Class PrintLayoutTests
         If MainHost.Main Is Nothing Then MainHost.Main = New MainWindow()
         DialogHost.Preview = New PrintPreviewForm()
         DialogHost.Preview.IsPreviewInitialized = True
+        DialogHost.Preview._errorText = " (HHH1 pages)"
         DialogHost.Preview.PrepareDialog()
         Return DialogHost.Preview
     End Function
@@ -68,6 +69,7 @@ Public Class PrintLayoutTests
         ItemTable.LayerIndexes = Nothing
         AppState.CurrentFile = ""
         PrinterNameStore.PrinterName = ""
+        TextResources.PaperSizeName = ""
     End Sub
 
     Private Shared Function PaperIndex(ByVal dialog As PrintPreviewForm, ByVal kind As PaperKind) As Integer
@@ -147,6 +149,93 @@ Public Class PrintLayoutTests
             System.Threading.Thread.Sleep(100)
             Application.DoEvents()
             Assert.Equal(width, dialog.RightMargin)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosingKeepsThePrinterAndPictureForTheNextOpening()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.Letter)
+            HoldButton(dialog, dialog.NextButton, 0)
+            HoldButton(dialog, dialog.NextButton, 0)
+            HoldButton(dialog, dialog.PrintButton, 0)
+            Dim kept As Integer() = {dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin}
+            dialog.OnFormClosing(dialog, New CancelEventArgs())
+            dialog.Dispose()
+            AppState.CurrentFile = "lesson"
+            dialog = OpenDialog()
+            Assert.Equal(PaperKind.Letter, dialog.Document.DefaultPageSettings.PaperSize.Kind)
+            Assert.Equal(New Size(850, 1100), dialog.Bounds.Size)
+            Assert.Equal(kept, New Integer() {dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin})
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The rectangle of the page image's pixels darker than mid grey.
+    ''' </summary>
+    Private Shared Function DarkBounds(ByVal page As Bitmap) As Rectangle
+        Dim left As Integer = page.Width, top As Integer = page.Height, right As Integer = -1, bottom As Integer = -1
+        For y As Integer = 0 To page.Height - 1
+            For x As Integer = 0 To page.Width - 1
+                If page.GetPixel(x, y).GetBrightness() < 0.5 Then
+                    left = Math.Min(left, x) : right = Math.Max(right, x)
+                    top = Math.Min(top, y) : bottom = Math.Max(bottom, y)
+                End If
+            Next
+        Next
+        Return Rectangle.FromLTRB(left, top, right + 1, bottom + 1)
+    End Function
+
+    Private Shared Sub Mouse(ByVal target As Control, ByVal name As String, ByVal x As Integer, ByVal y As Integer)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(Control).GetMethod(name, flags).Invoke(target, New Object() {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub PressingOnThePictureStartsADragAndReleasingEndsIt()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            HoldButton(dialog, dialog.NextButton, 0)
+            dialog.HandleShown(dialog.SettingsButton, EventArgs.Empty)
+            Dim x As Integer = dialog._pixelHeight + dialog._bottomMargin \ 2
+            Dim y As Integer = dialog._marginTop + dialog.MarginPercentLabel \ 2
+            Mouse(dialog.HostControl, "OnMouseDown", dialog._pixelHeight - 2, y)
+            Assert.False(dialog._isVisible)
+            Mouse(dialog.HostControl, "OnMouseDown", x, y)
+            Assert.True(dialog._isVisible)
+            Assert.Equal(New Integer() {x, y, dialog.LeftMargin, dialog.ScaledOffsetY}, New Integer() {dialog._dragOriginX, dialog._x, dialog._printCopies, dialog._tabOrder})
+            Mouse(dialog.HostControl, "OnMouseUp", x, y)
+            Assert.False(dialog._isVisible)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrintingDrawsEveryPagePictureInsideTheMargins()
+        Try
+            LoadLesson(2)
+            GameBoard.BackgroundColor = Color.Black
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            HoldButton(dialog, dialog.NextButton, 0)
+            HoldButton(dialog, dialog.PrintButton, 0)
+            Dim controller As New PreviewPrintController
+            dialog.Document.PrintController = controller
+            dialog.OnActionButtonClick(dialog.ActionButton, EventArgs.Empty)
+            Dim pages As PreviewPageInfo() = controller.GetPreviewPageInfo()
+            Assert.Equal(2, pages.Length)
+            Dim picture As Rectangle = DarkBounds(CType(pages(1).Image, Bitmap))
+            Assert.Equal(New Rectangle(dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin), picture)
+            Assert.True(picture.Left >= dialog.HardMarginX AndAlso picture.Top >= dialog.HardMarginY)
+            Assert.True(picture.Right <= dialog.Bounds.Width - dialog.RightMarginRounded AndAlso picture.Bottom <= dialog.Bounds.Height - dialog.BottomMarginRounded)
+            Assert.Equal(1, GameBoard.CurrentLayer)
         Finally
             CloseDialog()
         End Try
