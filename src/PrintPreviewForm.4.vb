@@ -278,7 +278,7 @@ Partial Class PrintPreviewForm
             _copiesRemaining = CInt(_dpi * clientWidth / boxWidth)
             _retries = CInt(_totalCount * clientHeight / boxHeight)
             _endIndex = CInt(_pageWidth * clientWidth / boxWidth)
-            _selectedIndex = CInt(ColumnSpacing * clientHeight / boxHeight)
+            _selectedIndex = CInt(_elapsed * clientHeight / boxHeight)
             _columnWidth = clientWidth - _copiesRemaining - _endIndex
             _visibleCount = clientHeight - _retries - _selectedIndex
         End If

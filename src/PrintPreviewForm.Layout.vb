@@ -305,14 +305,19 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     ''' <summary>
-    ''' Draws the sheet with the picture rectangle into the back buffer and shows it.
+    ''' Draws the sheet into the back buffer, with the reserved band of a large sheet shaded and
+    ''' the picture in its place, and shows it.
     ''' </summary>
     Friend Sub RedrawPreview(ByVal mode As Integer)
         If _canvas Is Nothing Then Exit Sub
         Dim picture As New Rectangle(_pixelHeight, _marginTop, _bottomMargin, MarginPercentLabel)
         _canvas.Clear(Color.White)
+        _canvas.FillRectangle(Brushes.Gainsboro, _copiesRemaining, _retries, _columnWidth, _visibleCount)
         If PreviewImage IsNot Nothing Then
+            ' Clipped to the picture: with SourceCopy, Mono's drawing clears all it may reach.
+            _canvas.SetClip(picture)
             _canvas.DrawImage(PreviewImage, picture)
+            _canvas.ResetClip()
         Else
             _canvas.FillRectangle(Brushes.LightGray, picture)
         End If

@@ -113,6 +113,29 @@ Public Class PrintLayoutTests
     End Sub
 
     <Fact>
+    Public Sub SheetKeepsTheUnprintableMarginsAndTheReservedBand()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.A4)
+            ' The stand-in printer's 150 of 600 dots per inch, plus 6 hundredths.
+            Assert.Equal(31, dialog._handledCount)
+            Assert.Equal(31, dialog._startIndex)
+            Assert.Equal(827 - 31 - 31, dialog._lastIndex)
+            Assert.Equal(1169 - 31 - 31 - CInt(1169 * 0.08F), dialog._pendingCount)
+            Dim height As Integer = dialog.HostControl.ClientSize.Height
+            Dim bandTop As Integer = CInt((1169 - 31 - CInt(1169 * 0.08F)) * height / 1169)
+            Dim bandBottom As Integer = CInt((1169 - 31) * height / 1169)
+            Dim middle As Integer = dialog.HostControl.ClientSize.Width \ 2
+            Assert.Equal(Color.Gainsboro.ToArgb(), dialog._pageBitmap.GetPixel(middle, bandTop + 1).ToArgb())
+            Assert.Equal(Color.Gainsboro.ToArgb(), dialog._pageBitmap.GetPixel(middle, bandBottom - 2).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), dialog._pageBitmap.GetPixel(middle, bandBottom + 1).ToArgb())
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BiggerThenSmallerKeepsTheSizeAndCentringCentres()
         Try
             LoadLesson(1)
