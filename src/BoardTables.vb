@@ -52,7 +52,6 @@ Friend Module LayerTable
     Friend Entries() As MenuEntry
     Friend SelectedLayer As Integer
     Friend MenuRequested As Boolean
-    Friend PrintRequested As Boolean
     Friend Offset As Integer
     Friend Top As Integer
     Friend ScrollValue As Integer

@@ -149,7 +149,12 @@ Partial Friend Class PrintPreviewForm
             _isEnabled = True
             failed = True
             IsReady = False
-            MsgBox(ErrorText.Describe(_helpText, False), MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation)
+            ' As in RebuildPreview: Retry opens the dialog again, Cancel ends it.
+            If MsgBox(ErrorText.Describe(_helpText, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
+                _retryCount = 2
+            Else
+                _retryCount = 3
+            End If
         End Try
     End Sub
 

@@ -183,12 +183,12 @@ ErrorHandler:
 
     Friend Sub RequestPrint()
         PrintSetup.Prepare()
-        ' With no installed printer, a message is shown and PrintRequested is left unchanged.
+        ' With no installed printer, a message is shown and MenuRequested is left unchanged.
         If System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count < 1 Then
             MsgBox(DrawOptions.Messages.GetText(ExportOptions.ExportName, False), MsgBoxStyle.Exclamation)
             Exit Sub
         End If
-        LayerTable.PrintRequested = True
+        LayerTable.MenuRequested = True
     End Sub
 
     ''' <summary>

@@ -136,6 +136,29 @@ Public Class PrintLayoutTests
     End Sub
 
     <Fact>
+    Public Sub MarginsShowInTheRegionsUnitBesideTheRulers()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            dialog.InchLabel = " (in)"
+            dialog.CmLabel = " (cm)"
+            HoldButton(dialog, dialog.NextButton, 0)
+            dialog.UpdateUnits()
+            Dim metric As Boolean = Globalization.RegionInfo.CurrentRegion.IsMetric
+            Dim shown As Func(Of Integer, String) = Function(value) If(metric, Format(value * 0.0254, "##0.0"), Format(value / 100.0, "##0.00"))
+            Assert.EndsWith(If(metric, " (cm)", " (in)"), dialog.DetailsGroupBox.Text)
+            Assert.Equal(shown(dialog.LeftMargin), dialog.WarningLabel.Text)
+            Assert.Equal(shown(dialog.ScaledOffsetY), dialog.NoteLabel.Text)
+            Assert.Equal(shown(dialog.Bounds.Width - dialog.LeftMargin - dialog.RightMargin), dialog.InfoLabel.Text)
+            Assert.Equal(shown(dialog.Bounds.Height - dialog.ScaledOffsetY - dialog.BottomMargin), dialog.ErrorLabel.Text)
+            Assert.Equal(dialog.HostControl.Width, dialog.MarginPanel.Width)
+            Assert.Equal(dialog.HostControl.Height, dialog.FirstPanel.Height)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BiggerThenSmallerKeepsTheSizeAndCentringCentres()
         Try
             LoadLesson(1)
