@@ -108,6 +108,7 @@ Partial Friend Class PrintPreviewForm
         StateMap.SettingsWindow = Nothing
         SavePrinterSettings()
         StopTimer()
+        DisposeImages()
     End Sub
 
     Friend Sub OnPreviewMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseUp

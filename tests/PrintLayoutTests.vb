@@ -210,7 +210,10 @@ Public Class PrintLayoutTests
             HoldButton(dialog, dialog.NextButton, 0)
             HoldButton(dialog, dialog.PrintButton, 0)
             Dim kept As Integer() = {dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin}
+            Assert.Same(dialog.PreviewImage, GameBoard.BoardImage)
             dialog.OnFormClosing(dialog, New CancelEventArgs())
+            Assert.Null(GameBoard.BoardImage)
+            Assert.Null(GameBoard.BoardGraphics)
             dialog.Dispose()
             AppState.CurrentFile = "lesson"
             dialog = OpenDialog()
