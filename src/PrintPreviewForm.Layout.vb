@@ -85,9 +85,9 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Friend Sub PrepareDocument(ByRef cancel As Boolean)
         Document = New PrintDocument
-        Document.DefaultPageSettings.Margins = New Printing.Margins(0, 0, 0, 0)
         FillPrinterList(cancel)
         If cancel Then Return
+        Document.DefaultPageSettings.Margins = New Printing.Margins(0, 0, 0, 0)
         _isReadOnly = False
         PrinterCombo.SelectedIndex = PrinterCombo.Items.IndexOf(Document.PrinterSettings.PrinterName)
         _isReadOnly = True
