@@ -163,6 +163,9 @@ Public Class PrintLayoutTests
         Try
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
+            ' The default picture fills the allowed width with the board's 400 x 300.
+            Assert.Equal(dialog._lastIndex, dialog.RightMargin)
+            Assert.Equal(CInt(dialog._lastIndex * 3 / 4), dialog.BottomMargin)
             HoldButton(dialog, dialog.NextButton, 0)
             Dim width As Integer = dialog.RightMargin
             Dim height As Integer = dialog.BottomMargin
