@@ -19,7 +19,7 @@ Partial Friend Class PrintPreviewForm
     Friend Sub ReadPrinterMetrics()
         Dim g As Graphics
         Dim dpiY As Integer
-        g = Document.PrinterSettings.CreateMeasurementGraphics()
+        g = MeasurementGraphics.Create(Document.PrinterSettings)
         Dim hdc As IntPtr
         Dim dpiX As Integer = CInt(g.DpiX)
         dpiY = CInt(g.DpiY)
@@ -108,6 +108,7 @@ Partial Friend Class PrintPreviewForm
         StateMap.SettingsWindow = Nothing
         SavePrinterSettings()
         StopTimer()
+        DisposeImages()
     End Sub
 
     Friend Sub OnPreviewMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseUp
@@ -154,6 +155,9 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     Friend Sub OnPrintPage(ByVal sender As Object, ByVal e As PrintEventArgs) Handles Document.BeginPrint
+        ' Pages are counted from the first; the board's layer is given back at EndPrint.
+        _pageNumber = 0
+        _keptLayer = GameBoard.CurrentLayer
     End Sub
 
     Friend Sub OnMouseMoveCursor(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
