@@ -67,9 +67,21 @@ Friend Class SkinImages
         If Not Sets.TryGetValue(setId, images) OrElse imageIndex >= images.Images.Count Then Exit Sub
         ctl.BackgroundImage = images.Images(imageIndex)
         ctl.BackgroundImageLayout = ImageLayout.Stretch
+        Shown = ctl
     End Sub
 
+    ''' <summary>
+    ''' The control that shows the image ApplyImage gave it last; Nothing when none does.
+    ''' </summary>
+    Friend Shown As Control
+
+    ''' <summary>
+    ''' The pointer left: the control that shows a skin image loses it.
+    ''' </summary>
     Friend Sub ResetStatus()
+        If Shown Is Nothing Then Exit Sub
+        Shown.BackgroundImage = Nothing
+        Shown = Nothing
     End Sub
 End Class
 

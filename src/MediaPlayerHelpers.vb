@@ -202,8 +202,8 @@ Module MediaPlayerHelpers
         If hasMedia AndAlso kind = 5 Then
             AudioCheck.Verify(hasMedia)
         End If
-        ToolbarPainter.Refresh()
-        StatusPainter.Refresh()
+        ToolbarState.Refresh()
+        StatusDisplay.UpdateStatus()
         CursorPainter.Refresh()
         If kind = 9 Then
             PageFlusher.Inspect(itemId, hasVideo, hasImage, needsFocus)

@@ -70,7 +70,7 @@ Module MediaTools
 		TemplateStrings.RepeatDelay = MathHelpers.Interpolate(12, 600, fraction)
 		AnimationTiming.StepDelay = MathHelpers.Interpolate(12, 240, fraction)
 		BlinkTiming.Interval = MathHelpers.Interpolate(8, 400, fraction)
-		ScreenUpdater.Refresh()
+		Display.Update()
 	End Sub
 
 	Friend Sub HandleOverlay(ByVal action As Integer)
@@ -318,7 +318,7 @@ Done:
 				FormRegistry.PlayerForm.SetState(4)
 		End Select
 		BusyState.IsBusy = False
-		ScreenUpdater.Refresh()
+		Display.Update()
 	End Sub
 
 	Friend Sub CloseReader(ByRef stream As System.IO.FileStream, ByRef reader As System.IO.BinaryReader)

@@ -210,16 +210,6 @@ Friend Module CursorPainter
     End Sub
 End Module
 
-Friend Module StatusPainter
-    Friend Sub Refresh()
-    End Sub
-End Module
-
-Friend Module ScreenUpdater
-    Friend Sub Refresh()
-    End Sub
-End Module
-
 Friend Module SlideControl
     ''' <summary>
     ''' Auto-advance of a picture or clip phase: the next slide of the page is shown and its wait

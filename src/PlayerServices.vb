@@ -477,9 +477,6 @@ End Module
 Friend Module ToolbarPainter
     Friend Sub Draw(ByVal toolbar As Integer, ByVal first As Integer, ByVal last As Integer)
     End Sub
-
-    Friend Sub Refresh()
-    End Sub
 End Module
 
 ''' <summary>
