@@ -40,9 +40,6 @@ Friend Module GridLayout
     Friend Sub Arrange(ByRef layout As LayoutTypes.ItemLayout, ByVal columns As Integer, ByVal rows As Integer)
     End Sub
 
-    Friend Sub Arrange(ByVal columns As Integer, ByVal rows As Integer)
-    End Sub
-
     Friend Sub Reset(ByVal mode As Integer)
     End Sub
 End Module

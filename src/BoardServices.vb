@@ -62,10 +62,18 @@ Failed:
     End Sub
 
     ''' <summary>
-    ''' The region under the point, or -1.
+    ''' The board region that the hit (kind, target) of the player's HandleClick came from: the
+    ''' topmost region of that kind and target, or -1 (no hit, or a hit on no region).
     ''' </summary>
-    Friend Sub HitTest(ByVal x As Integer, ByVal y As Integer, ByRef index As Integer)
+    Friend Sub HitTest(ByVal kind As Integer, ByVal target As Integer, ByRef index As Integer)
         index = -1
+        If kind = 0 Then Exit Sub
+        For region As Integer = GameBoard.RegionCount To 1 Step -1
+            If GameBoard.RegionKinds(region) = kind AndAlso Val(GameBoard.RegionTargets(region)) = target Then
+                index = region
+                Exit Sub
+            End If
+        Next
     End Sub
 
     ''' <summary>

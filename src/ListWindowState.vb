@@ -118,9 +118,6 @@ End Module
 Friend Class StatusMessages
     Friend WarningText As String
 
-    Friend Shared Sub Show(ByVal section As Integer, ByVal index As Integer)
-    End Sub
-
     Friend Function GetText(ByVal name As String, ByVal quoted As Boolean) As String
         Return name
     End Function

@@ -231,7 +231,7 @@ Partial Friend Class PagedListForm
         End If
         HighlightRow(newIndex, x, y)
         GameBoard.RowHighlighted(newIndex) = True
-        StatusMessages.Show(11, 3)
+        Effects.Play(11, 3)
         UpdateStatus(False, 0, False, False)
         ItemPreview.SetActive(newIndex, True)
     End Sub
@@ -435,7 +435,7 @@ Partial Friend Class PagedListForm
 
     Friend Sub ShowStatus()
         FileOptions.ZoomIndex = _zoomIndex
-        StatusMessages.Show(11, 6)
+        Effects.Play(11, 6)
     End Sub
 
     Friend Sub OnBoardKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)

@@ -147,7 +147,7 @@ Partial Friend Class PagedListForm
     Friend Sub Form_Resized(ByVal sender As Object, ByVal e As System.EventArgs)
         If _isLoaded Then
             StartResizeTimer()
-            GridLayout.Arrange(11, 5)
+            Effects.Play(11, 5)
         End If
     End Sub
 

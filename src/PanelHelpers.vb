@@ -34,7 +34,7 @@ Module PanelHelpers
 
             ' Relayout and repaint are skipped while RegionPainter is busy.
             If Not RegionPainter.IsBusy Then
-                LayoutHelpers.RecalculateLayout()
+                LayoutManager.Rebuild()
             End If
 
             UiTimers.Wait(200)

@@ -212,7 +212,12 @@ Friend Module ListRenderer
         ListFlags.Pending = False
     End Sub
 
+    ''' <summary>
+    ''' The list views (view modes 1, 2 and 4) show the lesson's pages in the main window's list,
+    ''' the current page selected; it is repainted at once.
+    ''' </summary>
     Friend Sub Refresh()
+        MainHost.Main.RefreshList(True, GameBoard.CurrentPage, False, False)
     End Sub
 End Module
 
@@ -232,9 +237,6 @@ Friend Module ControlHelpers
 End Module
 
 Friend Module LayoutHelpers
-    Friend Sub RecalculateLayout()
-    End Sub
-
     Friend Sub LookupName(ByVal index As Integer, ByVal name As String, ByRef nameIndex As Integer, ByVal mode As Integer)
     End Sub
 End Module

@@ -17,6 +17,8 @@ Public Class HintPaletteTests
         Next
         GameBoard.CurrentPage = 2
         GameBoard.PageCount = 5
+        ' The page titles, as the loader sizes them.
+        ReDim PageTexts.Titles(5)
         NavigationHolder.Navigation = New NavigationForm()
         Dim palette As NavigationForm = NavigationHolder.Navigation
         ' The Solution caption as the language step leaves it.
@@ -47,9 +49,10 @@ Public Class HintPaletteTests
             palette.OnToolBarClick(palette.SolutionBar, EventArgs.Empty)
             palette._activeControl = Nothing
             palette.OnFormKeyDown(palette, New KeyEventArgs(Keys.Return))
-            ' Selecting the next page moves the progress on.
+            ' Selecting the next page moves the progress on, and the list view shows it selected.
             FormRegistry.PlayerForm.SelectPage(3)
             Assert.Equal("S 4/5", palette.SolutionButton.Text)
+            Assert.Equal(2, MainHost.Main.ItemList.SelectedIndex)
         Finally
             palette.Dispose()
             NavigationHolder.Navigation = Nothing
@@ -59,6 +62,7 @@ Public Class HintPaletteTests
             Session.SolutionCaption = ""
             GameBoard.CurrentPage = 0
             GameBoard.PageCount = 0
+            PageTexts.Titles = Nothing
             GameBoard.PanelBounds = Rectangle.Empty
             FormRegistry.PlayerForm.Dispose()
             MainHost.Main.Dispose()
