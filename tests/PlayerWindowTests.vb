@@ -348,6 +348,22 @@ Public Class PlayerWindowTests
     End Sub
 
     <Fact>
+    Public Sub PointerOverALinkRegionOfTheBoardShowsTheHand()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        GameBoard.PageLinks(2) = "2"
+        Try
+            Raise(player.BoardCanvas, "OnMouseMove", Mouse(MouseButtons.None, 10, 10))
+            Assert.NotSame(Cursors.Hand, player.Cursor)
+            Raise(player.BoardCanvas, "OnMouseMove", Mouse(MouseButtons.None, 110, 10))
+            Assert.Same(Cursors.Hand, player.Cursor)
+        Finally
+            ClearBoard()
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MarkEntryMarksTheEntryUnderTheLastPress()
         Dim player As AudioPlayerForm = CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
