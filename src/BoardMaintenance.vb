@@ -516,7 +516,7 @@ Module BoardMaintenance
         BoardSerializer.ReadBoard(reader)
         ' The point and link tables are rebuilt only after ReadBoard has filled the board data
         ' they are built from.
-        PointTables.Rebuild()
+        ComputeShapeBounds()
         LinkTables.Rebuild()
         reader = Nothing
         stream.Close()

@@ -398,14 +398,13 @@ Friend Module CaptionBar
 End Module
 
 
-Friend Module StatusLine
-    Friend Sub Redraw()
-    End Sub
-End Module
-
-
 Friend Module ClockDisplay
+    ''' <summary>
+    ''' Notes the time of this pass of the playback loop; the time until the next pass is what
+    ''' MediaPlayerHelpers.AccumulateElapsedTime adds while the page advances by itself.
+    ''' </summary>
     Friend Sub UpdateClock()
+        HighResTimer.QueryCounter(PlaybackClock.LastTicks)
     End Sub
 End Module
 
@@ -416,12 +415,6 @@ Friend Module StatusReporter
     ''' </summary>
     Friend Sub Report(ByVal message As Integer, ByVal detail As Integer)
         StatusBar.ShowMessage(message)
-    End Sub
-End Module
-
-
-Friend Module StatusText
-    Friend Sub ShowMessage(ByVal message As Integer)
     End Sub
 End Module
 

@@ -238,11 +238,6 @@ Friend Module BoardSerializer
     End Sub
 End Module
 
-Friend Module PointTables
-    Friend Sub Rebuild()
-    End Sub
-End Module
-
 Friend Module LinkTables
     Friend Sub Rebuild()
     End Sub

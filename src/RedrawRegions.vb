@@ -32,7 +32,14 @@ Friend Module RegionCache
         PageRegionPrinter.MergeRegions(RegionHolder.Combined, region)
     End Sub
 
+    ''' <summary>
+    ''' Builds the area to redraw again from the board's "was" and "now" pieces; with redraw that
+    ''' area of the main window's picture is repainted.
+    ''' </summary>
     Friend Sub Rebuild(ByVal redraw As Boolean)
+        AppHelpers.PrepareRedraw()
+        MainWindowLauncher.RecalculateRegions(0)
+        If redraw Then RegionUtilities.InvalidateRegion(RegionHolder.Combined)
     End Sub
 End Module
 

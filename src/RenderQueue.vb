@@ -21,7 +21,7 @@ Module RenderQueue
         If Not updateCaption AndAlso PreviewState.IsPreviewVisible() Then
             CaptionBar.SetCaption(DisplayConfig.PreviewView.Caption)
         End If
-        StatusLine.Redraw()
+        StatusDisplay.UpdateStatus()
         ' Posted on every call, whether or not any view was visible.
         EventQueue.Post(2, 0)
     End Sub
@@ -467,7 +467,7 @@ Module RenderQueue
         ' Shrinks the scratch arrays to one element once loading has finished.
         ReDim ScratchBuffers.Values(0)
         ReDim TextResources.Offsets(0)
-        StatusText.ShowMessage(2)
+        StatusBar.ShowMessage(2)
         finished = True
     End Sub
 

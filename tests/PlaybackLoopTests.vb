@@ -96,7 +96,6 @@ Public Class PlaybackLoopTests
             AddItemSound(sound, 1)
             pause = TestMedia.After(100, Sub()
                                              PauseState.Paused = True
-                                             HighResTimer.QueryCounter(PlaybackClock.LastTicks)
                                              AudioTrimmer.SendCommand(1, AudioDevice.Target, Integer.MinValue)
                                          End Sub)
             goOn = TestMedia.After(600, Sub()

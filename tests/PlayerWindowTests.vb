@@ -669,14 +669,39 @@ Public Class PlayerWindowTests
     Public Sub ClosingIsCancelledAndStartsTheShutdownOnce()
         Dim player As AudioPlayerForm = CreatePlayer()
         Try
+            ' A closed menu repaints what changed: a piece now on the board and one gone from it.
+            PaintOptions.RepaintOnMenu = True
+            GameBoard.NowCount = 1
+            GameBoard.NowColor = New Integer() {0, 1}
+            GameBoard.NowShape = New Integer() {0, 1}
+            GameBoard.NowRegion = New Region() {Nothing, New Region(New Rectangle(10, 10, 20, 20))}
+            GameBoard.WasCount = 1
+            GameBoard.WasColor = New Integer() {0, 2}
+            GameBoard.WasShape = New Integer() {0, 1}
+            GameBoard.WasRegion = New Region() {Nothing, New Region(New Rectangle(50, 10, 20, 20))}
+            player.AudioPlayerForm_MenuComplete(player, EventArgs.Empty)
+            Assert.True(AppSettings.Current.MenuClosed)
+            Assert.True(RegionHolder.Combined.IsVisible(15, 15))
+            Assert.True(RegionHolder.Combined.IsVisible(55, 15))
+            Assert.False(RegionHolder.Combined.IsVisible(40, 15))
+            Assert.Equal(29, RegionFlags.ScrollBottom)
             Dim e As New System.ComponentModel.CancelEventArgs()
             player.OnClosing(player, e)
             Assert.True(e.Cancel)
             Assert.True(AppShutdown.Running)
             Assert.True(RegionHolder.ClosingRequested)
-            player.AudioPlayerForm_MenuComplete(player, EventArgs.Empty)
-            Assert.True(AppSettings.Current.MenuClosed)
         Finally
+            PaintOptions.RepaintOnMenu = False
+            GameBoard.NowCount = 0
+            GameBoard.WasCount = 0
+            RegionCache.Clear()
+            CanvasReset.ReleaseCanvas()
+            GameBoard.Canvas = Nothing
+            GameBoard.Surface = Nothing
+            LineCounters.Surface = Nothing
+            RegionFlags.Canvas = Nothing
+            RegionFlags.MeasureGraphics = Nothing
+            GameBoard.BoardImage = Nothing
             AppShutdown.Running = False
             RegionHolder.ClosingRequested = False
             AppSettings.Current.MenuClosed = False
