@@ -44,7 +44,12 @@ End Module
 
 Partial Friend Module ClipRegionHelpers
 
+    ''' <summary>
+    ''' The style the staged load read takes effect for source, as the load's stage 11 sets it.
+    ''' </summary>
     Friend Sub ApplyStyle(ByVal source As Integer, ByVal value As Integer)
+        StateMap.Source = source
+        ItemValues.Style = value
     End Sub
 
 End Module
