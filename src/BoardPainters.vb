@@ -143,7 +143,7 @@ Friend Module RegionFill
         Dim isSoundKind, isPanelKind As Boolean
         Dim fillColor As Color
         KindInfo.GetKindFlags(kind, isSoundKind, isPanelKind)
-        If kind = 11 OrElse kind = 21 Then fillColor = ShapeTable.Shapes(index).FillColor
+        If kind = 11 OrElse kind = 21 Then fillColor = ShapeStore.Shapes(index).FillColor
         If kind = 22 Then fillColor = ImageTable.Images(index).TintColor
         If isSoundKind Then fillColor = SessionAudioSettings.SoundEntries(index).FillColor
         CanvasHelpers.FillRegionWithColor(fillColor, area)

@@ -69,17 +69,6 @@ End Module
 ''' Board items by kind. Placement 1 places an item on a page, 2 on a panel; offsets are in page
 ''' units.
 ''' </summary>
-Friend Structure ShapeRecord
-    Friend FillColor As Color
-    Friend Placement As Integer
-    Friend PageIndex As Integer
-    Friend OffsetX As Single
-    Friend OffsetY As Single
-    Friend Caption As String
-    Friend SourceId As Integer
-    Friend VariantId As Integer
-End Structure
-
 Friend Structure ImageRecord
     Friend TintColor As Color
     Friend Placement As Integer
@@ -96,10 +85,6 @@ Friend Structure NoteRecord
     Friend SourceId As Integer
     Friend VariantId As Integer
 End Structure
-
-Friend Module ShapeTable
-    Friend Shapes() As ShapeRecord
-End Module
 
 Friend Module ImageTable
     Friend Images() As ImageRecord

@@ -142,6 +142,8 @@ Module General
 		Dim pageRegion As System.Drawing.Region
 		Dim elapsed As Long
 		Dim videoKind As Integer
+		Dim pageStart As Long
+		Dim loadFinished As Boolean
 
 		' A startMode of 10 is accepted once and reset to -1 for the caller. Any other value
 		' except -1 ends the page at once with result 4.
@@ -230,6 +232,7 @@ Module General
 			End If
 		End If
 
+		Clock.GetTicks(pageStart)
 		Do
 			' These flags are set again on every pass so that handlers running inside DoEvents see
 			' this page's values.
@@ -243,6 +246,11 @@ Module General
 			Application.DoEvents()
 			' While paused, the rest of the pass is skipped, so no key, menu or slide is acted on.
 			If PauseState.Paused Then Continue Do
+			' The staged load of an opened item (RegionState.Open) goes on within the page's time.
+			If FrameCounter.LoadStage >= 2 AndAlso FrameCounter.LoadStage < 12 Then
+				Clock.GetTicks(now)
+				RenderQueue.ContinueLoading(now, pageStart + pageTime, loadFinished)
+			End If
 			If SessionDefaults.AutoAdvance Then ImageHelpers.WaitNextFrame(GameBoard.LastTick)
 			If SoundState.Active AndAlso GameBoard.SoundSync Then
 				FormRegistry.PlayerForm.GetSoundPosition(soundPosition)

@@ -77,6 +77,12 @@ Friend Module ShapeTypes
         Friend Caption As String
         Friend Layer As Integer
         Friend GroupId As Integer
+        Friend Placement As Integer
+        Friend PageIndex As Integer
+        Friend OffsetX As Single
+        Friend OffsetY As Single
+        Friend SourceId As Integer
+        Friend VariantId As Integer
     End Structure
 End Module
 

@@ -70,7 +70,7 @@ Friend Module ShapePainter
     ''' Region kind 1: the region filled with its shape's colour.
     ''' </summary>
     Friend Sub PaintShape(ByVal regionIndex As Integer, ByVal target As Region)
-        CanvasHelpers.FillRegionWithColor(ShapeTable.Shapes(GameBoard.RegionPositions(regionIndex)).FillColor, target)
+        CanvasHelpers.FillRegionWithColor(ShapeStore.Shapes(GameBoard.RegionPositions(regionIndex)).FillColor, target)
     End Sub
 End Module
 

@@ -22,7 +22,7 @@ Module ShadingHelpers
             Next
         End If
         If itemKind = 21 Then
-            alpha = ShapeTable.Shapes(itemIndex).FillColor.A
+            alpha = ShapeStore.Shapes(itemIndex).FillColor.A
         End If
         If itemKind = 22 Then
             alpha = ImageTable.Images(itemIndex).TintColor.A
@@ -346,12 +346,12 @@ Module ShadingHelpers
         ' Explicit kinds are tested before the sound and panel flags, so kinds 11, 21, 22 and 24
         ' always use their own tables.
         If itemKind = 11 Then
-            With ShapeTable.Shapes(itemIndex)
+            With ShapeStore.Shapes(itemIndex)
                 placement = .Placement
                 page = .PageIndex
             End With
         ElseIf itemKind = 21 Then
-            With ShapeTable.Shapes(itemIndex)
+            With ShapeStore.Shapes(itemIndex)
                 placement = .Placement
                 page = .PageIndex
             End With
@@ -395,12 +395,12 @@ Module ShadingHelpers
         End If
 
         If itemKind = 11 Then
-            With ShapeTable.Shapes(itemIndex)
+            With ShapeStore.Shapes(itemIndex)
                 offsetX = .OffsetX
                 offsetY = .OffsetY
             End With
         ElseIf itemKind = 21 Then
-            With ShapeTable.Shapes(itemIndex)
+            With ShapeStore.Shapes(itemIndex)
                 offsetX = .OffsetX
                 offsetY = .OffsetY
             End With
@@ -583,7 +583,7 @@ Module ShadingHelpers
                 End With
 
             Case 11, 21
-                With ShapeTable.Shapes(itemIndex)
+                With ShapeStore.Shapes(itemIndex)
                     foundCaption = .Caption
                     foundSource = .SourceId
                     foundVariant = .VariantId

@@ -74,11 +74,11 @@ Public Class BoardTests
     ''' Shape 1 (zone 21) placed on page 1 at offset (100, 50), page scale 1.
     ''' </summary>
     Private Shared Sub FillShape()
-        ShapeTable.Shapes = New ShapeRecord(1) {}
-        ShapeTable.Shapes(1).Placement = 1
-        ShapeTable.Shapes(1).PageIndex = 1
-        ShapeTable.Shapes(1).OffsetX = 100
-        ShapeTable.Shapes(1).OffsetY = 50
+        ShapeStore.Shapes = New ShapeTypes.ShapeRecord(1) {}
+        ShapeStore.Shapes(1).Placement = 1
+        ShapeStore.Shapes(1).PageIndex = 1
+        ShapeStore.Shapes(1).OffsetX = 100
+        ShapeStore.Shapes(1).OffsetY = 50
         CellTable.Frames = New PieceTypes.FrameRecord(1) {}
         CellTable.Frames(1).Scale = 1
         GameBoard.PageRects = New Rectangle(1) {}
