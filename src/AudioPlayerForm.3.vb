@@ -369,7 +369,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub ReleaseSample()
         If LookupTables.ChecksumSeed <> Integer.MinValue Then
-            ColorReader.Release(LookupTables.ChecksumSeed)
+            AudioTrimmer.SendCommand(3, LookupTables.ChecksumSeed, LookupTables.ChecksumSeed)
             PageFlusher.Close(LookupTables.ChecksumSeed)
             On Error Resume Next
             System.IO.File.Delete(TempFiles.CurrentPath)

@@ -296,7 +296,7 @@ Partial Friend Class AudioPlayerForm
     ''' </summary>
     Friend Sub UpdateNowPlaying()
         If Unused.Handle = Integer.MinValue Then Exit Sub
-        ColorReader.Release(Unused.Handle)
+        AudioTrimmer.SendCommand(3, Unused.Handle, Unused.Handle)
         PageFlusher.Close(Unused.Handle)
         Unused.Handle = Integer.MinValue
         MediaUtilities.DeleteFileIfExists(LineCounters.CurrentFile)

@@ -20,7 +20,20 @@ Partial Module AppHelpers
 End Module
 
 Partial Module WindowLayoutHelpers
+    ''' <summary>
+    ''' The board size of an item: a shape's (kinds 11 and 21) width and height, scaled as its
+    ''' placement scales offsets. Items of other kinds keep no size.
+    ''' </summary>
     Friend Sub GetItemSize(ByVal kind As Integer, ByVal id As Integer, ByRef size As Size)
+        Dim width, height As Single
+        If kind = 11 OrElse kind = 21 Then
+            With ShapeStore.Shapes(id)
+                width = .Width
+                height = .Height
+                ShadingHelpers.ScaleByFactor(.Placement, .PageIndex, width, height)
+            End With
+        End If
+        size = New Size(CInt(width), CInt(height))
     End Sub
 End Module
 

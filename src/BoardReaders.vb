@@ -105,12 +105,6 @@ Friend Module ColorReader
         found = False
     End Sub
 
-    Friend Sub CloseHandle(ByVal handle As Integer)
-    End Sub
-
-    Friend Sub Release(ByVal handle As Integer)
-    End Sub
-
 End Module
 
 

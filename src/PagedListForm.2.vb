@@ -571,7 +571,7 @@ Partial Friend Class PagedListForm
 
     Friend Sub DeleteTempFile()
         If PathTable.CurrentHandle = &H80000000 Then Return
-        ColorReader.CloseHandle(PathTable.CurrentHandle)
+        AudioLoader.Close(PathTable.CurrentHandle)
         PageFlusher.Flush(PathTable.CurrentHandle)
         ' A failed delete is ignored, and the path is still cleared.
         On Error Resume Next

@@ -90,6 +90,8 @@ Public Class BoardTests
         Dim savedScale As Single = ZoomSettings.BaseScale
         Try
             FillShape()
+            ShapeStore.Shapes(1).Width = 40
+            ShapeStore.Shapes(1).Height = 20
             GameBoard.LabelCount = 1
             GameBoard.LabelKinds(1) = 21
             GameBoard.LabelIds = New Integer() {0, 1}
@@ -97,7 +99,7 @@ Public Class BoardTests
             BoardMaintenance.SetZoom(4)
             Assert.Equal(2.0F, GameBoard.Zoom)
             Using bitmap As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bitmap)
-                Assert.Equal(New PointF(50, 25), GameBoard.LabelRegions(1).GetBounds(g).Location)
+                Assert.Equal(New RectangleF(50, 25, 20, 10), GameBoard.LabelRegions(1).GetBounds(g))
             End Using
             ' The scaled zoom is kept between 1 and 21.
             BoardMaintenance.SetZoom(60)

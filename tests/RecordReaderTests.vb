@@ -313,6 +313,10 @@ Public Class RecordReaderTests
         Assert.Equal(2, TitleColumns.ShapeCount)
         Assert.Equal("shape2", ShapeStore.Shapes(2).Caption)
         Assert.Equal("page2", ShapeStore.Shapes(1).ActionTarget)
+        ' The board looks shapes (kinds 11 and 21) up in the table the reader fills.
+        Dim caption As String = Nothing
+        ShadingHelpers.LookupKindInfo(21, 2, caption, 0, 0)
+        Assert.Equal("shape2", caption)
         Assert.Equal(4008, ErrorOf(Sub() GameRoutines.ReadShapeData(Reader(Sub(w) w.Write(CShort(1001))), 15, -1)))
     End Sub
 
