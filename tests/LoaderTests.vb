@@ -51,4 +51,32 @@ Public Class LoaderTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheLoadOfAnOpenedItemGoesOnWhileItsPagePlays()
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim result As Integer
+        Try
+            TestMedia.StartLesson(3)
+            PageMedia.SoundFiles(1) = sound
+            ' RegionState.Open starts the load at stage 2 once the entry is read.
+            FrameCounter.LoadStage = 2
+            ColumnLimits.Total = ColumnPosition.Current + FrameIndex.Offset - 1
+            SizeColumns.EndStage = 11
+            PointerLayout.NextPressed = True
+            General.RunPage(1, 1, 100000, -1, result)
+            Assert.Equal(1, result)
+            Assert.Equal(12, FrameCounter.LoadStage)
+            ' Without time left on the page the load waits at its stage.
+            FrameCounter.LoadStage = 2
+            PointerLayout.NextPressed = True
+            General.RunPage(1, 1, 0, -1, result)
+            Assert.Equal(2, FrameCounter.LoadStage)
+        Finally
+            TestMedia.EndLesson()
+            File.Delete(sound)
+            FrameCounter.LoadStage = 0
+            SizeColumns.EndStage = 0
+        End Try
+    End Sub
+
 End Class
