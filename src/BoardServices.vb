@@ -155,7 +155,19 @@ Friend Module Margins
 End Module
 
 Friend Module SoundCache
+    ''' <summary>
+    ''' Frees the page sounds (ModelInitializer.ProcessIndices' five slots) of the slots that have
+    ''' no sound now: the device is closed and the extracted file deleted.
+    ''' </summary>
     Friend Sub Trim()
+        For slot As Integer = 1 To 5
+            If GameBoard.SoundIndices(slot) = -1 AndAlso ChannelTable.ChannelIds(slot) <> Integer.MinValue Then
+                AudioLoader.Close(ChannelTable.ChannelIds(slot))
+                ChannelTable.ChannelIds(slot) = Integer.MinValue
+                MediaUtilities.DeleteFileIfExists(TempFiles.Paths(slot))
+                TempFiles.Paths(slot) = ""
+            End If
+        Next
     End Sub
 End Module
 

@@ -29,6 +29,12 @@ Public Class LoaderTests
             Assert.Equal(1, GameBoard.SlotBitmapIndex(1))
             Assert.Equal(0, GameBoard.PictureStatus(1))
             SetupCost.Value = 10
+            ' A sound slot without a sound now still holds its extracted file, opened.
+            GameBoard.SoundIndices(2) = -1
+            TempFiles.Paths(2) = TestMedia.WriteWave(100)
+            AudioLoader.Load(TempFiles.Paths(2), 1, ChannelTable.ChannelIds(2))
+            Dim device As Integer = ChannelTable.ChannelIds(2)
+            Dim extracted As String = TempFiles.Paths(2)
             RenderQueue.ContinueLoading(0, 100000, finished)
             Assert.True(finished)
             Assert.Equal(12, FrameCounter.LoadStage)
@@ -36,6 +42,11 @@ Public Class LoaderTests
             ' The end through stage 10 frees the pictures no slot shows.
             Assert.Null(GameBoard.Pictures(5))
             Assert.NotNull(GameBoard.Pictures(1))
+            ' ... and the sounds no slot plays.
+            Assert.False(AudioLoader.IsValid(device))
+            Assert.Equal(Integer.MinValue, ChannelTable.ChannelIds(2))
+            Assert.Equal("", TempFiles.Paths(2))
+            Assert.False(File.Exists(extracted))
         Finally
             For i As Integer = 1 To 12
                 If GameBoard.Pictures(i) IsNot Nothing Then GameBoard.Pictures(i).Dispose()
@@ -43,6 +54,7 @@ Public Class LoaderTests
                 GameBoard.PicturePaths(i) = Nothing
             Next
             CellTable.Cells = savedCells
+            GameBoard.SoundIndices(2) = 0
             GameBoard.SlotCount = 0
             FrameCounter.LoadStage = 0
             SetupCost.Value = 0
