@@ -77,6 +77,8 @@ Friend Module ShapeTypes
         Friend Caption As String
         Friend Layer As Integer
         Friend GroupId As Integer
+        ' Where the board places the shape (ShadingHelpers.ComputeOffset): placement 1 on a page,
+        ' 2 on a panel, offsets in page units.
         Friend Placement As Integer
         Friend PageIndex As Integer
         Friend OffsetX As Single
