@@ -74,11 +74,11 @@ Public Class BoardTests
     ''' Shape 1 (zone 21) placed on page 1 at offset (100, 50), page scale 1.
     ''' </summary>
     Private Shared Sub FillShape()
-        ShapeTable.Shapes = New ShapeRecord(1) {}
-        ShapeTable.Shapes(1).Placement = 1
-        ShapeTable.Shapes(1).PageIndex = 1
-        ShapeTable.Shapes(1).OffsetX = 100
-        ShapeTable.Shapes(1).OffsetY = 50
+        ShapeStore.Shapes = New ShapeTypes.ShapeRecord(1) {}
+        ShapeStore.Shapes(1).Placement = 1
+        ShapeStore.Shapes(1).PageIndex = 1
+        ShapeStore.Shapes(1).OffsetX = 100
+        ShapeStore.Shapes(1).OffsetY = 50
         CellTable.Frames = New PieceTypes.FrameRecord(1) {}
         CellTable.Frames(1).Scale = 1
         GameBoard.PageRects = New Rectangle(1) {}
@@ -90,6 +90,8 @@ Public Class BoardTests
         Dim savedScale As Single = ZoomSettings.BaseScale
         Try
             FillShape()
+            ShapeStore.Shapes(1).Width = 40
+            ShapeStore.Shapes(1).Height = 20
             GameBoard.LabelCount = 1
             GameBoard.LabelKinds(1) = 21
             GameBoard.LabelIds = New Integer() {0, 1}
@@ -97,7 +99,7 @@ Public Class BoardTests
             BoardMaintenance.SetZoom(4)
             Assert.Equal(2.0F, GameBoard.Zoom)
             Using bitmap As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bitmap)
-                Assert.Equal(New PointF(50, 25), GameBoard.LabelRegions(1).GetBounds(g).Location)
+                Assert.Equal(New RectangleF(50, 25, 20, 10), GameBoard.LabelRegions(1).GetBounds(g))
             End Using
             ' The scaled zoom is kept between 1 and 21.
             BoardMaintenance.SetZoom(60)
