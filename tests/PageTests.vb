@@ -110,7 +110,10 @@ Public Class PageTests
             Assert.Equal(2, RunPageTwo(Sub() FrameIndex.ReplayRequested = True))
             Assert.Equal(2, GameBoard.CurrentPage)
             Assert.False(LookupTables.HasIndex)
+            Assert.Equal(1, RunPageTwo(Sub() AppLimits.IsLocked = True))
+            Assert.Equal(2, GameBoard.CurrentPage)
         Finally
+            AppLimits.IsLocked = False
             TestMedia.EndLesson()
         End Try
     End Sub
@@ -179,7 +182,7 @@ Public Class PageTests
         Dim sound As String = TestMedia.WriteWave(1500)
         Dim firstSlide As String = TestMedia.WriteWave(200)
         Dim result As Integer
-        Dim indexAtOneSecond As Integer = -1
+        Dim indexMeanwhile As Integer = -1
         Try
             TestMedia.StartLesson(1)
             PageMedia.SoundFiles(1) = sound
@@ -191,11 +194,11 @@ Public Class PageTests
             ' The first slide's sound, as the player window opens it.
             AudioLoader.Load(firstSlide, 1, LookupTables.ChecksumSeed)
             AudioPlayer.Play(LookupTables.ChecksumSeed, 1, -1, result)
-            Using timer As Timer = TestMedia.After(1000, Sub() indexAtOneSecond = GameBoard.SlideIndex)
+            Using timer As Timer = TestMedia.After(800, Sub() indexMeanwhile = GameBoard.SlideIndex)
                 General.RunPage(1, 1, 0, -1, result)
             End Using
             Assert.Equal(4, result)
-            Assert.Equal(1, indexAtOneSecond)
+            Assert.Equal(1, indexMeanwhile)
             Assert.Equal(2, GameBoard.SlideIndex)
         Finally
             AudioLoader.Close(LookupTables.ChecksumSeed)

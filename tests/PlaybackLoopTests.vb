@@ -77,7 +77,12 @@ Public Class PlaybackLoopTests
             Assert.False(LookupTables.HasIndex)
             Assert.Equal(1, RunWithKey(Sub() CancelState.Cancelled = True))
             Assert.Equal(2, GameBoard.CurrentPage)
+            ' A hold ends the phase once the hold input is up; a lock stays on the page.
+            Assert.Equal(1, RunWithKey(Sub() HoldState.HoldRequested = True))
+            Assert.Equal(1, RunWithKey(Sub() AppLimits.IsLocked = True))
+            Assert.Equal(2, GameBoard.CurrentPage)
         Finally
+            AppLimits.IsLocked = False
             TestMedia.EndLesson()
             File.Delete(sound)
         End Try
@@ -94,7 +99,7 @@ Public Class PlaybackLoopTests
         Try
             TestMedia.StartLesson(1)
             AddItemSound(sound, 1)
-            pause = TestMedia.After(100, Sub()
+            pause = TestMedia.After(50, Sub()
                                              PauseState.Paused = True
                                              AudioTrimmer.SendCommand(1, AudioDevice.Target, Integer.MinValue)
                                          End Sub)
