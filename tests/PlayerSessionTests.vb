@@ -65,6 +65,29 @@ Public Class PlayerSessionTests
     End Sub
 
     <Fact>
+    Public Sub PauseWaitsAndKeyThirtyOneRunsTheLoopAgainOneLevelLower()
+        Dim key As Timer = Nothing
+        Dim goOn As Timer = Nothing
+        Try
+            TestMedia.StartLesson(1)
+            GameBoard.Level = 5
+            GraphicsState2.IsPaused = True
+            MainHost.Main.Show()
+            key = TestMedia.After(100, Sub() KeyFlags.Pressed(31) = True)
+            goOn = TestMedia.After(250, Sub() GraphicsState2.IsPaused = False)
+            MainWindowLauncher.ShowMainWindow()
+            Assert.Equal(4, GameBoard.Level)
+            Assert.False(GraphicsState2.IsPaused)
+        Finally
+            If key IsNot Nothing Then key.Dispose()
+            If goOn IsNot Nothing Then goOn.Dispose()
+            GraphicsState2.IsPaused = False
+            GameBoard.Level = 0
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OptionsChoiceOneRebuildsTheListAndRunsTheLoopAgain()
         Try
             TestMedia.StartLesson(3)
