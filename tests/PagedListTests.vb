@@ -55,6 +55,7 @@ Public Class PagedListTests
         ItemPreview.ActiveIndex = -1
         ListLayout.Bounds = Rectangle.Empty
         ListState.FirstIndex = Integer.MinValue
+        SoundAssets.FileName = ""
     End Sub
 
     ''' <summary>
@@ -197,6 +198,7 @@ Public Class PagedListTests
             MoveTo(form, 40, 3)
             Raise(form.Board, "OnClick", EventArgs.Empty)
             Assert.Equal(3, GameBoard.CurrentRow)
+            Assert.Equal("item3.dat", SoundAssets.FileName)
             Assert.Equal(40.0F, GameBoard.ScaledX)
             Assert.Equal(0.5F, GameBoard.RowOffset, 1)
             LabelPainter.ActivateDirectory(False, True)
@@ -228,6 +230,7 @@ Public Class PagedListTests
             Assert.True(down.Handled)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter))
             Assert.Equal(2, GameBoard.CurrentRow)
+            Assert.Equal("item2.dat", SoundAssets.FileName)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.End))
             Assert.Equal(3, form._selectedRow)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Home))

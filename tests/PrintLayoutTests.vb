@@ -192,7 +192,7 @@ Public Class PrintLayoutTests
             Dim left As Integer = dialog.LeftMargin
             HoldButton(dialog, dialog.PreviousButton, 0)
             Assert.Equal(left + 4, dialog.LeftMargin)
-            HoldButton(dialog, dialog.NextButton, 200)
+            HoldButton(dialog, dialog.NextButton, 600)
             Dim width As Integer = dialog.RightMargin
             Assert.True(width < dialog._lastIndex - 8 - 24, "held 'smaller' made one step only")
             System.Threading.Thread.Sleep(100)

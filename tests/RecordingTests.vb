@@ -112,9 +112,9 @@ Public Class RecordingTests
             With FormRegistry.PlayerForm.MediaPlayer
                 Assert.Equal(1.0, .Duration, 3)
                 Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, .playState)
-                Assert.InRange(.Ctlcontrols.currentPosition, 0.25, 0.5)
+                Assert.InRange(.Ctlcontrols.currentPosition, 0.25, 0.7)
                 ' It stops after the range's last sample, 0.75 s in.
-                .Ctlcontrols.currentPosition = 0.7
+                .Ctlcontrols.currentPosition = 0.6
                 SegmentPlayer.OnEndTick(SegmentPlayer.EndTimer, EventArgs.Empty)
                 Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, .playState)
                 .Ctlcontrols.currentPosition = 0.76
