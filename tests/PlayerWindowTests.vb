@@ -96,7 +96,7 @@ Public Class PlayerWindowTests
     ''' Shows the window and gives it the X input focus, which is what makes it Form.ActiveForm
     ''' when no window manager runs (as under xvfb).
     ''' </summary>
-    Private Shared Sub ShowActive(ByVal target As Form)
+    Friend Shared Sub ShowActive(ByVal target As Form)
         target.Show()
         Application.DoEvents()
         Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")

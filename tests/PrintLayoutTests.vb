@@ -250,12 +250,16 @@ Public Class PrintLayoutTests
     End Sub
 
     <Fact>
-    Public Sub PressingOnThePictureStartsADragAndReleasingEndsIt()
+    Public Sub DraggingThePictureMovesItUntilReleased()
         Try
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
             HoldButton(dialog, dialog.NextButton, 0)
             dialog.HandleShown(dialog.SettingsButton, EventArgs.Empty)
+            ' The drag follows the mouse only in the active dialog, shown past its language step.
+            RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
+            PlayerWindowTests.ShowActive(dialog)
+            Assert.Same(dialog, Form.ActiveForm)
             Dim x As Integer = dialog._pixelHeight + dialog._bottomMargin \ 2
             Dim y As Integer = dialog._marginTop + dialog.MarginPercentLabel \ 2
             Mouse(dialog.HostControl, "OnMouseDown", dialog._pixelHeight - 2, y)
@@ -263,8 +267,13 @@ Public Class PrintLayoutTests
             Mouse(dialog.HostControl, "OnMouseDown", x, y)
             Assert.True(dialog._isVisible)
             Assert.Equal(New Integer() {x, y, dialog.LeftMargin, dialog.ScaledOffsetY}, New Integer() {dialog._dragOriginX, dialog._x, dialog._printCopies, dialog._tabOrder})
-            Mouse(dialog.HostControl, "OnMouseUp", x, y)
+            Mouse(dialog.HostControl, "OnMouseMove", x + 1, y + 1)
+            Assert.True(dialog.LeftMargin > dialog._printCopies AndAlso dialog.ScaledOffsetY > dialog._tabOrder)
+            Mouse(dialog.HostControl, "OnMouseUp", x + 1, y + 1)
             Assert.False(dialog._isVisible)
+            Dim placed As Integer() = {dialog.LeftMargin, dialog.ScaledOffsetY}
+            Mouse(dialog.HostControl, "OnMouseMove", x, y)
+            Assert.Equal(placed, New Integer() {dialog.LeftMargin, dialog.ScaledOffsetY})
         Finally
             CloseDialog()
         End Try
