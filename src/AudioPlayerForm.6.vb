@@ -11,6 +11,7 @@ Partial Friend Class AudioPlayerForm
 		Dim filterMode As Integer
 		
 		If IsInputBlocked() Then Exit Sub
+		KeyboardState.AnyKeyDown = True
 		
 		If Not RegionPainter.IsPainting Then
 			

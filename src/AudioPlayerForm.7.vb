@@ -335,6 +335,46 @@ Partial Class AudioPlayerForm
         UsageLog.Write(Me.Name & "-" & Ctl.Name)
     End Sub
 
+    ' The player's buttons set the flags the page loop (General.RunPage) and the phase loop
+    ' (MediaPlayerHelpers.RunPlaybackLoop) read during DoEvents; the tag screen clears them after
+    ' each page (InputBuffer.Clear).
+    Friend Sub BackButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackButton.Click
+        NavKeys.PreviousPressed = True
+        PrevButton.Clicked = True
+    End Sub
+
+    Friend Sub NextButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
+        PointerLayout.NextPressed = True
+        PointerLayout.NextClicked = True
+    End Sub
+
+    Friend Sub HelpButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
+        HelpKey.Pressed = True
+    End Sub
+
+    Friend Sub MenuButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuButton.Click
+        MenuKey.Pressed = True
+    End Sub
+
+    Friend Sub ExitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitButton.Click
+        QuitKey.Pressed = True
+        ExitState.ExitRequested = True
+    End Sub
+
+    ' Stop pauses the page and phase loops and, between pages, the session loop (PauseLoop); Play
+    ' lets them go on. The toolbar enables the other button (state 2 = playing).
+    Friend Sub StopButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StopButton.Click
+        PauseState.Paused = True
+        GraphicsState2.IsPaused = True
+        ToolbarState.SetState(1)
+    End Sub
+
+    Friend Sub PlayButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlayButton.Click
+        PauseState.Paused = False
+        GraphicsState2.IsPaused = False
+        ToolbarState.SetState(2)
+    End Sub
+
     Friend Sub RestoreCursor(ByVal Notify As Boolean)
         ' Each of these three settings on its own replaces the hand cursor with HoverCursor. The
         ' remote notify is sent either way.
