@@ -399,7 +399,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub RestartBoard()
         ResetBoard()
-        TitlePainter.Repaint()
+        PaintControlSkin(TitleStrip)
         GameBoard.IsDirty = False
         Overlays.Current.Reset()
     End Sub

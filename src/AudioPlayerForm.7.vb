@@ -375,6 +375,11 @@ Partial Class AudioPlayerForm
         ToolbarState.SetState(2)
     End Sub
 
+    ' The button panel's buttons, shown in step mode (ShowStepButtons), end the page's step.
+    Friend Sub StepButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SingleButton.Click, PairButtonLeft.Click, PairButtonRight.Click
+        LineBuffer.StepPressed = True
+    End Sub
+
     Friend Sub RestoreCursor(ByVal Notify As Boolean)
         ' Each of these three settings on its own replaces the hand cursor with HoverCursor. The
         ' remote notify is sent either way.

@@ -34,7 +34,7 @@ Module MainWindowLauncher
         End If
         If AppSettings.LayoutMode = 3 Then
             AudioTrimmer.Prepare()
-            Waveform.Load()
+            AudioTrimmer.RedrawWave()
             WaveTableState.Reset()
         End If
         FormRegistry.PlayerForm.ShowTracks()
@@ -114,7 +114,7 @@ Module MainWindowLauncher
         End If
         If AppSettings.LayoutMode = 3 Then
             AudioTrimmer.Prepare()
-            Waveform.Load()
+            AudioTrimmer.RedrawWave()
             WaveTableState.Reset()
         End If
         MainHost.Main.RestoreLayout()

@@ -382,7 +382,7 @@ Done:
 			Case 22
 				LayerSlicer.Slice(PageIndexState.CurrentPage)
 			Case 85
-				TitlePainter.Repaint()
+				FormRegistry.PlayerForm.PaintControlSkin(FormRegistry.PlayerForm.TitleStrip)
 			Case 86, 87, 88
 				AudioTrimmer.RedrawWave()
 			Case 47, 48

@@ -57,6 +57,7 @@ Friend Module InputBuffer
             QuitKey.Pressed = False
             MenuKey.Pressed = False
             FrameIndex.ReplayRequested = False
+            LineBuffer.StepPressed = False
         End If
     End Sub
 End Module
@@ -206,7 +207,14 @@ Friend Module CursorManager
 End Module
 
 Friend Module CursorPainter
+    ''' <summary>
+    ''' Gives the pointer the board's cursor kind (CanvasTools.GetCursorKind); this ends the wait
+    ''' cursor that opening an item set.
+    ''' </summary>
     Friend Sub Refresh()
+        Dim kind As Integer
+        CanvasTools.GetCursorKind(kind)
+        CursorManager.SetCursor(kind)
     End Sub
 End Module
 

@@ -18,9 +18,18 @@ Friend Module LineBuffer
         index = If(kind = 0, -1, target)
     End Sub
 
+    ''' <summary>
+    ''' Set by the step buttons of the player's button panel (ShowStepButtons).
+    ''' </summary>
+    Friend StepPressed As Boolean
+
+    ''' <summary>
+    ''' Step mode: 2 (end the page) once a step button was clicked, else 0.
+    ''' </summary>
     Friend Sub StepInput(ByRef result As Integer)
         Application.DoEvents()
-        result = 0
+        result = If(StepPressed, 2, 0)
+        StepPressed = False
     End Sub
 
     Friend Sub OpenSuggestion()

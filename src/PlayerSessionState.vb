@@ -163,11 +163,6 @@ Friend Module FormEffects
     End Sub
 End Module
 
-Friend Module Waveform
-    Friend Sub Load()
-    End Sub
-End Module
-
 Friend Module DialogDefaults
     Friend StartPage As Integer
 End Module

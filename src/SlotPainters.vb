@@ -43,9 +43,6 @@ Friend Module TitlePainter
             GameBoard.Canvas.DrawLine(line, bounds.Left, bounds.Bottom - 1, bounds.Right - 1, bounds.Bottom - 1)
         End Using
     End Sub
-
-    Friend Sub Repaint()
-    End Sub
 End Module
 
 Friend Module MiddlePainter

@@ -48,6 +48,32 @@ Public Class PlayerButtonTests
     End Sub
 
     <Fact>
+    Public Sub InStepModeTheStepButtonEndsThePage()
+        Dim sound As String = TestMedia.WriteWave(200)
+        Dim result As Integer
+        Dim started, ended As Long
+        Try
+            TestMedia.StartLesson(2)
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            PageMedia.SoundFiles(1) = sound
+            GameBoard.SoundSync = True
+            GameBoard.StepMode = True
+            ' The page stays after its sound until the step button is clicked.
+            Clock.GetTicks(started)
+            Using stepTimer As Timer = TestMedia.After(600, Sub() Click(player.SingleButton)), guard As Timer = TestMedia.After(4000, Sub() NavState.EscapePressed = True)
+                General.RunPage(1, 1, 0, -1, result)
+            End Using
+            Clock.GetTicks(ended)
+            Assert.Equal(4, result)
+            Assert.InRange(ended - started, 550, 3000)
+            Assert.False(LineBuffer.StepPressed)
+        Finally
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StopThenPlayPausesAndResumesThePhase()
         Dim sound As String = TestMedia.WriteWave(300)
         Dim nextAction As Integer = -1

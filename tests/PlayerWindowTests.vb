@@ -618,15 +618,23 @@ Public Class PlayerWindowTests
             ' Before the window is shown the board starts afresh, the overlay hidden.
             RefreshOverlay.Instance.Show()
             GameBoard.IsDirty = True
+            Dim images As New ImageList
+            For i As Integer = 0 To 5
+                images.Images.Add(New Bitmap(4, 4))
+            Next
+            SkinManager.Current.Sets(36) = images
             player.PrepareDisplay()
             Assert.False(GameBoard.IsDirty)
             Assert.False(RefreshOverlay.Instance.Visible)
+            ' The title strip is repainted with its skin image.
+            Assert.NotNull(player.TitleStrip.BackgroundImage)
             ' The extra button brings up the extra tool bar under it.
             player.ExtraButton_Click(player.ExtraButton, EventArgs.Empty)
             Assert.True(DisplayConfig.ExtraBar.Visible)
             Assert.Equal(player.ExtraButton.PointToScreen(New Point(0, player.ExtraButton.Height)), DisplayConfig.ExtraBar.Location)
         Finally
             ScreenOptions.ForceControls = False
+            SkinManager.Current.Sets.Clear()
             RefreshOverlay.Instance.Dispose()
             RefreshOverlay.Instance = Nothing
             DisplayConfig.ExtraBar.Dispose()
