@@ -96,10 +96,13 @@ Public Class PlayerButtonTests
                                         End Sub)
             goOn = TestMedia.After(600, Sub() Click(player.PlayButton))
             guard = TestMedia.After(4000, Sub() PauseState.Paused = False)
+            ' Opening the item left the wait cursor; the phase gives the board's cursor back.
+            CursorManager.SetCursor(17)
             Clock.GetTicks(started)
             MediaPlayerHelpers.RunPlaybackLoop(1, 1, Integer.MinValue, 5, nextAction, outcome)
             Clock.GetTicks(ended)
             Assert.Equal(4, outcome)
+            Assert.Same(Cursors.Default, System.Windows.Forms.Cursor.Current)
             Assert.InRange(ended - started, 550, 3000)
             Assert.Equal(New Boolean() {True, True, False}, whilePaused)
             Assert.True(GameBoard.KeyPressed)
