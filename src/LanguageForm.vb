@@ -207,11 +207,11 @@ L0:
         loaded = False
         Exit Sub
 L1:
-        StreamHelper.CloseStreams(DataStream, Reader)
+        PlayerRoutines.CloseReader(DataStream, Reader)
         GoTo L0
 L2:
         On Error Resume Next
-        StreamHelper.CloseStreams(DataStream, Reader)
+        PlayerRoutines.CloseReader(DataStream, Reader)
         GoTo L0
 L3:
         LineBuffer.Report()
@@ -562,11 +562,11 @@ L0:
         loaded = False
         Exit Sub
 L1:
-        StreamHelper.CloseStreams(DataStream, Reader)
+        PlayerRoutines.CloseReader(DataStream, Reader)
         GoTo L0
 L2:
         On Error Resume Next
-        StreamHelper.CloseStreams(DataStream, Reader)
+        PlayerRoutines.CloseReader(DataStream, Reader)
         GoTo L0
 L3:
         LineBuffer.Report()
@@ -1439,11 +1439,11 @@ L0:
         loaded = False
         Exit Sub
 L1:
-        StreamHelper.CloseStreams(DataStream, Reader)
+        PlayerRoutines.CloseReader(DataStream, Reader)
         GoTo L0
 L2:
         On Error Resume Next
-        StreamHelper.CloseStreams(DataStream, Reader)
+        PlayerRoutines.CloseReader(DataStream, Reader)
         GoTo L0
 L3:
         LineBuffer.Report()

@@ -19,16 +19,6 @@ End Module
 
 Friend Module StreamHelper
     ''' <summary>
-    ''' Closes whichever of the two is open and clears both; either may be Nothing.
-    ''' </summary>
-    Friend Sub CloseStreams(ByRef stream As Stream, ByRef reader As BinaryReader)
-        If reader IsNot Nothing Then reader.Close()
-        If stream IsNot Nothing Then stream.Close()
-        reader = Nothing
-        stream = Nothing
-    End Sub
-
-    ''' <summary>
     ''' Gives the name of the strings file embedded for the language, or "" when none is; only
     ''' English (9) has one.
     ''' </summary>

@@ -286,20 +286,6 @@ Friend Module StyleReader
     End Sub
 End Module
 
-Friend Module StreamCloser
-    Friend Sub CloseWriter(ByRef stream As FileStream, ByRef writer As BinaryWriter)
-        On Error Resume Next
-        If writer IsNot Nothing Then
-            writer.Close()
-            writer = Nothing
-        End If
-        If stream IsNot Nothing Then
-            stream.Close()
-            stream = Nothing
-        End If
-    End Sub
-End Module
-
 Friend Module TextFormatter
     ''' <summary>
     ''' The template with value in place of its HHH1 mark, as BoardRoutines.FillTemplate does for

@@ -199,7 +199,7 @@ SaveCancelled:
 SaveError:
         ' Keeps a failure while closing from re-entering the handler.
         On Error Resume Next
-        StreamCloser.CloseWriter(stream, writer)
+        PenSerializer.CloseFiles(stream, Nothing, writer)
         message = TextFormatter.FormatMessage(TitleText, CachePath, True)
         style = MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation
         Dim answer As Integer = CInt(MsgBox(message, style))
