@@ -1,21 +1,15 @@
 ''' <summary>
-''' The grid settings dialog; its caption and the three prompts come from the language file.
+''' A dialog with an OK and a Cancel button, which Enter and Escape press; its texts come from
+''' the language file.
 ''' </summary>
-Friend Class GridDialog
+Friend Class OkCancelDialog
     Inherits Form
 
-    Friend Text1 As String
-    Friend Text2 As String
-    Friend Text3 As String
     Friend WithEvents OkButton As Button
     Friend Shadows WithEvents CancelButton As Button
 
     Friend Sub New()
         MyBase.New()
-        InitializeComponent()
-    End Sub
-
-    Private Sub InitializeComponent()
         OkButton = New Button With {.Name = "OkButton", .DialogResult = DialogResult.OK}
         CancelButton = New Button With {.Name = "CancelButton", .DialogResult = DialogResult.Cancel}
         Controls.Add(OkButton)
@@ -23,6 +17,17 @@ Friend Class GridDialog
         AcceptButton = OkButton
         MyBase.CancelButton = CancelButton
     End Sub
+End Class
+
+''' <summary>
+''' The grid settings dialog; its caption and the three prompts come from the language file.
+''' </summary>
+Friend Class GridDialog
+    Inherits OkCancelDialog
+
+    Friend Text1 As String
+    Friend Text2 As String
+    Friend Text3 As String
 End Class
 
 ''' <summary>

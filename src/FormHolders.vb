@@ -133,19 +133,7 @@ End Module
 ''' The search window; its caption and prompt (Text1) come from the language file.
 ''' </summary>
 Friend Class SearchForm
-    Inherits Form
+    Inherits OkCancelDialog
 
     Friend Text1 As String
-    Friend WithEvents OkButton As Button
-    Friend Shadows WithEvents CancelButton As Button
-
-    Friend Sub New()
-        MyBase.New()
-        OkButton = New Button With {.Name = "OkButton", .DialogResult = DialogResult.OK}
-        CancelButton = New Button With {.Name = "CancelButton", .DialogResult = DialogResult.Cancel}
-        Controls.Add(OkButton)
-        Controls.Add(CancelButton)
-        AcceptButton = OkButton
-        MyBase.CancelButton = CancelButton
-    End Sub
 End Class

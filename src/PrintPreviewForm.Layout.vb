@@ -149,13 +149,19 @@ Partial Friend Class PrintPreviewForm
             _isEnabled = True
             failed = True
             IsReady = False
-            ' As in RebuildPreview: Retry opens the dialog again, Cancel ends it.
-            If MsgBox(ErrorText.Describe(_helpText, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
-                _retryCount = 2
-            Else
-                _retryCount = 3
-            End If
+            AskRetry()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' As in RebuildPreview, an error offers Retry (the dialog opens again) or Cancel (it ends).
+    ''' </summary>
+    Private Sub AskRetry()
+        If MsgBox(ErrorText.Describe(_helpText, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
+            _retryCount = 2
+        Else
+            _retryCount = 3
+        End If
     End Sub
 
     ''' <summary>
@@ -169,11 +175,7 @@ Partial Friend Class PrintPreviewForm
             Document.Print()
         Catch ex As Exception
             abort = True
-            If MsgBox(ErrorText.Describe(_helpText, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
-                _retryCount = 2
-            Else
-                _retryCount = 3
-            End If
+            AskRetry()
         End Try
         SetBusyState(2)
     End Sub
