@@ -75,12 +75,6 @@ Friend Module ValueArrayHelpers
     End Sub
 End Module
 
-Friend Module SingleArrayHelpers
-    Friend Sub ResizeSingles(ByRef values() As Single, ByVal upperBound As Integer)
-        ReDim Preserve values(upperBound)
-    End Sub
-End Module
-
 Friend Module CanvasArea
     Friend Sub Clear(ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single)
     End Sub

@@ -67,16 +67,14 @@ Friend Module LabelPainter
     ''' Mode 2 of the paged list, switched like TopicView.
     ''' </summary>
     Friend Sub ActivateDirectory(ByVal active As Boolean, ByVal refresh As Boolean)
-        RenderFlags.SelectListMode(2)
-        If refresh AndAlso ListForms.PagedList IsNot Nothing Then ListForms.PagedList.UpdateStatus(False, 0, True, True)
+        RenderFlags.ActivateListMode(2, refresh)
     End Sub
 
     ''' <summary>
     ''' Mode 3 of the paged list, switched like TopicView.
     ''' </summary>
     Friend Sub ActivateStation(ByVal active As Boolean, ByVal refresh As Boolean)
-        RenderFlags.SelectListMode(3)
-        If refresh AndAlso ListForms.PagedList IsNot Nothing Then ListForms.PagedList.UpdateStatus(False, 0, True, True)
+        RenderFlags.ActivateListMode(3, refresh)
     End Sub
 
 End Module

@@ -24,6 +24,14 @@ Friend Module RenderFlags
         StatusFlags.IsActive = (mode = 3)
         MessageFlags.IsActive = (mode = 4)
     End Sub
+
+    ''' <summary>
+    ''' Makes mode the list's mode; with refresh the list's status follows it.
+    ''' </summary>
+    Friend Sub ActivateListMode(ByVal mode As Integer, ByVal refresh As Boolean)
+        SelectListMode(mode)
+        If refresh AndAlso ListForms.PagedList IsNot Nothing Then ListForms.PagedList.UpdateStatus(False, 0, True, True)
+    End Sub
 End Module
 
 Friend Module DetailFlags
@@ -55,8 +63,7 @@ End Module
 ''' </summary>
 Friend Module TopicView
     Friend Sub Activate(ByVal byKeyboard As Boolean, ByVal refresh As Boolean)
-        RenderFlags.SelectListMode(1)
-        If refresh AndAlso ListForms.PagedList IsNot Nothing Then ListForms.PagedList.UpdateStatus(False, 0, True, True)
+        RenderFlags.ActivateListMode(1, refresh)
     End Sub
 End Module
 
@@ -65,8 +72,7 @@ End Module
 ''' </summary>
 Friend Module FileView
     Friend Sub Activate(ByVal byKeyboard As Boolean, ByVal refresh As Boolean)
-        RenderFlags.SelectListMode(4)
-        If refresh AndAlso ListForms.PagedList IsNot Nothing Then ListForms.PagedList.UpdateStatus(False, 0, True, True)
+        RenderFlags.ActivateListMode(4, refresh)
     End Sub
 End Module
 

@@ -61,9 +61,9 @@ Module TrackTimeline
         RegionState.ResizeArray(GameBoard.FrameKinds, frameCount)
         RegionState.ResizeArray(GameBoard.FrameTargets, frameCount)
 
-        SingleArrayHelpers.ResizeSingles(GameBoard.CellWeights, cellCount)
-        SingleArrayHelpers.ResizeSingles(GameBoard.CellScores, cellCount)
-        SingleArrayHelpers.ResizeSingles(GameBoard.CellRatings, cellCount)
+        MathHelpers.ResizeArray(GameBoard.CellWeights, cellCount)
+        MathHelpers.ResizeArray(GameBoard.CellScores, cellCount)
+        MathHelpers.ResizeArray(GameBoard.CellRatings, cellCount)
 
     End Sub
     Friend Sub AdvanceTick()
