@@ -314,6 +314,7 @@ Partial Friend Class AudioPlayerForm
 			If sender.GetType() Is GetType(System.Windows.Forms.TextBox) AndAlso PageBoxes(index) Is CType(sender, System.Windows.Forms.TextBox) Then Exit For
 			If sender.GetType() Is GetType(System.Windows.Forms.Button) AndAlso PageButtons(index) Is CType(sender, System.Windows.Forms.Button) Then Exit For
 		Next
+		If TypeOf sender Is System.Windows.Forms.TextBox Then GameBoard.CurrentBoxIndex = index
 		
 		SelectPage(index)
 	End Sub

@@ -18,6 +18,7 @@ Module AudioTrimmer
             RecordingTarget.TrackIndex = trackIndex
             ' If no file is found for the track, a new .wav path is built and IsNewFile is set, so
             ' the trim step is skipped.
+            PageCounters.IsNewFile = False
             FileLookup.FindTrackFile(trackIndex, 2, found, EncodingOptions.WaveFilePath)
             If Not found Then
                 EncodingOptions.WaveFilePath = AppPaths.Combine(1, FileNaming.NewBaseName() & ".wav")

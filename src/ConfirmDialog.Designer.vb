@@ -71,6 +71,8 @@ Partial Friend Class ConfirmDialog
         '
         'ConfirmDialog
         '
+        Me.AcceptButton = Me.YesButton
+        Me.CancelButton = Me.NoButton
         Me.AutoScaleBaseSize = New System.Drawing.Size(6, 14)
         Me.ClientSize = New System.Drawing.Size(398, 165)
         Me.ControlBox = False

@@ -190,6 +190,7 @@ Partial Class PagedListForm
                 If bannerStyle = 1 Then SetBannerColors(emptyColor, emptyColor, emptyColor, True, False, False)
                 If bannerStyle = 2 Then SetBannerColors(emptyColor, emptyColor, Theme.AccentColor, False, True, True)
                 If bannerStyle = 3 Then SetBannerColors(emptyColor, Theme.AccentColor, emptyColor, False, True, True)
+                If bannerStyle <> 0 Then LabelStyler.ApplyBorderStyle(bannerStyle)
             End If
         End If
         Call RefreshHeader()

@@ -337,7 +337,7 @@ Partial Friend Class PagedListForm
         End If
         pressedKey = e.KeyCode
         If ItemPanel IsNot Nothing Then
-            If ActiveControl.GetType Is GetType(System.Windows.Forms.ToolBar) Then
+            If TypeOf ActiveControl Is System.Windows.Forms.ToolBar Then
                 If pressedKey = Keys.Enter Then
                     Me.Activate()
                     Me.ActiveControl.Select()

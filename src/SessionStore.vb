@@ -200,6 +200,7 @@ SaveError:
         ' Keeps a failure while closing from re-entering the handler.
         On Error Resume Next
         PenSerializer.CloseFiles(stream, Nothing, writer)
+        File.Delete(tempPath)
         message = TextFormatter.FormatMessage(TitleText, CachePath, True)
         style = MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation
         Dim answer As Integer = CInt(MsgBox(message, style))

@@ -30,4 +30,29 @@ Public Class ConfirmDialogTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Enter answers Yes and Escape answers No, as the form's dialog keys.
+    ''' </summary>
+    <Fact>
+    Public Sub EnterAnswersYesAndEscapeNo()
+        StartUp.CreateWindows()
+        Try
+            For Each answer As KeyValuePair(Of Keys, DialogResult) In {New KeyValuePair(Of Keys, DialogResult)(Keys.Enter, DialogResult.Yes), New KeyValuePair(Of Keys, DialogResult)(Keys.Escape, DialogResult.No)}
+                Using dialog As New ConfirmDialog()
+                    RemoveHandler dialog.Load, AddressOf dialog.ConfirmDialog_Load
+                    AddHandler dialog.Load, Sub() dialog.PrepareDialog()
+                    dialog.Show()
+                    GetType(Form).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, New Object() {answer.Key})
+                    Assert.Equal(answer.Value, dialog.DialogResult)
+                    Assert.True(dialog.IsDisposed)
+                End Using
+            Next
+        Finally
+            FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            MainHost.Main = Nothing
+        End Try
+    End Sub
+
 End Class

@@ -127,6 +127,8 @@ Public Class PagedListTests
             form.ToolBarButton4.Pushed = True
             Raise(form.ToolBar4, "OnButtonClick", New ToolBarButtonClickEventArgs(form.ToolBarButton4))
             Assert.True(MessageFlags.IsActive)
+            ' Mode 4's notice blinks its banner.
+            Assert.Same(form.FooterLabel, form.ActiveLabel)
             Raise(form.ToolBar2, "OnKeyDown", New KeyEventArgs(Keys.Enter))
             Assert.True(DetailFlags.IsActive)
             Assert.False(MessageFlags.IsActive)
@@ -246,11 +248,16 @@ Public Class PagedListTests
 
     <Fact>
     Public Sub FormKeysClickTheFocusedButtonAndToggleTheBoard()
+        StartUp.CreateWindows()
+        ListForms.PagedList.Dispose()
         Dim form As PagedListForm = OpenList(3, 2, True)
         BoardView.Current = New CanvasView()
         Try
             Dim clicks As Integer = 0
             AddHandler form.ExplainButton.Click, Sub(s, a) clicks += 1
+            ' A key while the pointer is over the board and no control has had the focus yet.
+            Raise(form.Board, "OnMouseEnter", EventArgs.Empty)
+            Raise(form, "OnKeyDown", New KeyEventArgs(Keys.A))
             Raise(form.ExplainButton, "OnGotFocus", EventArgs.Empty)
             Dim enter As New KeyEventArgs(Keys.Enter)
             Raise(form, "OnKeyDown", enter)
@@ -262,6 +269,7 @@ Public Class PagedListTests
             Assert.False(BoardView.Current.Visible)
         Finally
             CloseList(form)
+            TestMedia.EndLesson()
             BoardView.Current.Dispose()
             BoardView.Current = Nothing
         End Try
@@ -309,14 +317,14 @@ Public Class PagedListTests
             Assert.Equal(Color.Gold, form.NoteLabel.BackColor)
             Assert.False(form.FooterLabel.Visible)
             Assert.True(form.WarningLabel.Visible)
-            ' The notice blinks the banner label picked for it.
-            form.ActiveLabel = form.NoteLabel
+            ' The notice blinks the banner label that shows the mode's text.
             RangeStart.HighlightColor = Color.Red
+            Assert.Same(form.WarningLabel, form.ActiveLabel)
             form.ShowNotice()
             Assert.True(form.BlinkTimer.Enabled)
             Raise(form.BlinkTimer, "OnTick", EventArgs.Empty)
             Raise(form.BlinkTimer, "OnTick", EventArgs.Empty)
-            Assert.Equal(Color.Red, form.NoteLabel.BackColor)
+            Assert.Equal(Color.Red, form.WarningLabel.BackColor)
         Finally
             RangeStart.HighlightColor = Color.Empty
             GameBoard.MarkStart = -1

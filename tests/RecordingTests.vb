@@ -154,6 +154,10 @@ Public Class RecordingTests
             AudioTrimmer.Start()
             Assert.Equal(folder & Path.DirectorySeparatorChar & "REC00002.wav", EncodingOptions.WaveFilePath)
             Assert.True(PageCounters.IsNewFile)
+            ' A later trim of a track that has its file cuts it.
+            TrackList.Names(1) = "take1.wav"
+            AudioTrimmer.Start()
+            Assert.Equal(44L + 2 * 6000, New FileInfo(folder & Path.DirectorySeparatorChar & "take1.wav").Length)
         Finally
             PageCounters.IsNewFile = False
             RemoveRecording(folder)

@@ -219,6 +219,51 @@ Public Class SessionTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A save that fails (the session file's place is a folder) asks Retry/Cancel; each try's
+    ''' temporary file is removed, Retry included.
+    ''' </summary>
+    <Fact>
+    Public Sub AFailedSaveLeavesNoTemporaryFiles()
+        Dim folder As String = UseTemporaryFolders()
+        MainHost.Main = Nothing
+        Dim answers As New List(Of String)({"Retry", "Cancel"})
+        Dim clicker As New Timer With {.Interval = 100}
+        AddHandler clicker.Tick, Sub()
+                                     For Each box As Form In Application.OpenForms
+                                         For Each button As Button In box.Controls.OfType(Of Button)()
+                                             If answers.Count > 0 AndAlso button.Text.Replace("&", "") = answers(0) Then
+                                                 answers.RemoveAt(0)
+                                                 button.PerformClick()
+                                                 Return
+                                             End If
+                                         Next
+                                     Next
+                                 End Sub
+        Try
+            StartUp.CreateSessionStore()
+            StartUp.ProgramState.AdvanceAndRefresh()
+            StartUp.CreateWindows()
+            Directory.CreateDirectory(SessionFile())
+            Dim before() As String = Directory.GetFiles(Path.GetTempPath())
+            clicker.Start()
+            MainHost.Main.Show()
+            MainHost.Main.Close()
+            Assert.Empty(answers)
+            For Each file As String In Directory.GetFiles(Path.GetTempPath()).Except(before)
+                Assert.DoesNotContain(SessionAudioSettings.Session2bRoot, System.IO.File.ReadAllText(file))
+            Next
+        Finally
+            clicker.Dispose()
+            If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
+            If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+            MainHost.Main = Nothing
+            FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
+            RemoveTemporaryFolders(folder)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub OpenedFilesGoToTheTopOfTheHistory()
         Dim saved() As String = CType(PathColumns.Paths.Clone(), String())

@@ -14,8 +14,11 @@ Public Class SymbolPaletteTests
             FormRegistry.PlayerForm.ViewHost = New CanvasPanel(2, False, False)
             FormRegistry.PlayerForm.Controls.Add(FormRegistry.PlayerForm.ViewHost)
         End If
+        ' The second answer box of a two-item page is clicked: symbols go there.
+        GameBoard.ItemCount = 2
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm.PageBoxes(2), New Object() {EventArgs.Empty})
+        Assert.Equal(2, GameBoard.CurrentBoxIndex)
         GameBoard.ItemCount = 0
-        GameBoard.CurrentBoxIndex = 1
         CallCounter.RecentSymbols = Nothing
         DocumentForms.ConfirmForm = New MainForm3()
         DocumentForms.ConfirmForm.PreparePalette()
