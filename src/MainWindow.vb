@@ -23,6 +23,15 @@ Partial Friend Class MainWindow
         PerformLayout()
     End Sub
 
+    ''' <summary>
+    ''' The picture box the board is drawn in, the canvas of the edit-mode view (TitleColumns.MainView).
+    ''' </summary>
+    Friend ReadOnly Property Canvas As PictureBox
+        Get
+            Return picVideo
+        End Get
+    End Property
+
     Friend Sub ShowContent()
         ContentArea.Visible = True
     End Sub

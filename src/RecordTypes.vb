@@ -317,6 +317,16 @@ Friend Class SessionRecord
     Friend SmallImages As New ImageList()
     Friend TextSize As Size
     Friend DropSize As Size
+
+    ''' <summary>
+    ''' The art is missing: each list holds two blank placeholder images.
+    ''' </summary>
+    Friend Sub New()
+        For Each list As ImageList In New ImageList() {FrameImages, CornerImages, IconList, PlayingImages, IdleImages, LargeImages, SmallImages}
+            list.Images.Add(New Bitmap(16, 16))
+            list.Images.Add(New Bitmap(16, 16))
+        Next
+    End Sub
 End Class
 
 ''' <summary>

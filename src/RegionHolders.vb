@@ -137,7 +137,7 @@ Friend Module TitleColumns
     Friend Entries() As TitleEntry
     Friend MainBar As ToolBarWindow
     Friend ViewerBar As ToolBarWindow
-    Friend MainView As CanvasView
+    Friend MainView As MainWindow
     Friend Editor As CanvasEditorForm
     Friend HostForm As DockHostForm
     Friend BottomMarginRounded As Single

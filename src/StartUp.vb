@@ -47,6 +47,8 @@ Friend Module StartUp
     Friend Sub CreateSessionStore()
         PageCounters.SessionData = New SessionStore()
         RegionPainter.SessionWindow = PageCounters.SessionData
+        ' The session's record: the image lists and sizes the player and the paged list draw with.
+        TeacherPlayerSettings.CurrentRecord = New SessionRecord()
     End Sub
 
     ''' <summary>
@@ -73,8 +75,8 @@ Friend Module StartUp
 
     ''' <summary>
     ''' Creates the main and player windows, the track list beside them, the paged list and the two
-    ''' palettes that the player's session opens and the player's extra tool bar, once, and joins
-    ''' them to their holders.
+    ''' palettes that the player's session opens, the tool bars and info window the language step
+    ''' localizes, the dock host and the navigator, once, and joins them to their holders.
     ''' </summary>
     Friend Sub CreateWindows()
         If MainHost.Main IsNot Nothing Then Return
@@ -94,6 +96,17 @@ Friend Module StartUp
         DocumentForms.ConfirmForm = New MainForm3()
         NavigationHolder.Navigation = New NavigationForm()
         DisplayConfig.ExtraBar = New ToolBarWindow()
+        ' The other windows that the fourth language step localizes.
+        AppForms.InfoForm = New InfoWindow()
+        TitleColumns.ViewerBar = New ToolBarWindow()
+        ZoomForms.ZoomBar = New ZoomToolBar()
+        OptionForms.OptionsBar = New OptionsToolBar()
+        ' The main window is the edit-mode view: its canvas is the picture box the board is drawn in.
+        TitleColumns.MainView = MainHost.Main
+        ' One window hosts the docked panels and owns the overlay, under both its holders.
+        TitleColumns.HostForm = New DockHostForm()
+        DisplayConfig.Host = TitleColumns.HostForm
+        FormInstances.NavigatorWindow = New NavigatorForm()
     End Sub
 
     ''' <summary>

@@ -151,13 +151,11 @@ Public Class BoardTests
 
     <Fact>
     Public Sub RedrawPaintsTheSlotsIntoTheMainWindow()
-        Dim main As New MainWindow()
-        Dim view As New CanvasView()
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        Dim main As MainWindow = MainHost.Main
         Try
-            MainHost.Main = main
             main.ClientSize = New Size(300, 200)
-            TitleColumns.MainView = view
-            view.Canvas.BackColor = Color.Green
             GameBoard.SlotCount = 1
             GameBoard.SlotLayers = New Integer() {0, 1}
             LayerTable.Layers = New LayerRecord(1) {}
@@ -171,7 +169,7 @@ Public Class BoardTests
 
             Dim picture As Bitmap = IconColumns.CanvasBitmap
             Assert.Same(picture, main.picVideo.Image)
-            Assert.Equal(Color.Green.ToArgb(), picture.GetPixel(5, 5).ToArgb())
+            Assert.Equal(main.picVideo.BackColor.ToArgb(), picture.GetPixel(5, 5).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
             ' Inside the 2-pixel border the header takes two thirds of the 86 pixels; the title
             ' line closes it and the footer line follows.
@@ -185,10 +183,13 @@ Public Class BoardTests
             LineCounters.Surface = Nothing
             GameBoard.BoardImage = Nothing
             GameBoard.SlotCount = 0
-            TitleColumns.MainView = Nothing
             MainHost.Main = Nothing
-            view.Dispose()
             main.Dispose()
+            FormRegistry.PlayerForm.Dispose()
+            ListForms.PagedList.Dispose()
+            FormRegistry.PlayerForm = Nothing
+            ListForms.PagedList = Nothing
+            StatusWindow.StatusPanel = Nothing
         End Try
     End Sub
 
@@ -436,11 +437,8 @@ Public Class BoardTests
         MainHost.Main = Nothing
         StartUp.CreateWindows()
         Dim main As MainWindow = MainHost.Main
-        Dim view As New CanvasView()
         Try
             main.ClientSize = New Size(300, 200)
-            TitleColumns.MainView = view
-            view.Canvas.BackColor = Color.Green
             GameBoard.SlotCount = 0
             GameBoard.PieceCount = 2
             GameBoard.Pieces = New Image(2) {}
@@ -457,7 +455,7 @@ Public Class BoardTests
             CryptoSettings2.IsLocked = False
             BoardMaintenance.ReloadBoard()
             Assert.Equal(Color.Navy.ToArgb(), PanelStyle.BackColor.ToArgb())
-            Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
+            Assert.Equal(main.picVideo.BackColor.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
         Finally
             CryptoSettings2.IsLocked = False
             CanvasReset.ReleaseCanvas()
@@ -467,9 +465,7 @@ Public Class BoardTests
             RegionFlags.Canvas = Nothing
             RegionFlags.MeasureGraphics = Nothing
             GameBoard.BoardImage = Nothing
-            TitleColumns.MainView = Nothing
             MainHost.Main = Nothing
-            view.Dispose()
             main.Dispose()
             FormRegistry.PlayerForm.Dispose()
             ListForms.PagedList.Dispose()

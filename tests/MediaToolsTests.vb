@@ -9,7 +9,6 @@ Public Class MediaToolsTests
         Dim page As Integer
         Try
             TestMedia.StartLesson(6)
-            FormInstances.NavigatorWindow = New NavigatorForm()
             LookupTables.RecordCount = 2
             PageRange.LastPage = 4
             page = GameBoard.CurrentPage
@@ -29,8 +28,6 @@ Public Class MediaToolsTests
             RecorderState.IsActive = False
             LookupTables.RecordCount = 0
             PageRange.LastPage = 0
-            FormInstances.NavigatorWindow.Dispose()
-            FormInstances.NavigatorWindow = Nothing
             TestMedia.EndLesson()
         End Try
     End Sub

@@ -394,13 +394,12 @@ Public Class PagedListTests
 
     <Fact>
     Public Sub PaintingDrawsRowsInModeColoursNamesAndTheIcon()
-        Dim record As SessionRecord = TeacherPlayerSettings.CurrentRecord
         Dim icon As New Bitmap(16, 16)
         Using g As Graphics = Graphics.FromImage(icon)
             g.Clear(Color.Red)
         End Using
-        TeacherPlayerSettings.CurrentRecord = New SessionRecord()
-        TeacherPlayerSettings.CurrentRecord.PlayingImages.Images.Add(icon)
+        StartUp.CreateSessionStore()
+        TeacherPlayerSettings.CurrentRecord.PlayingImages.Images(0) = icon
         Dim form As PagedListForm = OpenList(3, 2)
         Try
             GameBoard.Checked(2) = True
@@ -426,7 +425,6 @@ Public Class PagedListTests
             Assert.Equal(Color.Red.ToArgb(), image.GetPixel(16, 2 * r + r \ 2).ToArgb())
         Finally
             CloseList(form)
-            TeacherPlayerSettings.CurrentRecord = record
         End Try
     End Sub
 

@@ -11,7 +11,7 @@ Public Class SessionTests
     ''' A new empty folder under the temporary folder, made the per-user data folder; the paths are
     ''' then set as the start sets them.
     ''' </summary>
-    Private Shared Function UseTemporaryFolders() As String
+    Friend Shared Function UseTemporaryFolders() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(folder)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
@@ -20,7 +20,7 @@ Public Class SessionTests
         Return folder
     End Function
 
-    Private Shared Sub RemoveTemporaryFolders(ByVal folder As String)
+    Friend Shared Sub RemoveTemporaryFolders(ByVal folder As String)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", UserConfigFolder)
         StartUp.ProgramState = Nothing
         PageCounters.SessionData = Nothing

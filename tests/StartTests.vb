@@ -46,26 +46,51 @@ Public Class StartTests
         File.Delete(path)
     End Sub
 
+    ''' <summary>
+    ''' The start as Main runs it less the language steps: every holder those steps and the rest of
+    ''' the start use is the window or record the program made, and set-up ends without an error.
+    ''' </summary>
     <Fact>
-    Public Sub StartProgramCreatesAndJoinsTheWindows()
+    Public Sub TheStartCreatesWhatItsStepsUseAndFinishesSetUp()
+        Dim folder As String = SessionTests.UseTemporaryFolders()
         MainHost.Main = Nothing
-        FormRegistry.PlayerForm = Nothing
         Try
+            With StartUp.ProgramState
+                .InitializeDisplayFlags()
+                .InitializeLayoutDefaults()
+                .InitializeArrays()
+            End With
+            StartUp.CreateSessionStore()
+            StartUp.ProgramState.AdvanceAndRefresh()
+            StartUp.CreateWindows()
             StartUp.StartProgram()
-            Assert.IsType(Of MainWindow)(MainHost.Main)
-            Assert.IsType(Of AudioPlayerForm)(FormRegistry.PlayerForm)
-            Assert.IsType(Of PagedListForm)(ListForms.PagedList)
+            PlayerRoutines.FinishSetup()
+            Assert.True(FrameIndex.IsReady)
             Assert.True(MainHost.Main.Visible)
             Assert.False(FormRegistry.PlayerForm.Visible)
+            Assert.IsType(Of PagedListForm)(ListForms.PagedList)
+            Assert.Same(MainHost.Main, TitleColumns.MainView)
+            Assert.Same(MainHost.Main.picVideo, TitleColumns.MainView.Canvas)
+            Assert.IsType(Of InfoWindow)(AppForms.InfoForm)
+            Assert.IsType(Of ToolBarWindow)(TitleColumns.ViewerBar)
+            Assert.IsType(Of ToolBarWindow)(DisplayConfig.ExtraBar)
+            Assert.NotSame(DisplayConfig.ExtraBar, TitleColumns.ViewerBar)
+            Assert.IsType(Of ZoomToolBar)(ZoomForms.ZoomBar)
+            Assert.IsType(Of OptionsToolBar)(OptionForms.OptionsBar)
+            Assert.IsType(Of DockHostForm)(TitleColumns.HostForm)
+            Assert.Same(TitleColumns.HostForm, DisplayConfig.Host)
+            Assert.IsType(Of NavigatorForm)(FormInstances.NavigatorWindow)
+            Assert.Equal(2, TeacherPlayerSettings.CurrentRecord.FrameImages.Images.Count)
         Finally
-            If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
-            If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
-            If ListForms.PagedList IsNot Nothing Then ListForms.PagedList.Dispose()
-            If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
+            For Each window As Form In New Form() {FormRegistry.PlayerForm, MainHost.Main, ListForms.PagedList, OpenForms.SidePanel}
+                If window IsNot Nothing Then window.Dispose()
+            Next
             OpenForms.SidePanel = Nothing
             ListForms.PagedList = Nothing
             MainHost.Main = Nothing
             FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
+            SessionTests.RemoveTemporaryFolders(folder)
         End Try
     End Sub
 
