@@ -36,7 +36,21 @@ Friend Module NavigationHolder
 End Module
 
 Friend Module ListForms
-    Friend PagedList As PagedListForm
+    Private _pagedList As PagedListForm
+
+    ''' <summary>
+    ''' The paged list; once the user has closed (and so disposed) it, a new list takes its place
+    ''' for the next time the player's session shows it.
+    ''' </summary>
+    Friend Property PagedList As PagedListForm
+        Get
+            If _pagedList IsNot Nothing AndAlso _pagedList.IsDisposed Then _pagedList = New PagedListForm()
+            Return _pagedList
+        End Get
+        Set(ByVal value As PagedListForm)
+            _pagedList = value
+        End Set
+    End Property
     ''' <summary>
     ''' Public exponent of the key that checks the language files.
     ''' </summary>

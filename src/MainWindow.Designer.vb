@@ -70,7 +70,7 @@ Partial Friend Class MainWindow
         '
         Me.InfoBar.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.InfoBar.Name = "InfoBar"
-        Me.InfoBar.Size = New System.Drawing.Size(792, 24)
+        Me.InfoBar.Size = New System.Drawing.Size(792, 40)
         Me.InfoBar.TabIndex = 3
         '
         'ItemList

@@ -429,6 +429,30 @@ Public Class PagedListTests
     End Sub
 
     <Fact>
+    Public Sub ClosedListGivesWayToANewOneForTheNextSession()
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        Dim form As PagedListForm = ListForms.PagedList
+        Try
+            RemoveHandler form.Load, AddressOf form.Form_Load
+            form.Show()
+            form.SetUpList()
+            form.Close()
+            Assert.True(form.IsDisposed)
+            Assert.NotSame(form, ListForms.PagedList)
+            Assert.False(ListForms.PagedList.IsDisposed)
+        Finally
+            ListForms.PagedList.Dispose()
+            FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            MainHost.Main = Nothing
+            FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
+            CloseList(form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClosingSavesStopsTheTimerAndDeletesTheTempFile()
         Dim temp As String = IO.Path.GetTempFileName()
         Dim form As PagedListForm = OpenList(3, 2)

@@ -65,6 +65,17 @@ Public Class SliderTests
             Assert.Equal("00:10.0", slider.Label)
             slider.Surface_MouseLeave(slider.Surface, EventArgs.Empty)
             Assert.Equal("", slider.Label)
+            ' The position and length of the recording are written under the bar in full, down to
+            ' the lower half of the text.
+            Using picture As Bitmap = Paint(slider)
+                Dim inked As Integer = 0
+                For x As Integer = slider.BarRect.Right \ 2 To picture.Width - 1
+                    For y2 As Integer = 30 To picture.Height - 1
+                        If picture.GetPixel(x, y2).ToArgb() <> picture.GetPixel(0, y2).ToArgb() Then inked += 1
+                    Next
+                Next
+                Assert.True(inked > 0)
+            End Using
 
             slider.CurrentValue = 700
             slider.Reset()
