@@ -402,13 +402,12 @@ Public Class PagedListTests
 
     <Fact>
     Public Sub PaintingDrawsRowsInModeColoursNamesAndTheIcon()
-        Dim record As SessionRecord = TeacherPlayerSettings.CurrentRecord
         Dim icon As New Bitmap(16, 16)
         Using g As Graphics = Graphics.FromImage(icon)
             g.Clear(Color.Red)
         End Using
-        TeacherPlayerSettings.CurrentRecord = New SessionRecord()
-        TeacherPlayerSettings.CurrentRecord.PlayingImages.Images.Add(icon)
+        StartUp.CreateSessionStore()
+        TeacherPlayerSettings.CurrentRecord.PlayingImages.Images(0) = icon
         Dim form As PagedListForm = OpenList(3, 2)
         Try
             GameBoard.Checked(2) = True
@@ -434,7 +433,30 @@ Public Class PagedListTests
             Assert.Equal(Color.Red.ToArgb(), image.GetPixel(16, 2 * r + r \ 2).ToArgb())
         Finally
             CloseList(form)
-            TeacherPlayerSettings.CurrentRecord = record
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosedListGivesWayToANewOneForTheNextSession()
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        Dim form As PagedListForm = ListForms.PagedList
+        Try
+            RemoveHandler form.Load, AddressOf form.Form_Load
+            form.Show()
+            form.SetUpList()
+            form.Close()
+            Assert.True(form.IsDisposed)
+            Assert.NotSame(form, ListForms.PagedList)
+            Assert.False(ListForms.PagedList.IsDisposed)
+        Finally
+            ListForms.PagedList.Dispose()
+            FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            MainHost.Main = Nothing
+            FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
+            CloseList(form)
         End Try
     End Sub
 
