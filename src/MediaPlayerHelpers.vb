@@ -523,6 +523,24 @@ Module MediaPlayerHelpers
         Else
             EncodingOptions.PlayFileName = filePath
         End If
+        If File.Exists(filePath) Then
+            ' The 44-byte header gives the format tag, the bytes per sample frame and the data
+            ' length; a recording of another length starts the range slider over it whole.
+            Dim frames As Integer
+            Using reader As New BinaryReader(File.OpenRead(filePath))
+                reader.BaseStream.Position = 20
+                AudioFormat.FormatType = reader.ReadInt16()
+                reader.BaseStream.Position = 32
+                AudioFormat.BlockAlign = reader.ReadInt16()
+                reader.BaseStream.Position = 40
+                frames = reader.ReadInt32() \ AudioFormat.BlockAlign
+            End Using
+            If frames <> LookupTables.BlockSize Then
+                LookupTables.BlockSize = frames
+                AudioTrimmer.Prepare()
+                StatusWindow.StatusPanel.Reset()
+            End If
+        End If
         FormRegistry.PlayerForm.MediaPlayer.URL = EncodingOptions.PlayFileName
         TimerSettings.PlaybackActive = True
         FocusAnimator.Begin(1, FadeTimes.Duration)

@@ -41,13 +41,14 @@ Public Class RecordingTests
         TrackList.LastIndex = 1
         ReDim TimeColumns.Entries(1)
         TrackSelection.CurrentTrack = 1
-        LookupTables.BlockSize = SamplesPerSecond
-        AudioFormat.BlockAlign = 2
-        AudioFormat.FormatType = 1
         RecorderState.IsActive = True
         TimerSettings.PlayAfterRecording = True
-        PageCounters.IsNewFile = False
-        FormRegistry.PlayerForm = New AudioPlayerForm()
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        ' The replay tool opens the recording: the range slider runs over its samples.
+        AudioTrimmer.Run()
+        Assert.Equal(SamplesPerSecond, LookupTables.BlockSize)
+        Assert.Equal(SamplesPerSecond, RangeEditor.Current.EndValue)
         RangeEditor.Current.SetStart(first)
         RangeEditor.Current.EndDrag(last)
         Return folder
@@ -55,8 +56,8 @@ Public Class RecordingTests
 
     Private Shared Sub RemoveRecording(ByVal folder As String)
         SegmentPlayer.EndTimer.Stop()
-        FormRegistry.PlayerForm.Dispose()
-        FormRegistry.PlayerForm = Nothing
+        TestMedia.EndLesson()
+        StatusWindow.StatusPanel = Nothing
         RecorderState.IsActive = False
         TimerSettings.PlayAfterRecording = False
         TitleColumns.KeepWhole = False
@@ -80,6 +81,7 @@ Public Class RecordingTests
             AudioTrimmer.Start()
             ' 0.25 s of 1 s cut from the end: 0.75 s of samples are left, and the header says so.
             Assert.Equal(44L + 2 * 6000, New FileInfo(filePath).Length)
+            Assert.Equal(6000, LookupTables.BlockSize)
             Using reader As New BinaryReader(System.IO.File.OpenRead(filePath))
                 reader.BaseStream.Position = 4
                 Assert.Equal(36 + 2 * 6000, reader.ReadInt32())
