@@ -10,6 +10,18 @@ Partial Friend Class AudioPlayerForm
         AudioTrimmer.Run()
     End Sub
 
+    ''' <summary>
+    ''' The left tool queues the trim of the recording (storage action 47), which the session loop
+    ''' runs on its next pass (WorkQueue.Process).
+    ''' </summary>
+    Friend Sub ToolButtonLeft_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolButtonLeft.Click
+        If IsBusy() Then
+            Return
+        End If
+        StorageTable.ActionId = 47
+        PendingWork.HasItems = True
+    End Sub
+
 #End Region
 
 #Region " Layout "

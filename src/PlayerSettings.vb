@@ -184,8 +184,15 @@ Friend Module ToolbarState
     Friend Mode As Integer
     Friend State As Integer
 
+    ''' <summary>
+    ''' A mode is given once a recording is open (AudioTrimmer.OpenRegion, ReloadRegion): its trim
+    ''' button and tool panel can then be used.
+    ''' </summary>
     Friend Sub SetMode(ByVal newMode As Integer)
         Mode = newMode
+        ToolbarOptions.ShowTools = True
+        FormRegistry.PlayerForm.TrimButton.Enabled = True
+        FormRegistry.PlayerForm.PositionToolPanel()
         Refresh()
     End Sub
 

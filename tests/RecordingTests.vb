@@ -167,6 +167,34 @@ Public Class RecordingTests
     End Sub
 
     <Fact>
+    Public Sub AnOpenRecordingHasItsTrimButtonAndTools()
+        Dim folder As String = PrepareRecording(0, 5999)
+        Try
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            RemoveHandler player.Load, AddressOf player.OnFormLoad
+            AddHandler player.Load, Sub() player.SetUpWindow()
+            player.Show()
+            Assert.False(player.TrimButton.Enabled)
+            Assert.False(player.ToolPanel.Visible)
+            ' What opening the recording's entry does once its checks pass (AudioTrimmer.OpenRegion).
+            ToolbarState.SetMode(4)
+            Assert.True(player.TrimButton.Enabled)
+            Assert.True(player.ToolPanel.Visible)
+            ' The left tool queues the trim, which the session loop's next pass runs.
+            player.ToolButtonLeft.PerformClick()
+            Assert.True(PendingWork.HasItems)
+            WorkQueue.Process()
+            Assert.False(PendingWork.HasItems)
+            Assert.Equal(44L + 2 * 6000, New FileInfo(folder & Path.DirectorySeparatorChar & "take1.wav").Length)
+        Finally
+            ToolbarOptions.ShowTools = False
+            StorageTable.ActionId = 0
+            PlayerHost.Current = Nothing
+            RemoveRecording(folder)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RefreshSelectionSelectsTheBoardItemInTheList()
         MainHost.Main = Nothing
         Try
