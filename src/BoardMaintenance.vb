@@ -509,6 +509,14 @@ Module BoardMaintenance
         Dim loadCount As Integer = LoadCounter.Count
         LoadCounter.Count = loadCount + 1
         ArchiveReader.ReadBlock(ArchiveInfo.FilePath, EntryOffsets.Items(entryIndex), 128, entryIndex, stream)
+        ReadBoardEntry(stream, reader)
+    End Sub
+
+    ''' <summary>
+    ''' What follows the entry's signature check: the board is read from the entry's bytes, the
+    ''' tables built from it, and the staged load of its pages starts (stage 2).
+    ''' </summary>
+    Friend Sub ReadBoardEntry(ByRef stream As MemoryStream, ByRef reader As BinaryReader)
         LabelRenderer.Reset(1)
         StreamDecoder.Decode(stream)
         reader = New BinaryReader(SoundAssets.DecodedStream)
@@ -521,6 +529,13 @@ Module BoardMaintenance
         reader = Nothing
         stream.Close()
         stream = Nothing
+        ' The staged load lays out the pages, frame 1 first, then ends through stage 10, which
+        ' frees what the board no longer shows.
+        ColumnLimits.Total = GameBoard.PageCount
+        ColumnPosition.Current = 0
+        FrameIndex.Offset = 1
+        SizeColumns.EndStage = 10
+        FrameCounter.LoadStage = 2
     End Sub
 
     Friend Sub FillSoundRegion(ByVal entryIndex As Integer, ByVal fillRegion As Region, ByVal outlineRegion As Region)

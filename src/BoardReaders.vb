@@ -231,7 +231,22 @@ Friend Module BoardSerializer
 End Module
 
 Friend Module LinkTables
+    ''' <summary>
+    ''' The lesson's pages are the board's frames (ShadingHelpers places a page's items by its
+    ''' frame's scale): their count, the page tables sized to it, and each page's title and note.
+    ''' </summary>
     Friend Sub Rebuild()
+        GameBoard.PageCount = RecordHeader.FrameCount
+        RegionLayout.GrowPageArrays(GameBoard.PageCount)
+        For page As Integer = 1 To GameBoard.PageCount
+            PageTexts.Titles(page) = CellTable.Frames(page).Caption
+            PageNotes.Notes(page) = CellTable.Frames(page).Comment
+        Next
+        ' The labels' sounds are the sound effects (ClickSound), read from the audio folder.
+        ReDim SoundAssets.FileNames(LabelCounts.Total)
+        For label As Integer = 1 To LabelCounts.Total
+            If LabelStore.Labels(label).SoundFile <> "" Then SoundAssets.FileNames(label) = AppPaths.Combine(1, LabelStore.Labels(label).SoundFile)
+        Next
     End Sub
 End Module
 

@@ -50,12 +50,15 @@ Friend Module RegionState
         reader = New IO.BinaryReader(source)
         BoardMaintenance.ReadCatalog(reader)
         MediaTools.CloseReader(source, reader)
+        ' The archive's entries are the paged list's rows, each opening its entry of this file.
+        GameBoard.GroupNames = EntryNames.Items
+        GameBoard.ItemPaths = Enumerable.Repeat(fileName, EntryNames.Items.Length).ToArray()
         MediaUtilities.FindSortedIndex(EntryNames.Items, caption, found, entryIndex)
         If found Then
             BoardMaintenance.LoadBoardEntry(entryIndex, entry, reader)
             RecorderState.IsActive = True
-            ' The entry's pictures, regions and sounds follow in the staged load.
-            FrameCounter.LoadStage = 2
+            ' A reload of the same entry keeps what is cached: its staged load ends through 11.
+            If mode = 2 Then SizeColumns.EndStage = 11
         End If
         Exit Sub
 Failed:

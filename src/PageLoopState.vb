@@ -447,12 +447,12 @@ Friend Module Navigator
     End Sub
 
     ''' <summary>
-    ''' Opens item (its name in the archive at itemPath) and goes to its first page; item -1 (no
-    ''' row hit) opens nothing.
+    ''' Opens item (the paged list's row: its entry, named as the row, in the archive at itemPath)
+    ''' and goes to its first page; item -1 (no row hit) opens nothing.
     ''' </summary>
     Friend Sub OpenItem(ByVal kind As Integer, ByVal x As Integer, ByVal y As Integer, ByVal item As Integer, ByVal itemPath As String, ByVal openNow As Boolean)
         If item = -1 OrElse Not openNow Then Exit Sub
-        MediaPlayerHelpers.StartPlayback(itemPath, kind, GameBoard.ItemNames(item), x, y, LookupTables.RecordCount, -1)
+        MediaPlayerHelpers.StartPlayback(itemPath, kind, GameBoard.GroupNames(item), x, y, LookupTables.RecordCount, -1)
     End Sub
 End Module
 

@@ -90,7 +90,12 @@ Friend Module PageRegionPrinter
     Friend Sub InitializeDisplay()
     End Sub
 
+    ''' <summary>
+    ''' One page of the staged load: the next page (ColumnPosition.Current + FrameIndex.Offset) is
+    ''' taken, until all ColumnLimits.Total pages are; each page is drawn from its own frame.
+    ''' </summary>
     Friend Sub LayoutPageRegion(ByVal remaining As Integer, ByRef stepDone As Boolean)
+        If ColumnPosition.Current + FrameIndex.Offset <= ColumnLimits.Total Then ColumnPosition.Current += 1
         stepDone = True
     End Sub
 End Module

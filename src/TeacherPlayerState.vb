@@ -66,6 +66,12 @@ Friend Class TeacherPlayerState
         HelpPaths.HelpFolder = "Help"
         ImagePaths.ImagesFolder = "Images"
         LanguagePaths.LanguagesFolder = "Languages"
+        ' The media folders (General.GetMediaFolder): sounds (kinds 1 and 5) in Audio, pictures
+        ' (kind 4) in Images.
+        AppPaths.BaseFolder = CallCounter.ProgramFolder & PathSettings.Separator
+        LineCounters.FrameFolder = LineCounters.AudioFolder & PathSettings.Separator
+        SoundFolders.Path = LineCounters.FrameFolder
+        ImageFolders.Path = ImagePaths.ImagesFolder & PathSettings.Separator
 
         ' Bookmarks go under the all-users data folder, shared by every account on the machine.
         ScreenLayout.BookmarksFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & PathSettings.Separator & "BrireLor" & PathSettings.Separator & "Teacher Player" & PathSettings.Separator & "Insegnalibri acquistati e insegnalibri gratuiti"

@@ -17,10 +17,8 @@ Public Class LoaderTests
             GameBoard.SlotEntry = {0, 1}
             GameBoard.SlotBitmapIndex = {0, -2}
             GameBoard.Pictures(5) = New Bitmap(1, 1)
-            ColumnLimits.Total = ColumnPosition.Current + FrameIndex.Offset - 1
-            SizeColumns.EndStage = 10
             SetupCost.Value = 1000000
-            FrameCounter.LoadStage = 2
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {}, ""), Nothing)
             Dim finished As Boolean = True
             RenderQueue.ContinueLoading(0, 100000, finished)
             ' Stage 4 costs more than is left: the call ends there, the pictures loaded.
@@ -58,28 +56,54 @@ Public Class LoaderTests
             GameBoard.SlotCount = 0
             FrameCounter.LoadStage = 0
             SetupCost.Value = 0
-            SizeColumns.EndStage = 0
             File.Delete(path)
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A board entry (version 18) of pages with the given titles and one label whose sound is sound.
+    ''' </summary>
+    Friend Shared Function BoardEntry(ByVal titles() As String, ByVal sound As String) As MemoryStream
+        Dim data As New MemoryStream()
+        Dim w As New BinaryWriter(data)
+        w.Write(CShort(18))
+        w.Write(CShort(titles.Length))
+        For Each title As String In titles
+            RecordReaderTests.WriteFrame(w, title, "")
+        Next
+        ' No masks or charts; one label: bounds, caption, font, colours, picture, sound.
+        w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(CShort(1))
+        w.Write(New Byte(7) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, "")
+        w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(0))
+        CanvasTools.WriteUnicodeString(w, "") : w.Write(0) : CanvasTools.WriteUnicodeString(w, sound) : w.Write(0)
+        ' No tiles, shapes or tracks.
+        w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(CShort(0))
+        w.Flush()
+        data.Position = 0
+        Return data
+    End Function
+
     <Fact>
-    Public Sub TheLoadOfAnOpenedItemGoesOnWhileItsPagePlays()
+    Public Sub TheOpenedEntryGivesItsPagesAndSoundsAndItsLoadEndsWhileAPagePlays()
         Dim sound As String = TestMedia.WriteWave(5000)
         Dim result As Integer
         Try
-            TestMedia.StartLesson(3)
+            TestMedia.StartLesson(1)
+            Call New TeacherPlayerState().InitializePaths()
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"Pagina 1", "Pagina 2"}, "clic.wav"), Nothing)
+            Assert.Equal(2, GameBoard.PageCount)
+            Assert.Equal("Pagina 2", PageTexts.Titles(2))
+            Assert.Equal(System.IO.Path.Combine(CallCounter.ProgramFolder, "Audio", "clic.wav"), SoundAssets.FileNames(1))
+            ' The staged load starts with the entry and ends on its own, both pages laid out.
+            Assert.Equal(2, FrameCounter.LoadStage)
             PageMedia.SoundFiles(1) = sound
-            ' RegionState.Open starts the load at stage 2 once the entry is read.
-            FrameCounter.LoadStage = 2
-            ColumnLimits.Total = ColumnPosition.Current + FrameIndex.Offset - 1
-            SizeColumns.EndStage = 11
             PointerLayout.NextPressed = True
             General.RunPage(1, 1, 100000, -1, result)
             Assert.Equal(1, result)
             Assert.Equal(12, FrameCounter.LoadStage)
+            Assert.Equal(2, ColumnPosition.Current)
             ' Without time left on the page the load waits at its stage.
-            FrameCounter.LoadStage = 2
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"Pagina 1"}, ""), Nothing)
             PointerLayout.NextPressed = True
             General.RunPage(1, 1, 0, -1, result)
             Assert.Equal(2, FrameCounter.LoadStage)
@@ -87,7 +111,7 @@ Public Class LoaderTests
             TestMedia.EndLesson()
             File.Delete(sound)
             FrameCounter.LoadStage = 0
-            SizeColumns.EndStage = 0
+            SoundAssets.FileNames = Nothing
         End Try
     End Sub
 

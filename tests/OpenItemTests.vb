@@ -15,15 +15,16 @@ Public Class OpenItemTests
             writer.Write(400L) : writer.Write(20) : writer.Write(0) : writer.Write(CShort(10))
             writer.Write(New Byte(600) {})
         End Using
-        Dim savedNames() As String = GameBoard.ItemNames
         Try
-            GameBoard.ItemNames = New String() {"", "Colori"}
             SoundAssets.FileName = ""
             ' No row hit: nothing is opened.
             Navigator.OpenItem(2, 0, 0, -1, "", True)
             Assert.Equal("", SoundAssets.FileName)
+            ' The file's catalogue gives the paged list's rows, each opening its entry of the file.
+            RegionState.Open(1, path, 0, "", 0, 0)
+            Assert.Equal(New String() {Nothing, "Animali", "Colori"}, GameBoard.GroupNames)
             RecorderState.IsActive = True
-            Navigator.OpenItem(2, 0, 0, 1, path, True)
+            Navigator.OpenItem(2, 0, 0, 2, GameBoard.ItemPaths(2), True)
             Assert.Equal(path, ArchiveInfo.FilePath)
             Assert.Equal(2, Catalog.EntryCount)
             Assert.Equal(400L, EntryOffsets.Items(2))
@@ -32,7 +33,7 @@ Public Class OpenItemTests
             Assert.False(RecorderState.IsActive)
             Assert.StartsWith("91 ", LineBuffer.LastError)
         Finally
-            GameBoard.ItemNames = savedNames
+            GameBoard.GroupNames = Nothing : GameBoard.ItemPaths = Nothing
             SoundAssets.FileName = ""
             ArchiveInfo.FilePath = ""
             WaveApi.DeviceName = Nothing

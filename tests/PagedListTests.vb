@@ -8,17 +8,19 @@ Imports System.Reflection
 Public Class PagedListTests
 
     ''' <summary>
-    ''' Fills the lesson's groups as the loader would and builds the list window in the given mode.
+    ''' Opens a lesson file whose catalogue holds the given groups, which gives the list's rows, and
+    ''' builds the list window in the given mode.
     ''' </summary>
     Private Shared Function OpenList(ByVal groups As Integer, ByVal mode As Integer, Optional ByVal shown As Boolean = False) As PagedListForm
-        Dim names(groups) As String
-        Dim paths(groups) As String
-        For i As Integer = 1 To groups
-            names(i) = "Group " & i
-            paths(i) = "item" & i & ".dat"
-        Next
-        GameBoard.GroupNames = names
-        GameBoard.ItemPaths = paths
+        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lesson.dat")
+        Using w As New BinaryWriter(File.Create(path))
+            w.Write(groups)
+            For i As Integer = 1 To groups
+                CanvasTools.WriteUnicodeString(w, "Group " & i)
+                w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0))
+            Next
+        End Using
+        RegionState.Open(1, path, 0, "", 0, 0)
         GameBoard.Checked = Nothing
         GameBoard.GroupSolved = Nothing
         GameBoard.SelectedGroup = -1
@@ -198,7 +200,7 @@ Public Class PagedListTests
             MoveTo(form, 40, 3)
             Raise(form.Board, "OnClick", EventArgs.Empty)
             Assert.Equal(3, GameBoard.CurrentRow)
-            Assert.Equal("item3.dat", SoundAssets.FileName)
+            Assert.Equal("Group 3", WaveApi.DeviceName)
             Assert.Equal(40.0F, GameBoard.ScaledX)
             Assert.Equal(0.5F, GameBoard.RowOffset, 1)
             LabelPainter.ActivateDirectory(False, True)
@@ -230,7 +232,7 @@ Public Class PagedListTests
             Assert.True(down.Handled)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter))
             Assert.Equal(2, GameBoard.CurrentRow)
-            Assert.Equal("item2.dat", SoundAssets.FileName)
+            Assert.Equal("Group 2", WaveApi.DeviceName)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.End))
             Assert.Equal(3, form._selectedRow)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Home))
