@@ -361,17 +361,21 @@ Partial Class AudioPlayerForm
         ExitState.ExitRequested = True
     End Sub
 
-    ' Stop pauses the page and phase loops and, between pages, the session loop (PauseLoop); Play
-    ' lets them go on. The toolbar enables the other button (state 2 = playing).
+    ' Stop pauses the page and phase loops and, between pages, the session loop (PauseLoop), and
+    ' holds the page's sound (Unused.Handle) and the phase's media (AudioDevice.Target); Play
+    ' resumes them and lets the loops go on. The toolbar enables the other button (state 2 =
+    ' playing).
     Friend Sub StopButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StopButton.Click
         PauseState.Paused = True
         GraphicsState2.IsPaused = True
+        AudioTrimmer.SendCommand(1, Unused.Handle, AudioDevice.Target)
         ToolbarState.SetState(1)
     End Sub
 
     Friend Sub PlayButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlayButton.Click
         PauseState.Paused = False
         GraphicsState2.IsPaused = False
+        AudioTrimmer.SendCommand(2, Unused.Handle, AudioDevice.Target)
         ToolbarState.SetState(2)
     End Sub
 
@@ -381,15 +385,9 @@ Partial Class AudioPlayerForm
     End Sub
 
     Friend Sub RestoreCursor(ByVal Notify As Boolean)
-        ' Each of these three settings on its own replaces the hand cursor with HoverCursor. The
-        ' remote notify is sent either way.
-        If PointerMode.HandDisabled AndAlso Me.Cursor Is Cursors.Hand Then
-            Me.Cursor = HoverCursor
-        End If
-        If FontSettings.ResetCursor AndAlso Me.Cursor Is Cursors.Hand Then
-            Me.Cursor = HoverCursor
-        End If
-        If TouchMode.Enabled AndAlso RenderFlags.HideHand AndAlso Me.Cursor Is Cursors.Hand Then
+        ' The hand cursor of a link always gives way to HoverCursor. The remote notify is sent
+        ' either way.
+        If Me.Cursor Is Cursors.Hand Then
             Me.Cursor = HoverCursor
         End If
         If RemoteLink.Client IsNot Nothing Then

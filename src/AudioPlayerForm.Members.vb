@@ -59,6 +59,23 @@ Partial Friend Class AudioPlayerForm
         LineBuffer.FindIndex(FlipDirection, TargetPage, GameBoard.HoverIndex)
     End Sub
 
+    ''' <summary>
+    ''' The press keeps its hit apart from the pointer's (HandleClick): pressing takes over the
+    ''' page the pointer is on, so the pointer's hit is none until the release finds the page
+    ''' under it again. ProcessMouseDown so opens the page pressed and ProcessMouseUp marks it.
+    ''' </summary>
+    Friend Sub TrackPointer(ByVal x As Integer, ByVal y As Integer)
+        PointerHeld = Not PointerHeld
+        If PointerHeld Then
+            FlipDirection = 0
+            TargetPage = -1
+        Else
+            HandleClick(x, y)
+        End If
+    End Sub
+
+    Friend PointerHeld As Boolean
+
     Friend Sub ProcessClick()
         HandleClick(CurrentPage, CurrentRow)
     End Sub

@@ -63,13 +63,13 @@ Partial Friend Class AudioPlayerForm
         ' With an active item and nothing pending, the press only tracks the pointer and no page
         ' is looked up or opened.
         If GameBoard.ActiveItem <> -1 AndAlso GameBoard.PendingItem = -1 Then
-            HandleClick(x, y)
+            TrackPointer(x, y)
             Exit Sub
         End If
 
-        ' The index is read before and after HandleClick so the pointer move can be compared.
+        ' The index is read before and after TrackPointer so the pointer move can be compared.
         LineBuffer.FindIndex(FlipDirection, TargetPage, firstIndex)
-        HandleClick(x, y)
+        TrackPointer(x, y)
         LineBuffer.FindIndex(FlipDirection, TargetPage, secondIndex)
 
         ' A page opens only when one was found before the move and the pointer then left it or
@@ -120,7 +120,7 @@ Partial Friend Class AudioPlayerForm
         LoadCounter.Count = loadCount + 1
 
         LineBuffer.FindIndex(FlipDirection, TargetPage, firstIndex)
-        HandleClick(x, y)
+        TrackPointer(x, y)
         LineBuffer.FindIndex(FlipDirection, TargetPage, secondIndex)
 
         If firstIndex = -1 AndAlso secondIndex = -1 Then

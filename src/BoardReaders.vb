@@ -100,7 +100,22 @@ Friend Module ColorReader
     ''' Finds a point of the region that is visible for the given cell or item.
     ''' </summary>
     Friend Sub FindVisiblePoint(ByVal area As Region, ByVal row As Integer, ByVal column As Integer, ByVal itemIndex As Integer, ByRef found As Boolean, ByRef pointX As Integer, ByRef pointY As Integer)
+        ' The centre of the region's bounds when the region covers it, else its first point row
+        ' by row.
         found = False
+        If area Is Nothing Then Exit Sub
+        Dim bounds As Rectangle
+        Using image As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(image)
+            bounds = Rectangle.Round(area.GetBounds(g))
+        End Using
+        pointX = bounds.Left + bounds.Width \ 2
+        pointY = bounds.Top + bounds.Height \ 2
+        If area.IsVisible(pointX, pointY) Then found = True : Exit Sub
+        For pointY = bounds.Top To bounds.Bottom - 1
+            For pointX = bounds.Left To bounds.Right - 1
+                If area.IsVisible(pointX, pointY) Then found = True : Exit Sub
+            Next
+        Next
     End Sub
 
 End Module

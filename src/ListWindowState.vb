@@ -14,7 +14,6 @@ Friend Module RenderFlags
     Friend FirstMode As Boolean
     Friend RenderPending As Boolean
     Friend FullRedraw As Boolean
-    Friend HideHand As Boolean
     Friend ShowImages As Boolean
     Friend UseCursor As Boolean
 

@@ -226,6 +226,8 @@ Friend Module ModelReader
         ScreenLayout.Revision = revision + 1
         ViewState.Ticks = ticks + 1
         kind = LayerTable.Layers(GameBoard.CurrentLayer).Kind
+        ' The pieces placed before are dropped, so each slot is placed once.
+        ResetBoard()
 
         For index = 1 To 80
             With LayerTable.Layers(GameBoard.CurrentLayer)

@@ -56,7 +56,6 @@ Friend Module FontSettings
     Friend LargeText As Boolean
     Friend UseAltStyle As Boolean
     Friend FontsChecked As Boolean
-    Friend ResetCursor As Boolean
     Friend MarkSecondary As Boolean
     Friend ImageIndex As Integer
     Friend PlayingIconIndex As Integer
@@ -107,14 +106,6 @@ End Module
 
 Friend Module EditOptions
     Friend AllowInsert As Boolean
-End Module
-
-Friend Module PointerMode
-    Friend HandDisabled As Boolean
-End Module
-
-Friend Module TouchMode
-    Friend Enabled As Boolean
 End Module
 
 Friend Module KeyState

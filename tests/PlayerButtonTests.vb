@@ -48,6 +48,35 @@ Public Class PlayerButtonTests
     End Sub
 
     <Fact>
+    Public Sub StopHoldsThePageSoundAndPlayResumesIt()
+        Dim sound As String = TestMedia.WriteWave(3000)
+        Dim result, held, resumed As Integer
+        Try
+            TestMedia.StartLesson(2)
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            PageMedia.SoundFiles(1) = sound
+            GameBoard.SoundSync = True
+            Using pause As Timer = TestMedia.After(100, Sub() Click(player.StopButton)),
+                  goOn As Timer = TestMedia.After(300, Sub()
+                                                          ChannelStatus.GetStatus(Unused.Handle, held)
+                                                          Click(player.PlayButton)
+                                                      End Sub),
+                  check As Timer = TestMedia.After(500, Sub()
+                                                           ChannelStatus.GetStatus(Unused.Handle, resumed)
+                                                           Click(player.NextButton)
+                                                       End Sub)
+                General.RunPage(1, 1, 0, -1, result)
+            End Using
+            Assert.Equal(529, held)
+            Assert.Equal(526, resumed)
+            Assert.Equal(1, result)
+        Finally
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub InStepModeTheStepButtonEndsThePage()
         Dim sound As String = TestMedia.WriteWave(200)
         Dim result As Integer

@@ -202,7 +202,6 @@ Public Class PlayerWindowTests
         GameBoard.ItemAudio(1) = "one.wav"
         GameBoard.ItemIds(1) = 7
         LinkOptions.ShowLinks = True
-        PointerMode.HandDisabled = True
         Try
             Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.None, 10, 10))
             Assert.True(GameBoard.PageHovered(1))
@@ -214,7 +213,6 @@ Public Class PlayerWindowTests
             Assert.False(GameBoard.PageHovered(2))
         Finally
             LinkOptions.ShowLinks = False
-            PointerMode.HandDisabled = False
             PopupHost.ItemTip.Hide()
             ClearBoard()
             CloseWindows()
@@ -258,19 +256,25 @@ Public Class PlayerWindowTests
     End Sub
 
     <Fact>
-    Public Sub PressOpensThePageLeftAndReleaseMarksThePageEntered()
+    Public Sub AClickOnAPageOpensAndMarksIt()
         Dim player As AudioPlayerForm = CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         LinkOptions.MarkVisited = True
         GameBoard.ActivePage = 2
         Try
             Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.None, 10, 10))
-            Raise(player.ViewHost, "OnMouseDown", Mouse(MouseButtons.Left, 70, 10))
+            Raise(player.ViewHost, "OnMouseDown", Mouse(MouseButtons.Left, 10, 10))
             Assert.Equal(1, GameBoard.ActivePage)
             Assert.Equal(1, GameBoard.CurrentPage)
-            Raise(player.ViewHost, "OnMouseUp", Mouse(MouseButtons.Left, 120, 10))
-            Assert.True(GameBoard.Visited(2))
-            Assert.False(GameBoard.Visited(1))
+            Raise(player.ViewHost, "OnMouseUp", Mouse(MouseButtons.Left, 10, 10))
+            Assert.True(GameBoard.Visited(1))
+            Assert.False(GameBoard.Visited(2))
+            ' A press left for another page opens the one pressed; the release marks the other.
+            Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.None, 110, 10))
+            Raise(player.ViewHost, "OnMouseDown", Mouse(MouseButtons.Left, 110, 10))
+            Assert.Equal(2, GameBoard.ActivePage)
+            Raise(player.ViewHost, "OnMouseUp", Mouse(MouseButtons.Left, 10, 10))
+            Assert.False(GameBoard.Visited(2))
         Finally
             LinkOptions.MarkVisited = False
             ClearBoard()
@@ -352,12 +356,26 @@ Public Class PlayerWindowTests
         Dim player As AudioPlayerForm = CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         GameBoard.PageLinks(2) = "2"
+        ' The layer's slot 4 holds the board's base piece.
+        With LayerTable.Layers(0)
+            .Levels = .SubIds : .Owners = .SubIds : .Facings = .SubIds
+            .Names = New String(80) {} : .Captions = .Names : .Tips = .Names : .Notes = .Names : .Tags = .Names
+            .TypeIds(4) = 1
+        End With
+        GameBoard.BaseType = 1
+        GameBoard.BaseRegion = New Region(New Rectangle(0, 0, 20, 20))
         Try
             Raise(player.BoardCanvas, "OnMouseMove", Mouse(MouseButtons.None, 10, 10))
             Assert.NotSame(Cursors.Hand, player.Cursor)
             Raise(player.BoardCanvas, "OnMouseMove", Mouse(MouseButtons.None, 110, 10))
             Assert.Same(Cursors.Hand, player.Cursor)
+            Raise(player.BoardCanvas, "OnMouseMove", Mouse(MouseButtons.None, 70, 10))
+            Assert.Same(Cursors.Default, player.Cursor)
+            ' Each move places the layer's pieces afresh, once each.
+            Assert.Equal(1, GameBoard.PieceCount)
         Finally
+            GameBoard.BaseType = 0
+            GameBoard.PieceCount = 0
             ClearBoard()
             CloseWindows()
         End Try
@@ -543,6 +561,59 @@ Public Class PlayerWindowTests
             AcquireMode.IsActive = False
             EditState.IsEditing = False
             CursorMode.IsActive = False
+            CloseWindows()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeysTakeThePointerToACellAndEnterMarksTheCellPressed()
+        Dim player As AudioPlayerForm = CreatePlayer()
+        FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
+        ' The two regions are the board's answer cells 1 and 2, and the lesson's items 0 and 1.
+        GameBoard.CellCount = 2
+        GameBoard.CellRegions = New Region() {Nothing, GameBoard.Regions(1), GameBoard.Regions(2)}
+        GameBoard.CellRows = New Integer(2) {}
+        GameBoard.CellColumns = New Integer(2) {}
+        GameBoard.CellIndexes = New Integer(2) {}
+        GameBoard.CellUsed = New Boolean(2) {}
+        GameBoard.ItemRegions = New Region() {GameBoard.Regions(1), GameBoard.Regions(2)}
+        GameBoard.ItemLeft = New Integer(1) {}
+        GameBoard.ItemTop = New Integer(1) {}
+        GameBoard.LastItemIndex = 1
+        AcquireMode.IsActive = True
+        EditState.IsEditing = True
+        GridMode.IsActive = True
+        player.FocusedControl = player.InputBox
+        MarkerLog.Entries.Clear()
+        Try
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Right))
+            Assert.Equal(player.ViewHost.PointToScreen(New Point(25, 25)), System.Windows.Forms.Cursor.Position)
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.End))
+            Assert.Equal(player.ViewHost.PointToScreen(New Point(125, 25)), System.Windows.Forms.Cursor.Position)
+            ' In the cursor mode Enter marks the cell last pressed, once.
+            GridMode.IsActive = False
+            CursorMode.IsActive = True
+            Raise(player.BoardCanvas, "OnMouseDown", Mouse(MouseButtons.Left, 110, 10))
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Return))
+            Assert.True(GameBoard.CellUsed(2))
+            Assert.False(GameBoard.CellUsed(1))
+            Assert.True(GameBoard.IsDirty)
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Return))
+            Assert.Equal(1, MarkerLog.Entries.Count)
+            ' In the learn mode Home takes the pointer to the first item.
+            AcquireMode.IsActive = False
+            LearnMode.IsActive = True
+            Raise(player, "OnKeyDown", New KeyEventArgs(Keys.Home))
+            Assert.Equal(player.ViewHost.PointToScreen(New Point(25, 25)), System.Windows.Forms.Cursor.Position)
+        Finally
+            AcquireMode.IsActive = False
+            LearnMode.IsActive = False
+            EditState.IsEditing = False
+            GridMode.IsActive = False
+            CursorMode.IsActive = False
+            GameBoard.CellCount = 0
+            GameBoard.LastItemIndex = 0
+            ClearBoard()
             CloseWindows()
         End Try
     End Sub
