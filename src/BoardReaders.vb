@@ -100,7 +100,22 @@ Friend Module ColorReader
     ''' Finds a point of the region that is visible for the given cell or item.
     ''' </summary>
     Friend Sub FindVisiblePoint(ByVal area As Region, ByVal row As Integer, ByVal column As Integer, ByVal itemIndex As Integer, ByRef found As Boolean, ByRef pointX As Integer, ByRef pointY As Integer)
+        ' The centre of the region's bounds when the region covers it, else its first point row
+        ' by row.
         found = False
+        If area Is Nothing Then Exit Sub
+        Dim bounds As Rectangle
+        Using image As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(image)
+            bounds = Rectangle.Round(area.GetBounds(g))
+        End Using
+        pointX = bounds.Left + bounds.Width \ 2
+        pointY = bounds.Top + bounds.Height \ 2
+        If area.IsVisible(pointX, pointY) Then found = True : Exit Sub
+        For pointY = bounds.Top To bounds.Bottom - 1
+            For pointX = bounds.Left To bounds.Right - 1
+                If area.IsVisible(pointX, pointY) Then found = True : Exit Sub
+            Next
+        Next
     End Sub
 
 End Module
@@ -231,7 +246,22 @@ Friend Module BoardSerializer
 End Module
 
 Friend Module LinkTables
+    ''' <summary>
+    ''' The lesson's pages are the board's frames (ShadingHelpers places a page's items by its
+    ''' frame's scale): their count, the page tables sized to it, and each page's title and note.
+    ''' </summary>
     Friend Sub Rebuild()
+        GameBoard.PageCount = RecordHeader.FrameCount
+        RegionLayout.GrowPageArrays(GameBoard.PageCount)
+        For page As Integer = 1 To GameBoard.PageCount
+            PageTexts.Titles(page) = CellTable.Frames(page).Caption
+            PageNotes.Notes(page) = CellTable.Frames(page).Comment
+        Next
+        ' The labels' sounds are the sound effects (ClickSound), read from the audio folder.
+        ReDim SoundAssets.FileNames(LabelCounts.Total)
+        For label As Integer = 1 To LabelCounts.Total
+            If LabelStore.Labels(label).SoundFile <> "" Then SoundAssets.FileNames(label) = AppPaths.Combine(1, LabelStore.Labels(label).SoundFile)
+        Next
     End Sub
 End Module
 
