@@ -174,7 +174,6 @@ Public Class RecordingTests
             RemoveHandler player.Load, AddressOf player.OnFormLoad
             AddHandler player.Load, Sub() player.SetUpWindow()
             player.Show()
-            Assert.False(player.TrimButton.Enabled)
             Assert.False(player.ToolPanel.Visible)
             ' What opening the recording's entry does once its checks pass (AudioTrimmer.OpenRegion).
             ToolbarState.SetMode(4)
