@@ -10,6 +10,10 @@ Partial Friend Class PageViewerForm
     ''' </summary>
     Friend Sub PreparePages()
         Dim titleArea, infoArea, listArea, pictureArea As System.Drawing.Rectangle
+        If HostWindow() Is FormRegistry.PlayerForm Then
+            PreparePlayerPages()
+            Exit Sub
+        End If
         With MainHost.Main
             titleArea = GetLabelClientBounds(.TitleLabel)
             infoArea = GetPanelClientBounds(.InfoBar)
@@ -41,8 +45,59 @@ Partial Friend Class PageViewerForm
     End Sub
 
     ''' <summary>
+    ''' The targets on the player, each the control its field names: the title strip (title,
+    ''' caption), the header with the player's buttons (header, tool bar, button tips), the board
+    ''' (canvas, thumbnail), the view (viewport, form), the info box (status, detail), the progress
+    ''' bar (page text B), the tool buttons (buttons), the back and forward buttons (anchor, margin,
+    ''' navigation), the row of page boxes (grid, list, page texts R and S), the side panel and the
+    ''' zoom bar.
+    ''' </summary>
+    Friend Sub PreparePlayerPages()
+        With FormRegistry.PlayerForm
+            TitleBounds = GetLabelClientBounds(.TitleStrip)
+            CaptionBounds = TitleBounds
+            HeaderBounds = GetPanelClientBounds(.HeaderCanvas)
+            ToolbarBounds = HeaderBounds
+            ToolTipBounds = HeaderBounds
+            CanvasBounds = GetPanelClientBounds(.BoardCanvas)
+            ThumbnailBounds = CanvasBounds
+            ViewportBounds = GetPanelClientBounds(.ViewHost)
+            FormBounds = ViewportBounds
+            StatusBounds = GetLabelClientBounds(.InfoBox)
+            DetailBounds = StatusBounds
+            PageTextB = GetPanelClientBounds(.PaintPanel)
+            ButtonBounds = System.Drawing.Rectangle.Union(GetButtonClientBounds(.ToolButtons(1)), GetButtonClientBounds(.ToolButtons(.ToolButtons.Length - 1)))
+            AnchorBounds = GetButtonClientBounds(.PrimaryButton)
+            MarginBounds = GetButtonClientBounds(.SecondButton)
+            NavigationBounds = System.Drawing.Rectangle.Union(AnchorBounds, MarginBounds)
+            GridBounds = System.Drawing.Rectangle.Union(GetLabelClientBounds(.PageBoxes(1)), GetLabelClientBounds(.PageBoxes(System.Math.Max(1, GameBoard.PageCount))))
+            ListBounds = GridBounds
+            PageTextR = GridBounds
+            PageTextS = GridBounds
+            SidebarBounds = GetPanelClientBounds(.SidePanel)
+            ZoomBounds = GetPanelClientBounds(.ZoomBar)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The window the tour explains: the player while its session shows it, else the main window.
+    ''' </summary>
+    Friend Shared Function HostWindow() As System.Windows.Forms.Form
+        If FormRegistry.PlayerForm IsNot Nothing AndAlso FormRegistry.PlayerForm.Visible Then Return FormRegistry.PlayerForm
+        Return MainHost.Main
+    End Function
+
+    ''' <summary>
+    ''' The content area of that window: the player's view, or the main window's content panel.
+    ''' </summary>
+    Friend Function HostContent() As System.Windows.Forms.Control
+        If HostWindow() Is FormRegistry.PlayerForm Then Return FormRegistry.PlayerForm.ViewHost
+        Return MainHost.Main.ContentArea
+    End Function
+
+    ''' <summary>
     ''' The dimming window behind the tour (OverlayHost.ShadeForm): borderless and black over the
-    ''' whole screen of the main window, at the intro page's opacity. ShowCurrentPage cuts the
+    ''' whole screen of the window it explains, at the intro page's opacity. ShowCurrentPage cuts the
     ''' explained area out of it.
     ''' </summary>
     Friend Sub OpenShade()
@@ -52,11 +107,11 @@ Partial Friend Class PageViewerForm
             .ShowInTaskbar = False
             .StartPosition = System.Windows.Forms.FormStartPosition.Manual
             .BackColor = System.Drawing.Color.Black
-            .Bounds = System.Windows.Forms.Screen.FromControl(MainHost.Main).Bounds
+            .Bounds = System.Windows.Forms.Screen.FromControl(HostWindow()).Bounds
             .Opacity = 0.8
         End With
         OverlayHost.ShadeForm = shade
-        shade.Show(MainHost.Main)
+        shade.Show(HostWindow())
     End Sub
 
     Friend Sub CloseShade()
@@ -70,7 +125,7 @@ End Class
 
 ''' <summary>
 ''' The help screen the page loop waits on: the page tour (ElapsedSeconds.PageViewer), shown
-''' modeless over the main window; the loop pumps events while it is visible, and its Close
+''' modeless over the window it explains; the loop pumps events while it is visible, and its Close
 ''' button ends it.
 ''' </summary>
 Friend Module HelpScreen
@@ -78,7 +133,7 @@ Friend Module HelpScreen
         If ElapsedSeconds.PageViewer Is Nothing OrElse ElapsedSeconds.PageViewer.IsDisposed Then
             ElapsedSeconds.PageViewer = New PageViewerForm()
         End If
-        ElapsedSeconds.PageViewer.Show(MainHost.Main)
+        ElapsedSeconds.PageViewer.Show(PageViewerForm.HostWindow())
     End Sub
 
     Friend ReadOnly Property Visible() As Boolean

@@ -94,19 +94,19 @@ Friend Class PageViewerForm
         Dim bounds As System.Drawing.Rectangle
         Dim panelLeft As Integer
         Dim highlightRegion As System.Drawing.Region = Nothing
-        ' The overlay covers the main window exactly, so client coordinates line up with the main
-        ' window's screen area.
-        Me.Bounds = MainHost.Main.Bounds
+        ' The overlay covers the window it explains exactly, so client coordinates line up with
+        ' that window's screen area.
+        Me.Bounds = HostWindow().Bounds
         Opacity = 1.0
         PreparePages()
         ' This must run before anything indexes HighlightRects, including the write to entry 0
         ' below and UpdateNavigationButtons.
         ComputeHighlightBounds()
-        bounds = MainHost.Main.ContentArea.Bounds
+        bounds = HostContent().Bounds
         ' Integer division centres the panel. For a 1000-wide area at left 0 and a 298-wide panel,
         ' the left edge is 351.
         panelLeft = bounds.Left + (bounds.Width - HighlightPanel.Width) \ 2
-        bounds = Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(MainHost.Main.ContentArea.Bounds))
+        bounds = Me.RectangleToClient(HostContent().Parent.RectangleToScreen(HostContent().Bounds))
         Dim panelTop As Integer = bounds.Top - 4
         Dim shadeRegion As System.Drawing.Region = Nothing
         Dim pageText As String = Nothing
@@ -313,11 +313,10 @@ Friend Class PageViewerForm
     End Sub
 
     ''' <summary>
-    ''' target.Bounds is relative to its parent, so target must be a direct child of the main
-    ''' window's ContentArea for this mapping to hold.
+    ''' target.Bounds is relative to its parent, so it is mapped through the parent's screen area.
     ''' </summary>
     Friend Function GetLabelClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(target.Parent.RectangleToScreen(target.Bounds))
     End Function
 
     Friend Sub ComputeHighlightBounds()
@@ -482,7 +481,7 @@ Friend Class PageViewerForm
     End Sub
 
     Friend Function GetButtonClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(target.Parent.RectangleToScreen(target.Bounds))
     End Function
 
     Friend Sub HandleClosing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
@@ -490,7 +489,7 @@ Friend Class PageViewerForm
     End Sub
 
     Friend Function GetPanelClientBounds(ByVal target As System.Windows.Forms.Control) As System.Drawing.Rectangle
-        Return Me.RectangleToClient(MainHost.Main.ContentArea.RectangleToScreen(target.Bounds))
+        Return Me.RectangleToClient(target.Parent.RectangleToScreen(target.Bounds))
     End Function
 
 End Class

@@ -6,8 +6,11 @@ Public Class PageTourTests
     <Fact>
     Public Sub PagesOutlineTheMainWindowAndCloseEndsTheHelpScreen()
         StartUp.CreateWindows()
-        MainHost.Main.Bounds = New Rectangle(40, 30, 800, 600)
-        MainHost.Main.PerformLayout()
+        ' The session shows the player as its load leaves it after the language step.
+        Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+        RemoveHandler player.Load, AddressOf player.OnFormLoad
+        AddHandler player.Load, Sub() player.SetUpWindow()
+        player.Show()
         ElapsedSeconds.PageViewer = New PageViewerForm()
         Dim tour As PageViewerForm = ElapsedSeconds.PageViewer
         Try
@@ -22,20 +25,26 @@ Public Class PageTourTests
             ' waits on.
             RemoveHandler tour.Load, AddressOf tour.HandleLoad
             AddHandler tour.Load, Sub() tour.PrepareTour()
-            tour.Show(MainHost.Main)
+            HelpScreen.Open()
             Assert.True(HelpScreen.Visible)
             Dim shade As Form = OverlayHost.ShadeForm
             Assert.NotNull(shade)
             Assert.Equal(0, tour.CurrentPage)
-            Assert.Equal(MainHost.Main.Bounds, tour.Bounds)
+            Assert.Equal(player.Bounds, tour.Bounds)
+            Assert.Same(player, tour.Owner)
             Assert.False(tour.PreviousButton.Enabled)
             Assert.True(tour.NextButton.Enabled)
             Assert.Equal(11, tour.HighlightRects.Length)
-            ' Page 1 outlines the main window's item list, in the tour's client coordinates.
-            Dim list As Control = MainHost.Main.ItemList
-            Assert.Equal(tour.RectangleToClient(list.Parent.RectangleToScreen(list.Bounds)), tour.HighlightRects(1))
+            ' The pages outline the player's controls their fields name, in the tour's client
+            ' coordinates: page 1 the back button, page 7 the board and the title strip, page 8
+            ' the header with the player's buttons.
+            Dim back As Control = player.PrimaryButton
+            Assert.Equal(tour.RectangleToClient(back.Parent.RectangleToScreen(back.Bounds)), tour.HighlightRects(1))
+            Dim header As Control = player.HeaderCanvas
+            Assert.Equal(tour.RectangleToClient(header.Parent.RectangleToScreen(header.Bounds)), tour.HighlightRects(8))
             For page As Integer = 1 To 10
-                tour.HandleNavigationClick(tour.NextButton, EventArgs.Empty)
+                tour.NextButton.PerformClick()
+                Assert.True(tour.ClientRectangle.Contains(tour.HighlightRects(page)))
             Next
             Assert.Equal(10, tour.CurrentPage)
             Assert.Equal("10 / 10", tour.PageNumberLabel.Text)
