@@ -21,6 +21,7 @@ Partial Friend Class AudioPlayerForm
         Dim boxHeight As Integer
         Dim newLocation As Point
 
+        PlaceView()
         If ViewSettings.LayoutMode = 1 OrElse ViewSettings.LayoutMode = 2 OrElse (ViewSettings.LayoutMode = 3 AndAlso ViewOptions.CompactView) Then
             CenterHelper.GetOffset(ClientSize, ViewHost.Size, newLocation)
             ViewHost.Location = newLocation

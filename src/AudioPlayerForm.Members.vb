@@ -419,6 +419,55 @@ Partial Friend Class AudioPlayerForm
         ArrangeLayout(False)
     End Sub
 
+    ''' <summary>
+    ''' The view's own controls, placed and shown inside ViewHost before ArrangeLayout centres it:
+    ''' the header with the player's buttons along the top, the board under it at the board's
+    ''' size with the tool buttons on its right, the progress bar under the board, and the row of
+    ''' page boxes (one per page, between the back and forward buttons) at the bottom. The info
+    ''' box, the title strip and the side panel are shown in layout mode 3 only.
+    ''' </summary>
+    Friend Sub PlaceView()
+        Dim x As Integer = 3
+        Dim index As Integer
+        Dim boxWidth As Integer
+        Dim detailed As Boolean = ViewSettings.LayoutMode = 3 AndAlso Not ViewOptions.CompactView
+        HeaderCanvas.Parent = ViewHost
+        For Each button As Button In New Button() {BackButton, NextButton, PlayButton, StopButton, MenuButton, HelpButton, ExitButton}
+            button.Parent = HeaderCanvas
+            button.Location = New Point(x, 3)
+            x += button.Width + 3
+        Next
+        BoardCanvas.Parent = ViewHost
+        BoardCanvas.Bounds = New Rectangle(0, BackButton.Height + 6, GameBoard.BoardWidth, GameBoard.BoardHeight)
+        BoardCanvas.SendToBack()
+        For index = 1 To ToolButtons.Length - 1
+            ToolButtons(index).Location = New Point(BoardCanvas.Right + 3, BoardCanvas.Top + 3 + (index - 1) * (ToolButtons(index).Height + 3))
+            ToolButtons(index).Enabled = True
+        Next
+        PaintPanel.Bounds = New Rectangle(0, BoardCanvas.Bottom, BoardCanvas.Width, 8)
+        PrimaryButton.Location = New Point(3, PaintPanel.Bottom + 3)
+        boxWidth = Math.Min(40, (BoardCanvas.Width - 2 * (PrimaryButton.Width + 6)) \ Math.Max(1, GameBoard.PageCount) - 3)
+        x = PrimaryButton.Right + 3
+        For index = 1 To PageBoxes.Length - 1
+            PageBoxes(index).Visible = index <= GameBoard.PageCount
+            PageBoxes(index).Enabled = index <= GameBoard.PageCount
+            If index <= GameBoard.PageCount Then
+                PageBoxes(index).Bounds = New Rectangle(x, PrimaryButton.Top, boxWidth, PrimaryButton.Height)
+                x += boxWidth + 3
+            End If
+        Next
+        SecondButton.Location = New Point(x, PrimaryButton.Top)
+        ViewHost.ClientSize = New Size(Math.Max(ExitButton.Right, ToolButtons(1).Right) + 3, PrimaryButton.Bottom + 3)
+        HeaderCanvas.Bounds = New Rectangle(0, 0, ViewHost.ClientSize.Width, BoardCanvas.Top)
+        ViewHost.Visible = True
+        BoardCanvas.Visible = True
+        ViewHost.BringToFront()
+        InfoBox.Visible = detailed
+        TitleStrip.Visible = detailed
+        SidePanel.Visible = detailed
+        SideScrollBar.Visible = detailed
+    End Sub
+
     Friend Sub DockPanel(ByVal panel As Control)
         panel.Parent = Me
     End Sub
@@ -523,6 +572,7 @@ Partial Friend Class AudioPlayerForm
         PlayerHost.Current = New CommandPlayer
         HideOptionalControls()
         InitializeLayout()
+        PlaceView()
         If DisplayDefaults.SavedBounds.IsEmpty Then
             ResizeToScreen()
         Else
@@ -534,6 +584,17 @@ Partial Friend Class AudioPlayerForm
         PageTimer.Enabled = True
         ScrollTimer.Enabled = True
         IsFlipEnabled = True
+    End Sub
+
+    ''' <summary>
+    ''' A new size or place of the window: the page loop compares it with the one laid out last
+    ''' (PageLayout.Recalculate), and SizeChanged lays the view out again once the window is ready.
+    ''' </summary>
+    Friend Sub OnFormResize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize, Me.Move
+        StateMap.CurrentWidth = Width
+        Global.WindowState.CurrentHeight = Height
+        FrameCounter.CurrentLeft = Left
+        PendingResize = True
     End Sub
 
     Friend Sub OnHostMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ViewHost.MouseDown

@@ -185,8 +185,8 @@ Module GameBoard
     Friend BoardRect As Rectangle
     Friend BoardLeft As Integer
     Friend BoardTop As Integer
-    Friend BoardWidth As Integer
-    Friend BoardHeight As Integer
+    Friend BoardWidth As Integer = DefaultBoardWidth
+    Friend BoardHeight As Integer = DefaultBoardHeight
     ''' <summary>
     ''' Arrays declared with empty parentheses are Nothing until ReDim. Indexing one before that
     ''' throws a NullReferenceException.

@@ -502,7 +502,7 @@ Friend Module PageLayout
         ClipLimits.LastWidth = StateMap.CurrentWidth
         LastHeight.Value = WindowState.CurrentHeight
         VideoSettings.LastLeft = FrameCounter.CurrentLeft
-        FormRegistry.PlayerForm.PerformLayout()
+        ResizeHelper.Prepare()
     End Sub
 End Module
 

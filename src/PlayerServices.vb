@@ -341,10 +341,10 @@ End Module
 
 Friend Module MinSizeHelper
     ''' <summary>
-    ''' The smallest window that still holds the fitted client area (LayoutState.ClientSize).
+    ''' The smallest window that still holds the player's view (ViewHost, as PlaceView sizes it).
     ''' </summary>
     Friend Sub GetMinimum(ByVal target As Form, ByRef minimum As Size)
-        minimum = LayoutState.ClientSize + (target.Size - target.ClientSize)
+        minimum = FormRegistry.PlayerForm.ViewHost.Size + (target.Size - target.ClientSize)
     End Sub
 End Module
 

@@ -14,9 +14,17 @@ Friend Module AppSettings
     End Class
 
     ''' <summary>
-    ''' 3 docks the side panel into the player window.
+    ''' The player's layout mode (ViewSettings.LayoutMode), as the session reads it: 3 docks the
+    ''' side panel into the player window.
     ''' </summary>
-    Friend LayoutMode As Integer
+    Friend Property LayoutMode As Integer
+        Get
+            Return ViewSettings.LayoutMode
+        End Get
+        Set(ByVal value As Integer)
+            ViewSettings.LayoutMode = value
+        End Set
+    End Property
     Friend Current As New MenuState
 End Module
 

@@ -173,11 +173,12 @@ Friend Module PageTable
 End Module
 
 ''' <summary>
-''' Holds the layout mode (3 is the layout with the title strip, info box and side panel) and
-''' the skin painter; also the type of PlayerGlobals.CurrentView.
+''' Holds the layout mode (3 is the layout with the title strip, info box and side panel; the
+''' program starts in LayoutGlobals.LayoutMode, the layout button goes on to the next) and the
+''' skin painter; also the type of PlayerGlobals.CurrentView.
 ''' </summary>
 Friend Class ViewSettings
-    Friend Shared LayoutMode As Integer
+    Friend Shared LayoutMode As Integer = LayoutGlobals.LayoutMode
     Friend Shared Skin As New SkinPainter
 End Class
 

@@ -97,6 +97,7 @@ Public Class PlayerWindowTests
     ''' when no window manager runs (as under xvfb).
     ''' </summary>
     Friend Shared Sub ShowActive(ByVal target As Form)
+        System.Windows.Forms.Cursor.Position = Point.Empty
         target.Show()
         Application.DoEvents()
         Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
@@ -136,7 +137,7 @@ Public Class PlayerWindowTests
             Assert.False(player.PendingResize)
             Assert.Equal((player.ClientSize.Width - player.ViewHost.Width) \ 2, player.ViewHost.Left)
         Finally
-            ViewSettings.LayoutMode = 0
+            ViewSettings.LayoutMode = LayoutGlobals.LayoutMode
             DisplayDefaults.SavedBounds = Rectangle.Empty
             PlayerHost.Current = Nothing
             CloseWindows()

@@ -34,6 +34,8 @@ Friend Module TestMedia
     Friend Sub StartLesson(ByVal pageCount As Integer)
         MainHost.Main = Nothing
         StartUp.CreateWindows()
+        ' The pointer rests in the screen's corner, off the player's board, which has no layers here.
+        System.Windows.Forms.Cursor.Position = Point.Empty
         RegionLayout.GrowPageArrays(pageCount)
         GameBoard.PageCount = pageCount
         GameBoard.CurrentPage = 1
@@ -81,6 +83,27 @@ Friend Module TestMedia
         FormRegistry.PlayerForm = Nothing
         OpenForms.SidePanel = Nothing
         MainHost.Main = Nothing
+    End Sub
+
+    <Runtime.InteropServices.DllImport("libXtst.so.6")>
+    Private Function XTestFakeButtonEvent(ByVal display As IntPtr, ByVal button As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Function XFlush(ByVal display As IntPtr) As Integer
+    End Function
+
+    ''' <summary>
+    ''' A click of the real pointer (the X server's) at the centre of target, as a user makes it.
+    ''' </summary>
+    Friend Sub RealClick(ByVal target As Control)
+        Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+        Dim display As IntPtr = CType(x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
+        System.Windows.Forms.Cursor.Position = target.PointToScreen(New Point(target.Width \ 2, target.Height \ 2))
+        Application.DoEvents()
+        XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+        XFlush(display)
     End Sub
 
     ''' <summary>
