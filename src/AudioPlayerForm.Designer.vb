@@ -71,6 +71,8 @@ Partial Friend Class AudioPlayerForm
     Friend Sub New()
         InitializeComponent()
         ShowMessagePanel()
+        ViewHost.Controls.AddRange(New Control() {HeaderCanvas, BoardCanvas})
+        HeaderCanvas.Controls.AddRange(New Control() {BackButton, NextButton, PlayButton, StopButton, MenuButton, HelpButton, ExitButton})
         BuildSplitter()
         JoinHandlers()
     End Sub

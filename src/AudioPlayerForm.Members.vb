@@ -437,26 +437,23 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     ''' <summary>
-    ''' The view's own controls, placed and shown inside ViewHost before ArrangeLayout centres it:
-    ''' the header with the player's buttons along the top, the board under it at the board's
-    ''' size with the tool buttons on its right, the progress bar under the board, and the row of
-    ''' page boxes (one per page, between the back and forward buttons) at the bottom. The info
-    ''' box, the title strip and the side panel are shown in layout mode 3 only.
+    ''' The view's own controls (the constructor puts them in ViewHost), placed and shown before
+    ''' ArrangeLayout centres the view: the header with the player's buttons along the top, the
+    ''' board under it at the board's size with the tool buttons on its right, the progress bar
+    ''' under the board, and the row of page boxes (one per page, between the back and forward
+    ''' buttons) at the bottom. The info box, the title strip and the side panel are shown in
+    ''' layout mode 3 only.
     ''' </summary>
     Friend Sub PlaceView()
         Dim x As Integer = 3
         Dim index As Integer
         Dim boxWidth As Integer
         Dim detailed As Boolean = ViewSettings.LayoutMode = 3 AndAlso Not ViewOptions.CompactView
-        HeaderCanvas.Parent = ViewHost
         For Each button As Button In New Button() {BackButton, NextButton, PlayButton, StopButton, MenuButton, HelpButton, ExitButton}
-            button.Parent = HeaderCanvas
             button.Location = New Point(x, 3)
             x += button.Width + 3
         Next
-        BoardCanvas.Parent = ViewHost
         BoardCanvas.Bounds = New Rectangle(0, BackButton.Height + 6, GameBoard.BoardWidth, GameBoard.BoardHeight)
-        BoardCanvas.SendToBack()
         For index = 1 To ToolButtons.Length - 1
             ToolButtons(index).Location = New Point(BoardCanvas.Right + 3, BoardCanvas.Top + 3 + (index - 1) * (ToolButtons(index).Height + 3))
             ToolButtons(index).Enabled = True
@@ -478,7 +475,6 @@ Partial Friend Class AudioPlayerForm
         HeaderCanvas.Bounds = New Rectangle(0, 0, ViewHost.ClientSize.Width, BoardCanvas.Top)
         ViewHost.Visible = True
         BoardCanvas.Visible = True
-        ViewHost.BringToFront()
         InfoBox.Visible = detailed
         TitleStrip.Visible = detailed
         SidePanel.Visible = detailed
