@@ -317,10 +317,10 @@ Partial Friend Class AudioPlayerForm
 
         RefreshView.Apply(True, True, False)
         RefreshOverlay.Instance.PrepareFade()
-        HighResTimer.QueryCounter(start)
+        Clock.GetTicks(start)
 
         Do
-            HighResTimer.QueryCounter(now)
+            Clock.GetTicks(now)
             elapsed = now - start
             progress = CSng(elapsed / 250.0)
             If progress > 1.0F Then

@@ -333,9 +333,9 @@ Partial Friend Class AudioPlayerForm
         End If
         RefreshView.Apply(False, True, True)
         RefreshOverlay.Instance.PrepareFade()
-        HighResTimer.QueryCounter(flipStart)
+        Clock.GetTicks(flipStart)
         Do
-            HighResTimer.QueryCounter(nowTicks)
+            Clock.GetTicks(nowTicks)
             elapsed = nowTicks - flipStart
             alpha = elapsed / 250
             If alpha > 1 Then alpha = 1

@@ -47,7 +47,11 @@ Friend Structure MenuEntry
 End Structure
 
 Friend Module LayerTable
-    Friend Layers() As LayerRecord
+    ''' <summary>
+    ''' The board's layers; before a lesson is loaded, the current layer (0) is one with empty
+    ''' slots, so placing its pieces places none.
+    ''' </summary>
+    Friend Layers() As LayerRecord = {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
     Friend Charts() As PieceTypes.ChartRecord
     Friend Entries() As MenuEntry
     Friend SelectedLayer As Integer

@@ -106,6 +106,9 @@ Friend Module StartUp
         ' One window hosts the docked panels and owns the overlay, under both its holders.
         TitleColumns.HostForm = New DockHostForm()
         DisplayConfig.Host = TitleColumns.HostForm
+        ' The overlay window that the fades show over the player; it waits hidden until a fade.
+        MediaTools.HandleOverlay(1)
+        RefreshOverlay.Instance.Hide()
         FormInstances.NavigatorWindow = New NavigatorForm()
     End Sub
 

@@ -158,7 +158,7 @@ Public Class BoardTests
             main.ClientSize = New Size(300, 200)
             GameBoard.SlotCount = 1
             GameBoard.SlotLayers = New Integer() {0, 1}
-            LayerTable.Layers = New LayerRecord(1) {}
+            ReDim Preserve LayerTable.Layers(1)
             LayerTable.Layers(1).Kind = 4
             LayerTable.Layers(1).Caption = ""
             GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 120, 90)}
@@ -222,7 +222,7 @@ Public Class BoardTests
         Try
             GameBoard.PieceCount = 0
             GameBoard.CurrentLayer = 1
-            LayerTable.Layers = New LayerRecord(1) {}
+            ReDim Preserve LayerTable.Layers(1)
             With LayerTable.Layers(1)
                 .Kind = 1
                 .TypeIds = New Integer(80) {}

@@ -304,7 +304,6 @@ Public Class PageTests
     Public Sub ShowPageOpensTheHitPageWithItsTitleAndTurnsIt()
         Try
             TestMedia.StartLesson(3)
-            RefreshOverlay.Instance = New OverlayForm
             PageRenderer.ShowPage(1, 40, 30, 2, "Two", True)
             Assert.Equal(2, GameBoard.ActivePage)
             Assert.Equal(2, GameBoard.CurrentPage)

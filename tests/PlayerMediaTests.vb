@@ -195,13 +195,25 @@ Public Class PlayerMediaTests
     <Fact>
     Public Sub OverlayFadesInAndHidesAfterTheDelayAndTheFlipTimerTurnsOnce()
         Dim player As AudioPlayerForm = CreatePlayer()
-        RefreshOverlay.Instance = New OverlayForm
+        Dim started, ended As Long
         GameBoard.PageCount = 2
         GameBoard.ActivePage = 1
+        GameBoard.RegionCount = 0
+        AcquireMode.IsActive = True
+        EditState.IsEditing = True
+        GridMode.IsActive = True
+        player.FocusedControl = player.InputBox
         Try
-            player.AnimatePageFlip(0, 1)
+            ' Enter in the acquire mode's grid shows the page: the overlay fades in over the
+            ' player for a quarter of a second.
+            Assert.False(RefreshOverlay.Instance.Visible)
+            Clock.GetTicks(started)
+            player.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(player, New Object() {New KeyEventArgs(Keys.Return)})
+            Clock.GetTicks(ended)
+            Assert.InRange(ended - started, 250, 2000)
             Assert.True(RefreshOverlay.Instance.Visible)
             Assert.Equal(1.0, RefreshOverlay.Instance.Opacity, 2)
+            Assert.Equal(player.RectangleToScreen(player.ClientRectangle), RefreshOverlay.Instance.Bounds)
             Assert.True(player.HideTimer.Enabled)
             ' The overlay stays while the pointer was over the frame areas lately ...
             player.OnHideTimerTick(player.HideTimer, EventArgs.Empty)
@@ -221,6 +233,9 @@ Public Class PlayerMediaTests
             Assert.Null(player.AnimationTimer)
             Assert.Equal(2, GameBoard.ActivePage)
         Finally
+            AcquireMode.IsActive = False
+            EditState.IsEditing = False
+            GridMode.IsActive = False
             RefreshOverlay.Instance.Dispose()
             RefreshOverlay.Instance = Nothing
             GameBoard.PageCount = 0

@@ -67,7 +67,7 @@ Public Class PlayerWindowTests
     End Sub
 
     Private Shared Sub ClearBoard()
-        LayerTable.Layers = Nothing
+        LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
         GameBoard.RegionCount = 0
         GameBoard.Regions = Nothing
         GameBoard.PageCount = 0

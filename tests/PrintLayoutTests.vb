@@ -53,7 +53,7 @@ Public Class PrintLayoutTests
         DialogHost.Preview = Nothing
         StateMap.SettingsWindow = Nothing
         MainHost.Main = Nothing
-        LayerTable.Layers = Nothing
+        LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
         GameBoard.CurrentLayer = 0
         GameBoard.PieceCount = 0
         GameBoard.PieceColumns = Nothing
