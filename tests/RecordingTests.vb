@@ -41,13 +41,14 @@ Public Class RecordingTests
         TrackList.LastIndex = 1
         ReDim TimeColumns.Entries(1)
         TrackSelection.CurrentTrack = 1
-        LookupTables.BlockSize = SamplesPerSecond
-        AudioFormat.BlockAlign = 2
-        AudioFormat.FormatType = 1
         RecorderState.IsActive = True
         TimerSettings.PlayAfterRecording = True
-        PageCounters.IsNewFile = False
-        FormRegistry.PlayerForm = New AudioPlayerForm()
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        ' The replay tool opens the recording: the range slider runs over its samples.
+        AudioTrimmer.Run()
+        Assert.Equal(SamplesPerSecond, LookupTables.BlockSize)
+        Assert.Equal(SamplesPerSecond, RangeEditor.Current.EndValue)
         RangeEditor.Current.SetStart(first)
         RangeEditor.Current.EndDrag(last)
         Return folder
@@ -55,8 +56,8 @@ Public Class RecordingTests
 
     Private Shared Sub RemoveRecording(ByVal folder As String)
         SegmentPlayer.EndTimer.Stop()
-        FormRegistry.PlayerForm.Dispose()
-        FormRegistry.PlayerForm = Nothing
+        TestMedia.EndLesson()
+        StatusWindow.StatusPanel = Nothing
         RecorderState.IsActive = False
         TimerSettings.PlayAfterRecording = False
         TitleColumns.KeepWhole = False
@@ -80,6 +81,7 @@ Public Class RecordingTests
             AudioTrimmer.Start()
             ' 0.25 s of 1 s cut from the end: 0.75 s of samples are left, and the header says so.
             Assert.Equal(44L + 2 * 6000, New FileInfo(filePath).Length)
+            Assert.Equal(6000, LookupTables.BlockSize)
             Using reader As New BinaryReader(System.IO.File.OpenRead(filePath))
                 reader.BaseStream.Position = 4
                 Assert.Equal(36 + 2 * 6000, reader.ReadInt32())
@@ -160,6 +162,34 @@ Public Class RecordingTests
             Assert.Equal(44L + 2 * 6000, New FileInfo(folder & Path.DirectorySeparatorChar & "take1.wav").Length)
         Finally
             PageCounters.IsNewFile = False
+            RemoveRecording(folder)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnOpenRecordingHasItsTrimButtonAndTools()
+        Dim folder As String = PrepareRecording(0, 5999)
+        Try
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            RemoveHandler player.Load, AddressOf player.OnFormLoad
+            AddHandler player.Load, Sub() player.SetUpWindow()
+            player.Show()
+            Assert.False(player.TrimButton.Enabled)
+            Assert.False(player.ToolPanel.Visible)
+            ' What opening the recording's entry does once its checks pass (AudioTrimmer.OpenRegion).
+            ToolbarState.SetMode(4)
+            Assert.True(player.TrimButton.Enabled)
+            Assert.True(player.ToolPanel.Visible)
+            ' The left tool queues the trim, which the session loop's next pass runs.
+            player.ToolButtonLeft.PerformClick()
+            Assert.True(PendingWork.HasItems)
+            WorkQueue.Process()
+            Assert.False(PendingWork.HasItems)
+            Assert.Equal(44L + 2 * 6000, New FileInfo(folder & Path.DirectorySeparatorChar & "take1.wav").Length)
+        Finally
+            ToolbarOptions.ShowTools = False
+            StorageTable.ActionId = 0
+            PlayerHost.Current = Nothing
             RemoveRecording(folder)
         End Try
     End Sub
