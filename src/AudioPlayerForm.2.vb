@@ -33,6 +33,7 @@ Partial Friend Class AudioPlayerForm
         Dim boxHeight As Integer
         Dim newLocation As Point
 
+        PlaceView()
         If ViewSettings.LayoutMode = 1 OrElse ViewSettings.LayoutMode = 2 OrElse (ViewSettings.LayoutMode = 3 AndAlso ViewOptions.CompactView) Then
             CenterHelper.GetOffset(ClientSize, ViewHost.Size, newLocation)
             ViewHost.Location = newLocation
@@ -329,10 +330,10 @@ Partial Friend Class AudioPlayerForm
 
         RefreshView.Apply(True, True, False)
         RefreshOverlay.Instance.PrepareFade()
-        HighResTimer.QueryCounter(start)
+        Clock.GetTicks(start)
 
         Do
-            HighResTimer.QueryCounter(now)
+            Clock.GetTicks(now)
             elapsed = now - start
             progress = CSng(elapsed / 250.0)
             If progress > 1.0F Then
