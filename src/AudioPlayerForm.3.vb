@@ -477,6 +477,7 @@ Partial Friend Class AudioPlayerForm
         Dim found As Boolean
         CanvasHelpers.ReadFileContents(fileName, 1, found, TempFiles.CurrentPath)
         If found Then
+            ShowSlidePicture(TempFiles.CurrentPath)
             AudioLoader.Load(TempFiles.CurrentPath, 1, LookupTables.ChecksumSeed)
             If LookupTables.ChecksumSeed <> Integer.MinValue Then
                 AudioPlayer.Play(LookupTables.ChecksumSeed, page, -1, result)
@@ -490,6 +491,20 @@ Partial Friend Class AudioPlayerForm
             End If
             ReleaseSample()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A slide that is a picture goes on the board, as a picture phase's picture does
+    ''' (MediaLauncher.Start), and stays there until the next slide or page; a picture plays no
+    ''' time, so its device ends at once and the page loop starts the next slide's delay.
+    ''' </summary>
+    Friend Sub ShowSlidePicture(ByVal path As String)
+        Dim found, loaded As Boolean
+        Dim picture As Bitmap = Nothing
+        PictureLoader.LoadPicture(path, found, loaded, picture)
+        If Not loaded Then Return
+        VideoControl.ShowPicture(New Bitmap(picture))
+        picture.Dispose()
     End Sub
 
     Friend Sub OnBoardCanvasPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles BoardCanvas.Paint

@@ -24,6 +24,9 @@ Partial Friend Class AudioPlayerForm
 			End Select
 			
 			If Not LearnMode.IsActive AndAlso Not AcquireMode.IsActive AndAlso Not QuickMode.IsActive Then
+				' The program-wide keys come first, as in the other windows; a key they use goes no further.
+				Session.Shortcuts.HandleKeyDown(e)
+				If e.Handled Then Exit Sub
 				
 				If MenuState.Level = 1 OrElse MenuState.Level = 2 Then
 					

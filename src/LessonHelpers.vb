@@ -18,9 +18,36 @@ End Module
 Friend Module Session
     Friend Class ShortcutKeys
         ''' <summary>
-        ''' Handles the program-wide keys; sets e.Handled for a key it used.
+        ''' Handles the program-wide keys; sets e.Handled for a key it used. While playback runs,
+        ''' the keys set the flags the page loop (General.RunPage) and the phase loop
+        ''' (MediaPlayerHelpers.RunPlaybackLoop) read, as the player's buttons do: Escape ends the
+        ''' page, Page Up and Page Down move back and on, Home and End go to the first and last
+        ''' page, F1 opens the help.
         ''' </summary>
         Friend Sub HandleKeyDown(ByVal e As KeyEventArgs)
+            If Not PlaybackState.IsRunning Then Exit Sub
+            e.Handled = True
+            Select Case e.KeyCode
+                Case Keys.Escape
+                    NavState.EscapePressed = True
+                    ExitState.ExitRequested = True
+                Case Keys.PageUp
+                    NavKeys.PreviousPressed = True
+                    PrevButton.Clicked = True
+                Case Keys.PageDown
+                    PointerLayout.NextPressed = True
+                    PointerLayout.NextClicked = True
+                Case Keys.Home
+                    EncodingOptions.FirstPressed = True
+                    EncodingOptions.JumpBack = True
+                Case Keys.End
+                    LastKey.Pressed = True
+                    JumpState.JumpForward = True
+                Case Keys.F1
+                    HelpKey.Pressed = True
+                Case Else
+                    e.Handled = False
+            End Select
         End Sub
     End Class
 

@@ -191,6 +191,8 @@ Friend Module ToolbarState
 
     Friend Sub SetState(ByVal newState As Integer)
         State = newState
+        ' While playing, a page the player opens plays on (PlaybackState.AutoAdvance).
+        PlaybackState.AutoAdvance = newState = 2
         Refresh()
     End Sub
 

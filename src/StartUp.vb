@@ -97,12 +97,15 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
-    ''' What follows the language steps: the windows, then the player session, which ends with the
-    ''' main window shown.
+    ''' What follows the language steps: the windows, then the player session, which plays the
+    ''' lesson and ends with the main window shown.
     ''' </summary>
     Friend Sub StartProgram()
         CreateWindows()
         MainHost.Main.Show()
+        ' The session plays the lesson on from its first page, as from a page the player opens.
+        FormRegistry.PlayerForm.OpenFirstPage()
+        PlaybackController.Advance()
         MainWindowLauncher.ShowMainWindow()
     End Sub
 

@@ -83,13 +83,13 @@ Module TrackTimeline
         currentPage = GameBoard.CurrentPage
         pageCount = GameBoard.PageCount
 
-        ' Returns nothing when there are no pages or the position is past the last page. The page
-        ' is shown 1-based, so page 2 of 5 gives " 3/5".
-        If pageCount = 0 Or currentPage = pageCount Then
+        ' Returns nothing when there are no pages or the position is past the last page. Pages
+        ' count from 1 as Navigator.GoToPage gives them, so page 2 of 5 gives " 2/5".
+        If pageCount = 0 Or currentPage > pageCount Then
             Return ""
         End If
 
-        Return " " & (currentPage + 1).ToString & "/" & pageCount.ToString
+        Return " " & currentPage.ToString & "/" & pageCount.ToString
 
     End Function
     Friend Sub UpdateSelection()

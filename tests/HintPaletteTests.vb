@@ -25,7 +25,7 @@ Public Class HintPaletteTests
         palette.SolutionButton.Text = "S"
         Try
             palette.PreparePalette()
-            Assert.Equal("S 3/5", palette.SolutionButton.Text)
+            Assert.Equal("S 2/5", palette.SolutionButton.Text)
             Assert.True(palette.Enabled)
             Assert.Equal(GameBoard.PanelBounds.Location, palette.DesktopLocation)
             Dim buttons() As ToolBarButton = {palette.PrerequisitesButton, palette.SuggestionsButton, palette.PlainFacilitationButton, palette.ExplainedFacilitationButton, palette.SolutionButton, palette.ProcedureButton}
@@ -51,7 +51,7 @@ Public Class HintPaletteTests
             palette.OnFormKeyDown(palette, New KeyEventArgs(Keys.Return))
             ' Selecting the next page moves the progress on, and the list view shows it selected.
             FormRegistry.PlayerForm.SelectPage(3)
-            Assert.Equal("S 4/5", palette.SolutionButton.Text)
+            Assert.Equal("S 3/5", palette.SolutionButton.Text)
             Assert.Equal(2, MainHost.Main.ItemList.SelectedIndex)
         Finally
             palette.Dispose()

@@ -138,9 +138,9 @@ Public Class MediaToolsTests
             Assert.Equal("02:05.6", TrackTimeline.FormatTime(125678))
             GameBoard.PageCount = 5
             GameBoard.CurrentPage = 2
-            Assert.Equal(" 3/5", TrackTimeline.FormatProgress())
+            Assert.Equal(" 2/5", TrackTimeline.FormatProgress())
             GameBoard.CurrentPage = 5
-            Assert.Equal("", TrackTimeline.FormatProgress())
+            Assert.Equal(" 5/5", TrackTimeline.FormatProgress())
         Finally
             GameBoard.PageCount = 0
             GameBoard.CurrentPage = 0

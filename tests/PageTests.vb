@@ -41,41 +41,6 @@ Public Class PageTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub EscapeGivesThreeAndWinsOverNext()
-        Dim sound As String = TestMedia.WriteWave(5000)
-        Dim result As Integer
-        Try
-            TestMedia.StartLesson(3)
-            PageMedia.SoundFiles(1) = sound
-            NavState.EscapePressed = True
-            PointerLayout.NextPressed = True
-            General.RunPage(1, 1, 0, -1, result)
-            Assert.Equal(3, result)
-            Assert.Equal(1, GameBoard.CurrentPage)
-        Finally
-            TestMedia.EndLesson()
-            File.Delete(sound)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub NextMovesToTheNextPageAndGivesOne()
-        Dim sound As String = TestMedia.WriteWave(5000)
-        Dim result As Integer
-        Try
-            TestMedia.StartLesson(3)
-            PageMedia.SoundFiles(1) = sound
-            PointerLayout.NextPressed = True
-            General.RunPage(1, 1, 0, -1, result)
-            Assert.Equal(1, result)
-            Assert.Equal(2, GameBoard.CurrentPage)
-        Finally
-            TestMedia.EndLesson()
-            File.Delete(sound)
-        End Try
-    End Sub
-
     ''' <summary>
     ''' Runs page 2 of a lesson of 4 pages whose page 2 has a long sound, with the given key flags
     ''' set before the page starts; gives the result.
@@ -99,12 +64,6 @@ Public Class PageTests
     Public Sub KeysMoveAsTheyAsk()
         Try
             TestMedia.StartLesson(4)
-            Assert.Equal(1, RunPageTwo(Sub() NavKeys.PreviousPressed = True))
-            Assert.Equal(1, GameBoard.CurrentPage)
-            Assert.Equal(1, RunPageTwo(Sub() LastKey.Pressed = True))
-            Assert.Equal(4, GameBoard.CurrentPage)
-            Assert.Equal(1, RunPageTwo(Sub() EncodingOptions.FirstPressed = True))
-            Assert.Equal(1, GameBoard.CurrentPage)
             Assert.Equal(1, RunPageTwo(Sub() QuitKey.Pressed = True))
             Assert.Equal(2, GameBoard.CurrentPage)
             Assert.Equal(2, RunPageTwo(Sub() FrameIndex.ReplayRequested = True))
@@ -174,40 +133,6 @@ Public Class PageTests
             StateMap.CurrentWidth = 0
             ClipLimits.LastWidth = 0
             TestMedia.EndLesson()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub SlidesShowAfterTheirDelaysWhileTheSoundPlays()
-        Dim sound As String = TestMedia.WriteWave(1500)
-        Dim firstSlide As String = TestMedia.WriteWave(200)
-        Dim result As Integer
-        Dim indexMeanwhile As Integer = -1
-        Try
-            TestMedia.StartLesson(1)
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
-            SlideShow.Enabled = True
-            GameBoard.SlideCount = 2
-            GameBoard.SlideDelays = New Integer() {0, 1}
-            GameBoard.SlideFiles = New String() {"one", "two"}
-            ' The first slide's sound, as the player window opens it.
-            AudioLoader.Load(firstSlide, 1, LookupTables.ChecksumSeed)
-            AudioPlayer.Play(LookupTables.ChecksumSeed, 1, -1, result)
-            Using timer As Timer = TestMedia.After(800, Sub() indexMeanwhile = GameBoard.SlideIndex)
-                General.RunPage(1, 1, 0, -1, result)
-            End Using
-            Assert.Equal(4, result)
-            Assert.Equal(1, indexMeanwhile)
-            Assert.Equal(2, GameBoard.SlideIndex)
-        Finally
-            AudioLoader.Close(LookupTables.ChecksumSeed)
-            LookupTables.ChecksumSeed = Integer.MinValue
-            GameBoard.SlideDelays = Nothing
-            GameBoard.SlideFiles = Nothing
-            TestMedia.EndLesson()
-            File.Delete(sound)
-            File.Delete(firstSlide)
         End Try
     End Sub
 

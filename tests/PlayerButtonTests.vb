@@ -33,10 +33,9 @@ Public Class PlayerButtonTests
             Assert.Equal(1, outcome)
             Assert.Equal(1, GameBoard.CurrentPage)
             InputBuffer.Clear(2)
-            ' Exit during the tag screen's page ends playback on that page.
-            PlaybackState.IsRunning = True
+            ' Exit during the session's first page ends playback on that page.
             Using timer As Timer = TestMedia.After(100, Sub() Click(player.ExitButton))
-                MediaTools.ShowTags()
+                StartUp.StartProgram()
             End Using
             Assert.False(PlaybackState.IsRunning)
             Assert.Equal(1, GameBoard.CurrentPage)

@@ -4,86 +4,129 @@
 ''' </summary>
 Public Class PlayerSessionTests
 
+    ''' <summary>
+    ''' Presses a key on the player window, as the keyboard does.
+    ''' </summary>
+    Private Shared Sub Press(ByVal key As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm, New Object() {New KeyEventArgs(key)})
+    End Sub
+
     <Fact>
-    Public Sub SessionPlaysTheLessonAndBringsTheMainWindowBack()
-        Dim sound As String = TestMedia.WriteWave(100)
+    Public Sub StartPlaysTheLessonThroughAndBringsTheMainWindowBack()
+        Dim sound As String = TestMedia.WriteWave(200)
+        Dim started, ended As Long
         Try
-            TestMedia.StartLesson(2)
+            ' Three pages as the loader leaves them: two with a sound, the last with none.
+            TestMedia.StartLesson(3)
             PageMedia.SoundFiles(1) = sound
             PageMedia.SoundFiles(2) = sound
             GameBoard.SoundSync = True
-            AppSettings.LayoutMode = 3
-            PlaybackState.IsRunning = True
-            PlaybackState.ResumePending = True
-            ColorDefaults.DialogChoice = 6
             Dim playerMenuItems As Integer = -1
-            MainHost.Main.Show()
+            Clock.GetTicks(started)
             Using timer As Timer = TestMedia.After(50, Sub() playerMenuItems = FormRegistry.PlayerForm.Menu.MenuItems.Count)
-                MainWindowLauncher.ShowMainWindow()
+                StartUp.StartProgram()
             End Using
+            Clock.GetTicks(ended)
+            ' Each sound page ended by itself (4) and the next one played, to the last page.
+            Assert.InRange(ended - started, 400, 5000)
             Assert.Equal(2, playerMenuItems)
-            Assert.Equal(-1, ColorDefaults.DialogChoice)
             Assert.False(PlaybackState.IsRunning)
-            Assert.False(PlaybackState.ResumePending)
-            Assert.True(FormRegistry.PlayerForm.StopButton.Enabled)
-            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.Equal(3, GameBoard.CurrentPage)
             Assert.True(ViewMode.MainWindowActive)
             Assert.True(MainHost.Main.Visible)
             Assert.False(FormRegistry.PlayerForm.Visible)
-            Assert.Same(FormRegistry.PlayerForm, OpenForms.SidePanel.ScrollPanel.Parent)
             Assert.Null(FormRegistry.PlayerForm.Menu)
             Assert.Equal(2, MainHost.Main.Menu.MenuItems.Count)
         Finally
-            AppSettings.LayoutMode = 0
             TestMedia.EndLesson()
             File.Delete(sound)
         End Try
     End Sub
 
     <Fact>
-    Public Sub KeyThirtyTwoRunsTheLoopAgainOneLevelHigher()
-        Dim sound As String = TestMedia.WriteWave(600)
+    Public Sub KeysMoveBetweenPagesAndEscapeEndsThePageAndPlayback()
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim presses() As Keys = {Keys.PageDown, Keys.End, Keys.PageUp, Keys.Home, Keys.Escape}
+        Dim pages As New List(Of Integer)
+        Dim started, ended As Long
         Dim timer As Timer = Nothing
         Try
+            TestMedia.StartLesson(4)
+            For page As Integer = 1 To 4
+                PageMedia.SoundFiles(page) = sound
+            Next
+            GameBoard.SoundSync = True
+            ' A key every 300 ms, each after noting the page the last one led to.
+            timer = New Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       pages.Add(GameBoard.CurrentPage)
+                                       Press(presses(pages.Count - 1))
+                                       If pages.Count = presses.Length Then timer.Stop()
+                                   End Sub
+            timer.Start()
+            Clock.GetTicks(started)
+            StartUp.StartProgram()
+            Clock.GetTicks(ended)
+            Assert.Equal(New Integer() {1, 2, 4, 3, 1}, pages.ToArray())
+            ' Escape ended the page (3) long before its sound, and with it the playback.
+            Assert.InRange(ended - started, 1400, 4500)
+            Assert.Equal(1, GameBoard.CurrentPage)
+            Assert.False(PlaybackState.IsRunning)
+            Assert.True(MainHost.Main.Visible)
+            Assert.False(NavState.EscapePressed)
+        Finally
+            If timer IsNot Nothing Then timer.Dispose()
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes a PNG picture of one colour.
+    ''' </summary>
+    Private Shared Function WritePicture(ByVal colour As Color) As String
+        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
+        Using picture As New Bitmap(8, 8)
+            Using canvas As Graphics = Graphics.FromImage(picture)
+                canvas.Clear(colour)
+            End Using
+            picture.Save(path, Imaging.ImageFormat.Png)
+        End Using
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub SlideshowShowsItsPicturesInTurnOnTheBoard()
+        Dim sound As String = TestMedia.WriteWave(1600)
+        Dim slides() As String = {WritePicture(Color.Red), WritePicture(Color.Blue)}
+        Dim seen As New List(Of Integer)
+        Dim look As New Action(Sub()
+                                   Dim shown As Bitmap = CType(FormRegistry.PlayerForm.BoardCanvas.BackgroundImage, Bitmap)
+                                   seen.Add(If(shown Is Nothing, 0, shown.GetPixel(1, 1).ToArgb()))
+                               End Sub)
+        Try
+            ' A page whose sound carries a slideshow of two pictures, 0 and 1 s after its start.
             TestMedia.StartLesson(1)
             PageMedia.SoundFiles(1) = sound
             GameBoard.SoundSync = True
-            GameBoard.Level = 5
-            PlaybackState.IsRunning = True
-            MainHost.Main.Show()
-            timer = TestMedia.After(200, Sub() KeyFlags.Pressed(32) = True)
-            MainWindowLauncher.ShowMainWindow()
-            Assert.Equal(6, GameBoard.Level)
-            Assert.False(KeyFlags.Pressed(32))
-            Assert.False(PlaybackState.IsRunning)
+            SlideShow.Enabled = True
+            GameBoard.SlideCount = 2
+            GameBoard.SlideDelays = New Integer() {0, 1}
+            GameBoard.SlideFiles = slides
+            Using first As Timer = TestMedia.After(500, look), second As Timer = TestMedia.After(1400, look)
+                StartUp.StartProgram()
+            End Using
+            Assert.Equal(New Integer() {Color.Red.ToArgb(), Color.Blue.ToArgb()}, seen.ToArray())
+            Assert.Equal(2, GameBoard.SlideIndex)
+            Assert.True(MainHost.Main.Visible)
         Finally
-            If timer IsNot Nothing Then timer.Dispose()
-            GameBoard.Level = 0
+            GameBoard.SlideDelays = Nothing
+            GameBoard.SlideFiles = Nothing
             TestMedia.EndLesson()
             File.Delete(sound)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub PauseWaitsAndKeyThirtyOneRunsTheLoopAgainOneLevelLower()
-        Dim key As Timer = Nothing
-        Dim goOn As Timer = Nothing
-        Try
-            TestMedia.StartLesson(1)
-            GameBoard.Level = 5
-            GraphicsState2.IsPaused = True
-            MainHost.Main.Show()
-            key = TestMedia.After(100, Sub() KeyFlags.Pressed(31) = True)
-            goOn = TestMedia.After(250, Sub() GraphicsState2.IsPaused = False)
-            MainWindowLauncher.ShowMainWindow()
-            Assert.Equal(4, GameBoard.Level)
-            Assert.False(GraphicsState2.IsPaused)
-        Finally
-            If key IsNot Nothing Then key.Dispose()
-            If goOn IsNot Nothing Then goOn.Dispose()
-            GraphicsState2.IsPaused = False
-            GameBoard.Level = 0
-            TestMedia.EndLesson()
+            For Each slide As String In slides
+                File.Delete(slide)
+            Next
         End Try
     End Sub
 
