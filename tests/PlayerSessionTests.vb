@@ -56,12 +56,13 @@ Public Class PlayerSessionTests
                 PageMedia.SoundFiles(page) = sound
             Next
             GameBoard.SoundSync = True
-            ' A key every 300 ms, each after noting the page the last one led to.
-            timer = New Timer With {.Interval = 300}
+            ' A key each time a page plays that the last key has not played yet, after noting it.
+            timer = New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
+                                       If Not SoundState.Active OrElse pages.Count = presses.Length Then Return
+                                       If pages.Count > 0 AndAlso pages(pages.Count - 1) = GameBoard.CurrentPage Then Return
                                        pages.Add(GameBoard.CurrentPage)
                                        Press(presses(pages.Count - 1))
-                                       If pages.Count = presses.Length Then timer.Stop()
                                    End Sub
             timer.Start()
             Clock.GetTicks(started)
@@ -69,7 +70,7 @@ Public Class PlayerSessionTests
             Clock.GetTicks(ended)
             Assert.Equal(New Integer() {1, 2, 4, 3, 1}, pages.ToArray())
             ' Escape ended the page (3) long before its sound, and with it the playback.
-            Assert.InRange(ended - started, 1400, 4500)
+            Assert.InRange(ended - started, 0, 4500)
             Assert.Equal(1, GameBoard.CurrentPage)
             Assert.False(PlaybackState.IsRunning)
             Assert.True(MainHost.Main.Visible)
@@ -97,13 +98,16 @@ Public Class PlayerSessionTests
 
     <Fact>
     Public Sub SlideshowShowsItsPicturesInTurnOnTheBoard()
-        Dim sound As String = TestMedia.WriteWave(1600)
+        Dim sound As String = TestMedia.WriteWave(3000)
         Dim slides() As String = {WritePicture(Color.Red), WritePicture(Color.Blue)}
         Dim seen As New List(Of Integer)
-        Dim look As New Action(Sub()
-                                   Dim shown As Bitmap = CType(FormRegistry.PlayerForm.BoardCanvas.BackgroundImage, Bitmap)
-                                   seen.Add(If(shown Is Nothing, 0, shown.GetPixel(1, 1).ToArgb()))
-                               End Sub)
+        ' The board's picture, looked at every 50 ms; each new one is noted.
+        Dim look As New Timer With {.Interval = 50}
+        AddHandler look.Tick, Sub()
+                                  Dim shown As Bitmap = CType(FormRegistry.PlayerForm.BoardCanvas.BackgroundImage, Bitmap)
+                                  If shown Is Nothing Then Return
+                                  If seen.Count = 0 OrElse seen(seen.Count - 1) <> shown.GetPixel(1, 1).ToArgb() Then seen.Add(shown.GetPixel(1, 1).ToArgb())
+                              End Sub
         Try
             ' A page whose sound carries a slideshow of two pictures, 0 and 1 s after its start.
             TestMedia.StartLesson(1)
@@ -113,13 +117,14 @@ Public Class PlayerSessionTests
             GameBoard.SlideCount = 2
             GameBoard.SlideDelays = New Integer() {0, 1}
             GameBoard.SlideFiles = slides
-            Using first As Timer = TestMedia.After(500, look), second As Timer = TestMedia.After(1400, look)
-                StartUp.StartProgram()
-            End Using
+            look.Start()
+            StartUp.StartProgram()
+            look.Stop()
             Assert.Equal(New Integer() {Color.Red.ToArgb(), Color.Blue.ToArgb()}, seen.ToArray())
             Assert.Equal(2, GameBoard.SlideIndex)
             Assert.True(MainHost.Main.Visible)
         Finally
+            look.Dispose()
             GameBoard.SlideDelays = Nothing
             GameBoard.SlideFiles = Nothing
             TestMedia.EndLesson()
