@@ -439,9 +439,9 @@ Partial Friend Class AudioPlayerForm
     ''' <summary>
     ''' The view's own controls (the constructor puts them in ViewHost), placed and shown before
     ''' ArrangeLayout centres the view: the header with the player's buttons along the top, the
-    ''' board under it at the board's size with the tool buttons on its right, the progress bar
-    ''' under the board, and the row of page boxes (one per page, between the back and forward
-    ''' buttons) at the bottom. The info box, the title strip and the side panel are shown in
+    ''' board under it at the board's size with the tool buttons on its right (all but the trim
+    ''' button enabled), the progress bar under the board, and the row of page boxes (one per
+    ''' page, between the back and forward buttons) at the bottom. The info box, the title strip and the side panel are shown in
     ''' layout mode 3 only.
     ''' </summary>
     Friend Sub PlaceView()
@@ -456,8 +456,11 @@ Partial Friend Class AudioPlayerForm
         BoardCanvas.Bounds = New Rectangle(0, BackButton.Height + 6, GameBoard.BoardWidth, GameBoard.BoardHeight)
         For index = 1 To ToolButtons.Length - 1
             ToolButtons(index).Location = New Point(BoardCanvas.Right + 3, BoardCanvas.Top + 3 + (index - 1) * (ToolButtons(index).Height + 3))
-            ToolButtons(index).Enabled = True
         Next
+        ' The trim button waits for an open recording (ToolbarState.SetMode).
+        ExtraButton.Enabled = True
+        FlipButton.Enabled = True
+        LayoutButton.Enabled = True
         PaintPanel.Bounds = New Rectangle(0, BoardCanvas.Bottom, BoardCanvas.Width, 8)
         PrimaryButton.Location = New Point(3, PaintPanel.Bottom + 3)
         boxWidth = Math.Min(40, (BoardCanvas.Width - 2 * (PrimaryButton.Width + 6)) \ Math.Max(1, GameBoard.PageCount) - 3)
