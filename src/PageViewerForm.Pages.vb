@@ -50,12 +50,10 @@ Partial Friend Class PageViewerForm
     ''' (canvas, thumbnail), the view (viewport, form), the info box (status, detail), the progress
     ''' bar (page text B), the tool buttons (buttons), the back and forward buttons (anchor, margin,
     ''' navigation), the row of page boxes (grid, list, page texts R and S), the side panel and the
-    ''' zoom bar.
+    ''' zoom bar. A control the layout hides gives way to the area named with it on its page.
     ''' </summary>
     Friend Sub PreparePlayerPages()
         With FormRegistry.PlayerForm
-            TitleBounds = GetLabelClientBounds(.TitleStrip)
-            CaptionBounds = TitleBounds
             HeaderBounds = GetPanelClientBounds(.HeaderCanvas)
             ToolbarBounds = HeaderBounds
             ToolTipBounds = HeaderBounds
@@ -63,21 +61,28 @@ Partial Friend Class PageViewerForm
             ThumbnailBounds = CanvasBounds
             ViewportBounds = GetPanelClientBounds(.ViewHost)
             FormBounds = ViewportBounds
-            StatusBounds = GetLabelClientBounds(.InfoBox)
+            TitleBounds = ShownBounds(.TitleStrip, CanvasBounds)
+            CaptionBounds = ShownBounds(.TitleStrip, HeaderBounds)
+            StatusBounds = ShownBounds(.InfoBox, HeaderBounds)
             DetailBounds = StatusBounds
             PageTextB = GetPanelClientBounds(.PaintPanel)
             ButtonBounds = System.Drawing.Rectangle.Union(GetButtonClientBounds(.ToolButtons(1)), GetButtonClientBounds(.ToolButtons(.ToolButtons.Length - 1)))
             AnchorBounds = GetButtonClientBounds(.PrimaryButton)
             MarginBounds = GetButtonClientBounds(.SecondButton)
             NavigationBounds = System.Drawing.Rectangle.Union(AnchorBounds, MarginBounds)
-            GridBounds = System.Drawing.Rectangle.Union(GetLabelClientBounds(.PageBoxes(1)), GetLabelClientBounds(.PageBoxes(System.Math.Max(1, GameBoard.PageCount))))
+            GridBounds = System.Drawing.Rectangle.Union(ShownBounds(.PageBoxes(1), NavigationBounds), ShownBounds(.PageBoxes(System.Math.Max(1, GameBoard.PageCount)), NavigationBounds))
             ListBounds = GridBounds
             PageTextR = GridBounds
             PageTextS = GridBounds
-            SidebarBounds = GetPanelClientBounds(.SidePanel)
-            ZoomBounds = GetPanelClientBounds(.ZoomBar)
+            SidebarBounds = ShownBounds(.SidePanel, GridBounds)
+            ZoomBounds = ShownBounds(.ZoomBar, ViewportBounds)
         End With
     End Sub
+
+    Private Function ShownBounds(ByVal target As System.Windows.Forms.Control, ByVal hiddenBounds As System.Drawing.Rectangle) As System.Drawing.Rectangle
+        If Not target.Visible Then Return hiddenBounds
+        Return GetPanelClientBounds(target)
+    End Function
 
     ''' <summary>
     ''' The window the tour explains: the player while its session shows it, else the main window.

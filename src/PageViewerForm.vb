@@ -462,6 +462,9 @@ Friend Class PageViewerForm
             boxWidth = 455
             boxHeight = 533
         End If
+        ' The box stays inside the window.
+        boxLeft = System.Math.Max(0, System.Math.Min(boxLeft, ClientSize.Width - boxWidth))
+        boxTop = System.Math.Max(0, System.Math.Min(boxTop, ClientSize.Height - boxHeight))
         ContentBox.Bounds = New System.Drawing.Rectangle(boxLeft, boxTop, boxWidth, boxHeight)
         ContentBox.SelectionStart = 0
     End Sub

@@ -45,6 +45,7 @@ Public Class PageTourTests
             For page As Integer = 1 To 10
                 tour.NextButton.PerformClick()
                 Assert.True(tour.ClientRectangle.Contains(tour.HighlightRects(page)))
+                Assert.True(tour.ClientRectangle.Contains(tour.ContentBox.Bounds))
             Next
             Assert.Equal(10, tour.CurrentPage)
             Assert.Equal("10 / 10", tour.PageNumberLabel.Text)
