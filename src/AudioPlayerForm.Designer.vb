@@ -74,7 +74,21 @@ Partial Friend Class AudioPlayerForm
         ViewHost.Controls.AddRange(New Control() {HeaderCanvas, BoardCanvas})
         HeaderCanvas.Controls.AddRange(New Control() {BackButton, NextButton, PlayButton, StopButton, MenuButton, HelpButton, ExitButton})
         BuildSplitter()
+        NameControls()
         JoinHandlers()
+    End Sub
+
+    ''' <summary>
+    ''' Each control is named after its field, as the designer names them; the usage log reads
+    ''' the names (Button_GotFocus).
+    ''' </summary>
+    Private Sub NameControls()
+        For Each field As Reflection.PropertyInfo In GetType(AudioPlayerForm).GetProperties(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+            If GetType(Control).IsAssignableFrom(field.PropertyType) AndAlso field.GetIndexParameters().Length = 0 Then
+                Dim ctl As Control = CType(field.GetValue(Me, Nothing), Control)
+                If ctl IsNot Nothing AndAlso ctl.Name = "" Then ctl.Name = field.Name
+            End If
+        Next
     End Sub
 
     ''' <summary>

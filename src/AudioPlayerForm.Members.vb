@@ -409,6 +409,15 @@ Partial Friend Class AudioPlayerForm
         If tip.Length > 0 Then HoverTip.Show(tip, ctl, 0, ctl.Height + 2)
     End Sub
 
+    ''' <summary>
+    ''' The focus mark around the focused control and the hover mark around the one under the
+    ''' pointer, drawn by the parent that holds them (FocusAnimator repaints it).
+    ''' </summary>
+    Friend Sub OnMarksPaint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles Me.Paint, ViewHost.Paint, HeaderCanvas.Paint, MenuPanel.Paint, ButtonPanel.Paint
+        If FocusedControl IsNot Nothing AndAlso FocusedControl.Parent Is sender Then HighlightPainter.Draw(1, e.Graphics, FocusedControl, FocusedControl)
+        If HoveredControl IsNot Nothing AndAlso HoveredControl.Parent Is sender Then HighlightPainter.Draw(2, e.Graphics, HoveredControl, FocusedControl)
+    End Sub
+
     Friend Sub HideTooltipFor(ByVal ctl As Control)
         HoverTip.Hide(ctl)
     End Sub
@@ -586,6 +595,9 @@ Partial Friend Class AudioPlayerForm
     ''' </summary>
     Friend Sub SetUpWindow()
         PlayerHost.Current = New CommandPlayer
+        ' The two texts of the language step are the tips of the back and forward buttons.
+        HoverTip.SetToolTip(PrimaryButton, Text1)
+        HoverTip.SetToolTip(SecondButton, Text2)
         HideOptionalControls()
         InitializeLayout()
         PlaceView()

@@ -46,44 +46,45 @@ Public Class PlayerSessionTests
         Dim first As Timer = Nothing
         Dim second As Timer = Nothing
         Dim shown, enabled, hidden As Boolean
-        Dim modeAfterClick, pageAfterNext, leftAfterResize, widthAfterResize As Integer
+        Dim modeAfterClick, leftAfterResize, widthAfterResize As Integer
         Try
             TestMedia.StartLesson(3)
             For i As Integer = 1 To 3
                 PageMedia.SoundFiles(i) = sound
             Next
-            ' The board's empty layer, as the loader leaves it, under the pointer.
-            LayerTable.Layers = New LayerRecord(0) {}
-            LayerTable.Layers(0).TypeIds = New Integer(80) {}
-            LayerTable.Layers(0).SubIds = New Integer(80) {}
             GameBoard.SoundSync = True
             PlaybackState.IsRunning = True
             MainHost.Main.Show()
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
-            first = TestMedia.After(300, Sub()
-                                             shown = player.ViewHost.Visible AndAlso player.BoardCanvas.Visible AndAlso player.PageBoxes(3).Visible AndAlso player.NextButton.Visible
-                                             enabled = player.PageBoxes(3).Enabled AndAlso player.LayoutButton.Enabled
-                                             hidden = Not player.PageBoxes(4).Visible AndAlso Not player.InfoBox.Visible
-                                             ' The real pointer reaches the tool buttons and the player's buttons.
-                                             TestMedia.RealClick(player.LayoutButton)
-                                             Application.DoEvents()
-                                             modeAfterClick = ViewSettings.LayoutMode
-                                             TestMedia.RealClick(player.NextButton)
-                                         End Sub)
-            second = TestMedia.After(900, Sub()
-                                              pageAfterNext = GameBoard.CurrentPage
-                                              ' A smaller window lays the view out again, centred.
-                                              player.Size = New Size(1000, 800)
-                                              leftAfterResize = player.ViewHost.Left
-                                              widthAfterResize = StateMap.CurrentWidth
-                                              TestMedia.RealClick(player.ExitButton)
-                                          End Sub)
+            Dim stage As Integer = 0
+            first = New Timer With {.Interval = 200}
+            AddHandler first.Tick, Sub()
+                                       If stage = 0 AndAlso player.Visible Then
+                                           shown = player.ViewHost.Visible AndAlso player.BoardCanvas.Visible AndAlso player.PageBoxes(3).Visible AndAlso player.NextButton.Visible
+                                           enabled = player.PageBoxes(3).Enabled AndAlso player.LayoutButton.Enabled
+                                           hidden = Not player.PageBoxes(4).Visible AndAlso Not player.InfoBox.Visible
+                                           ' The real pointer reaches the tool buttons and the player's buttons.
+                                           TestMedia.RealClick(player.LayoutButton)
+                                           TestMedia.RealClick(player.NextButton)
+                                           stage = 1
+                                       ElseIf stage = 1 AndAlso GameBoard.CurrentPage = 2 Then
+                                           modeAfterClick = ViewSettings.LayoutMode
+                                           ' A smaller window lays the view out again, centred.
+                                           player.Size = New Size(1000, 800)
+                                           leftAfterResize = player.ViewHost.Left
+                                           widthAfterResize = StateMap.CurrentWidth
+                                           TestMedia.RealClick(player.ExitButton)
+                                           stage = 2
+                                       End If
+                                   End Sub
+            first.Start()
+            second = TestMedia.After(10000, Sub() player.ExitButton.PerformClick())
             MainWindowLauncher.ShowMainWindow()
             Assert.True(shown)
             Assert.True(enabled)
             Assert.True(hidden)
             Assert.Equal(LayoutGlobals.LayoutMode + 1, modeAfterClick)
-            Assert.Equal(2, pageAfterNext)
+            Assert.Equal(2, stage)
             Assert.Equal(1000, widthAfterResize)
             Assert.Equal((player.ClientSize.Width - player.ViewHost.Width) \ 2, leftAfterResize)
             Assert.Same(player.ViewHost, player.BoardCanvas.Parent)
@@ -93,7 +94,6 @@ Public Class PlayerSessionTests
             If first IsNot Nothing Then first.Dispose()
             If second IsNot Nothing Then second.Dispose()
             ViewSettings.LayoutMode = LayoutGlobals.LayoutMode
-            LayerTable.Layers = Nothing
             QuitKey.Pressed = False
             TestMedia.EndLesson()
             File.Delete(sound)

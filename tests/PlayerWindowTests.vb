@@ -97,7 +97,6 @@ Public Class PlayerWindowTests
     ''' when no window manager runs (as under xvfb).
     ''' </summary>
     Friend Shared Sub ShowActive(ByVal target As Form)
-        System.Windows.Forms.Cursor.Position = Point.Empty
         target.Show()
         Application.DoEvents()
         Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
@@ -718,9 +717,19 @@ Public Class PlayerWindowTests
     <Fact>
     Public Sub HoverAndFocusAreTrackedPerControl()
         Dim player As AudioPlayerForm = CreatePlayer()
+        ' The two texts the language step gives the window.
+        player.Text1 = "Back"
+        player.Text2 = "Forward"
         Try
+            ShowActive(player)
             Raise(player.PrimaryButton, "OnMouseEnter", EventArgs.Empty)
             Assert.Same(player.PrimaryButton, player.HoveredControl)
+            Assert.Equal("Back", player.HoverTip.GetToolTip(player.PrimaryButton))
+            ' The view draws the hover mark around the button.
+            Using picture As New Bitmap(player.ViewHost.Width, player.ViewHost.Height), g As Graphics = Graphics.FromImage(picture)
+                Raise(player.ViewHost, "OnPaint", New PaintEventArgs(g, player.ViewHost.ClientRectangle))
+                Assert.Equal(SystemColors.Highlight.ToArgb(), picture.GetPixel(player.PrimaryButton.Left - HighlightPainter.MarkMargin, player.PrimaryButton.Top).ToArgb())
+            End Using
             Raise(player.SecondButton, "OnMouseEnter", EventArgs.Empty)
             Assert.Same(player.SecondButton, player.HoveredControl)
             Raise(player.SecondButton, "OnMouseLeave", EventArgs.Empty)
@@ -748,7 +757,7 @@ Public Class PlayerWindowTests
                 Trace.Listeners.Remove(listener)
             End Try
             Assert.Same(player.NextButton, player.FocusedControl)
-            Assert.Contains("AudioPlayerForm-", log.ToString())
+            Assert.Contains("AudioPlayerForm-NextButton", log.ToString())
             Raise(player.TrimButton, "OnLostFocus", EventArgs.Empty)
             Assert.Null(player.FocusedControl)
             ' While muted, focus is not followed.

@@ -34,8 +34,6 @@ Friend Module TestMedia
     Friend Sub StartLesson(ByVal pageCount As Integer)
         MainHost.Main = Nothing
         StartUp.CreateWindows()
-        ' The pointer rests in the screen's corner, off the player's board, which has no layers here.
-        System.Windows.Forms.Cursor.Position = Point.Empty
         RegionLayout.GrowPageArrays(pageCount)
         GameBoard.PageCount = pageCount
         GameBoard.CurrentPage = 1
