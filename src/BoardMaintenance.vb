@@ -526,6 +526,7 @@ Module BoardMaintenance
         ' they are built from.
         ComputeShapeBounds()
         LinkTables.Rebuild()
+        BoardLoader.LoadBoard()
         reader = Nothing
         stream.Close()
         stream = Nothing

@@ -266,7 +266,31 @@ Friend Module LinkTables
 End Module
 
 Friend Module BoardLoader
+    ''' <summary>
+    ''' The board's layers are the entry's charts (CoreRoutines.ReadCharts; layer 0 is none): each
+    ''' chart's kind, caption and 80 slots, kind 7's in the Alt arrays as BuildRegions reads them.
+    ''' What a chart does not hold stays empty.
+    ''' </summary>
     Friend Sub LoadBoard()
+        ReDim LayerTable.Layers(ChartState.ChartCount)
+        For layer As Integer = 0 To ChartState.ChartCount
+            With LayerTable.Layers(layer)
+                ReDim .TypeIds(80), .SubIds(80), .Levels(80), .Names(80), .Captions(80), .Tips(80), .Notes(80), .Tags(80), .Owners(80), .Facings(80)
+                ReDim .AltTypeIds(80), .AltSubIds(80), .AltWidths(80), .AltHeights(80), .AltNames(80), .AltCaptions(80), .AltTips(80), .AltNotes(80)
+                ReDim .Columns(80), .Rows(80), .SlotIds(80), .SlotStates(80)
+                If layer > 0 Then
+                    .Kind = LayerTable.Charts(layer).ChartKind
+                    .Caption = LayerTable.Charts(layer).Caption
+                    .TypeIds = LayerTable.Charts(layer).SeriesKinds
+                    .SubIds = LayerTable.Charts(layer).SeriesIds
+                    .Captions = LayerTable.Charts(layer).LabelTexts
+                    .AltTypeIds = LayerTable.Charts(layer).FrameKinds
+                    .AltSubIds = LayerTable.Charts(layer).FrameIds
+                    .AltCaptions = LayerTable.Charts(layer).FrameCaptions
+                    .AltNotes = LayerTable.Charts(layer).FrameNotes
+                End If
+            End With
+        Next
     End Sub
 End Module
 

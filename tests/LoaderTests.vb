@@ -61,9 +61,10 @@ Public Class LoaderTests
     End Sub
 
     ''' <summary>
-    ''' A board entry (version 18) of pages with the given titles and one label whose sound is sound.
+    ''' A board entry (version 18) of pages with the given titles, one label whose sound is sound
+    ''' and, with a layer caption, one chart of kind 4 whose first slot holds piece 11, 2.
     ''' </summary>
-    Friend Shared Function BoardEntry(ByVal titles() As String, ByVal sound As String) As MemoryStream
+    Friend Shared Function BoardEntry(ByVal titles() As String, ByVal sound As String, Optional ByVal layer As String = Nothing) As MemoryStream
         Dim data As New MemoryStream()
         Dim w As New BinaryWriter(data)
         w.Write(CShort(18))
@@ -71,8 +72,16 @@ Public Class LoaderTests
         For Each title As String In titles
             RecordReaderTests.WriteFrame(w, title, "")
         Next
-        ' No masks or charts; one label: bounds, caption, font, colours, picture, sound.
-        w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(CShort(1))
+        ' No masks; the chart: bounds, order, name, caption, flags, style, colours, kind, slots.
+        w.Write(CShort(0)) : w.Write(CShort(If(layer Is Nothing, 0, 1)))
+        If layer IsNot Nothing Then
+            w.Write(New Byte(8) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, layer)
+            w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(4))
+            w.Write(CByte(11)) : w.Write(CShort(2)) : w.Write(1.0F) : w.Write(1.0F)
+            w.Write(New Byte(79 * 3 - 1) {})
+        End If
+        ' One label: bounds, caption, font, colours, picture, sound.
+        w.Write(CShort(1))
         w.Write(New Byte(7) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, "")
         w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(0))
         CanvasTools.WriteUnicodeString(w, "") : w.Write(0) : CanvasTools.WriteUnicodeString(w, sound) : w.Write(0)
@@ -82,6 +91,27 @@ Public Class LoaderTests
         data.Position = 0
         Return data
     End Function
+
+    <Fact>
+    Public Sub TheEntrysChartsAreTheBoardsLayers()
+        Try
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {}, "", "Animali"), Nothing)
+            Assert.Equal(1, LayerTable.Layers.Length - 1)
+            With LayerTable.Layers(1)
+                Assert.Equal(4, .Kind)
+                Assert.Equal("Animali", .Caption)
+                Assert.Equal(11, .TypeIds(1))
+                Assert.Equal(2, .SubIds(1))
+                Assert.Equal(0, .TypeIds(2))
+            End With
+            ' The hit test places the pieces of the layer shown (layer 0, no chart) from its empty slots.
+            ModelReader.BuildRegions()
+        Finally
+            FrameCounter.LoadStage = 0
+            LayerTable.Layers = Nothing
+            LayerTable.Charts = Nothing : ChartState.ChartCount = 0
+        End Try
+    End Sub
 
     <Fact>
     Public Sub TheOpenedEntryGivesItsPagesAndSoundsAndItsLoadEndsWhileAPagePlays()
