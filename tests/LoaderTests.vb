@@ -2,6 +2,18 @@
 ''' The staged loader (RenderQueue.ContinueLoading): stages within a time budget, pictures, end.
 ''' </summary>
 Public Class LoaderTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Each test leaves no lesson, no load and no media folders behind.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0
+        ColumnLimits.Total = 0 : ColumnPosition.Current = 0 : FrameIndex.Offset = 0
+        SoundAssets.FileNames = Nothing
+        LayerTable.Layers = Nothing : LayerTable.Charts = Nothing : ChartState.ChartCount = 0
+        AppPaths.BaseFolder = Nothing : LineCounters.FrameFolder = Nothing
+    End Sub
 
     <Fact>
     Public Sub StagesRunWithinTheBudget()
@@ -94,23 +106,17 @@ Public Class LoaderTests
 
     <Fact>
     Public Sub TheEntrysChartsAreTheBoardsLayers()
-        Try
-            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {}, "", "Animali"), Nothing)
-            Assert.Equal(1, LayerTable.Layers.Length - 1)
-            With LayerTable.Layers(1)
-                Assert.Equal(4, .Kind)
-                Assert.Equal("Animali", .Caption)
-                Assert.Equal(11, .TypeIds(1))
-                Assert.Equal(2, .SubIds(1))
-                Assert.Equal(0, .TypeIds(2))
-            End With
-            ' The hit test places the pieces of the layer shown (layer 0, no chart) from its empty slots.
-            ModelReader.BuildRegions()
-        Finally
-            FrameCounter.LoadStage = 0
-            LayerTable.Layers = Nothing
-            LayerTable.Charts = Nothing : ChartState.ChartCount = 0
-        End Try
+        BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {}, "", "Animali"), Nothing)
+        Assert.Equal(1, LayerTable.Layers.Length - 1)
+        With LayerTable.Layers(1)
+            Assert.Equal(4, .Kind)
+            Assert.Equal("Animali", .Caption)
+            Assert.Equal(11, .TypeIds(1))
+            Assert.Equal(2, .SubIds(1))
+            Assert.Equal(0, .TypeIds(2))
+        End With
+        ' The hit test places the pieces of the layer shown (layer 0, no chart) from its empty slots.
+        ModelReader.BuildRegions()
     End Sub
 
     <Fact>
@@ -140,8 +146,6 @@ Public Class LoaderTests
         Finally
             TestMedia.EndLesson()
             File.Delete(sound)
-            FrameCounter.LoadStage = 0
-            SoundAssets.FileNames = Nothing
         End Try
     End Sub
 

@@ -35,7 +35,7 @@ Public Class RecordingTests
         Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(folder)
         AppPaths.BaseFolder = folder & Path.DirectorySeparatorChar
-        DataPaths.SubFolder = ""
+        DataPaths.SubFolder = "" : LineCounters.FrameFolder = ""
         WriteWave(folder & Path.DirectorySeparatorChar & "take1.wav")
         TrackList.Names = {"", "take1.wav"}
         TrackList.LastIndex = 1
