@@ -54,6 +54,8 @@ Friend Module RegionState
         If found Then
             BoardMaintenance.LoadBoardEntry(entryIndex, entry, reader)
             RecorderState.IsActive = True
+            ' The open lesson file, whose print layout settings are kept (PrintPreviewForm).
+            AppState.CurrentFile = fileName
             ' The entry's pictures, regions and sounds follow in the staged load.
             FrameCounter.LoadStage = 2
         End If

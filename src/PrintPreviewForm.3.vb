@@ -46,7 +46,7 @@ Partial Friend Class PrintPreviewForm
 
         ' Outside this case all three parts are empty strings, so the label is cleared rather than
         ' left showing stale text.
-        If ShowPageNumbers = True And IsPrinting = False Then
+        If _isSelected = True And _isPrinting = False Then
             widthValue = RightMargin
             heightValue = BottomMargin
             FormatMeasure(widthValue, widthText)
@@ -85,11 +85,11 @@ Partial Friend Class PrintPreviewForm
         ' Assigning the Single hard margins to Integer fields rounds to the nearest even number,
         ' so 4.5 becomes 4 and 5.5 becomes 6.
         If samePrinter = False Then
-            HardMarginX = Document.DefaultPageSettings.HardMarginX
-            HardMarginY = Document.DefaultPageSettings.HardMarginY
+            HardMarginX = MeasurementGraphics.HardMargin(Document.DefaultPageSettings, False)
+            HardMarginY = MeasurementGraphics.HardMargin(Document.DefaultPageSettings, True)
 
-            RightMarginRounded = Document.DefaultPageSettings.HardMarginX
-            BottomMarginRounded = Document.DefaultPageSettings.HardMarginY
+            RightMarginRounded = MeasurementGraphics.HardMargin(Document.DefaultPageSettings, False)
+            BottomMarginRounded = MeasurementGraphics.HardMargin(Document.DefaultPageSettings, True)
         End If
     End Sub
 

@@ -277,7 +277,7 @@ L4:
 		Resume L3
 	End Sub
 
-	Friend Sub PageSettingCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrimaryComboBox.SelectedIndexChanged, SecondaryComboBox.SelectedIndexChanged, FourthComboBox.SelectedIndexChanged
+	Friend Sub PageSettingCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrimaryComboBox.SelectedIndexChanged, SecondaryComboBox.SelectedIndexChanged, FourthComboBox.SelectedIndexChanged, FourthRadioButton.CheckedChanged, FirstRadioButton.CheckedChanged
 		Dim failed As Boolean
 		If IsPreviewInitialized AndAlso _isEnabled Then
 			With Document.DefaultPageSettings
@@ -292,6 +292,8 @@ L4:
 					' index is not used directly as a PrinterResolutions index.
 					.PrinterResolution = .PrinterSettings.PrinterResolutions(_selectedIndices(SecondaryComboBox.SelectedIndex))
 				End If
+				If sender Is FourthRadioButton Then .Landscape = FourthRadioButton.Checked
+				If sender Is FirstRadioButton Then .Color = FirstRadioButton.Checked
 			End With
 			' A failure in either step closes the form.
 			SetBusyState(1)

@@ -311,7 +311,8 @@ Partial Friend Class PrintPreviewForm
 
     Friend Sub LoadPrinterSettings()
         With Document
-            .PrinterSettings.PrinterName = PrinterNameStore.PrinterName
+            ' A kept printer no longer installed gives way to the default printer (naming it fails).
+            .PrinterSettings.PrinterName = If(PrinterSettings.InstalledPrinters.Cast(Of String)().Contains(PrinterNameStore.PrinterName), PrinterNameStore.PrinterName, New PrinterSettings().PrinterName)
             If .PrinterSettings.IsValid Then
                 For Each size As PaperSize In .PrinterSettings.PaperSizes
                     If size.ToString() = TextResources.PaperSizeName Then

@@ -127,7 +127,7 @@ Partial Friend Class PrintPreviewForm
                     PrimaryComboBox.Items.Clear()
                     For index = 0 To .PaperSizes.Count - 1
                         PrimaryComboBox.Items.Add(.PaperSizes(index).PaperName)
-                        If .PaperSizes(index).ToString() = Document.DefaultPageSettings.PaperSize.ToString() Then PrimaryComboBox.SelectedIndex = index
+                        If .PaperSizes(index).PaperName = Document.DefaultPageSettings.PaperSize.PaperName Then PrimaryComboBox.SelectedIndex = index
                     Next
                     FourthComboBox.Items.Clear()
                     For index = 0 To .PaperSources.Count - 1
@@ -141,6 +141,11 @@ Partial Friend Class PrintPreviewForm
                         SecondaryComboBox.Items.Add(.PrinterResolutions(index).ToString())
                         If .PrinterResolutions(index).ToString() = Document.DefaultPageSettings.PrinterResolution.ToString() Then SecondaryComboBox.SelectedIndex = index
                     Next
+                    ' Portrait or landscape, colour or black and white.
+                    ThirdRadioButton.Checked = Not Document.DefaultPageSettings.Landscape
+                    FourthRadioButton.Checked = Document.DefaultPageSettings.Landscape
+                    FirstRadioButton.Checked = Document.DefaultPageSettings.Color
+                    SecondRadioButton.Checked = Not Document.DefaultPageSettings.Color
                 End With
                 _isEnabled = True
             End If

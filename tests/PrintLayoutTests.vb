@@ -72,12 +72,8 @@ Public Class PrintLayoutTests
         TextResources.PaperSizeName = ""
     End Sub
 
-    Private Shared Function PaperIndex(ByVal dialog As PrintPreviewForm, ByVal kind As PaperKind) As Integer
-        Dim sizes As PrinterSettings.PaperSizeCollection = dialog.Document.PrinterSettings.PaperSizes
-        For index As Integer = 0 To sizes.Count - 1
-            If sizes(index).Kind = kind Then Return index
-        Next
-        Return -1
+    Private Shared Function PaperIndex(ByVal dialog As PrintPreviewForm, ByVal name As String) As Integer
+        Return dialog.PrimaryComboBox.Items.IndexOf(name)
     End Function
 
     ''' <summary>
@@ -100,13 +96,36 @@ Public Class PrintLayoutTests
         Try
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
-            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.A4)
+            ' The list shows the printer's paper from the start.
+            Assert.Equal("A4", dialog.PrimaryComboBox.Text)
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, "A4")
             Dim a4 As Size = dialog.Bounds.Size
             Dim a4Preview As Size = dialog.HostControl.Size
-            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.Letter)
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, "US Letter")
             Assert.Equal(New Size(827, 1169), a4)
             Assert.Equal(New Size(850, 1100), dialog.Bounds.Size)
             Assert.NotEqual(a4Preview, dialog.HostControl.Size)
+            ' Another paper than the printer's default keeps the printer's unprintable margins.
+            Assert.Equal(New Integer() {25, 25, 25, 25}, New Integer() {dialog.HardMarginX, dialog.HardMarginY, dialog.RightMarginRounded, dialog.BottomMarginRounded})
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RadiosTurnTheSheetAndChooseColour()
+        Try
+            LoadLesson(1)
+            Dim dialog As PrintPreviewForm = OpenDialog()
+            Assert.True(dialog.ThirdRadioButton.Checked)
+            Assert.NotEqual(dialog.FirstRadioButton.Checked, dialog.SecondRadioButton.Checked)
+            dialog.FourthRadioButton.PerformClick()
+            Assert.True(dialog.Document.DefaultPageSettings.Landscape)
+            Assert.Equal(New Size(1169, 827), dialog.Bounds.Size)
+            dialog.SecondRadioButton.PerformClick()
+            Assert.False(dialog.Document.DefaultPageSettings.Color)
+            dialog.FirstRadioButton.PerformClick()
+            Assert.True(dialog.Document.DefaultPageSettings.Color)
         Finally
             CloseDialog()
         End Try
@@ -117,7 +136,7 @@ Public Class PrintLayoutTests
         Try
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
-            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.A4)
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, "A4")
             ' The stand-in printer's 150 of 600 dots per inch, plus 6 hundredths.
             Assert.Equal(31, dialog._handledCount)
             Assert.Equal(31, dialog._startIndex)
@@ -153,6 +172,8 @@ Public Class PrintLayoutTests
             Assert.Equal(shown(dialog.Bounds.Height - dialog.ScaledOffsetY - dialog.BottomMargin), dialog.ErrorLabel.Text)
             Assert.Equal(dialog.HostControl.Width, dialog.MarginPanel.Width)
             Assert.Equal(dialog.HostControl.Height, dialog.FirstPanel.Height)
+            ' The picture's size shows under the sheet.
+            Assert.Equal(shown(dialog.RightMargin) & " x " & shown(dialog.BottomMargin), dialog.HintLabel.Text)
         Finally
             CloseDialog()
         End Try
@@ -208,7 +229,7 @@ Public Class PrintLayoutTests
         Try
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
-            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, PaperKind.Letter)
+            dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, "US Letter")
             HoldButton(dialog, dialog.NextButton, 0)
             HoldButton(dialog, dialog.NextButton, 0)
             HoldButton(dialog, dialog.PrintButton, 0)
@@ -220,9 +241,16 @@ Public Class PrintLayoutTests
             dialog.Dispose()
             AppState.CurrentFile = "lesson"
             dialog = OpenDialog()
-            Assert.Equal(PaperKind.Letter, dialog.Document.DefaultPageSettings.PaperSize.Kind)
+            Assert.Equal("US Letter", dialog.PrimaryComboBox.Text)
             Assert.Equal(New Size(850, 1100), dialog.Bounds.Size)
             Assert.Equal(kept, New Integer() {dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin})
+            ' A kept printer no longer installed gives way to the default printer.
+            dialog.OnFormClosing(dialog, New CancelEventArgs())
+            dialog.Dispose()
+            PrinterNameStore.PrinterName = "Removed printer"
+            dialog = OpenDialog()
+            Assert.Equal(New PrinterSettings().PrinterName, dialog.Document.PrinterSettings.PrinterName)
+            Assert.Equal(New Size(850, 1100), dialog.Bounds.Size)
         Finally
             CloseDialog()
         End Try
