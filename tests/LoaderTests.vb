@@ -1,5 +1,6 @@
 ''' <summary>
-''' The staged loader (RenderQueue.ContinueLoading): stages within a time budget, pictures, end.
+''' The board entry read behind its signature check (BoardMaintenance.ReadBoardEntry) and the staged
+''' loader it starts (RenderQueue.ContinueLoading): stages within a time budget, pictures, end.
 ''' </summary>
 Public Class LoaderTests
     Implements IDisposable

@@ -12,15 +12,7 @@ Public Class PagedListTests
     ''' builds the list window in the given mode.
     ''' </summary>
     Private Shared Function OpenList(ByVal groups As Integer, ByVal mode As Integer, Optional ByVal shown As Boolean = False) As PagedListForm
-        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lesson.dat")
-        Using w As New BinaryWriter(File.Create(path))
-            w.Write(groups)
-            For i As Integer = 1 To groups
-                CanvasTools.WriteUnicodeString(w, "Group " & i)
-                w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0))
-            Next
-        End Using
-        RegionState.Open(1, path, 0, "", 0, 0)
+        RegionState.Open(1, LessonFile(groups), 0, "", 0, 0)
         GameBoard.Checked = Nothing
         GameBoard.GroupSolved = Nothing
         GameBoard.SelectedGroup = -1
@@ -40,6 +32,21 @@ Public Class PagedListTests
         form._loadStarted = True
         form.SetUpList()
         Return form
+    End Function
+
+    ''' <summary>
+    ''' A lesson file whose catalogue holds the entries "Group 1" to "Group n".
+    ''' </summary>
+    Friend Shared Function LessonFile(ByVal groups As Integer) As String
+        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lesson.dat")
+        Using w As New BinaryWriter(File.Create(path))
+            w.Write(groups)
+            For i As Integer = 1 To groups
+                CanvasTools.WriteUnicodeString(w, "Group " & i)
+                w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0))
+            Next
+        End Using
+        Return path
     End Function
 
     Private Shared Sub CloseList(ByVal form As PagedListForm)

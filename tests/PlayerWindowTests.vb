@@ -406,8 +406,7 @@ Public Class PlayerWindowTests
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         GameBoard.EntrySelected = New Boolean(2) {}
         ' The paged list as the session shows it: set up as its Load does after the language step.
-        GameBoard.GroupNames = New String() {"", "Group 1"}
-        GameBoard.ItemPaths = New String() {"", "item1.dat"}
+        RegionState.Open(1, PagedListTests.LessonFile(1), 0, "", 0, 0)
         ListForms.PagedList.Dispose()
         ListForms.PagedList = New PagedListForm()
         ListForms.PagedList.Enabled = False
