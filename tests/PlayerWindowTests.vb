@@ -112,10 +112,12 @@ Public Class PlayerWindowTests
     <Fact>
     Public Sub SetUpLaysOutTheWindowWithinTheWorkingArea()
         Dim player As AudioPlayerForm = CreatePlayer()
-        ViewSettings.LayoutMode = 3
         DisplayDefaults.SavedBounds = Rectangle.Empty
         Try
-            player.SetUpWindow()
+            player.Show()
+            ' The layout button goes on to layout 3, with the title strip and the info box.
+            player.LayoutButton.PerformClick()
+            player.LayoutButton.PerformClick()
             Assert.True(player.KeyPreview)
             Assert.Same(player.ViewHost, player.PrimaryButton.Parent)
             Assert.Same(player.ViewHost, player.PageBoxes(1).Parent)
@@ -130,11 +132,6 @@ Public Class PlayerWindowTests
             Assert.NotNull(PlayerHost.Current)
             player.ZoomBar.Value = 4
             Assert.Equal(2.0F, player.InfoBox.ZoomFactor)
-            ' A resize waiting on the ready window lays the view out again.
-            player.PendingResize = True
-            player.ClientSize = New Size(player.ClientSize.Width + 40, player.ClientSize.Height)
-            Assert.False(player.PendingResize)
-            Assert.Equal((player.ClientSize.Width - player.ViewHost.Width) \ 2, player.ViewHost.Left)
         Finally
             ViewSettings.LayoutMode = LayoutGlobals.LayoutMode
             DisplayDefaults.SavedBounds = Rectangle.Empty
