@@ -186,7 +186,8 @@ Module AudioTrimmer
         SizeColumns.Total = previousCount + CInt(previousSeconds)
         StatusBar.ShowMessage(19)
         RegionState.Open(1, fileName, index, title, leftEdge, topEdge)
-        HistoryModule.AddToHistory(fileName)
+        ' Only a lesson that opened goes to the recent files.
+        If RecorderState.IsActive Then HistoryModule.AddToHistory(fileName)
         If RecorderState.IsActive Then
             With FormInstances.NavigatorWindow
                 .FindLastNode(.NodeTree.Nodes, True, lastNode)

@@ -60,7 +60,11 @@ Friend Module RegionState
         Exit Sub
 Failed:
         LineBuffer.Report()
+        Dim errorCode As Integer = Err.Number
         MediaTools.CloseReader(source, reader)
+        ' The user is told with the program's own message, under the board's cursor again.
+        CursorPainter.Refresh()
+        AppRoutines.ShowErrorMessages(errorCode)
     End Sub
 
     ''' <summary>

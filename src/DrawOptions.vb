@@ -7,7 +7,7 @@ Module DrawOptions
     Friend Const DrawMode As Integer = 2
     Friend Const DrawDashStyle As DashStyle = DashStyle.Dot
     Friend Const DrawColumns As Integer = 7
-    Friend Messages As StatusMessages
+    Friend Messages As New StatusMessages
     Friend Const DrawRows As Integer = 7
     Friend Const DrawLimit As Integer = 600
     Friend Const DrawStart As Integer = 0

@@ -16,6 +16,14 @@ Partial Friend Class MainWindow
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
+    Friend WithEvents FileMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents OpenMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents PrintMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents OptionsMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents SettingsMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents ExitMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents HelpMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents AboutMenu As System.Windows.Forms.MenuItem
     Friend WithEvents ZoomMenu As System.Windows.Forms.MenuItem
     Friend WithEvents PageMenu As System.Windows.Forms.MenuItem
     Friend WithEvents ContentArea As System.Windows.Forms.Panel
@@ -27,6 +35,14 @@ Partial Friend Class MainWindow
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)
+        Me.FileMenu = New System.Windows.Forms.MenuItem
+        Me.OpenMenu = New System.Windows.Forms.MenuItem
+        Me.PrintMenu = New System.Windows.Forms.MenuItem
+        Me.OptionsMenu = New System.Windows.Forms.MenuItem
+        Me.SettingsMenu = New System.Windows.Forms.MenuItem
+        Me.ExitMenu = New System.Windows.Forms.MenuItem
+        Me.HelpMenu = New System.Windows.Forms.MenuItem
+        Me.AboutMenu = New System.Windows.Forms.MenuItem
         Me.ZoomMenu = New System.Windows.Forms.MenuItem
         Me.PageMenu = New System.Windows.Forms.MenuItem
         Me.ContentArea = New System.Windows.Forms.Panel
@@ -40,12 +56,20 @@ Partial Friend Class MainWindow
         '
         'MainMenu1
         '
-        Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.ZoomMenu, Me.PageMenu})
-        Me.ZoomMenu.Index = 0
-        Me.ZoomMenu.Text = ""
-        Me.PageMenu.Index = 1
-        Me.PageMenu.Text = ""
-        '
+        ' The captions come from the language step (LocalizePageWindow): it skips the separators and
+        ' leaves the number lists (Zoom at 13, Page at 15) to be numbered, as LocalizeMenuItem does.
+        ' Items 2 to 9 are the recent files (UpdateMenus).
+        Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.FileMenu, Me.HelpMenu})
+        Me.FileMenu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.OpenMenu, New System.Windows.Forms.MenuItem("-")})
+        For slot As Integer = 1 To 8
+            Me.FileMenu.MenuItems.Add("", AddressOf RecentMenu_Click)
+        Next
+        Me.FileMenu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {New System.Windows.Forms.MenuItem("-"), Me.PrintMenu, New System.Windows.Forms.MenuItem("-"), Me.ZoomMenu, New System.Windows.Forms.MenuItem("-"), Me.PageMenu, New System.Windows.Forms.MenuItem("-"), Me.OptionsMenu, Me.SettingsMenu, New System.Windows.Forms.MenuItem("-"), Me.ExitMenu})
+        ' The board's 21 zoom levels.
+        For level As Integer = 1 To 21
+            Me.ZoomMenu.MenuItems.Add("", AddressOf ZoomMenu_Click)
+        Next
+        Me.HelpMenu.MenuItems.Add(Me.AboutMenu)
         'ContentArea
         '
         Me.ContentArea.Controls.Add(Me.picVideo)

@@ -60,15 +60,92 @@ Partial Friend Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' The page menu of the menu the window wears (the template's while it wears none) is usable
-    ''' with a lesson, and its item of the current page is checked.
+    ''' The menu's lists follow the program, in the template and in the menu the window wears: the
+    ''' recent files (HistoryModule) fill items 2 to 9, and the page list has an item for each page
+    ''' of the lesson, usable with a lesson, with the current page's item checked.
     ''' </summary>
     Friend Sub UpdateMenus()
-        Dim pages As MenuItem = If(Menu Is Nothing, PageMenu, Menu.MenuItems(PageMenu.Index))
-        pages.Enabled = GameBoard.PageCount > 0
-        For index As Integer = 0 To pages.MenuItems.Count - 1
-            pages.MenuItems(index).Checked = index + 1 = GameBoard.CurrentPage
+        Dim count As Integer
+        Dim number As String
+        Dim pages As MenuItem
+        UiHelpers.CountPaths(count)
+        For Each file As MenuItem In {FileMenu, If(Menu Is Nothing, FileMenu, Menu.MenuItems(FileMenu.Index))}
+            For slot As Integer = 1 To 8
+                file.MenuItems(slot + 1).Visible = slot <= count
+                If slot <= count Then file.MenuItems(slot + 1).Text = PathColumns.Paths(slot)
+            Next
+            pages = file.MenuItems(PageMenu.Index)
+            Do While pages.MenuItems.Count > GameBoard.PageCount
+                pages.MenuItems.RemoveAt(pages.MenuItems.Count - 1)
+            Loop
+            ' Numbered as the language step numbers the page list.
+            Do While pages.MenuItems.Count < GameBoard.PageCount
+                number = (pages.MenuItems.Count + 1).ToString()
+                pages.MenuItems.Add(Space((2 - number.Length) * 2) & number, AddressOf PageMenu_Click)
+            Loop
+            pages.Enabled = GameBoard.PageCount > 0
+            For index As Integer = 0 To pages.MenuItems.Count - 1
+                pages.MenuItems(index).Checked = index + 1 = GameBoard.CurrentPage
+            Next
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Opens a lesson file and goes to its first page as the paged list opens an item; outside a
+    ''' player session, the session then starts as at the start.
+    ''' </summary>
+    Friend Sub OpenLesson(ByVal fileName As String)
+        MediaPlayerHelpers.StartPlayback(fileName, 2, System.IO.Path.GetFileNameWithoutExtension(fileName), 0, 0, LookupTables.RecordCount, -1)
+        If RecorderState.IsActive AndAlso ViewMode.MainWindowActive Then MainWindowLauncher.ShowMainWindow()
+    End Sub
+
+    Private Sub OpenMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenMenu.Click
+        Using dialog As New OpenFileDialog
+            If dialog.ShowDialog() = DialogResult.OK Then OpenLesson(dialog.FileName)
+        End Using
+    End Sub
+
+    Private Sub RecentMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+        OpenLesson(PathColumns.Paths(CType(sender, MenuItem).Index - 1))
+    End Sub
+
+    Private Sub PrintMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PrintMenu.Click
+        ProgramFileHelpers.RequestPrint()
+    End Sub
+
+    Private Sub ZoomMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+        BoardMaintenance.SetZoom(CType(sender, MenuItem).Index + 1)
+    End Sub
+
+    Private Sub PageMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Navigator.GoToPage(CType(sender, MenuItem).Index + 1, True)
+        UpdateMenus()
+        ResumeView()
+    End Sub
+
+    ''' <summary>
+    ''' The options dialog, which the player session shows.
+    ''' </summary>
+    Private Sub OptionsMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OptionsMenu.Click
+        MenuFlags.DialogRequested = True
+    End Sub
+
+    Private Sub SettingsMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SettingsMenu.Click
+        AppRoutines.ShowSettingsDialog()
+    End Sub
+
+    Private Sub AboutMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutMenu.Click
+        AboutForms.AboutForm = New MainForm4()
+        AboutForms.AboutForm.ShowDialog()
+        AboutForms.AboutForm.Dispose()
+        AboutForms.AboutForm = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Exit closes the main window, which ends the program (StartUp.EndProgram).
+    ''' </summary>
+    Private Sub ExitMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExitMenu.Click
+        Close()
     End Sub
 
     ''' <summary>

@@ -283,13 +283,19 @@ Friend Module TextLoader
     End Sub
 End Module
 
+''' <summary>
+''' A lesson that could not be opened (missing, unreadable or damaged) gets the warning; one whose
+''' signature was refused (1003) gets the encoding warning instead.
+''' </summary>
 Friend Module WarningCheck
     Friend Sub Evaluate(ByVal errorCode As Integer, ByRef showWarning As Boolean)
+        showWarning = errorCode <> 0 AndAlso errorCode <> 1003
     End Sub
 End Module
 
 Friend Module EncodingCheck
     Friend Sub Evaluate(ByVal errorCode As Integer, ByRef showWarning As Boolean)
+        showWarning = errorCode = 1003
     End Sub
 End Module
 

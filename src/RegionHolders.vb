@@ -112,7 +112,10 @@ End Module
 ''' most-recent-first order.
 ''' </summary>
 Friend Module PathColumns
-    Friend Paths(8) As String
+    ''' <summary>
+    ''' Empty until a file is opened (UiHelpers.CountPaths counts up to the first empty one).
+    ''' </summary>
+    Friend Paths() As String = {"", "", "", "", "", "", "", "", ""}
     Friend Values() As Integer
 End Module
 

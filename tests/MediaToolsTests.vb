@@ -13,15 +13,15 @@ Public Class MediaToolsTests
             PageRange.LastPage = 4
             page = GameBoard.CurrentPage
             ' An item that cannot be read (here: no file; a signed item is refused the same way
-            ' while the key is missing) is tried, put first in the history, and leaves the page.
+            ' while the key is missing) is tried, told in a message, and leaves the page.
             RecorderState.IsActive = True
-            MediaPlayerHelpers.StartPlayback("item.dat", 1, "Item", 0, 0, 9, 1)
+            Assert.Single(TestMedia.CloseDialogs(Sub() MediaPlayerHelpers.StartPlayback("item.dat", 1, "Item", 0, 0, 9, 1)))
             Assert.False(RecorderState.IsActive)
             Assert.Equal("item.dat", SoundAssets.FileName)
             Assert.Equal(page, GameBoard.CurrentPage)
             ' Reloading tries the same item again, with the same result.
             RecorderState.IsActive = True
-            AudioTrimmer.ReloadRegion()
+            TestMedia.CloseDialogs(Sub() AudioTrimmer.ReloadRegion())
             Assert.False(RecorderState.IsActive)
             Assert.Equal(page, GameBoard.CurrentPage)
         Finally

@@ -23,7 +23,7 @@ Public Class OpenItemTests
             Navigator.OpenItem(2, 0, 0, -1, "", True)
             Assert.Equal("", SoundAssets.FileName)
             RecorderState.IsActive = True
-            Navigator.OpenItem(2, 0, 0, 1, path, True)
+            TestMedia.CloseDialogs(Sub() Navigator.OpenItem(2, 0, 0, 1, path, True))
             Assert.Equal(path, ArchiveInfo.FilePath)
             Assert.Equal(2, Catalog.EntryCount)
             Assert.Equal(400L, EntryOffsets.Items(2))

@@ -196,7 +196,7 @@ Public Class PagedListTests
         Dim form As PagedListForm = OpenList(3, 3)
         Try
             MoveTo(form, 40, 3)
-            Raise(form.Board, "OnClick", EventArgs.Empty)
+            TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnClick", EventArgs.Empty))
             Assert.Equal(3, GameBoard.CurrentRow)
             Assert.Equal("item3.dat", SoundAssets.FileName)
             Assert.Equal(40.0F, GameBoard.ScaledX)
@@ -228,7 +228,7 @@ Public Class PagedListTests
             Dim down As New KeyEventArgs(Keys.Down)
             Raise(form.Board, "OnKeyDown", down)
             Assert.True(down.Handled)
-            Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter)))
             Assert.Equal(2, GameBoard.CurrentRow)
             Assert.Equal("item2.dat", SoundAssets.FileName)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.End))
@@ -420,7 +420,7 @@ Public Class PagedListTests
             ' The item opened from row 3 shows the playing icon at the row's start.
             GameBoard.IsPlaying = True
             MoveTo(form, 60, 3)
-            Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter)))
             image = Paint(form)
             Assert.Equal(Color.Red.ToArgb(), image.GetPixel(16, 2 * r + r \ 2).ToArgb())
         Finally

@@ -237,9 +237,6 @@ Public Class SessionTests
             Assert.Equal({"file4.dat", "file9.dat", "file8.dat", "file7.dat", "file6.dat", "file5.dat", "file3.dat", "file2.dat"}, PathColumns.Paths.Skip(1).ToArray())
             Assert.Equal("Four", TitleColumns.Titles(1))
 
-            ' A file opened goes to the top.
-            AudioTrimmer.OpenRegion("lesson.tbh", 1, "Lesson", 0, 0, 1)
-            Assert.Equal({"lesson.tbh", "file4.dat"}, PathColumns.Paths.Skip(1).Take(2).ToArray())
         Finally
             PathColumns.Paths = saved
         End Try

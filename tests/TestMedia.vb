@@ -84,6 +84,35 @@ Friend Module TestMedia
     End Sub
 
     ''' <summary>
+    ''' Runs action while each modal window it shows (a dialog, a message box) is seen by inspect
+    ''' and then closed; gives those windows. A Load that stops at the language step, which has no
+    ''' strings file here, leaves the dialog shown as it is then.
+    ''' </summary>
+    Friend Function CloseDialogs(ByVal action As Action, Optional ByVal inspect As Action(Of Form) = Nothing) As List(Of Form)
+        Dim shown As New List(Of Form)
+        Dim languageStep As Threading.ThreadExceptionEventHandler = Sub(sender, e) Assert.IsType(Of NullReferenceException)(e.Exception)
+        AddHandler Application.ThreadException, languageStep
+        Using timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       For Each window As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                           If window.Modal AndAlso Not shown.Contains(window) Then
+                                               shown.Add(window)
+                                               If inspect IsNot Nothing Then inspect(window)
+                                               window.Close()
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            Try
+                action()
+            Finally
+                RemoveHandler Application.ThreadException, languageStep
+            End Try
+        End Using
+        Return shown
+    End Function
+
+    ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
     ''' </summary>
     Friend Function After(ByVal milliseconds As Integer, ByVal action As Action) As Timer

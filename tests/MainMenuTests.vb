@@ -1,0 +1,142 @@
+''' <summary>
+''' The main window's menu as the start builds it (StartUp.Main less the language steps): each
+''' item clicked as a user clicks it.
+''' </summary>
+Public Class MainMenuTests
+    Implements IDisposable
+
+    Private ReadOnly Folder As String = SessionTests.UseTemporaryFolders()
+    Private ReadOnly Paths() As String = CType(PathColumns.Paths.Clone(), String())
+
+    ''' <summary>
+    ''' The start on a lesson of pageCount pages as the loader leaves it; gives the File menu the
+    ''' main window wears.
+    ''' </summary>
+    Private Shared Function Start(ByVal pageCount As Integer) As Menu.MenuItemCollection
+        StartUp.CreateSessionStore()
+        StartUp.ProgramState.AdvanceAndRefresh()
+        TestMedia.StartLesson(pageCount)
+        StartUp.StartProgram()
+        Return MainHost.Main.Menu.MenuItems(0).MenuItems
+    End Function
+
+    ''' <summary>
+    ''' A lesson file whose one entry, named as the file, is signed: refused while the key is missing.
+    ''' </summary>
+    Private Shared Function WriteLesson() As String
+        Dim path As String = System.IO.Path.GetTempFileName()
+        Using writer As New BinaryWriter(File.Create(path))
+            writer.Write(1)
+            CanvasTools.WriteUnicodeString(writer, System.IO.Path.GetFileNameWithoutExtension(path))
+            writer.Write(200L) : writer.Write(20) : writer.Write(0) : writer.Write(CShort(10))
+            writer.Write(New Byte(400) {})
+        End Using
+        Return path
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        PathColumns.Paths = Paths
+        TestMedia.EndLesson()
+        SessionTests.RemoveTemporaryFolders(Folder)
+    End Sub
+
+    <Fact>
+    Public Sub OpenTriesTheChosenLessonAndARefusedOneIsToldAndLeftOut()
+        Dim items As Menu.MenuItemCollection = Start(1)
+        Dim path As String = WriteLesson()
+        Dim shown As List(Of Form) = TestMedia.CloseDialogs(Sub() items(0).PerformClick(),
+            Sub(dialog)
+                Dim name As ComboBox = dialog.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(box) box.GetType() Is GetType(ComboBox) AndAlso box.DropDownStyle = ComboBoxStyle.DropDown)
+                If name Is Nothing Then Return
+                name.Text = path
+                CType(dialog.AcceptButton, Button).PerformClick()
+            End Sub)
+        ' The file dialog, then the program's message: the entry's signature is refused.
+        Assert.Equal(2, shown.Count)
+        Assert.Equal("MessageBoxForm", shown(1).GetType().Name)
+        Assert.Equal(path, ArchiveInfo.FilePath)
+        Assert.Equal(1, Catalog.EntryCount)
+        Assert.False(RecorderState.IsActive)
+        Assert.DoesNotContain(path, PathColumns.Paths)
+        Assert.Equal(Cursors.Default, System.Windows.Forms.Cursor.Current)
+        File.Delete(path)
+    End Sub
+
+    <Fact>
+    Public Sub RecentFilesOfTheLastSessionAreItemsThatOpenTheirFile()
+        Dim missing As String = System.IO.Path.Combine(Folder, "missing.tbh")
+        ' The last session's file, as the program saves it.
+        RefreshHelper.Refresh()
+        StartUp.CreateSessionStore()
+        PathColumns.Paths(1) = missing
+        For index As Integer = 2 To 8
+            PathColumns.Paths(index) = ""
+        Next
+        PageCounters.SessionData.SaveSession(False)
+        PathColumns.Paths(1) = Nothing
+        Dim items As Menu.MenuItemCollection = Start(1)
+        Assert.Equal(missing, items(2).Text)
+        Assert.True(items(2).Visible)
+        Assert.False(items(3).Visible)
+        Assert.Single(TestMedia.CloseDialogs(Sub() items(2).PerformClick()))
+        Assert.Equal(missing, ArchiveInfo.FilePath)
+        Assert.Equal(missing, PathColumns.Paths(1))
+    End Sub
+
+    <Fact>
+    Public Sub ZoomItemsSetTheBoardsZoomLevel()
+        Dim zoom As MenuItem = Start(1)(13)
+        Assert.Equal(21, zoom.MenuItems.Count)
+        zoom.MenuItems(4).PerformClick()
+        Assert.Equal(5, GameBoard.ZoomLevel)
+    End Sub
+
+    <Fact>
+    Public Sub PageItemsGoToTheirPage()
+        Dim pages As MenuItem = Start(3)(15)
+        Assert.Equal(3, pages.MenuItems.Count)
+        Assert.Equal("  2", pages.MenuItems(1).Text)
+        pages.MenuItems(1).PerformClick()
+        Assert.Equal(2, GameBoard.CurrentPage)
+        Assert.True(pages.MenuItems(1).Checked)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsShowsTheSettingsDialogModally()
+        Dim items As Menu.MenuItemCollection = Start(1)
+        Dim shown As List(Of Form) = TestMedia.CloseDialogs(Sub() items(18).PerformClick(),
+            Sub(dialog)
+                Assert.Same(FormHolder.SettingsDialog, dialog)
+                FormHolder.SettingsDialog.CloseButton.PerformClick()
+            End Sub)
+        Assert.IsType(Of SettingsForm)(Assert.Single(shown))
+        Assert.Null(FormHolder.SettingsDialog)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheAboutDialogModally()
+        Start(1)
+        Dim help As MenuItem = MainHost.Main.Menu.MenuItems(1)
+        Dim shown As List(Of Form) = TestMedia.CloseDialogs(Sub() help.MenuItems(0).PerformClick(),
+            Sub(dialog)
+                Assert.Same(AboutForms.AboutForm, dialog)
+                ' What Load runs after the language step, on the texts that step leaves.
+                With AboutForms.AboutForm
+                    .IntroRtf = "{\rtf1\ansi About\par}"
+                    .ReferenceRtf = .IntroRtf : .FeatureRtf = .IntroRtf : .LicenseRtf = .IntroRtf : .CreditRtf = .IntroRtf
+                    .PrepareTabs()
+                    .ExitButton.PerformClick()
+                End With
+            End Sub)
+        Assert.IsType(Of MainForm4)(Assert.Single(shown))
+        Assert.Null(AboutForms.AboutForm)
+    End Sub
+
+    <Fact>
+    Public Sub ExitClosesTheMainWindowAndSavesTheSession()
+        Start(1)(20).PerformClick()
+        Assert.True(MainHost.Main.IsDisposed)
+        Assert.True(File.Exists(LabelPainter.GetDataPath(FormHolder.SessionFileName)))
+    End Sub
+
+End Class
