@@ -10,6 +10,18 @@ Partial Friend Class AudioPlayerForm
         AudioTrimmer.Run()
     End Sub
 
+    ''' <summary>
+    ''' The left tool queues the trim of the recording (storage action 47), which the session loop
+    ''' runs on its next pass (WorkQueue.Process).
+    ''' </summary>
+    Friend Sub ToolButtonLeft_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolButtonLeft.Click
+        If IsBusy() Then
+            Return
+        End If
+        StorageTable.ActionId = 47
+        PendingWork.HasItems = True
+    End Sub
+
 #End Region
 
 #Region " Layout "
@@ -21,6 +33,7 @@ Partial Friend Class AudioPlayerForm
         Dim boxHeight As Integer
         Dim newLocation As Point
 
+        PlaceView()
         If ViewSettings.LayoutMode = 1 OrElse ViewSettings.LayoutMode = 2 OrElse (ViewSettings.LayoutMode = 3 AndAlso ViewOptions.CompactView) Then
             CenterHelper.GetOffset(ClientSize, ViewHost.Size, newLocation)
             ViewHost.Location = newLocation
@@ -317,10 +330,10 @@ Partial Friend Class AudioPlayerForm
 
         RefreshView.Apply(True, True, False)
         RefreshOverlay.Instance.PrepareFade()
-        HighResTimer.QueryCounter(start)
+        Clock.GetTicks(start)
 
         Do
-            HighResTimer.QueryCounter(now)
+            Clock.GetTicks(now)
             elapsed = now - start
             progress = CSng(elapsed / 250.0)
             If progress > 1.0F Then

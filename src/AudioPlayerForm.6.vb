@@ -24,6 +24,9 @@ Partial Friend Class AudioPlayerForm
 			End Select
 			
 			If Not LearnMode.IsActive AndAlso Not AcquireMode.IsActive AndAlso Not QuickMode.IsActive Then
+				' The program-wide keys come first, as in the other windows; a key they use goes no further.
+				Session.Shortcuts.HandleKeyDown(e)
+				If e.Handled Then Exit Sub
 				
 				If MenuState.Level = 1 OrElse MenuState.Level = 2 Then
 					
@@ -314,6 +317,7 @@ Partial Friend Class AudioPlayerForm
 			If sender.GetType() Is GetType(System.Windows.Forms.TextBox) AndAlso PageBoxes(index) Is CType(sender, System.Windows.Forms.TextBox) Then Exit For
 			If sender.GetType() Is GetType(System.Windows.Forms.Button) AndAlso PageButtons(index) Is CType(sender, System.Windows.Forms.Button) Then Exit For
 		Next
+		If TypeOf sender Is System.Windows.Forms.TextBox Then GameBoard.CurrentBoxIndex = index
 		
 		SelectPage(index)
 	End Sub

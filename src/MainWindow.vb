@@ -96,7 +96,7 @@ Partial Friend Class MainWindow
     ''' </summary>
     Friend Sub OpenLesson(ByVal fileName As String)
         MediaPlayerHelpers.StartPlayback(fileName, 2, System.IO.Path.GetFileNameWithoutExtension(fileName), 0, 0, LookupTables.RecordCount, -1)
-        If RecorderState.IsActive AndAlso ViewMode.MainWindowActive Then MainWindowLauncher.ShowMainWindow()
+        If RecorderState.IsActive AndAlso ViewMode.MainWindowActive Then StartUp.StartProgram()
     End Sub
 
     Private Sub OpenMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenMenu.Click

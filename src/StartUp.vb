@@ -106,16 +106,22 @@ Friend Module StartUp
         ' One window hosts the docked panels and owns the overlay, under both its holders.
         TitleColumns.HostForm = New DockHostForm()
         DisplayConfig.Host = TitleColumns.HostForm
+        ' The overlay window that the fades show over the player; it waits hidden until a fade.
+        MediaTools.HandleOverlay(1)
+        RefreshOverlay.Instance.Hide()
         FormInstances.NavigatorWindow = New NavigatorForm()
     End Sub
 
     ''' <summary>
-    ''' What follows the language steps: the windows, then the player session, which ends with the
-    ''' main window shown.
+    ''' What follows the language steps: the windows, then the player session, which plays the
+    ''' lesson and ends with the main window shown.
     ''' </summary>
     Friend Sub StartProgram()
         CreateWindows()
         MainHost.Main.Show()
+        ' The session plays the lesson on from its first page, as from a page the player opens.
+        FormRegistry.PlayerForm.OpenFirstPage()
+        PlaybackController.Advance()
         MainWindowLauncher.ShowMainWindow()
     End Sub
 

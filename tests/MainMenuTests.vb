@@ -89,6 +89,8 @@ Public Class MainMenuTests
         Assert.Equal(21, zoom.MenuItems.Count)
         zoom.MenuItems(4).PerformClick()
         Assert.Equal(5, GameBoard.ZoomLevel)
+        zoom.MenuItems(0).PerformClick()
+        Assert.Equal(1.0F, GameBoard.ScaledZoom)
     End Sub
 
     <Fact>

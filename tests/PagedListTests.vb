@@ -8,17 +8,19 @@ Imports System.Reflection
 Public Class PagedListTests
 
     ''' <summary>
-    ''' Fills the lesson's groups as the loader would and builds the list window in the given mode.
+    ''' Opens a lesson file whose catalogue holds the given groups, which gives the list's rows, and
+    ''' builds the list window in the given mode.
     ''' </summary>
     Private Shared Function OpenList(ByVal groups As Integer, ByVal mode As Integer, Optional ByVal shown As Boolean = False) As PagedListForm
-        Dim names(groups) As String
-        Dim paths(groups) As String
-        For i As Integer = 1 To groups
-            names(i) = "Group " & i
-            paths(i) = "item" & i & ".dat"
-        Next
-        GameBoard.GroupNames = names
-        GameBoard.ItemPaths = paths
+        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lesson.dat")
+        Using w As New BinaryWriter(File.Create(path))
+            w.Write(groups)
+            For i As Integer = 1 To groups
+                CanvasTools.WriteUnicodeString(w, "Group " & i)
+                w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0))
+            Next
+        End Using
+        RegionState.Open(1, path, 0, "", 0, 0)
         GameBoard.Checked = Nothing
         GameBoard.GroupSolved = Nothing
         GameBoard.SelectedGroup = -1
@@ -127,6 +129,8 @@ Public Class PagedListTests
             form.ToolBarButton4.Pushed = True
             Raise(form.ToolBar4, "OnButtonClick", New ToolBarButtonClickEventArgs(form.ToolBarButton4))
             Assert.True(MessageFlags.IsActive)
+            ' Mode 4's notice blinks its banner.
+            Assert.Same(form.FooterLabel, form.ActiveLabel)
             Raise(form.ToolBar2, "OnKeyDown", New KeyEventArgs(Keys.Enter))
             Assert.True(DetailFlags.IsActive)
             Assert.False(MessageFlags.IsActive)
@@ -198,7 +202,7 @@ Public Class PagedListTests
             MoveTo(form, 40, 3)
             TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnClick", EventArgs.Empty))
             Assert.Equal(3, GameBoard.CurrentRow)
-            Assert.Equal("item3.dat", SoundAssets.FileName)
+            Assert.Equal("Group 3", WaveApi.DeviceName)
             Assert.Equal(40.0F, GameBoard.ScaledX)
             Assert.Equal(0.5F, GameBoard.RowOffset, 1)
             LabelPainter.ActivateDirectory(False, True)
@@ -230,7 +234,7 @@ Public Class PagedListTests
             Assert.True(down.Handled)
             TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter)))
             Assert.Equal(2, GameBoard.CurrentRow)
-            Assert.Equal("item2.dat", SoundAssets.FileName)
+            Assert.Equal("Group 2", WaveApi.DeviceName)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.End))
             Assert.Equal(3, form._selectedRow)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Home))
@@ -246,11 +250,16 @@ Public Class PagedListTests
 
     <Fact>
     Public Sub FormKeysClickTheFocusedButtonAndToggleTheBoard()
+        StartUp.CreateWindows()
+        ListForms.PagedList.Dispose()
         Dim form As PagedListForm = OpenList(3, 2, True)
         BoardView.Current = New CanvasView()
         Try
             Dim clicks As Integer = 0
             AddHandler form.ExplainButton.Click, Sub(s, a) clicks += 1
+            ' A key while the pointer is over the board and no control has had the focus yet.
+            Raise(form.Board, "OnMouseEnter", EventArgs.Empty)
+            Raise(form, "OnKeyDown", New KeyEventArgs(Keys.A))
             Raise(form.ExplainButton, "OnGotFocus", EventArgs.Empty)
             Dim enter As New KeyEventArgs(Keys.Enter)
             Raise(form, "OnKeyDown", enter)
@@ -262,6 +271,7 @@ Public Class PagedListTests
             Assert.False(BoardView.Current.Visible)
         Finally
             CloseList(form)
+            TestMedia.EndLesson()
             BoardView.Current.Dispose()
             BoardView.Current = Nothing
         End Try
@@ -309,14 +319,14 @@ Public Class PagedListTests
             Assert.Equal(Color.Gold, form.NoteLabel.BackColor)
             Assert.False(form.FooterLabel.Visible)
             Assert.True(form.WarningLabel.Visible)
-            ' The notice blinks the banner label picked for it.
-            form.ActiveLabel = form.NoteLabel
+            ' The notice blinks the banner label that shows the mode's text.
             RangeStart.HighlightColor = Color.Red
+            Assert.Same(form.WarningLabel, form.ActiveLabel)
             form.ShowNotice()
             Assert.True(form.BlinkTimer.Enabled)
             Raise(form.BlinkTimer, "OnTick", EventArgs.Empty)
             Raise(form.BlinkTimer, "OnTick", EventArgs.Empty)
-            Assert.Equal(Color.Red, form.NoteLabel.BackColor)
+            Assert.Equal(Color.Red, form.WarningLabel.BackColor)
         Finally
             RangeStart.HighlightColor = Color.Empty
             GameBoard.MarkStart = -1
@@ -424,6 +434,30 @@ Public Class PagedListTests
             image = Paint(form)
             Assert.Equal(Color.Red.ToArgb(), image.GetPixel(16, 2 * r + r \ 2).ToArgb())
         Finally
+            CloseList(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClosedListGivesWayToANewOneForTheNextSession()
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
+        Dim form As PagedListForm = ListForms.PagedList
+        Try
+            RemoveHandler form.Load, AddressOf form.Form_Load
+            form.Show()
+            form.SetUpList()
+            form.Close()
+            Assert.True(form.IsDisposed)
+            Assert.NotSame(form, ListForms.PagedList)
+            Assert.False(ListForms.PagedList.IsDisposed)
+        Finally
+            ListForms.PagedList.Dispose()
+            FormRegistry.PlayerForm.Dispose()
+            MainHost.Main.Dispose()
+            MainHost.Main = Nothing
+            FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
             CloseList(form)
         End Try
     End Sub
