@@ -59,6 +59,23 @@ Partial Friend Class AudioPlayerForm
         LineBuffer.FindIndex(FlipDirection, TargetPage, GameBoard.HoverIndex)
     End Sub
 
+    ''' <summary>
+    ''' The press keeps its hit apart from the pointer's (HandleClick): pressing takes over the
+    ''' page the pointer is on, so the pointer's hit is none until the release finds the page
+    ''' under it again. ProcessMouseDown so opens the page pressed and ProcessMouseUp marks it.
+    ''' </summary>
+    Friend Sub TrackPointer(ByVal x As Integer, ByVal y As Integer)
+        PointerHeld = Not PointerHeld
+        If PointerHeld Then
+            FlipDirection = 0
+            TargetPage = -1
+        Else
+            HandleClick(x, y)
+        End If
+    End Sub
+
+    Friend PointerHeld As Boolean
+
     Friend Sub ProcessClick()
         HandleClick(CurrentPage, CurrentRow)
     End Sub
@@ -392,6 +409,15 @@ Partial Friend Class AudioPlayerForm
         If tip.Length > 0 Then HoverTip.Show(tip, ctl, 0, ctl.Height + 2)
     End Sub
 
+    ''' <summary>
+    ''' The focus mark around the focused control and the hover mark around the one under the
+    ''' pointer, drawn by the parent that holds them (FocusAnimator repaints it).
+    ''' </summary>
+    Friend Sub OnMarksPaint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles Me.Paint, ViewHost.Paint, HeaderCanvas.Paint, MenuPanel.Paint, ButtonPanel.Paint
+        If FocusedControl IsNot Nothing AndAlso FocusedControl.Parent Is sender Then HighlightPainter.Draw(1, e.Graphics, FocusedControl, FocusedControl)
+        If HoveredControl IsNot Nothing AndAlso HoveredControl.Parent Is sender Then HighlightPainter.Draw(2, e.Graphics, HoveredControl, FocusedControl)
+    End Sub
+
     Friend Sub HideTooltipFor(ByVal ctl As Control)
         HoverTip.Hide(ctl)
     End Sub
@@ -417,6 +443,54 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub RefreshLayout()
         ArrangeLayout(False)
+    End Sub
+
+    ''' <summary>
+    ''' The view's own controls (the constructor puts them in ViewHost), placed and shown before
+    ''' ArrangeLayout centres the view: the header with the player's buttons along the top, the
+    ''' board under it at the board's size with the tool buttons on its right (all but the trim
+    ''' button enabled), the progress bar under the board, and the row of page boxes (one per
+    ''' page, between the back and forward buttons) at the bottom. The info box, the title strip and the side panel are shown in
+    ''' layout mode 3 only.
+    ''' </summary>
+    Friend Sub PlaceView()
+        Dim x As Integer = 3
+        Dim index As Integer
+        Dim boxWidth As Integer
+        Dim detailed As Boolean = ViewSettings.LayoutMode = 3 AndAlso Not ViewOptions.CompactView
+        For Each button As Button In New Button() {BackButton, NextButton, PlayButton, StopButton, MenuButton, HelpButton, ExitButton}
+            button.Location = New Point(x, 3)
+            x += button.Width + 3
+        Next
+        BoardCanvas.Bounds = New Rectangle(0, BackButton.Height + 6, GameBoard.BoardWidth, GameBoard.BoardHeight)
+        For index = 1 To ToolButtons.Length - 1
+            ToolButtons(index).Location = New Point(BoardCanvas.Right + 3, BoardCanvas.Top + 3 + (index - 1) * (ToolButtons(index).Height + 3))
+        Next
+        ' The trim button waits for an open recording (ToolbarState.SetMode).
+        ExtraButton.Enabled = True
+        FlipButton.Enabled = True
+        LayoutButton.Enabled = True
+        PaintPanel.Bounds = New Rectangle(0, BoardCanvas.Bottom, BoardCanvas.Width, 8)
+        PrimaryButton.Location = New Point(3, PaintPanel.Bottom + 3)
+        boxWidth = Math.Min(40, (BoardCanvas.Width - 2 * (PrimaryButton.Width + 6)) \ Math.Max(1, GameBoard.PageCount) - 3)
+        x = PrimaryButton.Right + 3
+        For index = 1 To PageBoxes.Length - 1
+            PageBoxes(index).Visible = index <= GameBoard.PageCount
+            PageBoxes(index).Enabled = index <= GameBoard.PageCount
+            If index <= GameBoard.PageCount Then
+                PageBoxes(index).Bounds = New Rectangle(x, PrimaryButton.Top, boxWidth, PrimaryButton.Height)
+                x += boxWidth + 3
+            End If
+        Next
+        SecondButton.Location = New Point(x, PrimaryButton.Top)
+        ViewHost.ClientSize = New Size(Math.Max(ExitButton.Right, ToolButtons(1).Right) + 3, PrimaryButton.Bottom + 3)
+        HeaderCanvas.Bounds = New Rectangle(0, 0, ViewHost.ClientSize.Width, BoardCanvas.Top)
+        ViewHost.Visible = True
+        BoardCanvas.Visible = True
+        InfoBox.Visible = detailed
+        TitleStrip.Visible = detailed
+        SidePanel.Visible = detailed
+        SideScrollBar.Visible = detailed
     End Sub
 
     Friend Sub DockPanel(ByVal panel As Control)
@@ -521,8 +595,12 @@ Partial Friend Class AudioPlayerForm
     ''' </summary>
     Friend Sub SetUpWindow()
         PlayerHost.Current = New CommandPlayer
+        ' The two texts of the language step are the tips of the back and forward buttons.
+        HoverTip.SetToolTip(PrimaryButton, Text1)
+        HoverTip.SetToolTip(SecondButton, Text2)
         HideOptionalControls()
         InitializeLayout()
+        PlaceView()
         If DisplayDefaults.SavedBounds.IsEmpty Then
             ResizeToScreen()
         Else
@@ -534,6 +612,17 @@ Partial Friend Class AudioPlayerForm
         PageTimer.Enabled = True
         ScrollTimer.Enabled = True
         IsFlipEnabled = True
+    End Sub
+
+    ''' <summary>
+    ''' A new size or place of the window: the page loop compares it with the one laid out last
+    ''' (PageLayout.Recalculate), and SizeChanged lays the view out again once the window is ready.
+    ''' </summary>
+    Friend Sub OnFormResize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize, Me.Move
+        StateMap.CurrentWidth = Width
+        Global.WindowState.CurrentHeight = Height
+        FrameCounter.CurrentLeft = Left
+        PendingResize = True
     End Sub
 
     Friend Sub OnHostMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ViewHost.MouseDown

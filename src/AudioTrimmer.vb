@@ -18,6 +18,7 @@ Module AudioTrimmer
             RecordingTarget.TrackIndex = trackIndex
             ' If no file is found for the track, a new .wav path is built and IsNewFile is set, so
             ' the trim step is skipped.
+            PageCounters.IsNewFile = False
             FileLookup.FindTrackFile(trackIndex, 2, found, EncodingOptions.WaveFilePath)
             If Not found Then
                 EncodingOptions.WaveFilePath = AppPaths.Combine(1, FileNaming.NewBaseName() & ".wav")
@@ -186,7 +187,8 @@ Module AudioTrimmer
         SizeColumns.Total = previousCount + CInt(previousSeconds)
         StatusBar.ShowMessage(19)
         RegionState.Open(1, fileName, index, title, leftEdge, topEdge)
-        HistoryModule.AddToHistory(fileName)
+        ' Only a lesson that opened goes to the recent files.
+        If RecorderState.IsActive Then HistoryModule.AddToHistory(fileName)
         If RecorderState.IsActive Then
             With FormInstances.NavigatorWindow
                 .FindLastNode(.NodeTree.Nodes, True, lastNode)

@@ -100,7 +100,22 @@ Friend Module ColorReader
     ''' Finds a point of the region that is visible for the given cell or item.
     ''' </summary>
     Friend Sub FindVisiblePoint(ByVal area As Region, ByVal row As Integer, ByVal column As Integer, ByVal itemIndex As Integer, ByRef found As Boolean, ByRef pointX As Integer, ByRef pointY As Integer)
+        ' The centre of the region's bounds when the region covers it, else its first point row
+        ' by row.
         found = False
+        If area Is Nothing Then Exit Sub
+        Dim bounds As Rectangle
+        Using image As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(image)
+            bounds = Rectangle.Round(area.GetBounds(g))
+        End Using
+        pointX = bounds.Left + bounds.Width \ 2
+        pointY = bounds.Top + bounds.Height \ 2
+        If area.IsVisible(pointX, pointY) Then found = True : Exit Sub
+        For pointY = bounds.Top To bounds.Bottom - 1
+            For pointX = bounds.Left To bounds.Right - 1
+                If area.IsVisible(pointX, pointY) Then found = True : Exit Sub
+            Next
+        Next
     End Sub
 
 End Module
@@ -231,12 +246,51 @@ Friend Module BoardSerializer
 End Module
 
 Friend Module LinkTables
+    ''' <summary>
+    ''' The lesson's pages are the board's frames (ShadingHelpers places a page's items by its
+    ''' frame's scale): their count, the page tables sized to it, and each page's title and note.
+    ''' </summary>
     Friend Sub Rebuild()
+        GameBoard.PageCount = RecordHeader.FrameCount
+        RegionLayout.GrowPageArrays(GameBoard.PageCount)
+        For page As Integer = 1 To GameBoard.PageCount
+            PageTexts.Titles(page) = CellTable.Frames(page).Caption
+            PageNotes.Notes(page) = CellTable.Frames(page).Comment
+        Next
+        ' The labels' sounds are the sound effects (ClickSound), read from the audio folder.
+        ReDim SoundAssets.FileNames(LabelCounts.Total)
+        For label As Integer = 1 To LabelCounts.Total
+            If LabelStore.Labels(label).SoundFile <> "" Then SoundAssets.FileNames(label) = AppPaths.Combine(1, LabelStore.Labels(label).SoundFile)
+        Next
     End Sub
 End Module
 
 Friend Module BoardLoader
+    ''' <summary>
+    ''' The board's layers are the entry's charts (CoreRoutines.ReadCharts; layer 0 is none): each
+    ''' chart's kind, caption and 80 slots, kind 7's in the Alt arrays as BuildRegions reads them.
+    ''' What a chart does not hold stays empty.
+    ''' </summary>
     Friend Sub LoadBoard()
+        ReDim LayerTable.Layers(ChartState.ChartCount)
+        For layer As Integer = 0 To ChartState.ChartCount
+            With LayerTable.Layers(layer)
+                ReDim .TypeIds(80), .SubIds(80), .Levels(80), .Names(80), .Captions(80), .Tips(80), .Notes(80), .Tags(80), .Owners(80), .Facings(80)
+                ReDim .AltTypeIds(80), .AltSubIds(80), .AltWidths(80), .AltHeights(80), .AltNames(80), .AltCaptions(80), .AltTips(80), .AltNotes(80)
+                ReDim .Columns(80), .Rows(80), .SlotIds(80), .SlotStates(80)
+                If layer > 0 Then
+                    .Kind = LayerTable.Charts(layer).ChartKind
+                    .Caption = LayerTable.Charts(layer).Caption
+                    .TypeIds = LayerTable.Charts(layer).SeriesKinds
+                    .SubIds = LayerTable.Charts(layer).SeriesIds
+                    .Captions = LayerTable.Charts(layer).LabelTexts
+                    .AltTypeIds = LayerTable.Charts(layer).FrameKinds
+                    .AltSubIds = LayerTable.Charts(layer).FrameIds
+                    .AltCaptions = LayerTable.Charts(layer).FrameCaptions
+                    .AltNotes = LayerTable.Charts(layer).FrameNotes
+                End If
+            End With
+        Next
     End Sub
 End Module
 

@@ -56,7 +56,6 @@ Friend Module FontSettings
     Friend LargeText As Boolean
     Friend UseAltStyle As Boolean
     Friend FontsChecked As Boolean
-    Friend ResetCursor As Boolean
     Friend MarkSecondary As Boolean
     Friend ImageIndex As Integer
     Friend PlayingIconIndex As Integer
@@ -107,14 +106,6 @@ End Module
 
 Friend Module EditOptions
     Friend AllowInsert As Boolean
-End Module
-
-Friend Module PointerMode
-    Friend HandDisabled As Boolean
-End Module
-
-Friend Module TouchMode
-    Friend Enabled As Boolean
 End Module
 
 Friend Module KeyState
@@ -173,11 +164,12 @@ Friend Module PageTable
 End Module
 
 ''' <summary>
-''' Holds the layout mode (3 is the layout with the title strip, info box and side panel) and
-''' the skin painter; also the type of PlayerGlobals.CurrentView.
+''' Holds the layout mode (3 is the layout with the title strip, info box and side panel; the
+''' program starts in LayoutGlobals.LayoutMode, the layout button goes on to the next) and the
+''' skin painter; also the type of PlayerGlobals.CurrentView.
 ''' </summary>
 Friend Class ViewSettings
-    Friend Shared LayoutMode As Integer
+    Friend Shared LayoutMode As Integer = LayoutGlobals.LayoutMode
     Friend Shared Skin As New SkinPainter
 End Class
 

@@ -9,28 +9,25 @@ Public Class MediaToolsTests
         Dim page As Integer
         Try
             TestMedia.StartLesson(6)
-            FormInstances.NavigatorWindow = New NavigatorForm()
             LookupTables.RecordCount = 2
             PageRange.LastPage = 4
             page = GameBoard.CurrentPage
             ' An item that cannot be read (here: no file; a signed item is refused the same way
-            ' while the key is missing) is tried, put first in the history, and leaves the page.
+            ' while the key is missing) is tried, told in a message, and leaves the page.
             RecorderState.IsActive = True
-            MediaPlayerHelpers.StartPlayback("item.dat", 1, "Item", 0, 0, 9, 1)
+            Assert.Single(TestMedia.CloseDialogs(Sub() MediaPlayerHelpers.StartPlayback("item.dat", 1, "Item", 0, 0, 9, 1)))
             Assert.False(RecorderState.IsActive)
             Assert.Equal("item.dat", SoundAssets.FileName)
             Assert.Equal(page, GameBoard.CurrentPage)
             ' Reloading tries the same item again, with the same result.
             RecorderState.IsActive = True
-            AudioTrimmer.ReloadRegion()
+            TestMedia.CloseDialogs(Sub() AudioTrimmer.ReloadRegion())
             Assert.False(RecorderState.IsActive)
             Assert.Equal(page, GameBoard.CurrentPage)
         Finally
             RecorderState.IsActive = False
             LookupTables.RecordCount = 0
             PageRange.LastPage = 0
-            FormInstances.NavigatorWindow.Dispose()
-            FormInstances.NavigatorWindow = Nothing
             TestMedia.EndLesson()
         End Try
     End Sub
@@ -138,9 +135,9 @@ Public Class MediaToolsTests
             Assert.Equal("02:05.6", TrackTimeline.FormatTime(125678))
             GameBoard.PageCount = 5
             GameBoard.CurrentPage = 2
-            Assert.Equal(" 3/5", TrackTimeline.FormatProgress())
+            Assert.Equal(" 2/5", TrackTimeline.FormatProgress())
             GameBoard.CurrentPage = 5
-            Assert.Equal("", TrackTimeline.FormatProgress())
+            Assert.Equal(" 5/5", TrackTimeline.FormatProgress())
         Finally
             GameBoard.PageCount = 0
             GameBoard.CurrentPage = 0

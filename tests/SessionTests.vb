@@ -11,7 +11,7 @@ Public Class SessionTests
     ''' A new empty folder under the temporary folder, made the per-user data folder; the paths are
     ''' then set as the start sets them.
     ''' </summary>
-    Private Shared Function UseTemporaryFolders() As String
+    Friend Shared Function UseTemporaryFolders() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(folder)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder)
@@ -20,7 +20,7 @@ Public Class SessionTests
         Return folder
     End Function
 
-    Private Shared Sub RemoveTemporaryFolders(ByVal folder As String)
+    Friend Shared Sub RemoveTemporaryFolders(ByVal folder As String)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", UserConfigFolder)
         StartUp.ProgramState = Nothing
         PageCounters.SessionData = Nothing
@@ -219,6 +219,51 @@ Public Class SessionTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A save that fails (the session file's place is a folder) asks Retry/Cancel; each try's
+    ''' temporary file is removed, Retry included.
+    ''' </summary>
+    <Fact>
+    Public Sub AFailedSaveLeavesNoTemporaryFiles()
+        Dim folder As String = UseTemporaryFolders()
+        MainHost.Main = Nothing
+        Dim answers As New List(Of String)({"Retry", "Cancel"})
+        Dim clicker As New Timer With {.Interval = 100}
+        AddHandler clicker.Tick, Sub()
+                                     For Each box As Form In Application.OpenForms
+                                         For Each button As Button In box.Controls.OfType(Of Button)()
+                                             If answers.Count > 0 AndAlso button.Text.Replace("&", "") = answers(0) Then
+                                                 answers.RemoveAt(0)
+                                                 button.PerformClick()
+                                                 Return
+                                             End If
+                                         Next
+                                     Next
+                                 End Sub
+        Try
+            StartUp.CreateSessionStore()
+            StartUp.ProgramState.AdvanceAndRefresh()
+            StartUp.CreateWindows()
+            Directory.CreateDirectory(SessionFile())
+            Dim before() As String = Directory.GetFiles(Path.GetTempPath())
+            clicker.Start()
+            MainHost.Main.Show()
+            MainHost.Main.Close()
+            Assert.Empty(answers)
+            For Each file As String In Directory.GetFiles(Path.GetTempPath()).Except(before)
+                Assert.DoesNotContain(SessionAudioSettings.Session2bRoot, System.IO.File.ReadAllText(file))
+            Next
+        Finally
+            clicker.Dispose()
+            If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
+            If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+            MainHost.Main = Nothing
+            FormRegistry.PlayerForm = Nothing
+            StatusWindow.StatusPanel = Nothing
+            RemoveTemporaryFolders(folder)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub OpenedFilesGoToTheTopOfTheHistory()
         Dim saved() As String = CType(PathColumns.Paths.Clone(), String())
@@ -237,9 +282,6 @@ Public Class SessionTests
             Assert.Equal({"file4.dat", "file9.dat", "file8.dat", "file7.dat", "file6.dat", "file5.dat", "file3.dat", "file2.dat"}, PathColumns.Paths.Skip(1).ToArray())
             Assert.Equal("Four", TitleColumns.Titles(1))
 
-            ' A file opened goes to the top.
-            AudioTrimmer.OpenRegion("lesson.tbh", 1, "Lesson", 0, 0, 1)
-            Assert.Equal({"lesson.tbh", "file4.dat"}, PathColumns.Paths.Skip(1).Take(2).ToArray())
         Finally
             PathColumns.Paths = saved
         End Try

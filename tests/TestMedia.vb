@@ -83,6 +83,56 @@ Friend Module TestMedia
         MainHost.Main = Nothing
     End Sub
 
+    <Runtime.InteropServices.DllImport("libXtst.so.6")>
+    Private Function XTestFakeButtonEvent(ByVal display As IntPtr, ByVal button As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Function XFlush(ByVal display As IntPtr) As Integer
+    End Function
+
+    ''' <summary>
+    ''' A click of the real pointer (the X server's) at the centre of target, as a user makes it.
+    ''' </summary>
+    Friend Sub RealClick(ByVal target As Control)
+        Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+        Dim display As IntPtr = CType(x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
+        System.Windows.Forms.Cursor.Position = target.PointToScreen(New Point(target.Width \ 2, target.Height \ 2))
+        Application.DoEvents()
+        XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+        XFlush(display)
+    End Sub
+
+    ''' <summary>
+    ''' Runs action while each modal window it shows (a dialog, a message box) is seen by inspect
+    ''' and then closed; gives those windows. A Load that stops at the language step, which has no
+    ''' strings file here, leaves the dialog shown as it is then.
+    ''' </summary>
+    Friend Function CloseDialogs(ByVal action As Action, Optional ByVal inspect As Action(Of Form) = Nothing) As List(Of Form)
+        Dim shown As New List(Of Form)
+        Dim languageStep As Threading.ThreadExceptionEventHandler = Sub(sender, e) Assert.IsType(Of NullReferenceException)(e.Exception)
+        AddHandler Application.ThreadException, languageStep
+        Using timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       For Each window As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                           If window.Modal AndAlso Not shown.Contains(window) Then
+                                               shown.Add(window)
+                                               If inspect IsNot Nothing Then inspect(window)
+                                               window.Close()
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            Try
+                action()
+            Finally
+                RemoveHandler Application.ThreadException, languageStep
+            End Try
+        End Using
+        Return shown
+    End Function
+
     ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
     ''' </summary>
