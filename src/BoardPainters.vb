@@ -41,10 +41,11 @@ End Module
 
 Friend Module WindowSizing
     ''' <summary>
-    ''' Makes the board's back buffer again at the main window's new size.
+    ''' Makes the board's back buffer again at the main window's new size, and paints the board in it.
     ''' </summary>
     Friend Sub UpdateBounds()
         CanvasHelpers.Reset()
+        BoardPainter.Repaint()
     End Sub
 End Module
 

@@ -15,6 +15,8 @@ Partial Module AppHelpers
         RegionFlags.Canvas = CanvasState.CanvasGraphics
         RegionFlags.MeasureGraphics = CanvasState.CanvasGraphics
         GameBoard.BoardImage = IconColumns.CanvasBitmap
+        ' The player's board canvas shows the same picture (BoardRenderer.Paint).
+        GameBoard.BackBuffer = IconColumns.CanvasBitmap
         MainHost.Main.picVideo.Image = IconColumns.CanvasBitmap
     End Sub
 End Module

@@ -250,6 +250,8 @@ Module General
 			If FrameCounter.LoadStage >= 2 AndAlso FrameCounter.LoadStage < 12 Then
 				Clock.GetTicks(now)
 				RenderQueue.ContinueLoading(now, pageStart + pageTime, loadFinished)
+				' The loaded board's pictures and regions are made and the board shown again.
+				If loadFinished Then BoardMaintenance.RestoreBoardView(False, False)
 			End If
 			If SessionDefaults.AutoAdvance Then ImageHelpers.WaitNextFrame(GameBoard.LastTick)
 			If SoundState.Active AndAlso GameBoard.SoundSync Then

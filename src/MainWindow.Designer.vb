@@ -72,6 +72,7 @@ Partial Friend Class MainWindow
         Me.HelpMenu.MenuItems.Add(Me.AboutMenu)
         'ContentArea
         '
+        Me.picVideo.Controls.AddRange(New System.Windows.Forms.Control() {Me.ConfirmButton, Me.BackButton})
         Me.ContentArea.Controls.Add(Me.picVideo)
         Me.ContentArea.Controls.Add(Me.ItemList)
         Me.ContentArea.Controls.Add(Me.InfoBar)

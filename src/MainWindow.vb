@@ -32,6 +32,38 @@ Partial Friend Class MainWindow
         End Get
     End Property
 
+    ''' <summary>
+    ''' As the board window (AppForms.BoardForm): the picture box is its board panel, with the
+    ''' board's confirm and back buttons on it (BoardDisplay.ApplySelectedStyle shows them).
+    ''' </summary>
+    Friend ReadOnly Property BoardPanel As PictureBox
+        Get
+            Return picVideo
+        End Get
+    End Property
+
+    Friend ConfirmButton As New Button With {.Visible = False}
+    Friend BackButton As New Button With {.Visible = False}
+    Friend IsUpdating As Boolean
+
+    Friend Sub SetUpdating(ByVal updating As Boolean)
+        IsUpdating = updating
+    End Sub
+
+    ''' <summary>
+    ''' As the board view (BoardView.Current): shows the board again, in this window's picture box
+    ''' and on the player's board canvas.
+    ''' </summary>
+    Friend Sub Redraw()
+        picVideo.Invalidate()
+        picVideo.Update()
+        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.BoardCanvas.Invalidate()
+    End Sub
+
+    Friend Sub ToggleDisplay()
+        Visible = Not Visible
+    End Sub
+
     Friend Sub ShowContent()
         ContentArea.Visible = True
     End Sub

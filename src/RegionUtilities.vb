@@ -5,6 +5,7 @@ Module RegionUtilities
 		' Update repaints the invalidated area immediately instead of waiting for the message
 		' loop.
 		MainHost.Main.picVideo.Update()
+		If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.BoardCanvas.Invalidate(region)
 	End Sub
 
 	''' <summary>

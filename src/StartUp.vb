@@ -103,6 +103,9 @@ Friend Module StartUp
         OptionForms.OptionsBar = New OptionsToolBar()
         ' The main window is the edit-mode view: its canvas is the picture box the board is drawn in.
         TitleColumns.MainView = MainHost.Main
+        ' Its picture box is also the board window's panel and the board view.
+        AppForms.BoardForm = MainHost.Main
+        BoardView.Current = MainHost.Main
         ' One window hosts the docked panels and owns the overlay, under both its holders.
         TitleColumns.HostForm = New DockHostForm()
         DisplayConfig.Host = TitleColumns.HostForm

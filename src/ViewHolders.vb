@@ -1,5 +1,5 @@
 Friend Module AppForms
-    Friend BoardForm As BoardWindow
+    Friend BoardForm As MainWindow
     Friend InfoForm As InfoWindow
     Friend MessageSet As MessageTextSet
     Friend AppText As String
@@ -14,7 +14,7 @@ Friend Module BoardWindows
 End Module
 
 Friend Module BoardView
-    Friend Current As CanvasView
+    Friend Current As MainWindow
 
     Friend Sub Redraw()
         If Current IsNot Nothing Then Current.Redraw()
@@ -57,43 +57,6 @@ Friend Class MessageTextSet
     Friend Message4 As String
     Friend Message5 As String
     Friend Message6 As String
-End Class
-
-
-''' <summary>
-''' The board window: the board panel and the edit/play mode.
-''' </summary>
-Friend Class BoardWindow
-    Inherits Form
-
-    Friend WithEvents BoardPanel As Panel
-    Friend ConfirmButton As New Button
-    Friend BackButton As New Button
-
-    Friend IsUpdating As Boolean
-
-    Friend Mode As Integer
-
-    Friend Sub New()
-        InitializeComponent()
-    End Sub
-
-    Private Sub InitializeComponent()
-        BoardPanel = New Panel()
-        BoardPanel.Dock = DockStyle.Fill
-        Controls.Add(BoardPanel)
-    End Sub
-
-    Friend Sub SetUpdating(ByVal updating As Boolean)
-        IsUpdating = updating
-    End Sub
-
-    ''' <summary>
-    ''' 1 is edit mode, 2 is play mode.
-    ''' </summary>
-    Friend Sub SetMode(ByVal newMode As Integer)
-        Mode = newMode
-    End Sub
 End Class
 
 

@@ -264,8 +264,8 @@ Public Class BoardTests
 
     <Fact>
     Public Sub HistoryKeepsTheLastFiftyStepsUntilEditModeClearsIt()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
         Try
+            TestMedia.StartLesson(1)
             CurrentPage.Image = New Bitmap(2, 2)
             ResourceTables.Pages = New ResourceTables.PageEntry(0) {}
             PageSelection.PageNumber = 0
@@ -276,7 +276,6 @@ Public Class BoardTests
             Assert.Equal("step3", RecentHistory.Names(50))
             Assert.NotNull(RecentImages.Images(50))
 
-            AppForms.BoardForm = New BoardWindow()
             BoardMaintenance.SetEditMode(1)
             Assert.True(EditState.IsEditing)
             Assert.Equal(1, AppForms.BoardForm.Mode)
@@ -287,8 +286,7 @@ Public Class BoardTests
             CurrentPage.Image.Dispose()
             CurrentPage.Image = Nothing
             EditState.IsEditing = False
-            If AppForms.BoardForm IsNot Nothing Then AppForms.BoardForm.Dispose()
-            AppForms.BoardForm = savedForm
+            TestMedia.EndLesson()
         End Try
     End Sub
 
@@ -393,12 +391,9 @@ Public Class BoardTests
 
     <Fact>
     Public Sub PlayModeDrawsTheLayersAndLocksTheTools()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
-        Dim savedPlayer As AudioPlayerForm = FormRegistry.PlayerForm
         Using picture As New Bitmap(100, 60)
             Try
-                AppForms.BoardForm = New BoardWindow()
-                FormRegistry.PlayerForm = New AudioPlayerForm()
+                TestMedia.StartLesson(1)
                 GameBoard.Canvas = Graphics.FromImage(picture)
                 GameBoard.Surface = GameBoard.Canvas
                 GameBoard.ScreenLayers = New Integer() {0, 1}
@@ -407,7 +402,6 @@ Public Class BoardTests
                 LayerStore.Layers = New LayerStyle(1) {}
                 PanelStyle.BackColor = Color.Blue
                 EditState.IsEditing = True
-                MainHost.Main = New MainWindow()
 
                 BoardMaintenance.SetEditMode(2)
 
@@ -418,16 +412,11 @@ Public Class BoardTests
                 Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
             Finally
                 ToolBar.Enabled = True
-                MainHost.Main.Dispose()
-                MainHost.Main = Nothing
+                TestMedia.EndLesson()
                 GameBoard.Canvas.Dispose()
                 GameBoard.Canvas = Nothing
                 GameBoard.Surface = Nothing
                 GameBoard.ScreenLayers = Nothing
-                AppForms.BoardForm.Dispose()
-                AppForms.BoardForm = savedForm
-                FormRegistry.PlayerForm.Dispose()
-                FormRegistry.PlayerForm = savedPlayer
             End Try
         End Using
     End Sub
@@ -517,16 +506,13 @@ Public Class BoardTests
 
     <Fact>
     Public Sub RestoringTheViewRepaintsTheMarkedItems()
-        Dim main As New MainWindow()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
         Dim soundRegion As New Region(New Rectangle(0, 0, 20, 20))
         Dim otherRegion As New Region(New Rectangle(30, 0, 20, 20))
         Dim layerRegion As New Region(New Rectangle(60, 0, 20, 20))
         Dim shapeRegion As New Region(New Rectangle(60, 0, 5, 20))
         Try
-            MainHost.Main = main
-            main.ClientSize = New Size(300, 200)
-            AppForms.BoardForm = New BoardWindow()
+            TestMedia.StartLesson(1)
+            MainHost.Main.ClientSize = New Size(300, 200)
             GameBoard.RegionCount = 3
             GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
             GameBoard.RegionKinds = New Integer() {0, 6, 6, 2}
@@ -575,10 +561,7 @@ Public Class BoardTests
             RegionFlags.Canvas = Nothing
             RegionFlags.MeasureGraphics = Nothing
             GameBoard.BoardImage = Nothing
-            AppForms.BoardForm.Dispose()
-            AppForms.BoardForm = savedForm
-            MainHost.Main = Nothing
-            main.Dispose()
+            TestMedia.EndLesson()
             GameBoard.ScreenLayers = Nothing
             GameBoard.ShapeRegions = Nothing
             soundRegion.Dispose()
@@ -688,10 +671,9 @@ Public Class BoardTests
 
     <Fact>
     Public Sub ConfirmAndBackButtonsTakeThePiecesStyle()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
         Dim savedPage As PageView = RefreshOverlay.Page
         Try
-            AppForms.BoardForm = New BoardWindow()
+            TestMedia.StartLesson(1)
             RefreshOverlay.Page = New PageView()
             GameBoard.PieceCount = 2
             GameBoard.PieceKinds = New Integer() {0, 3, 6}
@@ -716,11 +698,11 @@ Public Class BoardTests
                 Assert.Equal("OK", .Text)
             End With
             Assert.Equal(Color.Yellow, AppForms.BoardForm.BackButton.BackColor)
+            Assert.Same(MainHost.Main.picVideo, AppForms.BoardForm.BackButton.Parent)
         Finally
             GameBoard.PieceCount = 0
             GameBoard.SelectedStyleIndex = 0
-            AppForms.BoardForm.Dispose()
-            AppForms.BoardForm = savedForm
+            TestMedia.EndLesson()
             RefreshOverlay.Page.Dispose()
             RefreshOverlay.Page = savedPage
         End Try

@@ -260,7 +260,6 @@ Public Class PagedListTests
         StartUp.CreateWindows()
         ListForms.PagedList.Dispose()
         Dim form As PagedListForm = OpenList(3, 2, True)
-        BoardView.Current = New CanvasView()
         Try
             Dim clicks As Integer = 0
             AddHandler form.ExplainButton.Click, Sub(s, a) clicks += 1
@@ -279,8 +278,6 @@ Public Class PagedListTests
         Finally
             CloseList(form)
             TestMedia.EndLesson()
-            BoardView.Current.Dispose()
-            BoardView.Current = Nothing
         End Try
     End Sub
 

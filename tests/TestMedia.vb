@@ -81,6 +81,8 @@ Friend Module TestMedia
         FormRegistry.PlayerForm = Nothing
         OpenForms.SidePanel = Nothing
         MainHost.Main = Nothing
+        AppForms.BoardForm = Nothing
+        BoardView.Current = Nothing
     End Sub
 
     <Runtime.InteropServices.DllImport("libXtst.so.6")>
