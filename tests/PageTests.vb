@@ -99,25 +99,33 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub HelpWaitsWhileTheHelpScreenShows()
-        Dim started, ended As Long
+    Public Sub F1ShowsTheHelpAndThePageWaitsUntilItCloses()
+        Dim sound As String = TestMedia.WriteWave(5000)
         Dim tour As New PageViewerForm()
+        Dim shown As Boolean
         Try
-            TestMedia.StartLesson(4)
-            ' The tour as the language step leaves it; the help key shows it and it closes later.
+            TestMedia.StartLesson(2)
+            PageMedia.SoundFiles(1) = sound
+            GameBoard.SoundSync = True
+            ' The tour as the language step leaves it; F1 shows it, it closes later, Escape ends.
             ElapsedSeconds.PageViewer = tour
             RemoveHandler tour.Load, AddressOf tour.HandleLoad
-            Using timer As Timer = TestMedia.After(300, Sub() tour.Close())
-                Clock.GetTicks(started)
-                Assert.Equal(1, RunPageTwo(Sub() HelpKey.Pressed = True))
-                Clock.GetTicks(ended)
+            Using help As Timer = TestMedia.After(300, Sub() TestMedia.Press(Keys.F1)),
+                  close As Timer = TestMedia.After(600, Sub()
+                                                           shown = tour.Visible AndAlso Not SoundState.Active
+                                                           tour.Close()
+                                                       End Sub),
+                  escape As Timer = TestMedia.After(1200, Sub() TestMedia.Press(Keys.Escape))
+                StartUp.StartProgram()
             End Using
-            Assert.InRange(ended - started, 250, 3000)
-            Assert.Equal(2, GameBoard.CurrentPage)
+            Assert.True(shown)
+            Assert.Equal(1, GameBoard.CurrentPage)
+            Assert.False(HelpKey.Pressed)
         Finally
             tour.Dispose()
             ElapsedSeconds.PageViewer = Nothing
             TestMedia.EndLesson()
+            File.Delete(sound)
         End Try
     End Sub
 

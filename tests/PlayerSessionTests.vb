@@ -4,13 +4,6 @@
 ''' </summary>
 Public Class PlayerSessionTests
 
-    ''' <summary>
-    ''' Presses a key on the player window, as the keyboard does.
-    ''' </summary>
-    Private Shared Sub Press(ByVal key As Keys)
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm, New Object() {New KeyEventArgs(key)})
-    End Sub
-
     <Fact>
     Public Sub StartPlaysTheLessonThroughAndBringsTheMainWindowBack()
         Dim sound As String = TestMedia.WriteWave(200)
@@ -67,18 +60,22 @@ Public Class PlayerSessionTests
                                              hidden = Not player.PageBoxes(4).Visible AndAlso Not player.InfoBox.Visible
                                              ' The real pointer reaches the tool buttons and the player's buttons.
                                              TestMedia.RealClick(player.LayoutButton)
-                                             Application.DoEvents()
+                                             ' The X server gives the click back within half a second.
+                                             Dim until As Date = Date.Now.AddMilliseconds(500)
+                                             Do
+                                                 Application.DoEvents()
+                                             Loop While ViewSettings.LayoutMode = LayoutGlobals.LayoutMode AndAlso Date.Now < until
                                              modeAfterClick = ViewSettings.LayoutMode
                                              TestMedia.RealClick(player.NextButton)
+                                             second = TestMedia.After(600, Sub()
+                                                                               pageAfterNext = GameBoard.CurrentPage
+                                                                               ' A smaller window lays the view out again, centred.
+                                                                               player.Size = New Size(1000, 800)
+                                                                               leftAfterResize = player.ViewHost.Left
+                                                                               widthAfterResize = StateMap.CurrentWidth
+                                                                               TestMedia.RealClick(player.ExitButton)
+                                                                           End Sub)
                                          End Sub)
-            second = TestMedia.After(900, Sub()
-                                              pageAfterNext = GameBoard.CurrentPage
-                                              ' A smaller window lays the view out again, centred.
-                                              player.Size = New Size(1000, 800)
-                                              leftAfterResize = player.ViewHost.Left
-                                              widthAfterResize = StateMap.CurrentWidth
-                                              TestMedia.RealClick(player.ExitButton)
-                                          End Sub)
             StartUp.StartProgram()
             Assert.True(shown)
             Assert.True(enabled)
@@ -120,7 +117,7 @@ Public Class PlayerSessionTests
                                        If Not SoundState.Active OrElse pages.Count = presses.Length Then Return
                                        If pages.Count > 0 AndAlso pages(pages.Count - 1) = GameBoard.CurrentPage Then Return
                                        pages.Add(GameBoard.CurrentPage)
-                                       Press(presses(pages.Count - 1))
+                                       TestMedia.Press(presses(pages.Count - 1))
                                    End Sub
             timer.Start()
             Clock.GetTicks(started)

@@ -107,6 +107,13 @@ Friend Module TestMedia
     End Sub
 
     ''' <summary>
+    ''' Presses a key on the player window, as the keyboard does.
+    ''' </summary>
+    Friend Sub Press(ByVal key As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm, New Object() {New KeyEventArgs(key)})
+    End Sub
+
+    ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
     ''' </summary>
     Friend Function After(ByVal milliseconds As Integer, ByVal action As Action) As Timer
