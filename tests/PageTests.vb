@@ -102,6 +102,7 @@ Public Class PageTests
     Public Sub F1ShowsTheHelpAndThePageWaitsUntilItCloses()
         Dim sound As String = TestMedia.WriteWave(5000)
         Dim tour As New PageViewerForm()
+        Dim look As Timer = Nothing
         Dim shown As Boolean
         Try
             TestMedia.StartLesson(2)
@@ -110,18 +111,30 @@ Public Class PageTests
             ' The tour as the language step leaves it; F1 shows it, it closes later, Escape ends.
             ElapsedSeconds.PageViewer = tour
             RemoveHandler tour.Load, AddressOf tour.HandleLoad
-            Using help As Timer = TestMedia.After(300, Sub() TestMedia.Press(Keys.F1)),
-                  close As Timer = TestMedia.After(600, Sub()
-                                                           shown = tour.Visible AndAlso Not SoundState.Active
-                                                           tour.Close()
-                                                       End Sub),
-                  escape As Timer = TestMedia.After(1200, Sub() TestMedia.Press(Keys.Escape))
-                StartUp.StartProgram()
-            End Using
+            ' Once the page plays F1; once the help shows it closes; once the page plays again Escape.
+            Dim stage As Integer = 0
+            look = New Timer With {.Interval = 50}
+            AddHandler look.Tick, Sub()
+                                      If stage = 0 AndAlso SoundState.Active Then
+                                          TestMedia.Press(Keys.F1)
+                                          stage = 1
+                                      ElseIf stage = 1 AndAlso tour.Visible Then
+                                          shown = Not SoundState.Active
+                                          tour.Close()
+                                          stage = 2
+                                      ElseIf stage = 2 AndAlso SoundState.Active Then
+                                          TestMedia.Press(Keys.Escape)
+                                          stage = 3
+                                      End If
+                                  End Sub
+            look.Start()
+            StartUp.StartProgram()
+            Assert.Equal(3, stage)
             Assert.True(shown)
             Assert.Equal(1, GameBoard.CurrentPage)
             Assert.False(HelpKey.Pressed)
         Finally
+            If look IsNot Nothing Then look.Dispose()
             tour.Dispose()
             ElapsedSeconds.PageViewer = Nothing
             TestMedia.EndLesson()

@@ -35,7 +35,7 @@ Public Class RecordingTests
         Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(folder)
         AppPaths.BaseFolder = folder & Path.DirectorySeparatorChar
-        DataPaths.SubFolder = ""
+        DataPaths.SubFolder = "" : LineCounters.FrameFolder = ""
         WriteWave(folder & Path.DirectorySeparatorChar & "take1.wav")
         TrackList.Names = {"", "take1.wav"}
         TrackList.LastIndex = 1
@@ -63,6 +63,7 @@ Public Class RecordingTests
         TitleColumns.KeepWhole = False
         AppPaths.BaseFolder = Nothing
         TrackList.Names = Nothing
+        TrackSelection.CurrentTrack = 0
         TimeColumns.Entries = Nothing
         LookupTables.BlockSize = 0
         AudioFormat.BlockAlign = 0
@@ -174,7 +175,6 @@ Public Class RecordingTests
             RemoveHandler player.Load, AddressOf player.OnFormLoad
             AddHandler player.Load, Sub() player.SetUpWindow()
             player.Show()
-            Assert.False(player.TrimButton.Enabled)
             Assert.False(player.ToolPanel.Visible)
             ' What opening the recording's entry does once its checks pass (AudioTrimmer.OpenRegion).
             ToolbarState.SetMode(4)

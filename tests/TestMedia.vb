@@ -34,8 +34,6 @@ Friend Module TestMedia
     Friend Sub StartLesson(ByVal pageCount As Integer)
         MainHost.Main = Nothing
         StartUp.CreateWindows()
-        ' The pointer rests in the screen's corner, off the player's board, which has no layers here.
-        System.Windows.Forms.Cursor.Position = Point.Empty
         RegionLayout.GrowPageArrays(pageCount)
         GameBoard.PageCount = pageCount
         GameBoard.CurrentPage = 1
@@ -43,6 +41,12 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
+        ' The board's one empty layer, as the loader leaves a lesson with nothing drawn; the
+        ' pointer over the player reads it.
+        LayerTable.Layers = New LayerRecord(0) {}
+        LayerTable.Layers(0).TypeIds = New Integer(80) {}
+        LayerTable.Layers(0).SubIds = New Integer(80) {}
+        GameBoard.CurrentLayer = 0
     End Sub
 
     ''' <summary>
@@ -77,6 +81,7 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
+        LayerTable.Layers = Nothing
         If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
         If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
         If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
