@@ -57,13 +57,19 @@ Friend Module RegionState
         If found Then
             BoardMaintenance.LoadBoardEntry(entryIndex, entry, reader)
             RecorderState.IsActive = True
+            ' The open lesson file, whose print layout settings are kept (PrintPreviewForm).
+            AppState.CurrentFile = fileName
             ' A reload of the same entry keeps what is cached: its staged load ends through 11.
             If mode = 2 Then SizeColumns.EndStage = 11
         End If
         Exit Sub
 Failed:
         LineBuffer.Report()
+        Dim errorCode As Integer = Err.Number
         MediaTools.CloseReader(source, reader)
+        ' The user is told with the program's own message, under the board's cursor again.
+        CursorPainter.Refresh()
+        AppRoutines.ShowErrorMessages(errorCode)
     End Sub
 
     ''' <summary>

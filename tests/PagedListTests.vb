@@ -12,15 +12,7 @@ Public Class PagedListTests
     ''' builds the list window in the given mode.
     ''' </summary>
     Private Shared Function OpenList(ByVal groups As Integer, ByVal mode As Integer, Optional ByVal shown As Boolean = False) As PagedListForm
-        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lesson.dat")
-        Using w As New BinaryWriter(File.Create(path))
-            w.Write(groups)
-            For i As Integer = 1 To groups
-                CanvasTools.WriteUnicodeString(w, "Group " & i)
-                w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0))
-            Next
-        End Using
-        RegionState.Open(1, path, 0, "", 0, 0)
+        RegionState.Open(1, LessonFile(groups), 0, "", 0, 0)
         GameBoard.Checked = Nothing
         GameBoard.GroupSolved = Nothing
         GameBoard.SelectedGroup = -1
@@ -40,6 +32,21 @@ Public Class PagedListTests
         form._loadStarted = True
         form.SetUpList()
         Return form
+    End Function
+
+    ''' <summary>
+    ''' A lesson file whose catalogue holds the entries "Group 1" to "Group n".
+    ''' </summary>
+    Friend Shared Function LessonFile(ByVal groups As Integer) As String
+        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lesson.dat")
+        Using w As New BinaryWriter(File.Create(path))
+            w.Write(groups)
+            For i As Integer = 1 To groups
+                CanvasTools.WriteUnicodeString(w, "Group " & i)
+                w.Write(0L) : w.Write(0) : w.Write(0) : w.Write(CShort(0))
+            Next
+        End Using
+        Return path
     End Function
 
     Private Shared Sub CloseList(ByVal form As PagedListForm)
@@ -200,7 +207,7 @@ Public Class PagedListTests
         Dim form As PagedListForm = OpenList(3, 3)
         Try
             MoveTo(form, 40, 3)
-            Raise(form.Board, "OnClick", EventArgs.Empty)
+            TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnClick", EventArgs.Empty))
             Assert.Equal(3, GameBoard.CurrentRow)
             Assert.Equal("Group 3", WaveApi.DeviceName)
             Assert.Equal(40.0F, GameBoard.ScaledX)
@@ -232,7 +239,7 @@ Public Class PagedListTests
             Dim down As New KeyEventArgs(Keys.Down)
             Raise(form.Board, "OnKeyDown", down)
             Assert.True(down.Handled)
-            Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter)))
             Assert.Equal(2, GameBoard.CurrentRow)
             Assert.Equal("Group 2", WaveApi.DeviceName)
             Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.End))
@@ -430,7 +437,7 @@ Public Class PagedListTests
             ' The item opened from row 3 shows the playing icon at the row's start.
             GameBoard.IsPlaying = True
             MoveTo(form, 60, 3)
-            Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+            TestMedia.CloseDialogs(Sub() Raise(form.Board, "OnKeyDown", New KeyEventArgs(Keys.Enter)))
             image = Paint(form)
             Assert.Equal(Color.Red.ToArgb(), image.GetPixel(16, 2 * r + r \ 2).ToArgb())
         Finally
