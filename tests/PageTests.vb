@@ -99,25 +99,46 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub HelpWaitsWhileTheHelpScreenShows()
-        Dim started, ended As Long
+    Public Sub F1ShowsTheHelpAndThePageWaitsUntilItCloses()
+        Dim sound As String = TestMedia.WriteWave(5000)
         Dim tour As New PageViewerForm()
+        Dim look As Timer = Nothing
+        Dim shown As Boolean
         Try
-            TestMedia.StartLesson(4)
-            ' The tour as the language step leaves it; the help key shows it and it closes later.
+            TestMedia.StartLesson(2)
+            PageMedia.SoundFiles(1) = sound
+            GameBoard.SoundSync = True
+            ' The tour as the language step leaves it; F1 shows it, it closes later, Escape ends.
             ElapsedSeconds.PageViewer = tour
             RemoveHandler tour.Load, AddressOf tour.HandleLoad
-            Using timer As Timer = TestMedia.After(300, Sub() tour.Close())
-                Clock.GetTicks(started)
-                Assert.Equal(1, RunPageTwo(Sub() HelpKey.Pressed = True))
-                Clock.GetTicks(ended)
-            End Using
-            Assert.InRange(ended - started, 250, 3000)
-            Assert.Equal(2, GameBoard.CurrentPage)
+            ' Once the page plays F1; once the help shows it closes; once the page plays again Escape.
+            Dim stage As Integer = 0
+            look = New Timer With {.Interval = 50}
+            AddHandler look.Tick, Sub()
+                                      If stage = 0 AndAlso SoundState.Active Then
+                                          TestMedia.Press(Keys.F1)
+                                          stage = 1
+                                      ElseIf stage = 1 AndAlso tour.Visible Then
+                                          shown = Not SoundState.Active
+                                          tour.Close()
+                                          stage = 2
+                                      ElseIf stage = 2 AndAlso SoundState.Active Then
+                                          TestMedia.Press(Keys.Escape)
+                                          stage = 3
+                                      End If
+                                  End Sub
+            look.Start()
+            StartUp.StartProgram()
+            Assert.Equal(3, stage)
+            Assert.True(shown)
+            Assert.Equal(1, GameBoard.CurrentPage)
+            Assert.False(HelpKey.Pressed)
         Finally
+            If look IsNot Nothing Then look.Dispose()
             tour.Dispose()
             ElapsedSeconds.PageViewer = Nothing
             TestMedia.EndLesson()
+            File.Delete(sound)
         End Try
     End Sub
 
