@@ -17,6 +17,7 @@ Friend Module CanvasReset
             IconColumns.CanvasBitmap.Dispose()
             IconColumns.CanvasBitmap = Nothing
         End If
+        GameBoard.BackBuffer = Nothing
     End Sub
 
 End Module

@@ -150,7 +150,7 @@ Public Class BoardTests
     End Sub
 
     <Fact>
-    Public Sub RedrawPaintsTheSlotsIntoTheMainWindow()
+    Public Sub TheFirstRepaintPaintsTheSlotsIntoTheMainWindowAndThePlayersBoard()
         MainHost.Main = Nothing
         StartUp.CreateWindows()
         Dim main As MainWindow = MainHost.Main
@@ -165,10 +165,15 @@ Public Class BoardTests
             PanelStyle.BackColor = Color.Blue
             StyleState.LineColor = Color.Red
 
-            CoreRoutines.RedrawBoard(2)
+            PlayerRoutines.FinishSetup()
 
             Dim picture As Bitmap = IconColumns.CanvasBitmap
             Assert.Same(picture, main.picVideo.Image)
+            ' The player's board canvas shows the same board.
+            Using shown As New Bitmap(140, 110), g As Graphics = Graphics.FromImage(shown)
+                GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm.BoardCanvas, New Object() {New PaintEventArgs(g, New Rectangle(0, 0, 140, 110))})
+                Assert.Equal(Color.Blue.ToArgb(), shown.GetPixel(15, 15).ToArgb())
+            End Using
             Assert.Equal(main.picVideo.BackColor.ToArgb(), picture.GetPixel(5, 5).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
             ' Inside the 2-pixel border the header takes two thirds of the 86 pixels; the title
@@ -472,10 +477,17 @@ Public Class BoardTests
         Try
             main.ClientSize = New Size(120, 80)
             CanvasHelpers.CreateCanvas()
+            GameBoard.SlotCount = 1
+            GameBoard.SlotLayers = New Integer() {0, 1}
+            ReDim Preserve LayerTable.Layers(1)
+            GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 50, 50)}
+            PanelStyle.BackColor = Color.Blue
             main.ClientSize = New Size(260, 140)
             main.WindowState = FormWindowState.Maximized
             StartUp.ChangeWindowState(main, EventArgs.Empty)
             Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
+            ' The board is painted again in the new picture.
+            Assert.Equal(Color.Blue.ToArgb(), IconColumns.CanvasBitmap.GetPixel(15, 15).ToArgb())
             Assert.NotEqual(New Size(120, 80), IconColumns.CanvasBitmap.Size)
             Assert.Same(IconColumns.CanvasBitmap, main.picVideo.Image)
             ' Restored, the window is laid out again as the active view.
@@ -483,7 +495,9 @@ Public Class BoardTests
             StartUp.ChangeWindowState(main, EventArgs.Empty)
             Assert.Same(main, SheetViews.ActiveView)
             Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
+            Assert.Equal(Color.Blue.ToArgb(), IconColumns.CanvasBitmap.GetPixel(15, 15).ToArgb())
         Finally
+            GameBoard.SlotCount = 0
             CanvasReset.ReleaseCanvas()
             GameBoard.Canvas = Nothing
             GameBoard.Surface = Nothing
@@ -505,7 +519,9 @@ Public Class BoardTests
     End Sub
 
     <Fact>
-    Public Sub RestoringTheViewRepaintsTheMarkedItems()
+    Public Sub ALoadEndingInAPageRestoresTheViewAndRepaintsTheMarkedItems()
+        Dim result As Integer
+        Dim sound As String = TestMedia.WriteWave(5000)
         Dim soundRegion As New Region(New Rectangle(0, 0, 20, 20))
         Dim otherRegion As New Region(New Rectangle(30, 0, 20, 20))
         Dim layerRegion As New Region(New Rectangle(60, 0, 20, 20))
@@ -513,6 +529,7 @@ Public Class BoardTests
         Try
             TestMedia.StartLesson(1)
             MainHost.Main.ClientSize = New Size(300, 200)
+            BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(New String() {"Pagina 1"}, ""), Nothing)
             GameBoard.RegionCount = 3
             GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
             GameBoard.RegionKinds = New Integer() {0, 6, 6, 2}
@@ -539,7 +556,11 @@ Public Class BoardTests
             GameBoard.SpriteImageIds = New Integer() {0, -1}
             GameBoard.SpriteRegions = New Region() {Nothing, otherRegion}
 
-            BoardMaintenance.RestoreBoardView(False, False)
+            ' The page, with its sound, plays while the load goes on; the load ends within it.
+            PageMedia.SoundFiles(1) = sound
+            PointerLayout.NextPressed = True
+            General.RunPage(1, 1, 100000, -1, result)
+            Assert.Equal(12, FrameCounter.LoadStage)
 
             ' Only the marked item's region is painted again.
             Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
@@ -550,6 +571,8 @@ Public Class BoardTests
             ' The rebuild keeps the sprite's own region.
             Assert.Same(otherRegion, GameBoard.SpriteRegions(1))
         Finally
+            File.Delete(sound)
+            FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0
             GameBoard.SpriteCount = 0
             GameBoard.CachedSpriteCount = 0
             GameBoard.RegionCount = 0
