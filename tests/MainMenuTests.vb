@@ -7,6 +7,7 @@ Public Class MainMenuTests
 
     Private ReadOnly Folder As String = SessionTests.UseTemporaryFolders()
     Private ReadOnly Paths() As String = CType(PathColumns.Paths.Clone(), String())
+    Private ReadOnly Sound As String = TestMedia.WriteWave(1000)
 
     ''' <summary>
     ''' The start on a lesson of pageCount pages as the loader leaves it; gives the File menu the
@@ -34,9 +35,25 @@ Public Class MainMenuTests
         Return path
     End Function
 
+    ''' <summary>
+    ''' The start on two sound pages, with item index of the player's File menu clicked while the
+    ''' first plays; gives the modal windows the session showed, each seen by inspect, then closed.
+    ''' </summary>
+    Private Function ClickWhileThePagePlays(ByVal index As Integer, ByVal inspect As Action(Of Form)) As List(Of Form)
+        StartUp.CreateSessionStore()
+        StartUp.ProgramState.AdvanceAndRefresh()
+        TestMedia.StartLesson(2)
+        PageMedia.SoundFiles(1) = Sound : PageMedia.SoundFiles(2) = Sound
+        GameBoard.SoundSync = True
+        Using timer As Timer = TestMedia.After(300, Sub() FormRegistry.PlayerForm.Menu.MenuItems(0).MenuItems(index).PerformClick())
+            Return TestMedia.CloseDialogs(Sub() StartUp.StartProgram(), inspect)
+        End Using
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         PathColumns.Paths = Paths
         TestMedia.EndLesson()
+        File.Delete(Sound)
         SessionTests.RemoveTemporaryFolders(Folder)
     End Sub
 
@@ -132,6 +149,32 @@ Public Class MainMenuTests
             End Sub)
         Assert.IsType(Of MainForm4)(Assert.Single(shown))
         Assert.Null(AboutForms.AboutForm)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsShowsTheOptionsDialogInThePlayerSession()
+        Dim shown As List(Of Form) = ClickWhileThePagePlays(17, Sub(dialog) Assert.Same(OptionForms.OptionsDialog, dialog))
+        Assert.IsType(Of OptionsDialog)(Assert.Single(shown))
+        Assert.Null(OptionForms.OptionsDialog)
+        Assert.True(MainHost.Main.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub PrintOpensThePrintLayoutDialogDuringThePage()
+        Dim page As Integer
+        Dim shown As List(Of Form) = ClickWhileThePagePlays(11,
+            Sub(dialog)
+                Assert.Same(DialogHost.Preview, dialog)
+                page = GameBoard.CurrentPage
+                ' What Load runs after the language step, with the text that step leaves; this lesson
+                ' has nothing to print, which the dialog tells in a Retry/Cancel box.
+                DialogHost.Preview._errorText = " (HHH1 pages)"
+                TestMedia.CloseDialogs(Sub() DialogHost.Preview.PrepareDialog())
+                dialog.Dispose()
+            End Sub)
+        Assert.IsType(Of PrintPreviewForm)(Assert.Single(shown))
+        Assert.Equal(1, page)
+        Assert.False(LayerTable.MenuRequested)
     End Sub
 
     <Fact>
