@@ -62,7 +62,7 @@ Partial Friend Class MainWindow
         Me.MainMenu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.FileMenu, Me.HelpMenu})
         Me.FileMenu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.OpenMenu, New System.Windows.Forms.MenuItem("-")})
         For slot As Integer = 1 To 8
-            Me.FileMenu.MenuItems.Add("", AddressOf RecentMenu_Click)
+            Me.FileMenu.MenuItems.Add(New System.Windows.Forms.MenuItem("", AddressOf RecentMenu_Click) With {.Visible = False})
         Next
         Me.FileMenu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {New System.Windows.Forms.MenuItem("-"), Me.PrintMenu, New System.Windows.Forms.MenuItem("-"), Me.ZoomMenu, New System.Windows.Forms.MenuItem("-"), Me.PageMenu, New System.Windows.Forms.MenuItem("-"), Me.OptionsMenu, Me.SettingsMenu, New System.Windows.Forms.MenuItem("-"), Me.ExitMenu})
         ' The board's 21 zoom levels.
@@ -70,6 +70,7 @@ Partial Friend Class MainWindow
             Me.ZoomMenu.MenuItems.Add("", AddressOf ZoomMenu_Click)
         Next
         Me.HelpMenu.MenuItems.Add(Me.AboutMenu)
+        '
         'ContentArea
         '
         Me.ContentArea.Controls.Add(Me.picVideo)
