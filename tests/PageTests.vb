@@ -226,19 +226,28 @@ Public Class PageTests
     <Fact>
     Public Sub LoopingSoundStartsAgainUntilThePageIsLeft()
         Dim sound As String = TestMedia.WriteWave(100)
-        Dim result As Integer
+        Dim look As New Timer With {.Interval = 50}
         Try
             TestMedia.StartLesson(1)
             PageMedia.SoundFiles(1) = sound
             GameBoard.SoundSync = True
             SoundLoop.Enabled = True
             GameBoard.SoundLooped = False
-            Using timer As Timer = TestMedia.After(400, Sub() NavState.EscapePressed = True)
-                General.RunPage(1, 1, 0, -1, result)
-            End Using
-            Assert.Equal(3, result)
+            ' Escape once the sound has started again, or after 5 s.
+            Dim waited As Integer = 0
+            AddHandler look.Tick, Sub()
+                                      waited += 50
+                                      If GameBoard.SoundLooped OrElse waited >= 5000 Then
+                                          look.Stop()
+                                          TestMedia.Press(Keys.Escape)
+                                      End If
+                                  End Sub
+            look.Start()
+            StartUp.StartProgram()
             Assert.True(GameBoard.SoundLooped)
+            Assert.False(PlaybackState.IsRunning)
         Finally
+            look.Dispose()
             SoundLoop.Enabled = False
             GameBoard.SoundLooped = False
             TestMedia.EndLesson()
