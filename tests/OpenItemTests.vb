@@ -24,7 +24,7 @@ Public Class OpenItemTests
             RegionState.Open(1, path, 0, "", 0, 0)
             Assert.Equal(New String() {Nothing, "Animali", "Colori"}, GameBoard.GroupNames)
             RecorderState.IsActive = True
-            Navigator.OpenItem(2, 0, 0, 2, GameBoard.ItemPaths(2), True)
+            TestMedia.CloseDialogs(Sub() Navigator.OpenItem(2, 0, 0, 2, GameBoard.ItemPaths(2), True))
             Assert.Equal(path, ArchiveInfo.FilePath)
             Assert.Equal(2, Catalog.EntryCount)
             Assert.Equal(400L, EntryOffsets.Items(2))
