@@ -18,6 +18,29 @@ Public Class SliderTests
         Return picture
     End Function
 
+    ''' <summary>
+    ''' Writes the track's recording, 16-bit mono at 100 samples a second, and replays it with the
+    ''' right tool, which opens it.
+    ''' </summary>
+    Private Shared Sub OpenRecording(ByVal filePath As String, ByVal samples As Integer)
+        Using writer As New BinaryWriter(System.IO.File.Create(filePath))
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("RIFF"))
+            writer.Write(36 + 2 * samples)
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("WAVEfmt "))
+            writer.Write(16)
+            writer.Write(CShort(1))
+            writer.Write(CShort(1))
+            writer.Write(100)
+            writer.Write(200)
+            writer.Write(CShort(2))
+            writer.Write(CShort(16))
+            writer.Write(System.Text.Encoding.ASCII.GetBytes("data"))
+            writer.Write(2 * samples)
+            writer.Write(New Byte(2 * samples - 1) {})
+        End Using
+        AudioTrimmer.Run()
+    End Sub
+
     <Fact>
     Public Sub DraggedToTheMiddleGivesTheMiddleValue()
         MainHost.Main = Nothing
@@ -25,8 +48,16 @@ Public Class SliderTests
             StartUp.CreateWindows()
             Dim slider As StatusPanel = StatusWindow.StatusPanel
             Assert.Same(MainHost.Main.InfoBar, slider.Parent)
-            LookupTables.BlockSize = 1001
-            slider.ValidateValues()
+            ' The track's recording, as the lesson's track data name it.
+            AppPaths.BaseFolder = Path.GetTempPath()
+            DataPaths.SubFolder = ""
+            TrackList.Names = {"rec" & Guid.NewGuid().ToString("N").Substring(0, 5) & ".wav"}
+            ReDim TimeColumns.Entries(0)
+            RecorderState.IsActive = True
+            OpenRecording(AppPaths.Combine(2, TrackList.Names(0)), 1001)
+            Assert.Equal(1001, LookupTables.BlockSize)
+            ' The slider is drawn over the recording.
+            Paint(slider).Dispose()
             Dim y As Integer = slider.BarRect.Top + 2
             Dim middle As Integer = (slider.BarRect.Left + slider.BarRect.Right - 1) \ 2
             slider.Surface_MouseDown(slider.Surface, Mouse(slider.KnobRect.Left + slider.KnobRect.Width \ 2, y))
@@ -45,7 +76,7 @@ Public Class SliderTests
             End Using
 
             ' A recording of one sample leaves nothing to choose: the slider is greyed.
-            LookupTables.BlockSize = 1
+            OpenRecording(EncodingOptions.WaveFilePath, 1)
             Using picture As Bitmap = Paint(slider)
                 Assert.False(ColorPalette.Options(29))
                 Assert.Equal(slider.InactiveBackColor.ToArgb(), picture.GetPixel(slider.BarRect.Right - 3, y).ToArgb())
@@ -54,13 +85,7 @@ Public Class SliderTests
 
             ' Hovering the bar shows the time of the sample under the mouse, at the recording's 100
             ' samples a second; leaving the slider clears it.
-            EncodingOptions.WaveFilePath = Path.GetTempFileName()
-            Using writer As New BinaryWriter(System.IO.File.Create(EncodingOptions.WaveFilePath))
-                writer.Write(New Byte(23) {})
-                writer.Write(100)
-                writer.Write(New Byte(15) {})
-            End Using
-            LookupTables.BlockSize = 1001
+            OpenRecording(EncodingOptions.WaveFilePath, 1001)
             slider.Surface_MouseMove(slider.Surface, Mouse(slider.BarRect.Right - 1, y))
             Assert.Equal("00:10.0", slider.Label)
             slider.Surface_MouseLeave(slider.Surface, EventArgs.Empty)
@@ -89,6 +114,13 @@ Public Class SliderTests
             LookupTables.BlockSize = 0
             If EncodingOptions.WaveFilePath IsNot Nothing Then System.IO.File.Delete(EncodingOptions.WaveFilePath)
             EncodingOptions.WaveFilePath = Nothing
+            EncodingOptions.PlayFileName = Nothing
+            RecorderState.IsActive = False
+            TrackList.Names = Nothing
+            TimeColumns.Entries = Nothing
+            AppPaths.BaseFolder = Nothing
+            AudioFormat.BlockAlign = 0
+            AudioFormat.FormatType = 0
             ColorPalette.Options(29) = False
             RangeEditor.Current = New SliderTarget
         End Try
