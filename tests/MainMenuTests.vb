@@ -121,33 +121,66 @@ Public Class MainMenuTests
     End Sub
 
     <Fact>
-    Public Sub SettingsShowsTheSettingsDialogModally()
+    Public Sub SettingsShowsTheSettingsDialogModallyWithItsTexts()
         Dim items As Menu.MenuItemCollection = Start(1)
         Dim shown As List(Of Form) = TestMedia.CloseDialogs(Sub() items(18).PerformClick(),
             Sub(dialog)
                 Assert.Same(FormHolder.SettingsDialog, dialog)
-                FormHolder.SettingsDialog.CloseButton.PerformClick()
+                ' What Load runs after the language step, on the texts that step leaves.
+                With FormHolder.SettingsDialog
+                    .Text1 = "Options"
+                    .Options = {"a", "b", "c", "d", "", "f", "g", "h"}
+                    .Text2 = "First list"
+                    .List1 = {"1", "2", "3", "4", "5", "6"}
+                    .List2 = {"x", "y"}
+                    .ShowTexts()
+                    Assert.Equal(7, .ContentPanel.Controls.OfType(Of CheckedListBox)().Single().Items.Count)
+                    Assert.Equal(3, .ContentPanel.Controls.OfType(Of ListBox)().Count())
+                    Assert.Equal({"Options", "First list"}, .ContentPanel.Controls.OfType(Of Label)().Select(Function(label) label.Text).ToArray())
+                    .CloseButton.PerformClick()
+                End With
             End Sub)
         Assert.IsType(Of SettingsForm)(Assert.Single(shown))
         Assert.Null(FormHolder.SettingsDialog)
     End Sub
 
     <Fact>
-    Public Sub AboutShowsTheAboutDialogModally()
+    Public Sub AboutShowsTheAboutDialogModallyWithItsTabsAndLinks()
         Start(1)
         Dim help As MenuItem = MainHost.Main.Menu.MenuItems(1)
         Dim shown As List(Of Form) = TestMedia.CloseDialogs(Sub() help.MenuItems(0).PerformClick(),
             Sub(dialog)
                 Assert.Same(AboutForms.AboutForm, dialog)
-                ' What Load runs after the language step, on the texts that step leaves.
+                ' What Load runs after the language step, on the texts that step leaves: a link
+                ' code before an underlined run becomes a link range with its address.
                 With AboutForms.AboutForm
-                    .IntroRtf = "{\rtf1\ansi About\par}"
-                    .ReferenceRtf = .IntroRtf : .FeatureRtf = .IntroRtf : .LicenseRtf = .IntroRtf : .CreditRtf = .IntroRtf
+                    .IntroRtf = "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0 See HHH_sns\ul site\ulnone  now.\par}"
+                    .ReferenceRtf = "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0 A\par}"
+                    .FeatureRtf = .ReferenceRtf
+                    .LicenseRtf = "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0 HHH_vorbis\ul one\ulnone  and HHH_speex\ul two\ulnone .\par}"
+                    .CreditRtf = .ReferenceRtf
                     .PrepareTabs()
+                    Assert.Equal(5, .MainTabControl.TabPages.Count)
+                    Assert.True(.Enabled)
+                    Assert.Equal(ElapsedSeconds.Bounds.Location, .DesktopLocation)
+                    Assert.True(.IntroText.ReadOnly)
+                    Assert.StartsWith("See site now.", .IntroText.Text)
+                    Assert.Equal({4}, .KeywordStarts0)
+                    Assert.Equal({7}, .KeywordEnds0)
+                    Assert.Equal({"http://www.sns.it"}, .KeywordWords0)
+                    Assert.Equal({0, 8}, .KeywordStarts3)
+                    Assert.Equal({2, 10}, .KeywordEnds3)
+                    Assert.Equal({"http://www.vorbis.com", "http://www.speex.org"}, .KeywordWords3)
+                    Assert.Null(.KeywordStarts1)
+                    ' The mouse handlers read the ranges of the tab shown.
+                    Dim starts() As Integer = Nothing, ends() As Integer = Nothing, words() As String = Nothing
+                    .MainTabControl.SelectedIndex = 3
+                    .LoadHighlightSets(starts, ends, words)
+                    Assert.Same(.KeywordWords3, words)
                     .ExitButton.PerformClick()
                 End With
             End Sub)
-        Assert.IsType(Of MainForm4)(Assert.Single(shown))
+        Assert.True(Assert.IsType(Of MainForm4)(Assert.Single(shown)).IsDisposed)
         Assert.Null(AboutForms.AboutForm)
     End Sub
 
