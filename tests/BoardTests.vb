@@ -150,7 +150,7 @@ Public Class BoardTests
     End Sub
 
     <Fact>
-    Public Sub RedrawPaintsTheSlotsIntoTheMainWindow()
+    Public Sub TheFirstRepaintPaintsTheSlotsIntoTheMainWindowAndThePlayersBoard()
         MainHost.Main = Nothing
         StartUp.CreateWindows()
         Dim main As MainWindow = MainHost.Main
@@ -165,10 +165,15 @@ Public Class BoardTests
             PanelStyle.BackColor = Color.Blue
             StyleState.LineColor = Color.Red
 
-            CoreRoutines.RedrawBoard(2)
+            PlayerRoutines.FinishSetup()
 
             Dim picture As Bitmap = IconColumns.CanvasBitmap
             Assert.Same(picture, main.picVideo.Image)
+            ' The player's board canvas shows the same board.
+            Using shown As New Bitmap(140, 110), g As Graphics = Graphics.FromImage(shown)
+                GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm.BoardCanvas, New Object() {New PaintEventArgs(g, New Rectangle(0, 0, 140, 110))})
+                Assert.Equal(Color.Blue.ToArgb(), shown.GetPixel(15, 15).ToArgb())
+            End Using
             Assert.Equal(main.picVideo.BackColor.ToArgb(), picture.GetPixel(5, 5).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(15, 15).ToArgb())
             ' Inside the 2-pixel border the header takes two thirds of the 86 pixels; the title
@@ -265,8 +270,8 @@ Public Class BoardTests
 
     <Fact>
     Public Sub HistoryKeepsTheLastFiftyStepsUntilEditModeClearsIt()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
         Try
+            TestMedia.StartLesson(1)
             CurrentPage.Image = New Bitmap(2, 2)
             ResourceTables.Pages = New ResourceTables.PageEntry(0) {}
             PageSelection.PageNumber = 0
@@ -277,7 +282,6 @@ Public Class BoardTests
             Assert.Equal("step3", RecentHistory.Names(50))
             Assert.NotNull(RecentImages.Images(50))
 
-            AppForms.BoardForm = New BoardWindow()
             BoardMaintenance.SetEditMode(1)
             Assert.True(EditState.IsEditing)
             Assert.Equal(1, AppForms.BoardForm.Mode)
@@ -288,8 +292,7 @@ Public Class BoardTests
             CurrentPage.Image.Dispose()
             CurrentPage.Image = Nothing
             EditState.IsEditing = False
-            If AppForms.BoardForm IsNot Nothing Then AppForms.BoardForm.Dispose()
-            AppForms.BoardForm = savedForm
+            TestMedia.EndLesson()
         End Try
     End Sub
 
@@ -394,12 +397,9 @@ Public Class BoardTests
 
     <Fact>
     Public Sub PlayModeDrawsTheLayersAndLocksTheTools()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
-        Dim savedPlayer As AudioPlayerForm = FormRegistry.PlayerForm
         Using picture As New Bitmap(100, 60)
             Try
-                AppForms.BoardForm = New BoardWindow()
-                FormRegistry.PlayerForm = New AudioPlayerForm()
+                TestMedia.StartLesson(1)
                 GameBoard.Canvas = Graphics.FromImage(picture)
                 GameBoard.Surface = GameBoard.Canvas
                 GameBoard.ScreenLayers = New Integer() {0, 1}
@@ -408,7 +408,6 @@ Public Class BoardTests
                 LayerStore.Layers = New LayerStyle(1) {}
                 PanelStyle.BackColor = Color.Blue
                 EditState.IsEditing = True
-                MainHost.Main = New MainWindow()
 
                 BoardMaintenance.SetEditMode(2)
 
@@ -419,16 +418,11 @@ Public Class BoardTests
                 Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
             Finally
                 ToolBar.Enabled = True
-                MainHost.Main.Dispose()
-                MainHost.Main = Nothing
+                TestMedia.EndLesson()
                 GameBoard.Canvas.Dispose()
                 GameBoard.Canvas = Nothing
                 GameBoard.Surface = Nothing
                 GameBoard.ScreenLayers = Nothing
-                AppForms.BoardForm.Dispose()
-                AppForms.BoardForm = savedForm
-                FormRegistry.PlayerForm.Dispose()
-                FormRegistry.PlayerForm = savedPlayer
             End Try
         End Using
     End Sub
@@ -484,10 +478,17 @@ Public Class BoardTests
         Try
             main.ClientSize = New Size(120, 80)
             CanvasHelpers.CreateCanvas()
+            GameBoard.SlotCount = 1
+            GameBoard.SlotLayers = New Integer() {0, 1}
+            ReDim Preserve LayerTable.Layers(1)
+            GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 50, 50)}
+            PanelStyle.BackColor = Color.Blue
             main.ClientSize = New Size(260, 140)
             main.WindowState = FormWindowState.Maximized
             StartUp.ChangeWindowState(main, EventArgs.Empty)
             Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
+            ' The board is painted again in the new picture.
+            Assert.Equal(Color.Blue.ToArgb(), IconColumns.CanvasBitmap.GetPixel(15, 15).ToArgb())
             Assert.NotEqual(New Size(120, 80), IconColumns.CanvasBitmap.Size)
             Assert.Same(IconColumns.CanvasBitmap, main.picVideo.Image)
             ' Restored, the window is laid out again as the active view.
@@ -495,7 +496,9 @@ Public Class BoardTests
             StartUp.ChangeWindowState(main, EventArgs.Empty)
             Assert.Same(main, SheetViews.ActiveView)
             Assert.Equal(main.ClientSize, IconColumns.CanvasBitmap.Size)
+            Assert.Equal(Color.Blue.ToArgb(), IconColumns.CanvasBitmap.GetPixel(15, 15).ToArgb())
         Finally
+            GameBoard.SlotCount = 0
             CanvasReset.ReleaseCanvas()
             GameBoard.Canvas = Nothing
             GameBoard.Surface = Nothing
@@ -517,17 +520,17 @@ Public Class BoardTests
     End Sub
 
     <Fact>
-    Public Sub RestoringTheViewRepaintsTheMarkedItems()
-        Dim main As New MainWindow()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
+    Public Sub ALoadEndingInAPageRestoresTheViewAndRepaintsTheMarkedItems()
+        Dim result As Integer
+        Dim sound As String = TestMedia.WriteWave(5000)
         Dim soundRegion As New Region(New Rectangle(0, 0, 20, 20))
         Dim otherRegion As New Region(New Rectangle(30, 0, 20, 20))
         Dim layerRegion As New Region(New Rectangle(60, 0, 20, 20))
         Dim shapeRegion As New Region(New Rectangle(60, 0, 5, 20))
         Try
-            MainHost.Main = main
-            main.ClientSize = New Size(300, 200)
-            AppForms.BoardForm = New BoardWindow()
+            TestMedia.StartLesson(1)
+            MainHost.Main.ClientSize = New Size(300, 200)
+            BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(New String() {"Pagina 1"}, ""), Nothing)
             GameBoard.RegionCount = 3
             GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
             GameBoard.RegionKinds = New Integer() {0, 6, 6, 2}
@@ -554,7 +557,11 @@ Public Class BoardTests
             GameBoard.SpriteImageIds = New Integer() {0, -1}
             GameBoard.SpriteRegions = New Region() {Nothing, otherRegion}
 
-            BoardMaintenance.RestoreBoardView(False, False)
+            ' The page, with its sound, plays while the load goes on; the load ends within it.
+            PageMedia.SoundFiles(1) = sound
+            PointerLayout.NextPressed = True
+            General.RunPage(1, 1, 100000, -1, result)
+            Assert.Equal(12, FrameCounter.LoadStage)
 
             ' Only the marked item's region is painted again.
             Assert.Equal(Color.Green.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
@@ -565,6 +572,8 @@ Public Class BoardTests
             ' The rebuild keeps the sprite's own region.
             Assert.Same(otherRegion, GameBoard.SpriteRegions(1))
         Finally
+            File.Delete(sound)
+            FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0
             GameBoard.SpriteCount = 0
             GameBoard.CachedSpriteCount = 0
             GameBoard.RegionCount = 0
@@ -576,10 +585,7 @@ Public Class BoardTests
             RegionFlags.Canvas = Nothing
             RegionFlags.MeasureGraphics = Nothing
             GameBoard.BoardImage = Nothing
-            AppForms.BoardForm.Dispose()
-            AppForms.BoardForm = savedForm
-            MainHost.Main = Nothing
-            main.Dispose()
+            TestMedia.EndLesson()
             GameBoard.ScreenLayers = Nothing
             GameBoard.ShapeRegions = Nothing
             soundRegion.Dispose()
@@ -689,10 +695,9 @@ Public Class BoardTests
 
     <Fact>
     Public Sub ConfirmAndBackButtonsTakeThePiecesStyle()
-        Dim savedForm As BoardWindow = AppForms.BoardForm
         Dim savedPage As PageView = RefreshOverlay.Page
         Try
-            AppForms.BoardForm = New BoardWindow()
+            TestMedia.StartLesson(1)
             RefreshOverlay.Page = New PageView()
             GameBoard.PieceCount = 2
             GameBoard.PieceKinds = New Integer() {0, 3, 6}
@@ -717,11 +722,11 @@ Public Class BoardTests
                 Assert.Equal("OK", .Text)
             End With
             Assert.Equal(Color.Yellow, AppForms.BoardForm.BackButton.BackColor)
+            Assert.Same(MainHost.Main.picVideo, AppForms.BoardForm.BackButton.Parent)
         Finally
             GameBoard.PieceCount = 0
             GameBoard.SelectedStyleIndex = 0
-            AppForms.BoardForm.Dispose()
-            AppForms.BoardForm = savedForm
+            TestMedia.EndLesson()
             RefreshOverlay.Page.Dispose()
             RefreshOverlay.Page = savedPage
         End Try

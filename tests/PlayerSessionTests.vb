@@ -4,13 +4,6 @@
 ''' </summary>
 Public Class PlayerSessionTests
 
-    ''' <summary>
-    ''' Presses a key on the player window, as the keyboard does.
-    ''' </summary>
-    Private Shared Sub Press(ByVal key As Keys)
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm, New Object() {New KeyEventArgs(key)})
-    End Sub
-
     <Fact>
     Public Sub StartPlaysTheLessonThroughAndBringsTheMainWindowBack()
         Dim sound As String = TestMedia.WriteWave(200)
@@ -120,7 +113,7 @@ Public Class PlayerSessionTests
                                        If Not SoundState.Active OrElse pages.Count = presses.Length Then Return
                                        If pages.Count > 0 AndAlso pages(pages.Count - 1) = GameBoard.CurrentPage Then Return
                                        pages.Add(GameBoard.CurrentPage)
-                                       Press(presses(pages.Count - 1))
+                                       TestMedia.Press(presses(pages.Count - 1))
                                    End Sub
             timer.Start()
             Clock.GetTicks(started)

@@ -41,6 +41,12 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
+        ' The board's one empty layer, as the loader leaves a lesson with nothing drawn; the
+        ' pointer over the player reads it.
+        LayerTable.Layers = New LayerRecord(0) {}
+        LayerTable.Layers(0).TypeIds = New Integer(80) {}
+        LayerTable.Layers(0).SubIds = New Integer(80) {}
+        GameBoard.CurrentLayer = 0
     End Sub
 
     ''' <summary>
@@ -75,12 +81,15 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
+        LayerTable.Layers = Nothing
         If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
         If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
         If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
         FormRegistry.PlayerForm = Nothing
         OpenForms.SidePanel = Nothing
         MainHost.Main = Nothing
+        AppForms.BoardForm = Nothing
+        BoardView.Current = Nothing
     End Sub
 
     <Runtime.InteropServices.DllImport("libXtst.so.6")>
@@ -103,6 +112,42 @@ Friend Module TestMedia
         XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
         XFlush(display)
     End Sub
+
+    ''' <summary>
+    ''' Presses a key on the player window, as the keyboard does.
+    ''' </summary>
+    Friend Sub Press(ByVal key As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm, New Object() {New KeyEventArgs(key)})
+    End Sub
+
+    ''' <summary>
+    ''' Runs action while each modal window it shows (a dialog, a message box) is seen by inspect
+    ''' and then closed; gives those windows. A Load that stops at the language step, which has no
+    ''' strings file here, leaves the dialog shown as it is then.
+    ''' </summary>
+    Friend Function CloseDialogs(ByVal action As Action, Optional ByVal inspect As Action(Of Form) = Nothing) As List(Of Form)
+        Dim shown As New List(Of Form)
+        Dim languageStep As Threading.ThreadExceptionEventHandler = Sub(sender, e) Assert.IsType(Of NullReferenceException)(e.Exception)
+        AddHandler Application.ThreadException, languageStep
+        Using timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       For Each window As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                           If window.Modal AndAlso Not shown.Contains(window) Then
+                                               shown.Add(window)
+                                               If inspect IsNot Nothing Then inspect(window)
+                                               window.Close()
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            Try
+                action()
+            Finally
+                RemoveHandler Application.ThreadException, languageStep
+            End Try
+        End Using
+        Return shown
+    End Function
 
     ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
