@@ -13,7 +13,8 @@ Public Class PlaybackLoopTests
 
     <Fact>
     Public Sub SoundPhaseThatEndsGivesFour()
-        Dim sound As String = TestMedia.WriteWave(200)
+        ' Long enough for the loop to show a position while it plays, even on a busy machine.
+        Dim sound As String = TestMedia.WriteWave(1000)
         Dim nextAction As Integer = -1
         Dim outcome As Integer
         Try
@@ -23,8 +24,8 @@ Public Class PlaybackLoopTests
             PageFlags.Pending = False
             MediaPlayerHelpers.RunPlaybackLoop(1, 1, Integer.MinValue, 5, nextAction, outcome)
             Assert.Equal(4, outcome)
-            Assert.InRange(MediaState.AudioPosition, 150, 200)
-            Assert.InRange(AudioMarks.ShownPosition, 1, 200)
+            Assert.InRange(MediaState.AudioPosition, 950, 1000)
+            Assert.InRange(AudioMarks.ShownPosition, 1, 1000)
             Assert.True(ProgressDisplay.Tracker.Active)
             Assert.Equal(AudioMarks.ShownPosition, GameBoard.CurrentPosition)
             Assert.Equal(3, PlaybackClock.ActiveRegion)
@@ -99,14 +100,15 @@ Public Class PlaybackLoopTests
         Try
             TestMedia.StartLesson(1)
             AddItemSound(sound, 1)
+            ' The pause lasts 550 ms from when it is taken, however late its timer comes.
             pause = TestMedia.After(50, Sub()
                                              PauseState.Paused = True
                                              AudioTrimmer.SendCommand(1, AudioDevice.Target, Integer.MinValue)
+                                             goOn = TestMedia.After(550, Sub()
+                                                                               PauseState.Paused = False
+                                                                               SessionDefaults.AutoAdvance = True
+                                                                           End Sub)
                                          End Sub)
-            goOn = TestMedia.After(600, Sub()
-                                              PauseState.Paused = False
-                                              SessionDefaults.AutoAdvance = True
-                                          End Sub)
             Clock.GetTicks(started)
             MediaPlayerHelpers.RunPlaybackLoop(1, 1, Integer.MinValue, 5, nextAction, outcome)
             Clock.GetTicks(ended)

@@ -246,7 +246,7 @@ Public Class PlayerMediaTests
             GameBoard.PageCount = 0
             GameBoard.ActivePage = 0
             GameBoard.CurrentPage = 0
-            LayerTable.Layers = Nothing
+            LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
             CloseWindows()
         End Try
     End Sub

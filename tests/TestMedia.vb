@@ -81,7 +81,9 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
-        LayerTable.Layers = Nothing
+        ' The board's one empty layer, current, as the start leaves it with no lesson.
+        LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
+        GameBoard.CurrentLayer = 0
         If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
         If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
         If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
