@@ -260,6 +260,8 @@ Partial Friend Class AudioPlayerForm
         HostPanel.Location = New System.Drawing.Point(4, 4)
         HostPanel.Size = New System.Drawing.Size(640, 480)
         MediaPlayer.Visible = False
+        ' PositionButtonPanel shows the step buttons' panel when the controls are on.
+        ButtonPanel.Visible = False
         ClientSize = New System.Drawing.Size(648, 488)
         Name = "AudioPlayerForm"
         ResumeLayout(False)

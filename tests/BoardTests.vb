@@ -258,6 +258,7 @@ Public Class BoardTests
         Finally
             GameBoard.PieceCount = 0
             GameBoard.UnitCount = 0
+            GameBoard.CurrentLayer = 0
             unitRegion.Dispose()
         End Try
     End Sub

@@ -12,7 +12,8 @@ Public Class LoaderTests
         FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0
         ColumnLimits.Total = 0 : ColumnPosition.Current = 0 : FrameIndex.Offset = 0
         SoundAssets.FileNames = Nothing
-        LayerTable.Layers = Nothing : LayerTable.Charts = Nothing : ChartState.ChartCount = 0
+        LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}} : GameBoard.CurrentLayer = 0
+        LayerTable.Charts = Nothing : ChartState.ChartCount = 0
         AppPaths.BaseFolder = Nothing : LineCounters.FrameFolder = Nothing
     End Sub
 
