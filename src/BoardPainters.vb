@@ -17,6 +17,7 @@ Friend Module CanvasReset
             IconColumns.CanvasBitmap.Dispose()
             IconColumns.CanvasBitmap = Nothing
         End If
+        GameBoard.BackBuffer = Nothing
     End Sub
 
 End Module
@@ -41,10 +42,11 @@ End Module
 
 Friend Module WindowSizing
     ''' <summary>
-    ''' Makes the board's back buffer again at the main window's new size.
+    ''' Makes the board's back buffer again at the main window's new size, and paints the board in it.
     ''' </summary>
     Friend Sub UpdateBounds()
         CanvasHelpers.Reset()
+        BoardPainter.Repaint()
     End Sub
 End Module
 

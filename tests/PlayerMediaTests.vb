@@ -196,6 +196,11 @@ Public Class PlayerMediaTests
     Public Sub OverlayFadesInAndHidesAfterTheDelayAndTheFlipTimerTurnsOnce()
         Dim player As AudioPlayerForm = CreatePlayer()
         Dim started, ended As Long
+        ' The board's one empty layer, as the loader leaves it; showing the page reads it.
+        LayerTable.Layers = New LayerRecord(0) {}
+        LayerTable.Layers(0).TypeIds = New Integer(80) {}
+        LayerTable.Layers(0).SubIds = New Integer(80) {}
+        GameBoard.CurrentLayer = 0
         GameBoard.PageCount = 2
         GameBoard.ActivePage = 1
         GameBoard.RegionCount = 0
@@ -241,6 +246,7 @@ Public Class PlayerMediaTests
             GameBoard.PageCount = 0
             GameBoard.ActivePage = 0
             GameBoard.CurrentPage = 0
+            LayerTable.Layers = Nothing
             CloseWindows()
         End Try
     End Sub

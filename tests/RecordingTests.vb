@@ -63,6 +63,7 @@ Public Class RecordingTests
         TitleColumns.KeepWhole = False
         AppPaths.BaseFolder = Nothing
         TrackList.Names = Nothing
+        TrackSelection.CurrentTrack = 0
         TimeColumns.Entries = Nothing
         LookupTables.BlockSize = 0
         AudioFormat.BlockAlign = 0

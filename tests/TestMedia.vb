@@ -41,6 +41,12 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
+        ' The board's one empty layer, as the loader leaves a lesson with nothing drawn; the
+        ' pointer over the player reads it.
+        LayerTable.Layers = New LayerRecord(0) {}
+        LayerTable.Layers(0).TypeIds = New Integer(80) {}
+        LayerTable.Layers(0).SubIds = New Integer(80) {}
+        GameBoard.CurrentLayer = 0
     End Sub
 
     ''' <summary>
@@ -75,12 +81,15 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
+        LayerTable.Layers = Nothing
         If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
         If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
         If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
         FormRegistry.PlayerForm = Nothing
         OpenForms.SidePanel = Nothing
         MainHost.Main = Nothing
+        AppForms.BoardForm = Nothing
+        BoardView.Current = Nothing
     End Sub
 
     <Runtime.InteropServices.DllImport("libXtst.so.6")>
@@ -102,6 +111,13 @@ Friend Module TestMedia
         XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
         XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
         XFlush(display)
+    End Sub
+
+    ''' <summary>
+    ''' Presses a key on the player window, as the keyboard does.
+    ''' </summary>
+    Friend Sub Press(ByVal key As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm, New Object() {New KeyEventArgs(key)})
     End Sub
 
     ''' <summary>
