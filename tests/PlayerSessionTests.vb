@@ -53,22 +53,24 @@ Public Class PlayerSessionTests
             Dim stage As Integer = 0
             first = New Timer With {.Interval = 200}
             AddHandler first.Tick, Sub()
-                                       If stage = 0 AndAlso player.Visible Then
+                                       ' Once the shown window is set up; the clicks pump messages, so the stage
+                                       ' moves on first.
+                                       If stage = 0 AndAlso player.Visible AndAlso player.IsFlipEnabled Then
+                                           stage = 1
                                            shown = player.ViewHost.Visible AndAlso player.BoardCanvas.Visible AndAlso player.PageBoxes(3).Visible AndAlso player.NextButton.Visible
                                            enabled = player.PageBoxes(3).Enabled AndAlso player.LayoutButton.Enabled
                                            hidden = Not player.PageBoxes(4).Visible AndAlso Not player.InfoBox.Visible
                                            ' The real pointer reaches the tool buttons and the player's buttons.
                                            TestMedia.RealClick(player.LayoutButton)
                                            TestMedia.RealClick(player.NextButton)
-                                           stage = 1
                                        ElseIf stage = 1 AndAlso GameBoard.CurrentPage = 2 Then
+                                           stage = 2
                                            modeAfterClick = ViewSettings.LayoutMode
                                            ' A smaller window lays the view out again, centred.
                                            player.Size = New Size(1000, 800)
                                            leftAfterResize = player.ViewHost.Left
                                            widthAfterResize = StateMap.CurrentWidth
                                            TestMedia.RealClick(player.ExitButton)
-                                           stage = 2
                                        End If
                                    End Sub
             first.Start()
