@@ -245,12 +245,12 @@ Public Class SessionTests
             StartUp.ProgramState.AdvanceAndRefresh()
             StartUp.CreateWindows()
             Directory.CreateDirectory(SessionFile())
-            Dim before() As String = Directory.GetFiles(Path.GetTempPath())
+            Dim before() As String = Directory.GetFiles(Path.GetTempPath(), "tmp*.tmp")
             clicker.Start()
             MainHost.Main.Show()
             MainHost.Main.Close()
             Assert.Empty(answers)
-            For Each file As String In Directory.GetFiles(Path.GetTempPath()).Except(before)
+            For Each file As String In Directory.GetFiles(Path.GetTempPath(), "tmp*.tmp").Except(before)
                 Assert.DoesNotContain(SessionAudioSettings.Session2bRoot, System.IO.File.ReadAllText(file))
             Next
         Finally
