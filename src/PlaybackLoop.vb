@@ -82,12 +82,14 @@ Friend Module MediaCatalog
     ''' </summary>
     Friend ClipNames(0) As String
     ''' <summary>
-    ''' The file HasMedia found last.
+    ''' The file HasMedia found last, and its item.
     ''' </summary>
     Friend CurrentFile As String = ""
+    Friend CurrentItem As Integer
 
     Friend Sub HasMedia(ByVal itemId As Integer, ByVal kind As Integer, ByRef hasMedia As Boolean)
         CurrentFile = ""
+        CurrentItem = itemId
         Select Case kind
             Case 5, 7
                 If SessionAudioSettings.SoundEntries IsNot Nothing Then
@@ -138,7 +140,7 @@ Friend Module MediaLauncher
         AudioDevice.Target = Integer.MinValue
         If mediaType = 1 Then
             If IO.File.Exists(MediaCatalog.CurrentFile) Then VideoControl.ShowPicture(Image.FromFile(MediaCatalog.CurrentFile))
-            StateMap.CurrentImage = RunData.CurrentItem
+            StateMap.CurrentImage = MediaCatalog.CurrentItem
             Return
         End If
         AudioLoader.Load(MediaCatalog.CurrentFile, kind, AudioDevice.Target)

@@ -418,10 +418,8 @@ Public Class BoardTests
                 Assert.Equal(0, picture.GetPixel(5, 5).ToArgb())
             Finally
                 ToolBar.Enabled = True
-                TestMedia.EndLesson()
                 GameBoard.Canvas.Dispose()
-                GameBoard.Canvas = Nothing
-                GameBoard.Surface = Nothing
+                TestMedia.EndLesson()
                 GameBoard.ScreenLayers = Nothing
             End Try
         End Using
@@ -481,6 +479,7 @@ Public Class BoardTests
             GameBoard.SlotCount = 1
             GameBoard.SlotLayers = New Integer() {0, 1}
             ReDim Preserve LayerTable.Layers(1)
+            LayerTable.Layers(1).Kind = 4
             GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 50, 50)}
             PanelStyle.BackColor = Color.Blue
             main.ClientSize = New Size(260, 140)

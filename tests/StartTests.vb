@@ -90,6 +90,7 @@ Public Class StartTests
             MainHost.Main = Nothing
             FormRegistry.PlayerForm = Nothing
             StatusWindow.StatusPanel = Nothing
+            TestMedia.ReleaseCanvas()
             SessionTests.RemoveTemporaryFolders(folder)
         End Try
     End Sub

@@ -92,6 +92,20 @@ Friend Module TestMedia
         MainHost.Main = Nothing
         AppForms.BoardForm = Nothing
         BoardView.Current = Nothing
+        ReleaseCanvas()
+    End Sub
+
+    ''' <summary>
+    ''' Drops the board's back buffer that the main window's canvas was made with.
+    ''' </summary>
+    Friend Sub ReleaseCanvas()
+        CanvasReset.ReleaseCanvas()
+        GameBoard.Canvas = Nothing
+        GameBoard.Surface = Nothing
+        LineCounters.Surface = Nothing
+        RegionFlags.Canvas = Nothing
+        RegionFlags.MeasureGraphics = Nothing
+        GameBoard.BoardImage = Nothing
     End Sub
 
     <Runtime.InteropServices.DllImport("libXtst.so.6")>
