@@ -18,6 +18,7 @@ Module RegionLayout
 
 		' Preserve keeps the cached records of pages that already exist.
 		ReDim Preserve PageCache.Records(newSize)
+		ReDim Preserve ResourceTables.Entries(newSize)
 	End Sub
 
 	''' <summary>

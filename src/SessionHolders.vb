@@ -184,6 +184,9 @@ Friend Module ResourceTables
     ''' The picture of each recent file.
     ''' </summary>
     Friend Fonts(8) As Bitmap
+    ''' <summary>
+    ''' One record per page, sized with the page arrays (RegionLayout.GrowPageArrays).
+    ''' </summary>
     Friend Entries() As EntryRecord
     Friend Pages() As PageEntry
     Friend Records() As RecordSpan

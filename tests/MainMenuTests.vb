@@ -193,20 +193,26 @@ Public Class MainMenuTests
     End Sub
 
     <Fact>
-    Public Sub PrintOpensThePrintLayoutDialogDuringThePage()
+    Public Sub PrintOpensThePrintLayoutDialogDuringThePageAndPrintsTheBoard()
         Dim page As Integer
+        Dim printed As Integer
         Dim shown As List(Of Form) = ClickWhileThePagePlays(11,
             Sub(dialog)
                 Assert.Same(DialogHost.Preview, dialog)
                 page = GameBoard.CurrentPage
-                ' What Load runs after the language step, with the text that step leaves; this lesson
-                ' has nothing to print, which the dialog tells in a Retry/Cancel box.
+                ' What Load runs after the language step, with the text that step leaves; the
+                ' lesson's board, as the loader leaves it, is laid out with no Retry/Cancel box.
                 DialogHost.Preview._errorText = " (HHH1 pages)"
-                TestMedia.CloseDialogs(Sub() DialogHost.Preview.PrepareDialog())
-                dialog.Dispose()
+                DialogHost.Preview.PrepareDialog()
+                Assert.True(dialog.Enabled)
+                Dim controller As New Printing.PreviewPrintController
+                DialogHost.Preview.Document.PrintController = controller
+                DialogHost.Preview.ActionButton.PerformClick()
+                printed = controller.GetPreviewPageInfo().Length
             End Sub)
         Assert.IsType(Of PrintPreviewForm)(Assert.Single(shown))
         Assert.Equal(1, page)
+        Assert.Equal(1, printed)
         Assert.False(LayerTable.MenuRequested)
     End Sub
 

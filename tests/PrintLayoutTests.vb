@@ -9,7 +9,8 @@ Public Class PrintLayoutTests
 
     ''' <summary>
     ''' A lesson as the loader leaves it: layer 1 (kind 4) with one slot, one board piece in that
-    ''' slot (a 400 x 300 region of kind 0, which paints nothing), and pages items of kind 5 on it.
+    ''' slot (a 400 x 300 region of kind 0, which paints nothing; no reader fills the unit lists
+    ''' that BuildRegions places pieces from), pages items of kind 5 on it, the page tables sized.
     ''' </summary>
     Private Shared Sub LoadLesson(ByVal pages As Integer)
         LayerTable.Layers = New LayerRecord(1) {}
@@ -22,8 +23,7 @@ Public Class PrintLayoutTests
         GameBoard.PieceRows = New Integer() {0, 3}
         GameBoard.PieceRegions = New Region() {Nothing, New Region(New Rectangle(0, 0, 400, 300))}
         GameBoard.RegionKinds = New Integer(1) {}
-        ResourceTables.Entries = New ResourceTables.EntryRecord(0) {}
-        SelectionState.CurrentIndex = 0
+        RegionLayout.GrowPageArrays(pages)
         LanguageSettings.ItemCount = pages
         StorageTable.ItemKinds = New Integer(pages) {}
         ItemTable.LayerIndexes = New Integer(pages) {}
@@ -63,7 +63,7 @@ Public Class PrintLayoutTests
         GameBoard.BoardImage = Nothing
         GameBoard.BoardGraphics = Nothing
         GameBoard.BackgroundColor = Color.White
-        ResourceTables.Entries = Nothing
+        RegionLayout.GrowPageArrays(0)
         LanguageSettings.ItemCount = 0
         StorageTable.ItemKinds = Nothing
         ItemTable.LayerIndexes = Nothing

@@ -42,10 +42,9 @@ Friend Module TestMedia
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
         ' The board's one empty layer, as the loader leaves a lesson with nothing drawn; the
-        ' pointer over the player reads it.
-        LayerTable.Layers = New LayerRecord(0) {}
-        LayerTable.Layers(0).TypeIds = New Integer(80) {}
-        LayerTable.Layers(0).SubIds = New Integer(80) {}
+        ' pointer over the player and the print layout read it.
+        ChartState.ChartCount = 0
+        BoardLoader.LoadBoard()
         GameBoard.CurrentLayer = 0
     End Sub
 
