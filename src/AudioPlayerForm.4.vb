@@ -159,6 +159,7 @@ Partial Friend Class AudioPlayerForm
                 Exit For
             End If
         Next
+        GameBoard.CurrentBoxIndex = pageIndex
         PageBoxes(pageIndex).Select()
     End Sub
 

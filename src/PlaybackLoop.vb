@@ -275,11 +275,13 @@ Friend Module PageNavigator
     End Sub
 
     ''' <summary>
-    ''' Opens page index: it becomes the active page and is shown.
+    ''' Opens page index: it becomes the active page and is shown, and its answer box (or the next
+    ''' one not finished) is selected for the typing and the palettes (FocusNextPage).
     ''' </summary>
     Friend Sub OpenPage(ByVal index As Integer, ByVal show As Boolean)
         GameBoard.ActivePage = index
         ShowPage(index, show)
+        If index <= GameBoard.PageCount Then FormRegistry.PlayerForm.FocusNextPage()
     End Sub
 End Module
 

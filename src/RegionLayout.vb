@@ -15,6 +15,7 @@ Module RegionLayout
 		RegionState.ResizeArray(PageTexts.Titles, newSize)
 		RegionState.ResizeArray(PageNotes.Notes, newSize)
 		RegionState.ResizeArray(PageMedia.SoundFiles, newSize)
+		RegionState.ResizeArray(GameBoard.PageStatus, newSize)
 
 		' Preserve keeps the cached records of pages that already exist.
 		ReDim Preserve PageCache.Records(newSize)

@@ -80,7 +80,6 @@ Public Class HintPaletteTests
             player.Controls.Add(player.ViewHost)
         End If
         GameBoard.ItemCount = 0
-        GameBoard.CurrentBoxIndex = 1
         CallCounter.RecentSymbols = Nothing
         Dim symbols As MainForm3 = DocumentForms.ConfirmForm
         Dim hints As NavigationForm = NavigationHolder.Navigation

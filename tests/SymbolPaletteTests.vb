@@ -139,4 +139,74 @@ Public Class SymbolPaletteTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ThePointerOverThePalettesDuringAPageSendsASymbolToThePageBox()
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim errors As New List(Of Exception)
+        Dim onError As Threading.ThreadExceptionEventHandler = Sub(sender, e) errors.Add(e.Exception)
+        Dim typed As String = Nothing
+        Dim symbol As Integer
+        Try
+            ' A lesson of two sound pages, and the session store the start makes.
+            TestMedia.StartLesson(2)
+            PageMedia.SoundFiles(1) = sound
+            PageMedia.SoundFiles(2) = sound
+            GameBoard.SoundSync = True
+            StartUp.CreateSessionStore()
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            Dim symbols As MainForm3 = DocumentForms.ConfirmForm
+            Dim hints As NavigationForm = NavigationHolder.Navigation
+            Dim list As PagedListForm = ListForms.PagedList
+            ' The palettes and the list as the language step leaves them, then what their Load does next.
+            RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
+            AddHandler symbols.Load, Sub() symbols.PreparePalette()
+            RemoveHandler hints.Load, AddressOf hints.OnFormShown
+            AddHandler hints.Load, Sub() hints.PreparePalette()
+            RemoveHandler list.Load, AddressOf list.Form_Load
+            AddHandler list.Load, Sub() list.SetUpList()
+            AddHandler Application.ThreadException, onError
+            Dim stage As Integer = 0
+            Using timer As New Timer With {.Interval = 300}
+                AddHandler timer.Tick, Sub()
+                                           If stage = 0 AndAlso symbols.Visible AndAlso hints.Visible Then
+                                               ' Over the hint palette, then a click on the symbol grid.
+                                               System.Windows.Forms.Cursor.Position = hints.PointToScreen(New Point(hints.ClientSize.Width \ 2, 10))
+                                               Application.DoEvents()
+                                               TestMedia.RealClick(symbols.MainBoard)
+                                               stage = 1
+                                           ElseIf stage = 1 Then
+                                               typed = player.PageBoxes(1).Text
+                                               symbol = symbols.RecentSymbols(0)
+                                               player.ExitButton.PerformClick()
+                                               stage = 2
+                                           End If
+                                       End Sub
+                timer.Start()
+                Using TestMedia.After(8000, Sub() player.ExitButton.PerformClick())
+                    TestMedia.WithWindowManager(AddressOf StartUp.StartProgram)
+                End Using
+            End Using
+            Assert.Equal(2, stage)
+            Assert.Empty(errors)
+            ' The opened page's box took the symbol clicked.
+            Assert.Equal(1, GameBoard.CurrentBoxIndex)
+            Assert.NotEqual(-1, symbol)
+            Assert.Equal(CStr(ChrW(symbol)), typed)
+        Finally
+            RemoveHandler Application.ThreadException, onError
+            For Each window As Form In New Form() {DocumentForms.ConfirmForm, NavigationHolder.Navigation, ListForms.PagedList}
+                If window IsNot Nothing Then window.Dispose()
+            Next
+            DocumentForms.ConfirmForm = Nothing
+            NavigationHolder.Navigation = Nothing
+            ListForms.PagedList = Nothing
+            CallCounter.RecentSymbols = Nothing
+            DialogBounds.SymbolWindow = Rectangle.Empty
+            GameBoard.PanelBounds = Rectangle.Empty
+            GameBoard.CurrentBoxIndex = 0
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
 End Class

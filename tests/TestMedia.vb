@@ -150,6 +150,22 @@ Friend Module TestMedia
     End Function
 
     ''' <summary>
+    ''' Runs action with a window manager (jwm) on the display, which gives the windows the
+    ''' activation and focus a desktop gives them.
+    ''' </summary>
+    Friend Sub WithWindowManager(ByVal action As Action)
+        Using manager As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("jwm") With {.UseShellExecute = False, .RedirectStandardError = True})
+            Threading.Thread.Sleep(1000)
+            Try
+                action()
+            Finally
+                manager.Kill()
+                manager.WaitForExit()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
     ''' </summary>
     Friend Function After(ByVal milliseconds As Integer, ByVal action As Action) As Timer
