@@ -263,6 +263,7 @@ Public Class BoardTests
         Finally
             GameBoard.PieceCount = 0
             GameBoard.UnitCount = 0
+            GameBoard.CurrentLayer = 0
             unitRegion.Dispose()
         End Try
     End Sub
