@@ -201,6 +201,7 @@ Public Class PlayerMediaTests
         LayerTable.Layers(0).TypeIds = New Integer(80) {}
         LayerTable.Layers(0).SubIds = New Integer(80) {}
         GameBoard.CurrentLayer = 0
+        RegionLayout.GrowPageArrays(2)
         GameBoard.PageCount = 2
         GameBoard.ActivePage = 1
         GameBoard.RegionCount = 0
@@ -243,6 +244,7 @@ Public Class PlayerMediaTests
             GridMode.IsActive = False
             RefreshOverlay.Instance.Dispose()
             RefreshOverlay.Instance = Nothing
+            RegionLayout.GrowPageArrays(0)
             GameBoard.PageCount = 0
             GameBoard.ActivePage = 0
             GameBoard.CurrentPage = 0

@@ -159,7 +159,8 @@ Friend Module TestMedia
             Try
                 action()
             Finally
-                manager.Kill()
+                ' It leaves as it is asked to, taking its marks off the display.
+                Diagnostics.Process.Start("jwm", "-exit").WaitForExit()
                 manager.WaitForExit()
             End Try
         End Using
