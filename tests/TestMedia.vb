@@ -80,7 +80,9 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
-        LayerTable.Layers = Nothing
+        ' The board's one empty layer, current, as the start leaves it with no lesson.
+        LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
+        GameBoard.CurrentLayer = 0
         If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
         If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
         If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
@@ -147,6 +149,23 @@ Friend Module TestMedia
         End Using
         Return shown
     End Function
+
+    ''' <summary>
+    ''' Runs action with a window manager (jwm) on the display, which gives the windows the
+    ''' activation and focus a desktop gives them.
+    ''' </summary>
+    Friend Sub WithWindowManager(ByVal action As Action)
+        Using manager As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("jwm") With {.UseShellExecute = False, .RedirectStandardError = True})
+            Threading.Thread.Sleep(1000)
+            Try
+                action()
+            Finally
+                ' It leaves as it is asked to, taking its marks off the display.
+                Diagnostics.Process.Start("jwm", "-exit").WaitForExit()
+                manager.WaitForExit()
+            End Try
+        End Using
+    End Sub
 
     ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
