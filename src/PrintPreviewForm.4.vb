@@ -89,6 +89,8 @@ Partial Class PrintPreviewForm
         InitializeLayout(cancel)
         If cancel Then
             StopTimer()
+            ' Under Mono a disabled form does not close.
+            Me.Enabled = True
             Close()
             Return
         End If

@@ -308,6 +308,43 @@ Public Class PrintLayoutTests
     End Sub
 
     <Fact>
+    Public Sub CancelAfterAFailedLayoutEndsTheDialog()
+        Dim stuck As Boolean
+        Try
+            LoadLesson(1)
+            ' No reader fills the region kinds of the board's pieces, so the page picture fails.
+            GameBoard.RegionKinds = Nothing
+            MainHost.Main = New MainWindow()
+            DialogHost.Preview = New PrintPreviewForm()
+            Dim dialog As PrintPreviewForm = DialogHost.Preview
+            ' Load as it runs past its language step, with the text that step leaves.
+            RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
+            AddHandler dialog.Load, Sub()
+                                        dialog.Enabled = False
+                                        dialog._errorText = " (HHH1 pages)"
+                                        dialog.PrepareDialog()
+                                    End Sub
+            ' The Retry/Cancel box is closed, which answers Cancel.
+            Using boxes As New Timer With {.Interval = 50}, timeout As Timer = TestMedia.After(3000, Sub()
+                                                                                                       stuck = dialog.Visible
+                                                                                                       dialog.Dispose()
+                                                                                                   End Sub)
+                AddHandler boxes.Tick, Sub()
+                                           For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(window) window.GetType().Name = "MessageBoxForm").ToArray()
+                                               box.Close()
+                                           Next
+                                       End Sub
+                boxes.Start()
+                dialog.ShowDialog()
+            End Using
+            Assert.False(stuck)
+            Assert.Equal(3, dialog._retryCount)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PrintingDrawsEveryPagePictureInsideTheMargins()
         Try
             LoadLesson(2)
