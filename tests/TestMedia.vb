@@ -42,10 +42,9 @@ Friend Module TestMedia
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
         ' The board's one empty layer, as the loader leaves a lesson with nothing drawn; the
-        ' pointer over the player reads it.
-        LayerTable.Layers = New LayerRecord(0) {}
-        LayerTable.Layers(0).TypeIds = New Integer(80) {}
-        LayerTable.Layers(0).SubIds = New Integer(80) {}
+        ' pointer over the player and the print layout read it.
+        ChartState.ChartCount = 0
+        BoardLoader.LoadBoard()
         GameBoard.CurrentLayer = 0
     End Sub
 
@@ -164,6 +163,23 @@ Friend Module TestMedia
         End Using
         Return shown
     End Function
+
+    ''' <summary>
+    ''' Runs action with a window manager (jwm) on the display, which gives the windows the
+    ''' activation and focus a desktop gives them.
+    ''' </summary>
+    Friend Sub WithWindowManager(ByVal action As Action)
+        Using manager As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("jwm") With {.UseShellExecute = False, .RedirectStandardError = True})
+            Threading.Thread.Sleep(1000)
+            Try
+                action()
+            Finally
+                ' It leaves as it is asked to, taking its marks off the display.
+                Diagnostics.Process.Start("jwm", "-exit").WaitForExit()
+                manager.WaitForExit()
+            End Try
+        End Using
+    End Sub
 
     ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
