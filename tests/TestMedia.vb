@@ -174,12 +174,29 @@ Friend Module TestMedia
             Try
                 action()
             Finally
-                ' It leaves as it is asked to, taking its marks off the display.
+                ' It leaves as it is asked to; the active window it named on the root window goes
+                ' too, so the windows of later tests are active by their input focus again.
                 Diagnostics.Process.Start("jwm", "-exit").WaitForExit()
                 manager.WaitForExit()
+                Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+                Dim display As IntPtr = CType(x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
+                XDeleteProperty(display, XDefaultRootWindow(display), XInternAtom(display, "_NET_ACTIVE_WINDOW", False))
+                XFlush(display)
             End Try
         End Using
     End Sub
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Function XDefaultRootWindow(ByVal display As IntPtr) As IntPtr
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Function XInternAtom(ByVal display As IntPtr, ByVal name As String, ByVal onlyIfExists As Boolean) As IntPtr
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Function XDeleteProperty(ByVal display As IntPtr, ByVal window As IntPtr, ByVal atom As IntPtr) As Integer
+    End Function
 
     ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
