@@ -269,11 +269,15 @@ Friend Module BoardLoader
     ''' <summary>
     ''' The board's layers are the entry's charts (CoreRoutines.ReadCharts; layer 0 is none): each
     ''' chart's kind, caption and 80 slots, kind 7's in the Alt arrays as BuildRegions reads them.
-    ''' What a chart does not hold stays empty.
+    ''' What a chart does not hold stays empty. The charts are also the lesson's menu entries
+    ''' (LayerTable.Entries, which the player's Menu button reads): each targets the page its chart
+    ''' links (a chart of kind 5), or -1 (the page numbered LookupTables.RecordCount), as ReadCharts
+    ''' leaves every other chart.
     ''' </summary>
     Friend Sub LoadBoard()
-        ReDim LayerTable.Layers(ChartState.ChartCount)
+        ReDim LayerTable.Layers(ChartState.ChartCount), LayerTable.Entries(ChartState.ChartCount)
         For layer As Integer = 0 To ChartState.ChartCount
+            LayerTable.Entries(layer).TargetPage = If(layer > 0, LayerTable.Charts(layer).LinkedIndex, -1)
             With LayerTable.Layers(layer)
                 ReDim .TypeIds(80), .SubIds(80), .Levels(80), .Names(80), .Captions(80), .Tips(80), .Notes(80), .Tags(80), .Owners(80), .Facings(80)
                 ReDim .AltTypeIds(80), .AltSubIds(80), .AltWidths(80), .AltHeights(80), .AltNames(80), .AltCaptions(80), .AltTips(80), .AltNotes(80)

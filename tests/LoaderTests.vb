@@ -13,7 +13,7 @@ Public Class LoaderTests
         ColumnLimits.Total = 0 : ColumnPosition.Current = 0 : FrameIndex.Offset = 0
         SoundAssets.FileNames = Nothing
         LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}} : GameBoard.CurrentLayer = 0
-        LayerTable.Charts = Nothing : ChartState.ChartCount = 0
+        LayerTable.Charts = Nothing : LayerTable.Entries = Nothing : ChartState.ChartCount = 0
         AppPaths.BaseFolder = Nothing : LineCounters.FrameFolder = Nothing
     End Sub
 
@@ -76,9 +76,10 @@ Public Class LoaderTests
 
     ''' <summary>
     ''' A board entry (version 18) of pages with the given titles, one label whose sound is sound
-    ''' and, with a layer caption, one chart of kind 4 whose first slot holds piece 11, 2.
+    ''' and, with a layer caption, one chart of kind 4 whose first slot holds piece 11, 2; with a menu
+    ''' target, then one chart of kind 5 that links it.
     ''' </summary>
-    Friend Shared Function BoardEntry(ByVal titles() As String, ByVal sound As String, Optional ByVal layer As String = Nothing) As MemoryStream
+    Friend Shared Function BoardEntry(ByVal titles() As String, ByVal sound As String, Optional ByVal layer As String = Nothing, Optional ByVal menuTarget As Short = -1) As MemoryStream
         Dim data As New MemoryStream()
         Dim w As New BinaryWriter(data)
         w.Write(CShort(18))
@@ -87,12 +88,16 @@ Public Class LoaderTests
             RecordReaderTests.WriteFrame(w, title, "")
         Next
         ' No masks; the chart: bounds, order, name, caption, flags, style, colours, kind, slots.
-        w.Write(CShort(0)) : w.Write(CShort(If(layer Is Nothing, 0, 1)))
+        w.Write(CShort(0)) : w.Write(CShort(If(layer Is Nothing, 0, 1) + If(menuTarget = -1, 0, 1)))
         If layer IsNot Nothing Then
             w.Write(New Byte(8) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, layer)
             w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(4))
             w.Write(CByte(11)) : w.Write(CShort(2)) : w.Write(1.0F) : w.Write(1.0F)
             w.Write(New Byte(79 * 3 - 1) {})
+        End If
+        If menuTarget <> -1 Then
+            w.Write(New Byte(8) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, "Menu")
+            w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(5)) : w.Write(menuTarget)
         End If
         ' One label: bounds, caption, font, colours, picture, sound.
         w.Write(CShort(1))
@@ -119,6 +124,36 @@ Public Class LoaderTests
         End With
         ' The hit test places the pieces of the layer shown (layer 0, no chart) from its empty slots.
         ModelReader.BuildRegions()
+    End Sub
+
+    <Fact>
+    Public Sub TheEntrysChartsAreTheMenuThatTheMenuButtonFollows()
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim result As Integer
+        Try
+            TestMedia.StartLesson(1)
+            ' Four pages and a chart that links the page keyed 30, the third.
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"1", "2", "3", "4"}, "", menuTarget:=30), Nothing)
+            TeacherPlayerSettings.PageOrder(3) = 30
+            LookupTables.RecordCount = 4
+            PageMedia.SoundFiles(2) = sound
+            ' Entry 1 is the chart's link; entry 0, no chart, goes to the page numbered RecordCount.
+            For Each menu() As Integer In {New Integer() {1, 3}, New Integer() {0, 4}}
+                GameBoard.MenuIndex = menu(0)
+                GameBoard.CurrentPage = 2
+                Using timer As Timer = TestMedia.After(100, Sub() PlayerButtonTests.Click(FormRegistry.PlayerForm.MenuButton))
+                    General.RunPage(2, 2, 0, -1, result)
+                End Using
+                InputBuffer.Clear(2)
+                Assert.Equal(1, result)
+                Assert.Equal(menu(1), GameBoard.CurrentPage)
+            Next
+        Finally
+            LookupTables.RecordCount = 0
+            GameBoard.MenuIndex = 0
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
     End Sub
 
     <Fact>

@@ -78,27 +78,6 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub MenuJumpGoesToTheEntrysPageOrTheLastRecord()
-        Try
-            TestMedia.StartLesson(4)
-            TeacherPlayerSettings.PageOrder(3) = 30
-            LayerTable.Entries = New MenuEntry() {New MenuEntry With {.TargetPage = 30}, New MenuEntry With {.TargetPage = -1}}
-            LookupTables.RecordCount = 4
-            GameBoard.MenuIndex = 0
-            Assert.Equal(1, RunPageTwo(Sub() MenuKey.Pressed = True))
-            Assert.Equal(3, GameBoard.CurrentPage)
-            GameBoard.MenuIndex = 1
-            Assert.Equal(1, RunPageTwo(Sub() MenuKey.Pressed = True))
-            Assert.Equal(4, GameBoard.CurrentPage)
-        Finally
-            LayerTable.Entries = Nothing
-            LookupTables.RecordCount = 0
-            GameBoard.MenuIndex = 0
-            TestMedia.EndLesson()
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub F1ShowsTheHelpAndThePageWaitsUntilItCloses()
         Dim sound As String = TestMedia.WriteWave(5000)
         Dim tour As New PageViewerForm()

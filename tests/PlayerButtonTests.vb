@@ -6,7 +6,7 @@ Imports System.Reflection
 ''' </summary>
 Public Class PlayerButtonTests
 
-    Private Shared Sub Click(ByVal button As Button)
+    Friend Shared Sub Click(ByVal button As Button)
         GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, New Object() {EventArgs.Empty})
     End Sub
 
