@@ -9,7 +9,8 @@ Public Class PrintLayoutTests
 
     ''' <summary>
     ''' A lesson as the loader leaves it: layer 1 (kind 4) with one slot, one board piece in that
-    ''' slot (a 400 x 300 region of kind 0, which paints nothing), and pages items of kind 5 on it.
+    ''' slot (a 400 x 300 region of kind 0, which paints nothing; no reader fills the unit lists
+    ''' that BuildRegions places pieces from), pages items of kind 5 on it, the page tables sized.
     ''' </summary>
     Private Shared Sub LoadLesson(ByVal pages As Integer)
         LayerTable.Layers = New LayerRecord(1) {}
@@ -22,8 +23,7 @@ Public Class PrintLayoutTests
         GameBoard.PieceRows = New Integer() {0, 3}
         GameBoard.PieceRegions = New Region() {Nothing, New Region(New Rectangle(0, 0, 400, 300))}
         GameBoard.RegionKinds = New Integer(1) {}
-        ResourceTables.Entries = New ResourceTables.EntryRecord(0) {}
-        SelectionState.CurrentIndex = 0
+        RegionLayout.GrowPageArrays(pages)
         LanguageSettings.ItemCount = pages
         StorageTable.ItemKinds = New Integer(pages) {}
         ItemTable.LayerIndexes = New Integer(pages) {}
@@ -63,7 +63,7 @@ Public Class PrintLayoutTests
         GameBoard.BoardImage = Nothing
         GameBoard.BoardGraphics = Nothing
         GameBoard.BackgroundColor = Color.White
-        ResourceTables.Entries = Nothing
+        RegionLayout.GrowPageArrays(0)
         LanguageSettings.ItemCount = 0
         StorageTable.ItemKinds = Nothing
         ItemTable.LayerIndexes = Nothing
@@ -302,6 +302,43 @@ Public Class PrintLayoutTests
             Dim placed As Integer() = {dialog.LeftMargin, dialog.ScaledOffsetY}
             Mouse(dialog.HostControl, "OnMouseMove", x, y)
             Assert.Equal(placed, New Integer() {dialog.LeftMargin, dialog.ScaledOffsetY})
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancelAfterAFailedLayoutEndsTheDialog()
+        Dim stuck As Boolean
+        Try
+            LoadLesson(1)
+            ' No reader fills the region kinds of the board's pieces, so the page picture fails.
+            GameBoard.RegionKinds = Nothing
+            MainHost.Main = New MainWindow()
+            DialogHost.Preview = New PrintPreviewForm()
+            Dim dialog As PrintPreviewForm = DialogHost.Preview
+            ' Load as it runs past its language step, with the text that step leaves.
+            RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
+            AddHandler dialog.Load, Sub()
+                                        dialog.Enabled = False
+                                        dialog._errorText = " (HHH1 pages)"
+                                        dialog.PrepareDialog()
+                                    End Sub
+            ' The Retry/Cancel box is closed, which answers Cancel.
+            Using boxes As New Timer With {.Interval = 50}, timeout As Timer = TestMedia.After(3000, Sub()
+                                                                                                       stuck = dialog.Visible
+                                                                                                       dialog.Dispose()
+                                                                                                   End Sub)
+                AddHandler boxes.Tick, Sub()
+                                           For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(window) window.GetType().Name = "MessageBoxForm").ToArray()
+                                               box.Close()
+                                           Next
+                                       End Sub
+                boxes.Start()
+                dialog.ShowDialog()
+            End Using
+            Assert.False(stuck)
+            Assert.Equal(3, dialog._retryCount)
         Finally
             CloseDialog()
         End Try
