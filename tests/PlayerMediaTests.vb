@@ -16,6 +16,7 @@ Public Class PlayerMediaTests
         FormRegistry.PlayerForm = Nothing
         OpenForms.SidePanel = Nothing
         MainHost.Main = Nothing
+        TestMedia.ReleaseCanvas()
     End Sub
 
     ''' <summary>
