@@ -77,8 +77,6 @@ Public Class MediaToolsTests
             HostState.IsDocked = False
             If ItemValues.RefreshTimer IsNot Nothing Then ItemValues.RefreshTimer.Dispose()
             ItemValues.RefreshTimer = Nothing
-            If RefreshOverlay.Instance IsNot Nothing Then RefreshOverlay.Instance.Dispose()
-            RefreshOverlay.Instance = Nothing
             TestMedia.EndLesson()
         End Try
     End Sub

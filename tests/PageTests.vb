@@ -125,7 +125,10 @@ Public Class PageTests
     Public Sub ResizedWindowIsLaidOutOnce()
         Try
             TestMedia.StartLesson(4)
-            Using timer As Timer = TestMedia.After(100, Sub() NavState.EscapePressed = True)
+            ' Escape ends the page once a pass of its loop has laid the window out.
+            Using timer As New Timer With {.Interval = 50}
+                AddHandler timer.Tick, Sub() If ClipLimits.LastWidth = 640 Then NavState.EscapePressed = True
+                timer.Start()
                 Assert.Equal(3, RunPageTwo(Sub() StateMap.CurrentWidth = 640))
             End Using
             Assert.Equal(640, ClipLimits.LastWidth)
@@ -250,8 +253,6 @@ Public Class PageTests
             Assert.Equal("", FormRegistry.PlayerForm.InfoBox.Text)
             Assert.False(RefreshOverlay.Instance.Visible)
         Finally
-            RefreshOverlay.Instance.Dispose()
-            RefreshOverlay.Instance = Nothing
             GameBoard.ActivePage = 0
             TestMedia.EndLesson()
         End Try

@@ -666,7 +666,6 @@ Public Class PlayerWindowTests
     Public Sub TheSessionStartSetsUpThePanelsAndTheBoard()
         Dim player As AudioPlayerForm = CreatePlayer()
         player.FlipPhase = 1
-        RefreshOverlay.Instance = New OverlayForm
         Try
             player.Show()
             player.UpdateButtonsForStage(1)

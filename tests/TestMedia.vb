@@ -86,9 +86,11 @@ Friend Module TestMedia
         If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
         If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
         If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
+        If RefreshOverlay.Instance IsNot Nothing Then RefreshOverlay.Instance.Dispose()
         FormRegistry.PlayerForm = Nothing
         OpenForms.SidePanel = Nothing
         MainHost.Main = Nothing
+        RefreshOverlay.Instance = Nothing
         AppForms.BoardForm = Nothing
         BoardView.Current = Nothing
         ReleaseCanvas()
