@@ -251,7 +251,13 @@ Public Class SessionTests
             MainHost.Main.Close()
             Assert.Empty(answers)
             For Each file As String In Directory.GetFiles(Path.GetTempPath(), "tmp*.tmp").Except(before)
-                Assert.DoesNotContain(SessionAudioSettings.Session2bRoot, System.IO.File.ReadAllText(file))
+                ' Another program's temporary file may go meanwhile: one that is gone is not left.
+                Dim text As String = ""
+                Try
+                    text = System.IO.File.ReadAllText(file)
+                Catch ex As FileNotFoundException
+                End Try
+                Assert.DoesNotContain(SessionAudioSettings.Session2bRoot, text)
             Next
         Finally
             clicker.Dispose()
