@@ -171,22 +171,43 @@ Friend Module TestMedia
     ''' activation and focus a desktop gives them.
     ''' </summary>
     Friend Sub WithWindowManager(ByVal action As Action)
+        Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+        Dim display As IntPtr = CType(x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
+        Dim root As IntPtr = XDefaultRootWindow(display)
+        Dim check As IntPtr = XInternAtom(display, "_NET_SUPPORTING_WM_CHECK", False)
         Using manager As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("jwm") With {.UseShellExecute = False, .RedirectStandardError = True})
-            Threading.Thread.Sleep(1000)
+            ' It manages the display once it names its check window on the root window (waited
+            ' for at most ten seconds).
+            Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+            Dim kind, after, value As IntPtr
+            Dim format As Integer
+            Dim items As IntPtr = IntPtr.Zero
+            Do While items = IntPtr.Zero AndAlso watch.ElapsedMilliseconds < 10000
+                Threading.Thread.Sleep(50)
+                XGetWindowProperty(display, root, check, IntPtr.Zero, New IntPtr(1), False, IntPtr.Zero, kind, format, items, after, value)
+                If value <> IntPtr.Zero Then XFree(value)
+            Loop
             Try
                 action()
             Finally
-                ' It leaves as it is asked to; the active window it named on the root window goes
-                ' too, so the windows of later tests are active by their input focus again.
+                ' It leaves as it is asked to; the names it left on the root window go too, so the
+                ' windows of later tests are active by their input focus again.
                 Diagnostics.Process.Start("jwm", "-exit").WaitForExit()
                 manager.WaitForExit()
-                Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-                Dim display As IntPtr = CType(x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
-                XDeleteProperty(display, XDefaultRootWindow(display), XInternAtom(display, "_NET_ACTIVE_WINDOW", False))
+                XDeleteProperty(display, root, XInternAtom(display, "_NET_ACTIVE_WINDOW", False))
+                XDeleteProperty(display, root, check)
                 XFlush(display)
             End Try
         End Using
     End Sub
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Function XGetWindowProperty(ByVal display As IntPtr, ByVal window As IntPtr, ByVal atom As IntPtr, ByVal offset As IntPtr, ByVal length As IntPtr, ByVal delete As Boolean, ByVal type As IntPtr, ByRef actualType As IntPtr, ByRef actualFormat As Integer, ByRef items As IntPtr, ByRef bytesAfter As IntPtr, ByRef value As IntPtr) As Integer
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Function XFree(ByVal data As IntPtr) As Integer
+    End Function
 
     <Runtime.InteropServices.DllImport("libX11")>
     Private Function XDefaultRootWindow(ByVal display As IntPtr) As IntPtr
