@@ -174,7 +174,8 @@ Public Class SymbolPaletteTests
                                                Application.DoEvents()
                                                TestMedia.RealClick(symbols.MainBoard)
                                                stage = 1
-                                           ElseIf stage = 1 Then
+                                           ElseIf stage = 1 AndAlso symbols.RecentSymbols(0) <> -1 Then
+                                               ' Once the click, which reaches the window when the display sends it, has been taken.
                                                typed = player.PageBoxes(1).Text
                                                symbol = symbols.RecentSymbols(0)
                                                player.ExitButton.PerformClick()
