@@ -95,20 +95,26 @@ Public Class PlaybackLoopTests
         Dim nextAction As Integer = -1
         Dim outcome As Integer
         Dim started, ended As Long
-        Dim pause As Timer = Nothing
+        Dim begun As Long
+        Dim pause As New Timer With {.Interval = 50}
         Dim goOn As Timer = Nothing
         Try
             TestMedia.StartLesson(1)
             AddItemSound(sound, 1)
-            ' The pause lasts 550 ms from when it is taken, however late its timer comes.
-            pause = TestMedia.After(50, Sub()
-                                             PauseState.Paused = True
-                                             AudioTrimmer.SendCommand(1, AudioDevice.Target, Integer.MinValue)
-                                             goOn = TestMedia.After(550, Sub()
-                                                                               PauseState.Paused = False
-                                                                               SessionDefaults.AutoAdvance = True
-                                                                           End Sub)
-                                         End Sub)
+            ' The pause is taken once a pass of the loop has noted its time, and lasts 550 ms from
+            ' then, however late the timers come.
+            AddHandler pause.Tick, Sub()
+                                       If PlaybackClock.LastTicks < begun Then Return
+                                       pause.Stop()
+                                       PauseState.Paused = True
+                                       AudioTrimmer.SendCommand(1, AudioDevice.Target, Integer.MinValue)
+                                       goOn = TestMedia.After(550, Sub()
+                                                                         PauseState.Paused = False
+                                                                         SessionDefaults.AutoAdvance = True
+                                                                     End Sub)
+                                   End Sub
+            HighResTimer.QueryCounter(begun)
+            pause.Start()
             Clock.GetTicks(started)
             MediaPlayerHelpers.RunPlaybackLoop(1, 1, Integer.MinValue, 5, nextAction, outcome)
             Clock.GetTicks(ended)
@@ -116,7 +122,7 @@ Public Class PlaybackLoopTests
             Assert.InRange(ended - started, 750, 3000)
             Assert.False(SessionDefaults.AutoAdvance)
         Finally
-            If pause IsNot Nothing Then pause.Dispose()
+            pause.Dispose()
             If goOn IsNot Nothing Then goOn.Dispose()
             TestMedia.EndLesson()
             File.Delete(sound)
