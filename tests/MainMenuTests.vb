@@ -61,6 +61,9 @@ Public Class MainMenuTests
     Public Sub OpenTriesTheChosenLessonAndARefusedOneIsToldAndLeftOut()
         Dim items As Menu.MenuItemCollection = Start(1)
         Dim path As String = WriteLesson()
+        ' Mono's file dialog opens on the desktop folder when it keeps no last folder, and warns
+        ' in a box of its own when that folder is missing.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop, Environment.SpecialFolderOption.DoNotVerify))
         Dim shown As List(Of Form) = TestMedia.CloseDialogs(Sub() items(0).PerformClick(),
             Sub(dialog)
                 Dim name As ComboBox = dialog.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(box) box.GetType() Is GetType(ComboBox) AndAlso box.DropDownStyle = ComboBoxStyle.DropDown)
