@@ -182,19 +182,8 @@ Public Class BoardTests
             Assert.Equal(Color.Red.ToArgb(), picture.GetPixel(50, 68).ToArgb())
             Assert.Equal(Color.Blue.ToArgb(), picture.GetPixel(50, 80).ToArgb())
         Finally
-            CanvasReset.ReleaseCanvas()
-            GameBoard.Canvas = Nothing
-            GameBoard.Surface = Nothing
-            LineCounters.Surface = Nothing
-            GameBoard.BoardImage = Nothing
             GameBoard.SlotCount = 0
-            MainHost.Main = Nothing
-            main.Dispose()
-            FormRegistry.PlayerForm.Dispose()
-            ListForms.PagedList.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            ListForms.PagedList = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -451,20 +440,7 @@ Public Class BoardTests
             Assert.Equal(main.picVideo.BackColor.ToArgb(), IconColumns.CanvasBitmap.GetPixel(5, 5).ToArgb())
         Finally
             CryptoSettings2.IsLocked = False
-            CanvasReset.ReleaseCanvas()
-            GameBoard.Canvas = Nothing
-            GameBoard.Surface = Nothing
-            LineCounters.Surface = Nothing
-            RegionFlags.Canvas = Nothing
-            RegionFlags.MeasureGraphics = Nothing
-            GameBoard.BoardImage = Nothing
-            MainHost.Main = Nothing
-            main.Dispose()
-            FormRegistry.PlayerForm.Dispose()
-            ListForms.PagedList.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            ListForms.PagedList = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -498,23 +474,8 @@ Public Class BoardTests
             Assert.Equal(Color.Blue.ToArgb(), IconColumns.CanvasBitmap.GetPixel(15, 15).ToArgb())
         Finally
             GameBoard.SlotCount = 0
-            CanvasReset.ReleaseCanvas()
-            GameBoard.Canvas = Nothing
-            GameBoard.Surface = Nothing
-            LineCounters.Surface = Nothing
-            RegionFlags.Canvas = Nothing
-            RegionFlags.MeasureGraphics = Nothing
-            GameBoard.BoardImage = Nothing
             SheetViews.ActiveView = Nothing
-            MainHost.Main = Nothing
-            main.Dispose()
-            FormRegistry.PlayerForm.Dispose()
-            ListForms.PagedList.Dispose()
-            OpenForms.SidePanel.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            ListForms.PagedList = Nothing
-            OpenForms.SidePanel = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -577,13 +538,6 @@ Public Class BoardTests
             GameBoard.CachedSpriteCount = 0
             GameBoard.RegionCount = 0
             GameBoard.ItemCount = 0
-            CanvasReset.ReleaseCanvas()
-            GameBoard.Canvas = Nothing
-            GameBoard.Surface = Nothing
-            LineCounters.Surface = Nothing
-            RegionFlags.Canvas = Nothing
-            RegionFlags.MeasureGraphics = Nothing
-            GameBoard.BoardImage = Nothing
             TestMedia.EndLesson()
             GameBoard.ScreenLayers = Nothing
             GameBoard.ShapeRegions = Nothing

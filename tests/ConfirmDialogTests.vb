@@ -23,10 +23,7 @@ Public Class ConfirmDialogTests
         Finally
             dialog.Dispose()
             TimerSettings.ConfirmForm = Nothing
-            FormRegistry.PlayerForm.Dispose()
-            MainHost.Main.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            MainHost.Main = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -48,10 +45,7 @@ Public Class ConfirmDialogTests
                 End Using
             Next
         Finally
-            FormRegistry.PlayerForm.Dispose()
-            MainHost.Main.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            MainHost.Main = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 

@@ -64,10 +64,7 @@ Public Class HintPaletteTests
             GameBoard.PageCount = 0
             PageTexts.Titles = Nothing
             GameBoard.PanelBounds = Rectangle.Empty
-            FormRegistry.PlayerForm.Dispose()
-            MainHost.Main.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            MainHost.Main = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -112,10 +109,7 @@ Public Class HintPaletteTests
             DialogBounds.SymbolWindow = Rectangle.Empty
             GameBoard.PanelBounds = Rectangle.Empty
             GameBoard.CurrentBoxIndex = 0
-            player.Dispose()
-            MainHost.Main.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            MainHost.Main = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 

@@ -64,10 +64,7 @@ Public Class PageTourTests
             ElapsedSeconds.PageViewer = Nothing
             If OverlayHost.ShadeForm IsNot Nothing Then OverlayHost.ShadeForm.Dispose()
             OverlayHost.ShadeForm = Nothing
-            FormRegistry.PlayerForm.Dispose()
-            MainHost.Main.Dispose()
-            FormRegistry.PlayerForm = Nothing
-            MainHost.Main = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 

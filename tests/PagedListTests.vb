@@ -456,12 +456,7 @@ Public Class PagedListTests
             Assert.NotSame(form, ListForms.PagedList)
             Assert.False(ListForms.PagedList.IsDisposed)
         Finally
-            ListForms.PagedList.Dispose()
-            FormRegistry.PlayerForm.Dispose()
-            MainHost.Main.Dispose()
-            MainHost.Main = Nothing
-            FormRegistry.PlayerForm = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
             CloseList(form)
         End Try
     End Sub

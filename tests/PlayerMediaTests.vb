@@ -4,21 +4,6 @@
 ''' </summary>
 Public Class PlayerMediaTests
 
-    Private Shared Function CreatePlayer() As AudioPlayerForm
-        StartUp.CreateWindows()
-        Return FormRegistry.PlayerForm
-    End Function
-
-    Private Shared Sub CloseWindows()
-        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
-        If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
-        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
-        FormRegistry.PlayerForm = Nothing
-        OpenForms.SidePanel = Nothing
-        MainHost.Main = Nothing
-        TestMedia.ReleaseCanvas()
-    End Sub
-
     ''' <summary>
     ''' A WAV file whose header gives it the length in seconds (1000 bytes a second, no samples).
     ''' </summary>
@@ -43,7 +28,7 @@ Public Class PlayerMediaTests
 
     <Fact>
     Public Sub SlotPlayersPlayPauseAndSeekWithinTheirLimits()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Dim wave As String = WriteWave(20)
         PlaybackOptions.AutoShow = True
         Try
@@ -70,14 +55,14 @@ Public Class PlayerMediaTests
             Assert.EndsWith("MediaError / AxWmp5 / no such clip.wav", TemplateStrings.CurrentTag)
         Finally
             PlaybackOptions.AutoShow = False
-            CloseWindows()
+            TestMedia.CloseWindows()
             File.Delete(wave)
         End Try
     End Sub
 
     <Fact>
     Public Sub SlotsAreReadyWhenTheirVideosStartedOrAfterTheTimeout()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         GameBoard.VideoSlots = New Integer() {-1, 3, -1, -1, -1}
         Try
             player.TrackEnabled(1) = True
@@ -100,13 +85,13 @@ Public Class PlayerMediaTests
         Finally
             GameBoard.VideoSlots = New Integer(4) {}
             PlaybackState.Ready = False
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub PagePlayStepsThePlayerAndTheTimerUpdatesTheScreenWhenNothingPlays()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Dim wave As String = WriteWave(20)
         PageTable.Entries = New PageTable.Entry(0) {}
         PageTable.Entries(0).Kind = 1
@@ -143,14 +128,14 @@ Public Class PlayerMediaTests
             GameBoard.CurrentPosition = 0
             PageTable.Entries = New PageTable.Entry(0) {}
             GameBoard.SoundIndices = New Integer(5) {}
-            CloseWindows()
+            TestMedia.CloseWindows()
             File.Delete(wave)
         End Try
     End Sub
 
     <Fact>
     Public Sub SamplesThatCannotBeReadLeaveNoHandleAndReleaseDeletesTheTempFile()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Dim temp As String = IO.Path.GetTempFileName()
         Try
             player.LyricsText = MediaUtilities.BuildIdentifier()
@@ -188,14 +173,14 @@ Public Class PlayerMediaTests
             Unused.Handle = Integer.MinValue
             LookupTables.ChecksumSeed = Integer.MinValue
             TempFiles.CurrentPath = ""
-            CloseWindows()
+            TestMedia.CloseWindows()
             If File.Exists(temp) Then File.Delete(temp)
         End Try
     End Sub
 
     <Fact>
     Public Sub OverlayFadesInAndHidesAfterTheDelayAndTheFlipTimerTurnsOnce()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Dim started, ended As Long
         ' The board's one empty layer, as the loader leaves it; showing the page reads it.
         LayerTable.Layers = New LayerRecord(0) {}
@@ -250,13 +235,13 @@ Public Class PlayerMediaTests
             GameBoard.ActivePage = 0
             GameBoard.CurrentPage = 0
             LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub ResetClearsTextsAndSoundAndTheSpecialLayerSwapsColourSets()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         GameBoard.ColorCount = 6
         GameBoard.Colors = Enumerable.Repeat(Color.Red, 8).ToArray()
         GameBoard.Shades = Enumerable.Repeat(Color.Red, 8).ToArray()
@@ -296,13 +281,13 @@ Public Class PlayerMediaTests
             GameBoard.SpecialLayer = 0
             GameBoard.Regions = Nothing
             GameBoard.RegionKinds = Nothing
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub BoardCanvasShowsThePaintedBoard()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         GameBoard.BackBuffer = New Bitmap(20, 20)
         Try
             Using g As Graphics = Graphics.FromImage(GameBoard.BackBuffer)
@@ -315,13 +300,13 @@ Public Class PlayerMediaTests
         Finally
             GameBoard.BackBuffer.Dispose()
             GameBoard.BackBuffer = Nothing
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub ProgressBarIsDrawnInTheTimedModes()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         player.PaintPanel.Size = New Size(100, 10)
         StateMap.MaxValue = 10
         GameBoard.StartPosition = 0
@@ -338,13 +323,13 @@ Public Class PlayerMediaTests
         Finally
             AcquireMode.IsActive = False
             GameBoard.CurrentPosition = 0
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub PointerPositionAndCursorGoToTheRemoteClientWhenOneExists()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Try
             player.RestoreCursor(True)
             RemoteLink.Client = New RemoteClient
@@ -358,7 +343,7 @@ Public Class PlayerMediaTests
             Assert.True(RemoteLink.Client.CursorShown)
         Finally
             RemoteLink.Client = Nothing
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 

@@ -7,23 +7,6 @@ Imports System.Reflection
 Public Class PlayerWindowTests
 
     ''' <summary>
-    ''' The windows as StartUp creates them; the player is returned.
-    ''' </summary>
-    Private Shared Function CreatePlayer() As AudioPlayerForm
-        StartUp.CreateWindows()
-        Return FormRegistry.PlayerForm
-    End Function
-
-    Private Shared Sub CloseWindows()
-        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
-        If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
-        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
-        FormRegistry.PlayerForm = Nothing
-        OpenForms.SidePanel = Nothing
-        MainHost.Main = Nothing
-    End Sub
-
-    ''' <summary>
     ''' A board as the loader leaves it: an empty layer and one page-link region (kind 2) per
     ''' rectangle, region i naming page i; the item arrays of the pages are empty.
     ''' </summary>
@@ -111,7 +94,7 @@ Public Class PlayerWindowTests
 
     <Fact>
     Public Sub SetUpLaysOutTheWindowWithinTheWorkingArea()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         DisplayDefaults.SavedBounds = Rectangle.Empty
         Try
             player.Show()
@@ -136,13 +119,13 @@ Public Class PlayerWindowTests
             ViewSettings.LayoutMode = LayoutGlobals.LayoutMode
             DisplayDefaults.SavedBounds = Rectangle.Empty
             PlayerHost.Current = Nothing
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub SplitterDragEndsOnMouseUp()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Try
             Raise(player.SplitBar, "OnMouseDown", Mouse(MouseButtons.Left, 2, 2))
             Assert.True(player.SplitterDragging)
@@ -150,7 +133,7 @@ Public Class PlayerWindowTests
             Raise(player.SplitBar, "OnMouseUp", Mouse(MouseButtons.Left, 2, 40))
             Assert.False(player.SplitterDragging)
         Finally
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -159,7 +142,7 @@ Public Class PlayerWindowTests
     ''' </summary>
     <Fact>
     Public Sub SplitterDragKeepsTheInfoBoxAndTheBoardWithinTheirLimits()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         ' The session starts on the first activation; here the window is only dragged in.
         player.FlipPhase = 1
         LoadCounter.FixedLayout = True
@@ -187,13 +170,13 @@ Public Class PlayerWindowTests
             Assert.Equal(player.SplitBar.Bottom, player.InfoBox.Top)
         Finally
             LoadCounter.FixedLayout = False
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub HoverOverAPageShowsItsTipAndHandUntilThePointerLeaves()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         GameBoard.ItemLinks(1) = "page2"
         GameBoard.ItemAudio(1) = "one.wav"
@@ -212,13 +195,13 @@ Public Class PlayerWindowTests
             LinkOptions.ShowLinks = False
             PopupHost.ItemTip.Hide()
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub QuizTipsShowTheQuestionAndTheAnswerWithTheirSounds()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50))
         QuizMode.IsActive = True
         GameBoard.PageOffset = 1
@@ -248,13 +231,13 @@ Public Class PlayerWindowTests
             GameBoard.HasAnswers = False
             PopupHost.ItemTip.Hide()
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub AClickOnAPageOpensAndMarksIt()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         LinkOptions.MarkVisited = True
         GameBoard.ActivePage = 2
@@ -275,13 +258,13 @@ Public Class PlayerWindowTests
         Finally
             LinkOptions.MarkVisited = False
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub AHeldPressDragsUntilTheDragStops()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50))
         Try
             Raise(player.ViewHost, "OnMouseMove", Mouse(MouseButtons.Left, 10, 10))
@@ -298,13 +281,13 @@ Public Class PlayerWindowTests
             GameBoard.IsPressed = False
             DragTracker.Current = New PointerDrag
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub HitsAreTakenFromTheTopDown()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(20, 20, 50, 50))
         GameBoard.ShapeCount = 2
         GameBoard.ShapeLayer = New Integer() {0, 1, 1}
@@ -344,13 +327,13 @@ Public Class PlayerWindowTests
             GameBoard.ShapeCount = 0
             GameBoard.ButtonCount = 0
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub PointerOverALinkRegionOfTheBoardShowsTheHand()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         GameBoard.PageLinks(2) = "2"
         ' The layer's slot 4 holds the board's base piece.
@@ -374,13 +357,13 @@ Public Class PlayerWindowTests
             GameBoard.BaseType = 0
             GameBoard.PieceCount = 0
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub MarkEntryMarksTheEntryUnderTheLastPress()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         LayoutState.MarkPrimary = True
         Try
@@ -393,13 +376,13 @@ Public Class PlayerWindowTests
         Finally
             LayoutState.MarkPrimary = False
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub ToggleEntrySelectsAndDeselectsTheEntryUnderTheLastPress()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         GameBoard.EntrySelected = New Boolean(2) {}
         ' The paged list as the session shows it: set up as its Load does after the language step.
@@ -428,13 +411,13 @@ Public Class PlayerWindowTests
             ListForms.PagedList = Nothing
             EntryMarker.Marked.Clear()
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub EnterEditsTheSelectedCellWithItsNormalisedText()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Dim track As New PieceTypes.TrackRecord
         track.Lines = New String() {"", "  a  b "}
         ViewGlobals.Tracks = New PieceTypes.TrackRecord() {track}
@@ -467,13 +450,13 @@ Public Class PlayerWindowTests
             GameBoard.LastIndex = 0
             GameBoard.CellStates = Nothing
             GameBoard.CellItems = Nothing
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub KeyPressTextIsNormalisedByMode()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Try
             Dim text As String = "x − 1 nonesiste μ"
             player.OnKeyPress(1, text)
@@ -482,13 +465,13 @@ Public Class PlayerWindowTests
             player.OnKeyPress(3, text)
             Assert.Equal("x ∊ y", text)
         Finally
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub KeysFollowTheMenuLevelAndTheMode()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         MenuState.Level = 1
         ColorPalette.Options(AudioPlayerForm.ForwardOptionIndex) = True
@@ -527,13 +510,13 @@ Public Class PlayerWindowTests
             LearnMode.IsActive = False
             PlayerHost.Current = Nothing
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub ArrowsMoveThePointerByTheStepOfTheModifierKeys()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         AcquireMode.IsActive = True
         EditState.IsEditing = True
         CursorMode.IsActive = True
@@ -557,13 +540,13 @@ Public Class PlayerWindowTests
             AcquireMode.IsActive = False
             EditState.IsEditing = False
             CursorMode.IsActive = False
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub KeysTakeThePointerToACellAndEnterMarksTheCellPressed()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         ' The two regions are the board's answer cells 1 and 2, and the lesson's items 0 and 1.
         GameBoard.CellCount = 2
@@ -610,13 +593,13 @@ Public Class PlayerWindowTests
             GameBoard.CellCount = 0
             GameBoard.LastItemIndex = 0
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub ButtonsTurnPagesAndPanelsFollowTheStage()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         FillBoard(New Rectangle(0, 0, 50, 50), New Rectangle(100, 0, 50, 50))
         Try
             player.OnButtonClick(player.SecondButton, EventArgs.Empty)
@@ -658,13 +641,13 @@ Public Class PlayerWindowTests
             GameBoard.SlotCount = 0
             GameBoard.ViewMode = 0
             ClearBoard()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub TheSessionStartSetsUpThePanelsAndTheBoard()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         player.FlipPhase = 1
         Try
             player.Show()
@@ -705,13 +688,13 @@ Public Class PlayerWindowTests
             RefreshOverlay.Instance = Nothing
             DisplayConfig.ExtraBar.Dispose()
             PlayerHost.Current = Nothing
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub HoverAndFocusAreTrackedPerControl()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         ' The two texts the language step gives the window.
         player.Text1 = "Back"
         player.Text2 = "Forward"
@@ -761,13 +744,13 @@ Public Class PlayerWindowTests
             Assert.Null(player.FocusedControl)
         Finally
             SkinManager.Current.Sets.Clear()
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub ClosingIsCancelledAndStartsTheShutdownOnce()
-        Dim player As AudioPlayerForm = CreatePlayer()
+        Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
         Try
             ' A closed menu repaints what changed: a piece now on the board and one gone from it.
             PaintOptions.RepaintOnMenu = True
@@ -795,17 +778,10 @@ Public Class PlayerWindowTests
             GameBoard.NowCount = 0
             GameBoard.WasCount = 0
             RegionCache.Clear()
-            CanvasReset.ReleaseCanvas()
-            GameBoard.Canvas = Nothing
-            GameBoard.Surface = Nothing
-            LineCounters.Surface = Nothing
-            RegionFlags.Canvas = Nothing
-            RegionFlags.MeasureGraphics = Nothing
-            GameBoard.BoardImage = Nothing
             AppShutdown.Running = False
             RegionHolder.ClosingRequested = False
             AppSettings.Current.MenuClosed = False
-            CloseWindows()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 

@@ -57,7 +57,6 @@ Public Class RecordingTests
     Private Shared Sub RemoveRecording(ByVal folder As String)
         SegmentPlayer.EndTimer.Stop()
         TestMedia.EndLesson()
-        StatusWindow.StatusPanel = Nothing
         RecorderState.IsActive = False
         TimerSettings.PlayAfterRecording = False
         TitleColumns.KeepWhole = False
@@ -216,13 +215,7 @@ Public Class RecordingTests
             AudioTrimmer.RefreshSelection()
             Assert.Equal(-1, MainHost.Main.ItemList.SelectedIndex)
         Finally
-            ListForms.PagedList.Dispose()
-            ListForms.PagedList = Nothing
-            FormRegistry.PlayerForm.Dispose()
-            MainHost.Main.Dispose()
-            MainHost.Main = Nothing
-            FormRegistry.PlayerForm = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
             GameBoard.ViewMode = 0
             GameBoard.PageCount = 0
         End Try

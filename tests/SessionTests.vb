@@ -210,11 +210,7 @@ Public Class SessionTests
             Assert.False(SourceFlags.SourceThreeLoaded)
             Assert.False(PageNumberState.IsPlaying)
         Finally
-            If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
-            If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
-            MainHost.Main = Nothing
-            FormRegistry.PlayerForm = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
             RemoveTemporaryFolders(folder)
         End Try
     End Sub
@@ -261,11 +257,7 @@ Public Class SessionTests
             Next
         Finally
             clicker.Dispose()
-            If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
-            If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
-            MainHost.Main = Nothing
-            FormRegistry.PlayerForm = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
             RemoveTemporaryFolders(folder)
         End Try
     End Sub

@@ -106,11 +106,7 @@ Public Class SliderTests
             slider.Reset()
             Assert.Equal(1, slider.CurrentValue)
         Finally
-            FormRegistry.PlayerForm.Dispose()
-            MainHost.Main.Dispose()
-            MainHost.Main = Nothing
-            FormRegistry.PlayerForm = Nothing
-            StatusWindow.StatusPanel = Nothing
+            TestMedia.CloseWindows()
             LookupTables.BlockSize = 0
             If EncodingOptions.WaveFilePath IsNot Nothing Then System.IO.File.Delete(EncodingOptions.WaveFilePath)
             EncodingOptions.WaveFilePath = Nothing

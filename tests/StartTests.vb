@@ -82,15 +82,7 @@ Public Class StartTests
             Assert.IsType(Of NavigatorForm)(FormInstances.NavigatorWindow)
             Assert.Equal(2, TeacherPlayerSettings.CurrentRecord.FrameImages.Images.Count)
         Finally
-            For Each window As Form In New Form() {FormRegistry.PlayerForm, MainHost.Main, ListForms.PagedList, OpenForms.SidePanel}
-                If window IsNot Nothing Then window.Dispose()
-            Next
-            OpenForms.SidePanel = Nothing
-            ListForms.PagedList = Nothing
-            MainHost.Main = Nothing
-            FormRegistry.PlayerForm = Nothing
-            StatusWindow.StatusPanel = Nothing
-            TestMedia.ReleaseCanvas()
+            TestMedia.CloseWindows()
             SessionTests.RemoveTemporaryFolders(folder)
         End Try
     End Sub

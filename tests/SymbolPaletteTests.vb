@@ -31,10 +31,7 @@ Public Class SymbolPaletteTests
         CallCounter.RecentSymbols = Nothing
         DialogBounds.SymbolWindow = Rectangle.Empty
         GameBoard.CurrentBoxIndex = 0
-        FormRegistry.PlayerForm.Dispose()
-        MainHost.Main.Dispose()
-        FormRegistry.PlayerForm = Nothing
-        MainHost.Main = Nothing
+        TestMedia.CloseWindows()
     End Sub
 
     Private Shared Function PointerAt(ByVal cell As Rectangle) As MouseEventArgs

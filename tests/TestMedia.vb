@@ -83,14 +83,31 @@ Friend Module TestMedia
         ' The board's one empty layer, current, as the start leaves it with no lesson.
         LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
         GameBoard.CurrentLayer = 0
-        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Dispose()
-        If OpenForms.SidePanel IsNot Nothing Then OpenForms.SidePanel.Dispose()
-        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
-        If RefreshOverlay.Instance IsNot Nothing Then RefreshOverlay.Instance.Dispose()
+        CloseWindows()
+    End Sub
+
+    ''' <summary>
+    ''' The windows as the start creates them (StartUp.CreateWindows); the player is returned.
+    ''' </summary>
+    Friend Function CreatePlayer() As AudioPlayerForm
+        StartUp.CreateWindows()
+        Return FormRegistry.PlayerForm
+    End Function
+
+    ''' <summary>
+    ''' Closes the windows the start made (player, side panel, list, main window, overlay), drops
+    ''' the holders that point at them and the board's back buffer.
+    ''' </summary>
+    Friend Sub CloseWindows()
+        For Each window As Form In New Form() {FormRegistry.PlayerForm, OpenForms.SidePanel, ListForms.PagedList, MainHost.Main, RefreshOverlay.Instance}
+            If window IsNot Nothing Then window.Dispose()
+        Next
         FormRegistry.PlayerForm = Nothing
         OpenForms.SidePanel = Nothing
+        ListForms.PagedList = Nothing
         MainHost.Main = Nothing
         RefreshOverlay.Instance = Nothing
+        StatusWindow.StatusPanel = Nothing
         AppForms.BoardForm = Nothing
         BoardView.Current = Nothing
         ReleaseCanvas()
