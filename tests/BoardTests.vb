@@ -818,11 +818,7 @@ Public Class BoardTests
         Dim result As Integer = -5
         Try
             ' One second of 8-bit mono sound, 1000 bytes a second.
-            Using writer As New BinaryWriter(File.Create(path))
-                writer.Write("RIFF".ToCharArray()) : writer.Write(1036) : writer.Write("WAVEfmt ".ToCharArray()) : writer.Write(16)
-                writer.Write(CShort(1)) : writer.Write(CShort(1)) : writer.Write(1000) : writer.Write(1000) : writer.Write(CShort(1)) : writer.Write(CShort(8))
-                writer.Write("data".ToCharArray()) : writer.Write(1000) : writer.Write(New Byte(999) {})
-            End Using
+            TestMedia.WriteWaveFile(path, 1000, 8, 1000, 1000)
             ' The device is opened as the program opens a sound.
             AudioLoader.Load(path, 1, device)
             Assert.True(AudioLoader.IsValid(device))

@@ -3,23 +3,27 @@
 ''' </summary>
 Public Class ContainerTests
 
-    Private Shared Function Section(ByVal write As Action(Of BinaryWriter)) As BinaryReader
-        Dim data As New MemoryStream()
-        Dim writer As New BinaryWriter(data)
-        write(writer)
-        writer.Flush()
-        data.Position = 0
-        Return New BinaryReader(data)
-    End Function
-
     Private Shared Sub WriteProgram(ByVal w As BinaryWriter, ByVal position As Long, ByVal length As Integer)
         w.Write(position) : w.Write(11) : w.Write(16) : w.Write(length) : w.Write(CShort(3)) : w.Write(CShort(0))
+    End Sub
+
+    ''' <summary>
+    ''' Empties the section tables and the program catalogue that a test loaded or set.
+    ''' </summary>
+    Private Shared Sub ClearSectionTables()
+        PageState.SectionOffsets = Nothing
+        GameBoard.SectionSizes = Nothing
+        SectionKeys.Lengths = Nothing
+        SectionFlags.Values = Nothing
+        SectionIndex.Offsets = Nothing
+        ProgramNames.SortedNames = Nothing
+        ScreenLayout.ProgramLengths = Nothing
     End Sub
 
     <Fact>
     Public Sub ProgramIsFoundByName()
         Try
-            FileSections.LoadSection(Section(Sub(w)
+            FileSections.LoadSection(RecordReaderTests.Reader(Sub(w)
                 w.Write(CShort(9))
                 For i As Integer = 1 To 9
                     w.Write(1000L * i) : w.Write(100) : w.Write(0) : w.Write(CShort(4))
@@ -31,7 +35,7 @@ Public Class ContainerTests
             SectionIndex.GetSectionOffset(2, offset)
             Assert.Equal(30, offset)
             ' Catalogue 2 of section 3 starts at byte 30, after catalogue 1.
-            FileSections.LoadSection(Section(Sub(w)
+            FileSections.LoadSection(RecordReaderTests.Reader(Sub(w)
                 w.Write(New Byte(29) {})
                 w.Write(3)
                 CanvasTools.WriteUnicodeString(w, "Animali")
@@ -43,7 +47,7 @@ Public Class ContainerTests
             MediaUtilities.FindSortedIndex(ProgramNames.SortedNames, "colori", found, index)
             Assert.True(found)
             Assert.Equal(2, index)
-            FileSections.LoadSection(Section(Sub(w)
+            FileSections.LoadSection(RecordReaderTests.Reader(Sub(w)
                 w.Write(CShort(1)) : WriteProgram(w, 500, 7)
                 w.Write(CShort(2)) : WriteProgram(w, 800, 40) : WriteProgram(w, 900, 60)
                 w.Write(CShort(1)) : WriteProgram(w, 990, 5)
@@ -60,13 +64,7 @@ Public Class ContainerTests
             MediaUtilities.FindSortedIndex(ProgramNames.SortedNames, "Numeri", found, index)
             Assert.False(found)
         Finally
-            PageState.SectionOffsets = Nothing
-            GameBoard.SectionSizes = Nothing
-            SectionKeys.Lengths = Nothing
-            SectionFlags.Values = Nothing
-            SectionIndex.Offsets = Nothing
-            ProgramNames.SortedNames = Nothing
-            ScreenLayout.ProgramLengths = Nothing
+            ClearSectionTables()
         End Try
     End Sub
 
@@ -87,11 +85,7 @@ Public Class ContainerTests
             Assert.Equal("", message)
         Finally
             File.Delete(path)
-            PageState.SectionOffsets = Nothing
-            GameBoard.SectionSizes = Nothing
-            SectionKeys.Lengths = Nothing
-            SectionFlags.Values = Nothing
-            SectionIndex.Offsets = Nothing
+            ClearSectionTables()
         End Try
     End Sub
 

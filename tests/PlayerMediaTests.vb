@@ -9,20 +9,7 @@ Public Class PlayerMediaTests
     ''' </summary>
     Private Shared Function WriteWave(ByVal seconds As Integer) As String
         Dim path As String = IO.Path.GetTempFileName()
-        Using writer As New BinaryWriter(File.Create(path))
-            writer.Write("RIFF".ToCharArray())
-            writer.Write(36 + seconds * 1000)
-            writer.Write("WAVEfmt ".ToCharArray())
-            writer.Write(16)
-            writer.Write(CShort(1))
-            writer.Write(CShort(1))
-            writer.Write(1000)
-            writer.Write(1000)
-            writer.Write(CShort(1))
-            writer.Write(CShort(8))
-            writer.Write("data".ToCharArray())
-            writer.Write(seconds * 1000)
-        End Using
+        TestMedia.WriteWaveFile(path, 1000, 8, seconds * 1000, 0)
         Return path
     End Function
 

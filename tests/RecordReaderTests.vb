@@ -20,7 +20,10 @@ Public Class RecordReaderTests
         StatTable.RowCount = 0 : StatNames.Names = Nothing
     End Sub
 
-    Private Shared Function Reader(ByVal write As Action(Of BinaryWriter)) As BinaryReader
+    ''' <summary>
+    ''' A reader over the bytes that write writes, from the first.
+    ''' </summary>
+    Friend Shared Function Reader(ByVal write As Action(Of BinaryWriter)) As BinaryReader
         Dim data As New MemoryStream()
         Dim writer As New BinaryWriter(data)
         write(writer)

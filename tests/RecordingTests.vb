@@ -7,27 +7,6 @@ Public Class RecordingTests
     Private Const SamplesPerSecond As Integer = 8000
 
     ''' <summary>
-    ''' Writes one second of 16-bit mono sound at 8000 samples a second, with its 44-byte header.
-    ''' </summary>
-    Private Shared Sub WriteWave(ByVal filePath As String)
-        Using writer As New BinaryWriter(System.IO.File.Create(filePath))
-            writer.Write(System.Text.Encoding.ASCII.GetBytes("RIFF"))
-            writer.Write(36 + 2 * SamplesPerSecond)
-            writer.Write(System.Text.Encoding.ASCII.GetBytes("WAVEfmt "))
-            writer.Write(16)
-            writer.Write(CShort(1))
-            writer.Write(CShort(1))
-            writer.Write(SamplesPerSecond)
-            writer.Write(2 * SamplesPerSecond)
-            writer.Write(CShort(2))
-            writer.Write(CShort(16))
-            writer.Write(System.Text.Encoding.ASCII.GetBytes("data"))
-            writer.Write(2 * SamplesPerSecond)
-            writer.Write(New Byte(2 * SamplesPerSecond - 1) {})
-        End Using
-    End Sub
-
-    ''' <summary>
     ''' A recording of one track, one second long, in a new temporary folder that the media folders
     ''' point at; the range editor keeps samples first to last.
     ''' </summary>
@@ -36,7 +15,8 @@ Public Class RecordingTests
         Directory.CreateDirectory(folder)
         AppPaths.BaseFolder = folder & Path.DirectorySeparatorChar
         DataPaths.SubFolder = "" : LineCounters.FrameFolder = ""
-        WriteWave(folder & Path.DirectorySeparatorChar & "take1.wav")
+        ' One second of 16-bit sound, with its 44-byte header.
+        TestMedia.WriteWaveFile(folder & Path.DirectorySeparatorChar & "take1.wav", SamplesPerSecond, 16, 2 * SamplesPerSecond, 2 * SamplesPerSecond)
         TrackList.Names = {"", "take1.wav"}
         TrackList.LastIndex = 1
         ReDim TimeColumns.Entries(1)

@@ -23,21 +23,7 @@ Public Class SliderTests
     ''' right tool, which opens it.
     ''' </summary>
     Private Shared Sub OpenRecording(ByVal filePath As String, ByVal samples As Integer)
-        Using writer As New BinaryWriter(System.IO.File.Create(filePath))
-            writer.Write(System.Text.Encoding.ASCII.GetBytes("RIFF"))
-            writer.Write(36 + 2 * samples)
-            writer.Write(System.Text.Encoding.ASCII.GetBytes("WAVEfmt "))
-            writer.Write(16)
-            writer.Write(CShort(1))
-            writer.Write(CShort(1))
-            writer.Write(100)
-            writer.Write(200)
-            writer.Write(CShort(2))
-            writer.Write(CShort(16))
-            writer.Write(System.Text.Encoding.ASCII.GetBytes("data"))
-            writer.Write(2 * samples)
-            writer.Write(New Byte(2 * samples - 1) {})
-        End Using
+        TestMedia.WriteWaveFile(filePath, 100, 16, 2 * samples, 2 * samples)
         AudioTrimmer.Run()
     End Sub
 

@@ -8,24 +8,32 @@ Friend Module TestMedia
     ''' </summary>
     Friend Function WriteWave(ByVal milliseconds As Integer) As String
         Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".wav")
-        Dim dataSize As Integer = 8 * milliseconds
-        Using writer As New BinaryWriter(File.Create(path))
+        WriteWaveFile(path, 8000, 8, 8 * milliseconds, 8 * milliseconds)
+        Return path
+    End Function
+
+    ''' <summary>
+    ''' Writes a mono PCM WAV file at filePath, samplesPerSecond samples a second of bitsPerSample
+    ''' bits: its header gives dataSize bytes of sound, of which writtenSize silent bytes follow.
+    ''' </summary>
+    Friend Sub WriteWaveFile(ByVal filePath As String, ByVal samplesPerSecond As Integer, ByVal bitsPerSample As Short, ByVal dataSize As Integer, ByVal writtenSize As Integer)
+        Dim bytesPerSample As Short = CShort(bitsPerSample \ 8)
+        Using writer As New BinaryWriter(File.Create(filePath))
             writer.Write(System.Text.Encoding.ASCII.GetBytes("RIFF"))
             writer.Write(36 + dataSize)
             writer.Write(System.Text.Encoding.ASCII.GetBytes("WAVEfmt "))
             writer.Write(16)
             writer.Write(CShort(1))
             writer.Write(CShort(1))
-            writer.Write(8000)
-            writer.Write(8000)
-            writer.Write(CShort(1))
-            writer.Write(CShort(8))
+            writer.Write(samplesPerSecond)
+            writer.Write(samplesPerSecond * bytesPerSample)
+            writer.Write(bytesPerSample)
+            writer.Write(bitsPerSample)
             writer.Write(System.Text.Encoding.ASCII.GetBytes("data"))
             writer.Write(dataSize)
-            writer.Write(New Byte(dataSize - 1) {})
+            writer.Write(New Byte(writtenSize - 1) {})
         End Using
-        Return path
-    End Function
+    End Sub
 
     ''' <summary>
     ''' The main and player windows as the start creates them, and a lesson of pageCount pages
