@@ -19,10 +19,7 @@ Public Class LoaderTests
 
     <Fact>
     Public Sub StagesRunWithinTheBudget()
-        Dim path As String = System.IO.Path.GetTempFileName()
-        Using picture As New Bitmap(3, 2)
-            picture.Save(path, Imaging.ImageFormat.Png)
-        End Using
+        Dim path As String = TestMedia.WritePicture(3, 2, Color.Transparent)
         Dim savedCells() As CellTable.CellEntry = CellTable.Cells
         Try
             CellTable.Cells = New CellTable.CellEntry(1) {}

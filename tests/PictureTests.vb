@@ -20,10 +20,7 @@ Public Class PictureTests
 
     <Fact>
     Public Sub CellPictureChecksItsSize()
-        Dim path As String = System.IO.Path.GetTempFileName()
-        Using picture As New Bitmap(3, 2)
-            picture.Save(path, Imaging.ImageFormat.Png)
-        End Using
+        Dim path As String = TestMedia.WritePicture(3, 2, Color.Transparent)
         Dim saved() As CellTable.CellEntry = CellTable.Cells
         Try
             ' The message templates come from the language file.

@@ -135,24 +135,10 @@ Public Class PlayerSessionTests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Writes a PNG picture of one colour.
-    ''' </summary>
-    Private Shared Function WritePicture(ByVal colour As Color) As String
-        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
-        Using picture As New Bitmap(8, 8)
-            Using canvas As Graphics = Graphics.FromImage(picture)
-                canvas.Clear(colour)
-            End Using
-            picture.Save(path, Imaging.ImageFormat.Png)
-        End Using
-        Return path
-    End Function
-
     <Fact>
     Public Sub SlideshowShowsItsPicturesInTurnOnTheBoard()
         Dim sound As String = TestMedia.WriteWave(3000)
-        Dim slides() As String = {WritePicture(Color.Red), WritePicture(Color.Blue)}
+        Dim slides() As String = {TestMedia.WritePicture(8, 8, Color.Red), TestMedia.WritePicture(8, 8, Color.Blue)}
         Dim seen As New List(Of Integer)
         ' The board's picture, looked at every 50 ms; each new one is noted.
         Dim look As New Timer With {.Interval = 50}

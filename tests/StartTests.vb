@@ -20,9 +20,11 @@ Public Class StartTests
         Return path
     End Function
 
-    <Fact>
-    Public Sub WrongHeaderLoadsNothing()
-        Dim path As String = WriteStringsFile("Another program/Language dependent strings/", New Byte(2000) {})
+    ''' <summary>
+    ''' Loads the strings file at path as the start's language step does, checks that nothing of
+    ''' it is taken, and deletes it.
+    ''' </summary>
+    Private Shared Sub AssertNothingLoaded(ByVal path As String)
         Dim loaded As Boolean = True
         StatusTexts.StatusLine = Nothing
         Call New LanguageForm().LoadLanguageFile(2, path, 0, 1, loaded)
@@ -32,18 +34,17 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub WrongHeaderLoadsNothing()
+        AssertNothingLoaded(WriteStringsFile("Another program/Language dependent strings/", New Byte(2000) {}))
+    End Sub
+
+    <Fact>
     Public Sub BadSignatureLoadsNothing()
         Dim rest(2000) As Byte
         For i As Integer = 0 To rest.Length - 1
             rest(i) = CByte(i Mod 251)
         Next
-        Dim path As String = WriteStringsFile(TeacherStrings.StringsPath, rest)
-        Dim loaded As Boolean = True
-        StatusTexts.StatusLine = Nothing
-        Call New LanguageForm().LoadLanguageFile(2, path, 0, 1, loaded)
-        Assert.False(loaded)
-        Assert.Null(StatusTexts.StatusLine)
-        File.Delete(path)
+        AssertNothingLoaded(WriteStringsFile(TeacherStrings.StringsPath, rest))
     End Sub
 
     ''' <summary>

@@ -36,6 +36,20 @@ Friend Module TestMedia
     End Sub
 
     ''' <summary>
+    ''' Writes a PNG picture of one colour, width x height pixels.
+    ''' </summary>
+    Friend Function WritePicture(ByVal width As Integer, ByVal height As Integer, ByVal colour As Color) As String
+        Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".png")
+        Using picture As New Bitmap(width, height)
+            Using canvas As Graphics = Graphics.FromImage(picture)
+                canvas.Clear(colour)
+            End Using
+            picture.Save(path, Imaging.ImageFormat.Png)
+        End Using
+        Return path
+    End Function
+
+    ''' <summary>
     ''' The main and player windows as the start creates them, and a lesson of pageCount pages
     ''' with no media, on page 1.
     ''' </summary>
