@@ -105,7 +105,7 @@ Friend Module ValueHelpers
     ''' Linear interpolation: fraction 0 gives first, 1 gives last.
     ''' </summary>
     Friend Function Interpolate(ByVal first As Integer, ByVal last As Integer, ByVal fraction As Single) As Integer
-        Return CInt(first + (last - first) * fraction)
+        Return MathHelpers.Interpolate(first, last, fraction)
     End Function
 
 End Module
@@ -339,36 +339,31 @@ Friend Module BoardRebuilder
     ''' </summary>
     Friend Sub Rebuild(ByVal keepSelection As Boolean, ByVal keepScroll As Boolean, ByVal keepZoom As Boolean, ByVal redraw As Boolean)
         GameBoard.CachedPieceCount = GameBoard.PieceCount
-        GameBoard.CachedPieceKinds = Copy(GameBoard.PieceKinds)
-        GameBoard.CachedPieceIds = Copy(GameBoard.PieceIds)
-        GameBoard.CachedPieceHandles = Copy(GameBoard.PieceHandles)
-        GameBoard.CachedTextHandles = Copy(GameBoard.PieceTextHandles)
+        GameBoard.CachedPieceKinds = StrokeCopier.CloneArray(GameBoard.PieceKinds)
+        GameBoard.CachedPieceIds = StrokeCopier.CloneArray(GameBoard.PieceIds)
+        GameBoard.CachedPieceHandles = StrokeCopier.CloneArray(GameBoard.PieceHandles)
+        GameBoard.CachedTextHandles = StrokeCopier.CloneArray(GameBoard.PieceTextHandles)
         GameBoard.CachedSpriteCount = GameBoard.SpriteCount
-        GameBoard.CachedSpriteKinds = Copy(GameBoard.SpriteKinds)
-        GameBoard.CachedSpriteIds = Copy(GameBoard.SpriteIds)
-        GameBoard.CachedSpriteImageIds = Copy(GameBoard.SpriteImageIds)
-        GameBoard.CachedSpriteRegions = Copy(GameBoard.SpriteRegions)
+        GameBoard.CachedSpriteKinds = StrokeCopier.CloneArray(GameBoard.SpriteKinds)
+        GameBoard.CachedSpriteIds = StrokeCopier.CloneArray(GameBoard.SpriteIds)
+        GameBoard.CachedSpriteImageIds = StrokeCopier.CloneArray(GameBoard.SpriteImageIds)
+        GameBoard.CachedSpriteRegions = StrokeCopier.CloneArray(GameBoard.SpriteRegions)
         GameBoard.CachedCursorKind = GameBoard.CursorKind
         GameBoard.CachedCursorId = GameBoard.CursorId
         GameBoard.CachedCursorImageId = GameBoard.CursorImageId
         GameBoard.CachedCursorRegion = GameBoard.CursorRegion
         GameBoard.CachedLabelCount = GameBoard.LabelCount
-        GameBoard.CachedLabelKinds = Copy(GameBoard.LabelKinds)
-        GameBoard.CachedLabelIds = Copy(GameBoard.LabelIds)
-        GameBoard.CachedLabelRegions = Copy(GameBoard.LabelRegions)
-        GameBoard.CachedLabelImages = Copy(GameBoard.LabelImages)
+        GameBoard.CachedLabelKinds = StrokeCopier.CloneArray(GameBoard.LabelKinds)
+        GameBoard.CachedLabelIds = StrokeCopier.CloneArray(GameBoard.LabelIds)
+        GameBoard.CachedLabelRegions = StrokeCopier.CloneArray(GameBoard.LabelRegions)
+        GameBoard.CachedLabelImages = StrokeCopier.CloneArray(GameBoard.LabelImages)
         GameBoard.CachedPanelCount = GameBoard.PanelCount
-        GameBoard.CachedPanelKinds = Copy(GameBoard.PanelKinds)
-        GameBoard.CachedPanelIds = Copy(GameBoard.PanelIds)
-        GameBoard.CachedPanelRegions = Copy(GameBoard.PanelRegions)
+        GameBoard.CachedPanelKinds = StrokeCopier.CloneArray(GameBoard.PanelKinds)
+        GameBoard.CachedPanelIds = StrokeCopier.CloneArray(GameBoard.PanelIds)
+        GameBoard.CachedPanelRegions = StrokeCopier.CloneArray(GameBoard.PanelRegions)
         BoardMaintenance.RefreshBoardResources(0)
         If redraw Then BoardView.Redraw()
     End Sub
-
-    Private Function Copy(Of T)(ByVal values() As T) As T()
-        If values Is Nothing Then Return Nothing
-        Return CType(values.Clone(), T())
-    End Function
 End Module
 
 Friend Module BoardScaler

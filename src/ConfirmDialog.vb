@@ -88,9 +88,7 @@ Friend Class ConfirmDialog
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         _isBusy = True
 
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
+        LanguageHolder.Language.LocalizeWindow(Me)
 
         PrepareDialog()
 

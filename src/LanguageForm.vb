@@ -658,6 +658,16 @@ L3:
         End If
     End Sub
 
+    ''' <summary>
+    ''' The language step of a window as it loads (stage 5): ActiveForms.Current points at the
+    ''' window only while the step runs.
+    ''' </summary>
+    Friend Sub LocalizeWindow(ByVal window As Form)
+        ActiveForms.Current = window
+        ApplyLanguage(5)
+        ActiveForms.Current = Nothing
+    End Sub
+
     Friend Sub ReadStringArray(ByVal count As Integer, ByRef values() As String)
         values = New String(count - 1) {}
         Dim i As Integer

@@ -814,9 +814,7 @@ Friend Class MainForm3
 		
 		LoadStarted = True
 		
-		ActiveForms.Current = Me
-		LanguageHolder.Language.ApplyLanguage(5)
-		ActiveForms.Current = Nothing
+		LanguageHolder.Language.LocalizeWindow(Me)
 		
 		PreparePalette()
 		

@@ -291,9 +291,7 @@ Friend Class MainForm4
         Me.Enabled = False
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         IsInitialized = True
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
+        LanguageHolder.Language.LocalizeWindow(Me)
         PrepareTabs()
     End Sub
 

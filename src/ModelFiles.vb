@@ -178,7 +178,10 @@ Friend Module StrokeCopier
         End With
     End Sub
 
-    Private Function CloneArray(Of T)(ByVal values() As T) As T()
+    ''' <summary>
+    ''' A new array holding the elements of values; Nothing stays Nothing.
+    ''' </summary>
+    Friend Function CloneArray(Of T)(ByVal values() As T) As T()
         If values Is Nothing Then Return Nothing
         Return CType(values.Clone(), T())
     End Function

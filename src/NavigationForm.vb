@@ -296,9 +296,7 @@ Friend Class NavigationForm
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         _isNavigating = True
         ' ActiveDialog points at this form only while the log is flushed.
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
+        LanguageHolder.Language.LocalizeWindow(Me)
         PreparePalette()
     End Sub
 

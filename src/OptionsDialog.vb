@@ -53,9 +53,7 @@ Friend Class OptionsDialog
     End Sub
 
     Friend Sub OnFormLoad(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
+        LanguageHolder.Language.LocalizeWindow(Me)
         ShowStartPage()
     End Sub
 

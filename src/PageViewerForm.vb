@@ -248,10 +248,7 @@ Friend Class PageViewerForm
         Me.Enabled = False
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         IsLoading = True
-        ' ActiveForms.Current points at this form only while the language step runs.
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
+        LanguageHolder.Language.LocalizeWindow(Me)
         PrepareTour()
     End Sub
 

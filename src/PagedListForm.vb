@@ -387,9 +387,7 @@ Partial Friend Class PagedListForm
         Cursor.Current = Cursors.WaitCursor
         _loadStarted = True
         ' The progress dialog is owned by this form only for the loading steps.
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
+        LanguageHolder.Language.LocalizeWindow(Me)
         SetUpList()
     End Sub
 

@@ -60,9 +60,7 @@ Partial Class PrintPreviewForm
         Me.Enabled = False
         Cursor.Current = Cursors.WaitCursor
         IsPreviewInitialized = True
-        ActiveForms.Current = Me
-        LanguageHolder.Language.ApplyLanguage(5)
-        ActiveForms.Current = Nothing
+        LanguageHolder.Language.LocalizeWindow(Me)
         PrepareDialog()
     End Sub
 
