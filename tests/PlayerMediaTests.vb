@@ -3,6 +3,14 @@
 ''' overlay fade, drawing and reset, and the remote pointer link.
 ''' </summary>
 Public Class PlayerMediaTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Each test closes the windows the start made.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestMedia.CloseWindows()
+    End Sub
 
     ''' <summary>
     ''' A WAV file whose header gives it the length in seconds (1000 bytes a second, no samples).
@@ -42,7 +50,6 @@ Public Class PlayerMediaTests
             Assert.EndsWith("MediaError / AxWmp5 / no such clip.wav", TemplateStrings.CurrentTag)
         Finally
             PlaybackOptions.AutoShow = False
-            TestMedia.CloseWindows()
             File.Delete(wave)
         End Try
     End Sub
@@ -72,7 +79,6 @@ Public Class PlayerMediaTests
         Finally
             GameBoard.VideoSlots = New Integer(4) {}
             PlaybackState.Ready = False
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -115,7 +121,6 @@ Public Class PlayerMediaTests
             GameBoard.CurrentPosition = 0
             PageTable.Entries = New PageTable.Entry(0) {}
             GameBoard.SoundIndices = New Integer(5) {}
-            TestMedia.CloseWindows()
             File.Delete(wave)
         End Try
     End Sub
@@ -160,7 +165,6 @@ Public Class PlayerMediaTests
             Unused.Handle = Integer.MinValue
             LookupTables.ChecksumSeed = Integer.MinValue
             TempFiles.CurrentPath = ""
-            TestMedia.CloseWindows()
             If File.Exists(temp) Then File.Delete(temp)
         End Try
     End Sub
@@ -222,7 +226,6 @@ Public Class PlayerMediaTests
             GameBoard.ActivePage = 0
             GameBoard.CurrentPage = 0
             LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -268,7 +271,6 @@ Public Class PlayerMediaTests
             GameBoard.SpecialLayer = 0
             GameBoard.Regions = Nothing
             GameBoard.RegionKinds = Nothing
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -287,7 +289,6 @@ Public Class PlayerMediaTests
         Finally
             GameBoard.BackBuffer.Dispose()
             GameBoard.BackBuffer = Nothing
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -310,7 +311,6 @@ Public Class PlayerMediaTests
         Finally
             AcquireMode.IsActive = False
             GameBoard.CurrentPosition = 0
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -330,7 +330,6 @@ Public Class PlayerMediaTests
             Assert.True(RemoteLink.Client.CursorShown)
         Finally
             RemoteLink.Client = Nothing
-            TestMedia.CloseWindows()
         End Try
     End Sub
 

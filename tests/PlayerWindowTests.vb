@@ -5,6 +5,15 @@ Imports System.Reflection
 ''' buttons, hover and focus, closing.
 ''' </summary>
 Public Class PlayerWindowTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Each test leaves no board and closes the windows the start made.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ClearBoard()
+        TestMedia.CloseWindows()
+    End Sub
 
     ''' <summary>
     ''' A board as the loader leaves it: an empty layer and one page-link region (kind 2) per
@@ -119,22 +128,17 @@ Public Class PlayerWindowTests
             ViewSettings.LayoutMode = LayoutGlobals.LayoutMode
             DisplayDefaults.SavedBounds = Rectangle.Empty
             PlayerHost.Current = Nothing
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub SplitterDragEndsOnMouseUp()
         Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
-        Try
-            Raise(player.SplitBar, "OnMouseDown", Mouse(MouseButtons.Left, 2, 2))
-            Assert.True(player.SplitterDragging)
-            Assert.Equal(player.InfoBox.Height, player.DragStartHeight)
-            Raise(player.SplitBar, "OnMouseUp", Mouse(MouseButtons.Left, 2, 40))
-            Assert.False(player.SplitterDragging)
-        Finally
-            TestMedia.CloseWindows()
-        End Try
+        Raise(player.SplitBar, "OnMouseDown", Mouse(MouseButtons.Left, 2, 2))
+        Assert.True(player.SplitterDragging)
+        Assert.Equal(player.InfoBox.Height, player.DragStartHeight)
+        Raise(player.SplitBar, "OnMouseUp", Mouse(MouseButtons.Left, 2, 40))
+        Assert.False(player.SplitterDragging)
     End Sub
 
     ''' <summary>
@@ -170,7 +174,6 @@ Public Class PlayerWindowTests
             Assert.Equal(player.SplitBar.Bottom, player.InfoBox.Top)
         Finally
             LoadCounter.FixedLayout = False
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -194,8 +197,6 @@ Public Class PlayerWindowTests
         Finally
             LinkOptions.ShowLinks = False
             PopupHost.ItemTip.Hide()
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -230,8 +231,6 @@ Public Class PlayerWindowTests
             GameBoard.HasQuestions = False
             GameBoard.HasAnswers = False
             PopupHost.ItemTip.Hide()
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -257,8 +256,6 @@ Public Class PlayerWindowTests
             Assert.False(GameBoard.Visited(2))
         Finally
             LinkOptions.MarkVisited = False
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -280,8 +277,6 @@ Public Class PlayerWindowTests
         Finally
             GameBoard.IsPressed = False
             DragTracker.Current = New PointerDrag
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -326,8 +321,6 @@ Public Class PlayerWindowTests
             RemoteLink.Client = Nothing
             GameBoard.ShapeCount = 0
             GameBoard.ButtonCount = 0
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -356,8 +349,6 @@ Public Class PlayerWindowTests
         Finally
             GameBoard.BaseType = 0
             GameBoard.PieceCount = 0
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -375,8 +366,6 @@ Public Class PlayerWindowTests
             Assert.True(GameBoard.IsDirty)
         Finally
             LayoutState.MarkPrimary = False
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -410,8 +399,6 @@ Public Class PlayerWindowTests
             ListForms.PagedList.Dispose()
             ListForms.PagedList = Nothing
             EntryMarker.Marked.Clear()
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -450,23 +437,18 @@ Public Class PlayerWindowTests
             GameBoard.LastIndex = 0
             GameBoard.CellStates = Nothing
             GameBoard.CellItems = Nothing
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
     <Fact>
     Public Sub KeyPressTextIsNormalisedByMode()
         Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
-        Try
-            Dim text As String = "x − 1 nonesiste μ"
-            player.OnKeyPress(1, text)
-            Assert.Equal("x-1∄µ", text)
-            text = " x  ∈ y "
-            player.OnKeyPress(3, text)
-            Assert.Equal("x ∊ y", text)
-        Finally
-            TestMedia.CloseWindows()
-        End Try
+        Dim text As String = "x − 1 nonesiste μ"
+        player.OnKeyPress(1, text)
+        Assert.Equal("x-1∄µ", text)
+        text = " x  ∈ y "
+        player.OnKeyPress(3, text)
+        Assert.Equal("x ∊ y", text)
     End Sub
 
     <Fact>
@@ -509,8 +491,6 @@ Public Class PlayerWindowTests
             PageControl.EndRequested = False
             LearnMode.IsActive = False
             PlayerHost.Current = Nothing
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -540,7 +520,6 @@ Public Class PlayerWindowTests
             AcquireMode.IsActive = False
             EditState.IsEditing = False
             CursorMode.IsActive = False
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -592,8 +571,6 @@ Public Class PlayerWindowTests
             CursorMode.IsActive = False
             GameBoard.CellCount = 0
             GameBoard.LastItemIndex = 0
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -640,8 +617,6 @@ Public Class PlayerWindowTests
             GameBoard.HoverIndex = 0
             GameBoard.SlotCount = 0
             GameBoard.ViewMode = 0
-            ClearBoard()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -688,7 +663,6 @@ Public Class PlayerWindowTests
             RefreshOverlay.Instance = Nothing
             DisplayConfig.ExtraBar.Dispose()
             PlayerHost.Current = Nothing
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -744,7 +718,6 @@ Public Class PlayerWindowTests
             Assert.Null(player.FocusedControl)
         Finally
             SkinManager.Current.Sets.Clear()
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -781,7 +754,6 @@ Public Class PlayerWindowTests
             AppShutdown.Running = False
             RegionHolder.ClosingRequested = False
             AppSettings.Current.MenuClosed = False
-            TestMedia.CloseWindows()
         End Try
     End Sub
 
