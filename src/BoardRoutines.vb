@@ -10,6 +10,7 @@ Friend Module BoardRoutines
         Dim headerRect, slotRect, middleRect As Rectangle
         Dim caption As String
         Dim layerKind As Integer
+        Dim picture As Integer
         ' Every draw starts from the caller's clip, because both phases below change the clip and
         ' must begin from the same region.
         GameBoard.Canvas.SetClip(clipRegion, CombineMode.Replace)
@@ -95,6 +96,12 @@ Friend Module BoardRoutines
                 Case 7
                     LabelPainter.DrawLabel(layer, caption, headerRect)
             End Select
+            ' The slot's picture (GameRoutines.ResolveBitmapSlots) lies on its header at its size
+            ' on the zoomed board; the footer, painted after it, cuts it off below.
+            picture = GameBoard.SlotBitmapIndex(slot)
+            If picture > 0 AndAlso GameBoard.Pictures(picture) IsNot Nothing Then
+                ShadingHelpers.DrawBitmapRegion(GameBoard.Pictures(picture), GameBoard.Canvas, headerRect, 1 / GameBoard.Zoom, 1 / GameBoard.Zoom)
+            End If
             If layerKind = 7 Then
                 MiddlePainter.DrawMiddle(layer, middleRect)
             End If

@@ -335,7 +335,7 @@ Friend Module BoardRebuilder
     ''' <summary>
     ''' Rebuilds the current board's resources: what it holds now becomes the cache, so every
     ''' item keeps its own handles, images and regions and only missing ones are made. With
-    ''' redraw the board view is shown again.
+    ''' redraw the board is painted and its view shown again.
     ''' </summary>
     Friend Sub Rebuild(ByVal keepSelection As Boolean, ByVal keepScroll As Boolean, ByVal keepZoom As Boolean, ByVal redraw As Boolean)
         GameBoard.CachedPieceCount = GameBoard.PieceCount
@@ -362,14 +362,14 @@ Friend Module BoardRebuilder
         GameBoard.CachedPanelIds = StrokeCopier.CloneArray(GameBoard.PanelIds)
         GameBoard.CachedPanelRegions = StrokeCopier.CloneArray(GameBoard.PanelRegions)
         BoardMaintenance.RefreshBoardResources(0)
-        If redraw Then BoardView.Redraw()
+        If redraw Then BoardPainter.Repaint() : BoardView.Redraw()
     End Sub
 End Module
 
 Friend Module BoardScaler
     ''' <summary>
-    ''' Puts GameBoard.ScaledZoom into effect and computes the clip regions of the sprites, labels
-    ''' and panels again at the new zoom.
+    ''' Puts GameBoard.ScaledZoom into effect, computes the clip regions of the sprites, labels
+    ''' and panels again at the new zoom and paints the board at it.
     ''' </summary>
     Friend Sub ApplyZoom()
         GameBoard.Zoom = GameBoard.ScaledZoom
@@ -386,6 +386,7 @@ Friend Module BoardScaler
             If GameBoard.PanelRegions(index) IsNot Nothing Then GameBoard.PanelRegions(index).Dispose()
             RegionLayout.ComputeClipRegion(GameBoard.PanelKinds(index), GameBoard.PanelIds(index), GameBoard.PanelRegions(index))
         Next
+        BoardPainter.Repaint()
     End Sub
 End Module
 

@@ -93,7 +93,11 @@ Friend Module SoundPainter
 End Module
 
 Friend Module ImageRenderer
+    ''' <summary>
+    ''' Draws source at the top left of bounds, its width times scaleX and its height times scaleY.
+    ''' </summary>
     Friend Sub DrawImage(ByVal mode As Integer, ByVal source As Bitmap, ByVal target As Graphics, ByVal bounds As Rectangle, ByVal scaleX As Single, ByVal scaleY As Single)
+        target.DrawImage(source, New RectangleF(bounds.Left, bounds.Top, source.Width * scaleX, source.Height * scaleY))
     End Sub
 End Module
 

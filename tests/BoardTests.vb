@@ -88,6 +88,8 @@ Public Class BoardTests
     <Fact>
     Public Sub ZoomIsClampedAndMovesTheLabelRegions()
         Dim savedScale As Single = ZoomSettings.BaseScale
+        MainHost.Main = Nothing
+        StartUp.CreateWindows()
         Try
             FillShape()
             ShapeStore.Shapes(1).Width = 40
@@ -124,6 +126,7 @@ Public Class BoardTests
             GameBoard.LabelRegions(1) = Nothing
             GameBoard.Zoom = 1
             GameBoard.ZoomFactor = 0
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -158,6 +161,7 @@ Public Class BoardTests
             main.ClientSize = New Size(300, 200)
             GameBoard.SlotCount = 1
             GameBoard.SlotLayers = New Integer() {0, 1}
+            GameBoard.SlotBitmapIndex = New Integer() {0, -1}
             ReDim Preserve LayerTable.Layers(1)
             LayerTable.Layers(1).Kind = 4
             LayerTable.Layers(1).Caption = ""
@@ -454,6 +458,7 @@ Public Class BoardTests
             CanvasHelpers.CreateCanvas()
             GameBoard.SlotCount = 1
             GameBoard.SlotLayers = New Integer() {0, 1}
+            GameBoard.SlotBitmapIndex = New Integer() {0, -1}
             ReDim Preserve LayerTable.Layers(1)
             LayerTable.Layers(1).Kind = 4
             GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 50, 50)}
@@ -545,6 +550,56 @@ Public Class BoardTests
             otherRegion.Dispose()
             layerRegion.Dispose()
             shapeRegion.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASlotsPictureIsDrawnWhenTheLoadEndsAndShrinksAtTheNextZoomItem()
+        Dim result As Integer
+        Dim path As String = TestMedia.WritePicture(30, 20, Color.Lime)
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim savedCells() As CellTable.CellEntry = CellTable.Cells
+        Try
+            TestMedia.StartLesson(1)
+            MainHost.Main.ClientSize = New Size(300, 200)
+            BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(New String() {"Pagina 1"}, "", "Animali"), Nothing)
+            ' Slot 1 shows layer 1 and cell 1, whose picture the load is to read.
+            CellTable.Cells = New CellTable.CellEntry(1) {}
+            CellTable.Cells(1).PicturePath = path : CellTable.Cells(1).PictureWidth = 30 : CellTable.Cells(1).PictureHeight = 20
+            GameBoard.SlotCount = 1
+            GameBoard.SlotLayers = New Integer() {0, 1}
+            GameBoard.SlotEntry = New Integer() {0, 1}
+            GameBoard.SlotBitmapIndex = New Integer() {0, -2}
+            GameBoard.LayerBounds = New Rectangle() {Rectangle.Empty, New Rectangle(10, 10, 120, 90)}
+            ' The page plays its sound while the load goes on; the load ends within it.
+            PageMedia.SoundFiles(1) = sound
+            PointerLayout.NextPressed = True
+            General.RunPage(1, 1, 100000, -1, result)
+            ' The picture lies on the slot's header, inside its 2-pixel border, in the main
+            ' window's picture and on the player's board canvas.
+            Assert.Equal(Color.Lime.ToArgb(), IconColumns.CanvasBitmap.GetPixel(35, 25).ToArgb())
+            Using shown As New Bitmap(140, 110), g As Graphics = Graphics.FromImage(shown)
+                GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm.BoardCanvas, New Object() {New PaintEventArgs(g, New Rectangle(0, 0, 140, 110))})
+                Assert.Equal(Color.Lime.ToArgb(), shown.GetPixel(35, 25).ToArgb())
+            End Using
+            ' Zoom item 1 (level 2) halves the board's sizes: the board is painted again with the
+            ' picture 15 x 10.
+            MainHost.Main.ZoomMenu.MenuItems(1).PerformClick()
+            Assert.Equal(Color.Lime.ToArgb(), IconColumns.CanvasBitmap.GetPixel(20, 15).ToArgb())
+            Assert.NotEqual(Color.Lime.ToArgb(), IconColumns.CanvasBitmap.GetPixel(35, 25).ToArgb())
+        Finally
+            BoardMaintenance.SetZoom(1)
+            For i As Integer = 1 To 12
+                If GameBoard.Pictures(i) IsNot Nothing Then GameBoard.Pictures(i).Dispose()
+                GameBoard.Pictures(i) = Nothing
+                GameBoard.PicturePaths(i) = Nothing
+            Next
+            CellTable.Cells = savedCells
+            GameBoard.SlotCount = 0
+            FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0
+            TestMedia.EndLesson()
+            File.Delete(path)
+            File.Delete(sound)
         End Try
     End Sub
 
