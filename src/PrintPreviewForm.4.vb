@@ -65,10 +65,11 @@ Partial Class PrintPreviewForm
     End Sub
 
     ''' <summary>
-    ''' What Load does after the language step: the settings window, the skinned buttons, the
-    ''' printer, the sheet and the default picture.
+    ''' What Load does after the language step: the client size back from its caption, the
+    ''' settings window, the skinned buttons, the printer, the sheet and the default picture.
     ''' </summary>
     Friend Sub PrepareDialog()
+        ClientSize = LayoutClientSize
         WidthLabelPrefix = DetailsGroupBox.Text
         HeightLabelPrefix = HoverGroup.Text
         _versionText = SecondaryButton.Text

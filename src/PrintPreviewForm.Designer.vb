@@ -9,6 +9,12 @@ Partial Friend Class PrintPreviewForm
     Friend WithEvents HintControl3 As System.Windows.Forms.Control
     Friend MainMenu1 As System.Windows.Forms.MainMenu
 
+    ''' <summary>
+    ''' The client size the controls are laid out in; PrepareDialog gives it back after the language
+    ''' step's caption, which takes its height from the client area.
+    ''' </summary>
+    Friend Shared ReadOnly LayoutClientSize As New Size(640, 516)
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)
@@ -62,7 +68,7 @@ Partial Friend Class PrintPreviewForm
         Me.HoverGroup.Controls.AddRange(New Control() {Me.NoteLabel, Me.ErrorLabel})
         Me.ScanGroupBox.Controls.AddRange(New Control() {Me.BrowseButton, Me.CancelButton, Me.OkButton, Me.CloseButton, Me.CloseButton3, Me.HelpButton, Me.ApplyButton})
         Me.Controls.AddRange(New Control() {Me.FooterPanel, Me.HintLabel, Me.CaptionLabel, Me.PrinterCombo, Me.TitleLabel, Me.PrimaryComboBox, Me.ValueLabel, Me.FourthComboBox, Me.DescriptionLabel, Me.SecondaryComboBox, Me.ModeComboBox, Me.PrimaryGroup, Me.SecondaryGroup, Me.DetailsGroupBox, Me.HoverGroup, Me.ScanGroupBox, Me.ActionButton, Me.SecondaryButton, Me.ConfirmButton})
-        Me.ClientSize = New System.Drawing.Size(640, 516)
+        Me.ClientSize = LayoutClientSize
         Me.ControlBox = False
         Me.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle

@@ -38,7 +38,7 @@ Public Class PrintLayoutTests
     ''' </summary>
     Private Shared Function OpenDialog() As PrintPreviewForm
         Assert.True(PrinterSettings.InstalledPrinters.Count > 0, "No printer: the tests need the stand-in printer (README).")
-        If MainHost.Main Is Nothing Then MainHost.Main = New MainWindow()
+        StartUp.CreateWindows()
         DialogHost.Preview = New PrintPreviewForm()
         DialogHost.Preview.IsPreviewInitialized = True
         DialogHost.Preview._errorText = " (HHH1 pages)"
@@ -49,10 +49,9 @@ Public Class PrintLayoutTests
     Private Shared Sub CloseDialog()
         If DialogHost.Preview IsNot Nothing Then DialogHost.Preview.Dispose()
         If StateMap.SettingsWindow IsNot Nothing Then StateMap.SettingsWindow.Dispose()
-        If MainHost.Main IsNot Nothing Then MainHost.Main.Dispose()
         DialogHost.Preview = Nothing
         StateMap.SettingsWindow = Nothing
-        MainHost.Main = Nothing
+        TestMedia.CloseWindows()
         LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
         GameBoard.CurrentLayer = 0
         GameBoard.PieceCount = 0
@@ -314,7 +313,7 @@ Public Class PrintLayoutTests
             LoadLesson(1)
             ' No reader fills the region kinds of the board's pieces, so the page picture fails.
             GameBoard.RegionKinds = Nothing
-            MainHost.Main = New MainWindow()
+            StartUp.CreateWindows()
             DialogHost.Preview = New PrintPreviewForm()
             Dim dialog As PrintPreviewForm = DialogHost.Preview
             ' Load as it runs past its language step, with the text that step leaves.
@@ -339,6 +338,30 @@ Public Class PrintLayoutTests
             End Using
             Assert.False(stuck)
             Assert.Equal(3, dialog._retryCount)
+        Finally
+            CloseDialog()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheButtonsStayInsideTheWindowUnderTheCaption()
+        Try
+            LoadLesson(1)
+            StartUp.CreateWindows()
+            DialogHost.Preview = New PrintPreviewForm()
+            Dim dialog As PrintPreviewForm = DialogHost.Preview
+            ' Load as it runs past its language step, which gives the window its caption.
+            RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
+            AddHandler dialog.Load, Sub()
+                                        dialog.Text = "HHH"
+                                        dialog._errorText = " (HHH1 pages)"
+                                        dialog.PrepareDialog()
+                                    End Sub
+            dialog.Show()
+            Application.DoEvents()
+            For Each button As Button In New Button() {dialog.ActionButton, dialog.SecondaryButton, dialog.ConfirmButton}
+                Assert.True(dialog.ClientRectangle.Contains(button.Bounds), button.Name)
+            Next
         Finally
             CloseDialog()
         End Try
