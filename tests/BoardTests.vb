@@ -189,9 +189,9 @@ Public Class BoardTests
 
     <Fact>
     Public Sub ProgressBarIsPaintedOnTheCanvas()
-        Dim main As New MainWindow()
+        StartUp.CreateWindows()
+        Dim main As MainWindow = MainHost.Main
         Try
-            MainHost.Main = main
             main.ClientSize = New Size(300, 200)
             CanvasHelpers.CreateCanvas()
             Assert.Equal(New Size(300, 200), IconColumns.CanvasBitmap.Size)
@@ -204,9 +204,7 @@ Public Class BoardTests
             Assert.Equal(Color.FromArgb(240, 0, 0).ToArgb(), IconColumns.CanvasBitmap.GetPixel(83, 5).ToArgb())
             Assert.Equal(Color.White.ToArgb(), IconColumns.CanvasBitmap.GetPixel(84, 5).ToArgb())
         Finally
-            CanvasReset.ReleaseCanvas()
-            MainHost.Main = Nothing
-            main.Dispose()
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -353,7 +351,7 @@ Public Class BoardTests
                 TileStore.Tiles(1).Left = 60 : TileStore.Tiles(1).Top = 30
                 TileStore.Tiles(1).Right = 80 : TileStore.Tiles(1).Bottom = 45
                 TileStore.Tiles(1).BackColor = Color.Yellow
-                MainHost.Main = New MainWindow()
+                StartUp.CreateWindows()
 
                 ShadingHelpers.DispatchRegionOp(1, soundRegion)
                 ShadingHelpers.DispatchRegionOp(2, layerRegion)
@@ -373,11 +371,8 @@ Public Class BoardTests
             Finally
                 CryptoSettings.TileCount = 0
                 ColorTable.Entries = Nothing
-                MainHost.Main.Dispose()
-                MainHost.Main = Nothing
                 GameBoard.Canvas.Dispose()
-                GameBoard.Canvas = Nothing
-                GameBoard.Surface = Nothing
+                TestMedia.CloseWindows()
                 soundRegion.Dispose()
                 layerRegion.Dispose()
             End Try
@@ -782,16 +777,14 @@ Public Class BoardTests
 
     <Fact>
     Public Sub BorderStyleMakesTheNoteLabelActiveInThePanelColours()
-        Dim savedList As PagedListForm = ListForms.PagedList
+        StartUp.CreateWindows()
         Try
-            ListForms.PagedList = New PagedListForm()
             PanelStyle.BackColor = Color.Navy
             LabelStyler.ApplyBorderStyle(2)
             Assert.Same(ListForms.PagedList.NoteLabel, ListForms.PagedList.ActiveLabel)
             Assert.Equal(Color.Navy, ListForms.PagedList.NoteLabel.BackColor)
         Finally
-            ListForms.PagedList.Dispose()
-            ListForms.PagedList = savedList
+            TestMedia.CloseWindows()
         End Try
     End Sub
 
@@ -799,15 +792,14 @@ Public Class BoardTests
     Public Sub WaveTableResetEmptiesTheBoardTables()
         GameBoard.SlotCount = 3
         GameBoard.SlotNames(1) = "slot"
-        MainHost.Main = New MainWindow()
+        StartUp.CreateWindows()
         Try
             WaveTableState.Reset()
             Assert.Equal(0, GameBoard.SlotCount)
             Assert.Null(GameBoard.SlotNames(1))
             Assert.Equal(-1, GameBoard.ActiveSlot)
         Finally
-            MainHost.Main.Dispose()
-            MainHost.Main = Nothing
+            TestMedia.CloseWindows()
         End Try
     End Sub
 

@@ -19,7 +19,6 @@ Public Class HintPaletteTests
         GameBoard.PageCount = 5
         ' The page titles, as the loader sizes them.
         ReDim PageTexts.Titles(5)
-        NavigationHolder.Navigation = New NavigationForm()
         Dim palette As NavigationForm = NavigationHolder.Navigation
         ' The Solution caption as the language step leaves it.
         palette.SolutionButton.Text = "S"
@@ -55,7 +54,6 @@ Public Class HintPaletteTests
             Assert.Equal(2, MainHost.Main.ItemList.SelectedIndex)
         Finally
             palette.Dispose()
-            NavigationHolder.Navigation = Nothing
             For i As Integer = 49 To 54
                 ColorPalette.Options(i) = False
             Next

@@ -21,8 +21,8 @@ Public Class PagedListTests
         GameBoard.MarkStart = -1
         GameBoard.MarkEnd = -1
         RenderFlags.SelectListMode(mode)
-        Dim form As New PagedListForm()
-        ListForms.PagedList = form
+        StartUp.CreateWindows()
+        Dim form As PagedListForm = ListForms.PagedList
         If shown Then
             RemoveHandler form.Load, AddressOf form.Form_Load
             form.Show()
@@ -52,7 +52,7 @@ Public Class PagedListTests
     Private Shared Sub CloseList(ByVal form As PagedListForm)
         form.StopResizeTimer()
         form.Dispose()
-        ListForms.PagedList = Nothing
+        TestMedia.CloseWindows()
         RenderFlags.SelectListMode(0)
         For n As Integer = 41 To 44
             ColorPalette.Options(n) = False
@@ -283,7 +283,6 @@ Public Class PagedListTests
 
     <Fact>
     Public Sub FocusIsLoggedAndTheSentinelsPassItOn()
-        FormRegistry.PlayerForm = New AudioPlayerForm()
         Dim form As PagedListForm = OpenList(3, 2, True)
         Dim log As New IO.StringWriter()
         Dim listener As New TextWriterTraceListener(log)
@@ -300,8 +299,6 @@ Public Class PagedListTests
         Finally
             Trace.Listeners.Remove(listener)
             CloseList(form)
-            FormRegistry.PlayerForm.Dispose()
-            FormRegistry.PlayerForm = Nothing
         End Try
     End Sub
 
@@ -481,6 +478,7 @@ Public Class PagedListTests
             Assert.Equal(2, FileOptions.ZoomIndex)
             Assert.Equal(New Rectangle(100, 120, 560, 430), ListLayout.Bounds)
             Assert.Equal(1, ListState.FirstIndex)
+            form.Dispose()
             ' The next list opens where this one was closed, at the saved size.
             again = OpenList(3, 2)
             Assert.Equal(New Rectangle(100, 120, 560, 430), again.DesktopBounds)

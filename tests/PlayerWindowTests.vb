@@ -376,8 +376,6 @@ Public Class PlayerWindowTests
         GameBoard.EntrySelected = New Boolean(2) {}
         ' The paged list as the session shows it: set up as its Load does after the language step.
         RegionState.Open(1, PagedListTests.LessonFile(1), 0, "", 0, 0)
-        ListForms.PagedList.Dispose()
-        ListForms.PagedList = New PagedListForm()
         ListForms.PagedList.Enabled = False
         ListForms.PagedList._loadStarted = True
         ListForms.PagedList.SetUpList()

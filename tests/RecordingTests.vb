@@ -178,7 +178,6 @@ Public Class RecordingTests
         MainHost.Main = Nothing
         Try
             StartUp.CreateWindows()
-            ListForms.PagedList = New PagedListForm()
             GameBoard.PageCount = 3
             RegionLayout.GrowPageArrays(3)
             MainHost.Main.RefreshList(False, 0, True, False)

@@ -54,7 +54,6 @@ Public Class StartTests
     <Fact>
     Public Sub TheStartCreatesWhatItsStepsUseAndFinishesSetUp()
         Dim folder As String = SessionTests.UseTemporaryFolders()
-        MainHost.Main = Nothing
         Try
             With StartUp.ProgramState
                 .InitializeDisplayFlags()
@@ -72,6 +71,14 @@ Public Class StartTests
             Assert.IsType(Of PagedListForm)(ListForms.PagedList)
             Assert.Same(MainHost.Main, TitleColumns.MainView)
             Assert.Same(MainHost.Main.picVideo, TitleColumns.MainView.Canvas)
+            ' The main window is also the board window and view that the board reads.
+            For Each view As MainWindow In New MainWindow() {AppForms.BoardForm, BoardView.Current, SheetViews.ActiveView}
+                Assert.Same(MainHost.Main, view)
+            Next
+            ' The third step's session window is the session store the start loaded.
+            Assert.Same(PageCounters.SessionData, RegionPainter.SessionWindow)
+            Assert.IsType(Of NavigationForm)(NavigationHolder.Navigation)
+            Assert.IsType(Of MainForm3)(DocumentForms.ConfirmForm)
             Assert.IsType(Of InfoWindow)(AppForms.InfoForm)
             Assert.IsType(Of ToolBarWindow)(TitleColumns.ViewerBar)
             Assert.IsType(Of ToolBarWindow)(DisplayConfig.ExtraBar)
