@@ -537,6 +537,8 @@ Module BoardMaintenance
         FrameIndex.Offset = 1
         SizeColumns.EndStage = 10
         FrameCounter.LoadStage = 2
+        ' The open lesson file, whose print layout settings are kept (PrintPreviewForm).
+        AppState.CurrentFile = ArchiveInfo.FilePath
     End Sub
 
     Friend Sub FillSoundRegion(ByVal entryIndex As Integer, ByVal fillRegion As Region, ByVal outlineRegion As Region)

@@ -57,8 +57,6 @@ Friend Module RegionState
         If found Then
             BoardMaintenance.LoadBoardEntry(entryIndex, entry, reader)
             RecorderState.IsActive = True
-            ' The open lesson file, whose print layout settings are kept (PrintPreviewForm).
-            AppState.CurrentFile = fileName
             ' A reload of the same entry keeps what is cached: its staged load ends through 11.
             If mode = 2 Then SizeColumns.EndStage = 11
         End If

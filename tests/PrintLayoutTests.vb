@@ -67,6 +67,8 @@ Public Class PrintLayoutTests
         StorageTable.ItemKinds = Nothing
         ItemTable.LayerIndexes = Nothing
         AppState.CurrentFile = ""
+        FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0
+        ArchiveInfo.FilePath = "" : GameBoard.GroupNames = Nothing : GameBoard.ItemPaths = Nothing
         PrinterNameStore.PrinterName = ""
         TextResources.PaperSizeName = ""
     End Sub
@@ -238,7 +240,10 @@ Public Class PrintLayoutTests
             Assert.Null(GameBoard.BoardImage)
             Assert.Null(GameBoard.BoardGraphics)
             dialog.Dispose()
-            AppState.CurrentFile = "lesson"
+            ' A lesson opened: its file's catalogue, then its entry read behind the signature check.
+            RegionState.Open(1, PagedListTests.LessonFile(1), 0, "", 0, 0)
+            BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(New String() {}, ""), Nothing)
+            LoadLesson(1)
             dialog = OpenDialog()
             Assert.Equal("US Letter", dialog.PrimaryComboBox.Text)
             Assert.Equal(New Size(850, 1100), dialog.Bounds.Size)
