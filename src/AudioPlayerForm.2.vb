@@ -63,7 +63,9 @@ Partial Friend Class AudioPlayerForm
 
             boxLeft = ViewHost.Left
             boxWidth = ViewHost.Width - (2 + sideWidth + 2)
-            boxTop = TitleStrip.Bottom
+            ' The splitter lies on the info box's top edge, as its drag (OnSplitterMouseMove) keeps it.
+            SplitBar.Bounds = New Rectangle(boxLeft, TitleStrip.Bottom, boxWidth, SplitBar.Height)
+            boxTop = SplitBar.Bottom
             boxHeight = Me.ClientRectangle.Height - boxTop - ColumnCount
             If boxHeight < 80 Then
                 boxHeight = 80

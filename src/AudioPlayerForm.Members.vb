@@ -450,8 +450,8 @@ Partial Friend Class AudioPlayerForm
     ''' ArrangeLayout centres the view: the header with the player's buttons along the top, the
     ''' board under it at the board's size with the tool buttons on its right (all but the trim
     ''' button enabled), the progress bar under the board, and the row of page boxes (one per
-    ''' page, between the back and forward buttons) at the bottom. The info box, the title strip
-    ''' and the side panel are shown in layout mode 3 only.
+    ''' page, between the back and forward buttons) at the bottom. The info box with its splitter,
+    ''' the title strip and the side panel are shown in layout mode 3 only.
     ''' </summary>
     Friend Sub PlaceView()
         Dim x As Integer = 3
@@ -488,6 +488,7 @@ Partial Friend Class AudioPlayerForm
         ViewHost.Visible = True
         BoardCanvas.Visible = True
         InfoBox.Visible = detailed
+        SplitBar.Visible = detailed
         TitleStrip.Visible = detailed
         SidePanel.Visible = detailed
         SideScrollBar.Visible = detailed

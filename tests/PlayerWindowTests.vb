@@ -107,7 +107,7 @@ Public Class PlayerWindowTests
         DisplayDefaults.SavedBounds = Rectangle.Empty
         Try
             player.Show()
-            ' The layout button goes on to layout 3, with the title strip and the info box.
+            ' The layout button goes on to layout 3, with the title strip, the splitter and the info box.
             player.LayoutButton.PerformClick()
             player.LayoutButton.PerformClick()
             Assert.True(player.KeyPreview)
@@ -118,7 +118,10 @@ Public Class PlayerWindowTests
             Assert.Equal(player.DesktopBounds, DisplayDefaults.SavedBounds)
             Assert.InRange(player.InfoBox.Height, 80, 300)
             Assert.Equal(player.ViewHost.Bottom, player.TitleStrip.Top)
-            Assert.Equal(player.TitleStrip.Bottom, player.InfoBox.Top)
+            ' The splitter lies between the title strip and the info box.
+            Assert.True(player.SplitBar.Visible)
+            Assert.Equal(player.TitleStrip.Bottom, player.SplitBar.Top)
+            Assert.Equal(player.SplitBar.Bottom, player.InfoBox.Top)
             Assert.True(player.PaintTimer.Enabled)
             Assert.True(player.IsFlipEnabled)
             Assert.NotNull(PlayerHost.Current)
