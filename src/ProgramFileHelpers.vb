@@ -34,8 +34,8 @@ Module ProgramFileHelpers
         On Error GoTo ErrorHandler
         fileStream = New System.IO.FileStream(filePath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
         reader = New System.IO.BinaryReader(fileStream)
-        SectionIndex.GetSectionOffset(sectionId, sectionOffset)
         FileSections.ReadSection(fileStream, 1, firstSection, sectionData, sectionReader)
+        SectionIndex.GetSectionOffset(sectionId, sectionOffset)
         FileSections.ReadSection(fileStream, 3, sectionOffset, sectionData, sectionReader)
         MediaUtilities.FindSortedIndex(ProgramNames.SortedNames, programName, found, nameIndex)
         If found Then

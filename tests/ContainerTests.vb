@@ -77,7 +77,6 @@ Public Class ContainerTests
             GameBoard.SectionSizes = New Integer() {0, 200}
             SectionKeys.Lengths = New Integer() {0, 0}
             SectionFlags.Values = New Short() {0, 0}
-            SectionIndex.Offsets = New Integer() {0, 0}
             Dim success As Boolean = True
             Dim message As String = "x"
             ProgramFileHelpers.LoadProgramFile(path, 1, "Colori", 1, success, message)
