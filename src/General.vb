@@ -244,15 +244,16 @@ Module General
 			AnimationFlag.Value = hasAnimation
 			VideoFlag.Value = hasVideo
 			Application.DoEvents()
-			' While paused, the rest of the pass is skipped, so no key, menu or slide is acted on.
-			If PauseState.Paused Then Continue Do
 			' The staged load of an opened item (RegionState.Open) goes on within the page's time.
+			' It lets the waiting messages run too, so it comes before the pause is looked at.
 			If FrameCounter.LoadStage >= 2 AndAlso FrameCounter.LoadStage < 12 Then
 				Clock.GetTicks(now)
 				RenderQueue.ContinueLoading(now, pageStart + pageTime, loadFinished)
 				' The loaded board's pictures and regions are made and the board shown again.
 				If loadFinished Then BoardMaintenance.RestoreBoardView(False, False)
 			End If
+			' While paused, the rest of the pass is skipped, so no key, menu or slide is acted on.
+			If PauseState.Paused Then Continue Do
 			If SessionDefaults.AutoAdvance Then ImageHelpers.WaitNextFrame(GameBoard.LastTick)
 			If SoundState.Active AndAlso GameBoard.SoundSync Then
 				FormRegistry.PlayerForm.GetSoundPosition(soundPosition)
