@@ -248,7 +248,9 @@ End Module
 Friend Module LinkTables
     ''' <summary>
     ''' The lesson's pages are the board's frames (ShadingHelpers places a page's items by its
-    ''' frame's scale): their count, the page tables sized to it, and each page's title and note.
+    ''' frame's scale): their count, the page tables sized to it, and each page's title, note and
+    ''' sound. A frame's link of type 9 is its sound file, as ReadShapeData reads a shape's one
+    ''' old link string as action 9 and its sound file.
     ''' </summary>
     Friend Sub Rebuild()
         GameBoard.PageCount = RecordHeader.FrameCount
@@ -256,12 +258,23 @@ Friend Module LinkTables
         For page As Integer = 1 To GameBoard.PageCount
             PageTexts.Titles(page) = CellTable.Frames(page).Caption
             PageNotes.Notes(page) = CellTable.Frames(page).Comment
+            PageMedia.SoundFiles(page) = If(CellTable.Frames(page).LinkType = 9 AndAlso CellTable.Frames(page).LinkTarget <> "", AppPaths.Combine(1, CellTable.Frames(page).LinkTarget), "")
         Next
         ' The labels' sounds are the sound effects (ClickSound), read from the audio folder.
         ReDim SoundAssets.FileNames(LabelCounts.Total)
+        ' The labels' pictures are the slides that a page's sound shows in turn, each its delay
+        ' in seconds after the one before; pictures are read from the images folder.
+        ReDim GameBoard.SlideFiles(LabelCounts.Total), GameBoard.SlideDelays(LabelCounts.Total)
+        GameBoard.SlideCount = 0
         For label As Integer = 1 To LabelCounts.Total
             If LabelStore.Labels(label).SoundFile <> "" Then SoundAssets.FileNames(label) = AppPaths.Combine(1, LabelStore.Labels(label).SoundFile)
+            If LabelStore.Labels(label).ImageFile <> "" Then
+                GameBoard.SlideFiles(GameBoard.SlideCount) = AppPaths.Combine(4, LabelStore.Labels(label).ImageFile)
+                GameBoard.SlideDelays(GameBoard.SlideCount) = LabelStore.Labels(label).Delay
+                GameBoard.SlideCount += 1
+            End If
         Next
+        SlideShow.Enabled = GameBoard.SlideCount > 0
     End Sub
 End Module
 

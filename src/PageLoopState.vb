@@ -59,6 +59,14 @@ Friend Module PageFlusher
         hasSound = SoundFile.Length > 0
         hasAnimation = AnimationFile.Length > 0
         hasVideo = VideoFile.Length > 0
+        ' The page's frame (RecordLoader.LoadFrames) gives its time, from its start to its end
+        ' time, and how its clip loops: LoopCount times, the page ending after the last unless
+        ' the frame is looped.
+        Dim frame As New PieceTypes.FrameRecord
+        If CellTable.Frames IsNot Nothing AndAlso pageKey >= 1 AndAlso pageKey <= Math.Min(RecordHeader.FrameCount, CellTable.Frames.Length - 1) Then frame = CellTable.Frames(pageKey)
+        PageControl.PageDuration = frame.EndTime - frame.StartTime
+        GameBoard.VideoLoops = frame.LoopCount
+        GameBoard.StopAtEnd = Not frame.IsLooped
     End Sub
 
     Private Sub FindEntryFile(ByVal entries() As PieceTypes.EntryRecord, ByVal number As Integer, ByRef fileName As String)
@@ -120,11 +128,12 @@ End Module
 Friend Module MediaStarter
     ''' <summary>
     ''' Starts the media GetPageContent found: the sound (Unused.Handle, whose end the page loop
-    ''' watches), the animation (AnimationControl.Handle) and the video (VideoSettings.MediaHandle,
+    ''' watches: GameBoard.SoundSync), the animation (AnimationControl.Handle) and the video (VideoSettings.MediaHandle,
     ''' the watched clip when the page has no sound).
     ''' </summary>
     Friend Sub BeginPage(ByVal hasSound As Boolean, ByVal hasAnimation As Boolean, ByVal hasVideo As Boolean)
         Dim result As Integer
+        GameBoard.SoundSync = hasSound
         If hasSound Then
             AudioControl.StopSound()
             AudioLoader.Load(PageFlusher.SoundFile, 1, Unused.Handle)

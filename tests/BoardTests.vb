@@ -490,7 +490,7 @@ Public Class BoardTests
         Try
             TestMedia.StartLesson(1)
             MainHost.Main.ClientSize = New Size(300, 200)
-            BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(New String() {"Pagina 1"}, ""), Nothing)
+            BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(New String() {"Pagina 1"}, "", sounds:={sound}), Nothing)
             GameBoard.RegionCount = 3
             GameBoard.Regions = New Region() {Nothing, soundRegion, otherRegion, layerRegion}
             GameBoard.RegionKinds = New Integer() {0, 6, 6, 2}
@@ -518,7 +518,6 @@ Public Class BoardTests
             GameBoard.SpriteRegions = New Region() {Nothing, otherRegion}
 
             ' The page, with its sound, plays while the load goes on; the load ends within it.
-            PageMedia.SoundFiles(1) = sound
             PointerLayout.NextPressed = True
             General.RunPage(1, 1, 100000, -1, result)
             Assert.Equal(12, FrameCounter.LoadStage)

@@ -6,7 +6,7 @@ Public Class LoaderTests
     Implements IDisposable
 
     ''' <summary>
-    ''' Each test leaves no lesson, no load and no media folders behind.
+    ''' Each test leaves no lesson and no load behind (TestMedia.EndLesson drops the media folders).
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0
@@ -14,7 +14,6 @@ Public Class LoaderTests
         SoundAssets.FileNames = Nothing
         LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}} : GameBoard.CurrentLayer = 0
         LayerTable.Charts = Nothing : LayerTable.Entries = Nothing : ChartState.ChartCount = 0
-        AppPaths.BaseFolder = Nothing : LineCounters.FrameFolder = Nothing
     End Sub
 
     <Fact>
@@ -72,17 +71,20 @@ Public Class LoaderTests
     End Sub
 
     ''' <summary>
-    ''' A board entry (version 18) of pages with the given titles, one label whose sound is sound
-    ''' and, with a layer caption, one chart of kind 4 whose first slot holds piece 11, 2; with a menu
-    ''' target, then one chart of kind 5 that links it.
+    ''' A board entry (version 18) of pages with the given titles, the first ones linking the given
+    ''' sounds, one label whose sound is sound, a label for each slide, which shows it a second
+    ''' later than the one before, and, with a layer caption, one chart of kind 4 whose first slot
+    ''' holds piece 11, 2; with a menu target, then one chart of kind 5 that links it.
     ''' </summary>
-    Friend Shared Function BoardEntry(ByVal titles() As String, ByVal sound As String, Optional ByVal layer As String = Nothing, Optional ByVal menuTarget As Short = -1) As MemoryStream
+    Friend Shared Function BoardEntry(ByVal titles() As String, ByVal sound As String, Optional ByVal layer As String = Nothing, Optional ByVal menuTarget As Short = -1, Optional ByVal sounds() As String = Nothing, Optional ByVal slides() As String = Nothing) As MemoryStream
         Dim data As New MemoryStream()
         Dim w As New BinaryWriter(data)
+        If sounds Is Nothing Then sounds = New String() {}
+        If slides Is Nothing Then slides = New String() {}
         w.Write(CShort(18))
         w.Write(CShort(titles.Length))
-        For Each title As String In titles
-            RecordReaderTests.WriteFrame(w, title, "")
+        For page As Integer = 0 To titles.Length - 1
+            RecordReaderTests.WriteFrame(w, titles(page), If(page < sounds.Length, sounds(page), ""))
         Next
         ' No masks; the chart: bounds, order, name, caption, flags, style, colours, kind, slots.
         w.Write(CShort(0)) : w.Write(CShort(If(layer Is Nothing, 0, 1) + If(menuTarget = -1, 0, 1)))
@@ -96,11 +98,14 @@ Public Class LoaderTests
             w.Write(New Byte(8) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, "Menu")
             w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(5)) : w.Write(menuTarget)
         End If
-        ' One label: bounds, caption, font, colours, picture, sound.
-        w.Write(CShort(1))
-        w.Write(New Byte(7) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, "")
-        w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(0))
-        CanvasTools.WriteUnicodeString(w, "") : w.Write(0) : CanvasTools.WriteUnicodeString(w, sound) : w.Write(0)
+        ' The labels: bounds, caption, font, colours, picture, sound, volume and delay.
+        w.Write(CShort(1 + slides.Length))
+        For label As Integer = 0 To slides.Length
+            w.Write(New Byte(7) {}) : CanvasTools.WriteUnicodeString(w, "") : CanvasTools.WriteUnicodeString(w, "")
+            w.Write(0) : w.Write(0) : w.Write(0) : w.Write(CByte(0))
+            CanvasTools.WriteUnicodeString(w, If(label = 0, "", slides(label - 1))) : w.Write(0)
+            CanvasTools.WriteUnicodeString(w, If(label = 0, sound, "")) : w.Write(CShort(0)) : w.Write(CShort(Math.Max(label - 1, 0)))
+        Next
         ' No tiles, shapes or tracks.
         w.Write(CShort(0)) : w.Write(CShort(0)) : w.Write(CShort(0))
         w.Flush()
@@ -130,10 +135,9 @@ Public Class LoaderTests
         Try
             TestMedia.StartLesson(1)
             ' Four pages and a chart that links the page keyed 30, the third.
-            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"1", "2", "3", "4"}, "", menuTarget:=30), Nothing)
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"1", "2", "3", "4"}, "", menuTarget:=30, sounds:={"", sound}), Nothing)
             TeacherPlayerSettings.PageOrder(3) = 30
             LookupTables.RecordCount = 4
-            PageMedia.SoundFiles(2) = sound
             ' Entry 1 is the chart's link; entry 0, no chart, goes to the page numbered RecordCount.
             For Each menu() As Integer In {New Integer() {1, 3}, New Integer() {0, 4}}
                 GameBoard.MenuIndex = menu(0)
@@ -155,31 +159,30 @@ Public Class LoaderTests
 
     <Fact>
     Public Sub TheOpenedEntryGivesItsPagesAndSoundsAndItsLoadEndsWhileAPagePlays()
-        Dim sound As String = TestMedia.WriteWave(5000)
         Dim result As Integer
         Try
             TestMedia.StartLesson(1)
             Call New TeacherPlayerState().InitializePaths()
-            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"Pagina 1", "Pagina 2"}, "clic.wav"), Nothing)
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"Pagina 1", "Pagina 2"}, "clic.wav", sounds:={"voce.wav"}), Nothing)
             Assert.Equal(2, GameBoard.PageCount)
             Assert.Equal("Pagina 2", PageTexts.Titles(2))
             Assert.Equal(System.IO.Path.Combine(CallCounter.ProgramFolder, "Audio", "clic.wav"), SoundAssets.FileNames(1))
-            ' The staged load starts with the entry and ends on its own, both pages laid out.
+            Assert.Equal(System.IO.Path.Combine(CallCounter.ProgramFolder, "Audio", "voce.wav"), PageMedia.SoundFiles(1))
+            ' The staged load starts with the entry and ends on its own, both pages laid out, while
+            ' page 1 plays (its sound is not in the audio folder).
             Assert.Equal(2, FrameCounter.LoadStage)
-            PageMedia.SoundFiles(1) = sound
             PointerLayout.NextPressed = True
             General.RunPage(1, 1, 100000, -1, result)
             Assert.Equal(1, result)
             Assert.Equal(12, FrameCounter.LoadStage)
             Assert.Equal(2, ColumnPosition.Current)
             ' Without time left on the page the load waits at its stage.
-            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"Pagina 1"}, ""), Nothing)
+            BoardMaintenance.ReadBoardEntry(BoardEntry(New String() {"Pagina 1"}, "", sounds:={"voce.wav"}), Nothing)
             PointerLayout.NextPressed = True
             General.RunPage(1, 1, 0, -1, result)
             Assert.Equal(2, FrameCounter.LoadStage)
         Finally
             TestMedia.EndLesson()
-            File.Delete(sound)
         End Try
     End Sub
 

@@ -42,9 +42,7 @@ Public Class MainMenuTests
     Private Function ClickWhileThePagePlays(ByVal index As Integer, ByVal inspect As Action(Of Form)) As List(Of Form)
         StartUp.CreateSessionStore()
         StartUp.ProgramState.AdvanceAndRefresh()
-        TestMedia.StartLesson(2)
-        PageMedia.SoundFiles(1) = Sound : PageMedia.SoundFiles(2) = Sound
-        GameBoard.SoundSync = True
+        TestMedia.StartLesson(2, New String() {Sound, Sound})
         Using timer As Timer = TestMedia.After(300, Sub() FormRegistry.PlayerForm.Menu.MenuItems(0).MenuItems(index).PerformClick())
             Return TestMedia.CloseDialogs(Sub() StartUp.StartProgram(), inspect)
         End Using

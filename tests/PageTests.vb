@@ -2,6 +2,16 @@
 ''' Playing a page (General.RunPage): its media, the keys during the page, and its result codes.
 ''' </summary>
 Public Class PageTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' The long sound of page 2 that RunPageTwo plays.
+    ''' </summary>
+    Private ReadOnly PageTwo() As String = {"", TestMedia.WriteWave(5000)}
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        File.Delete(PageTwo(1))
+    End Sub
 
     <Fact>
     Public Sub PageWithSoundThatEndsGivesFour()
@@ -9,9 +19,7 @@ Public Class PageTests
         Dim result As Integer
         Dim started, ended As Long
         Try
-            TestMedia.StartLesson(2)
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
+            TestMedia.StartLesson(2, New String() {sound})
             Clock.GetTicks(started)
             General.RunPage(1, 1, 0, -1, result)
             Clock.GetTicks(ended)
@@ -29,11 +37,10 @@ Public Class PageTests
     Public Sub PageWithNothingToPlayGivesFourAtOnce()
         Dim result As Integer
         Try
-            TestMedia.StartLesson(2)
+            TestMedia.StartLesson(2, New String() {"", "x.wav"})
             General.RunPage(1, 1, 0, -1, result)
             Assert.Equal(4, result)
             result = 0
-            PageMedia.SoundFiles(2) = "x.wav"
             General.RunPage(2, 2, 0, 3, result)
             Assert.Equal(4, result)
         Finally
@@ -42,28 +49,22 @@ Public Class PageTests
     End Sub
 
     ''' <summary>
-    ''' Runs page 2 of a lesson of 4 pages whose page 2 has a long sound, with the given key flags
-    ''' set before the page starts; gives the result.
+    ''' Runs page 2 of a lesson of 4 pages whose page 2 has a long sound (PageTwo), with the given
+    ''' key flags set before the page starts; gives the result.
     ''' </summary>
     Private Shared Function RunPageTwo(ByVal press As Action) As Integer
-        Dim sound As String = TestMedia.WriteWave(5000)
         Dim result As Integer
-        Try
-            PageMedia.SoundFiles(2) = sound
-            GameBoard.CurrentPage = 2
-            press()
-            General.RunPage(2, 2, 0, -1, result)
-            InputBuffer.Clear(2)
-        Finally
-            File.Delete(sound)
-        End Try
+        GameBoard.CurrentPage = 2
+        press()
+        General.RunPage(2, 2, 0, -1, result)
+        InputBuffer.Clear(2)
         Return result
     End Function
 
     <Fact>
     Public Sub KeysMoveAsTheyAsk()
         Try
-            TestMedia.StartLesson(4)
+            TestMedia.StartLesson(4, PageTwo)
             Assert.Equal(1, RunPageTwo(Sub() QuitKey.Pressed = True))
             Assert.Equal(2, GameBoard.CurrentPage)
             Assert.Equal(2, RunPageTwo(Sub() FrameIndex.ReplayRequested = True))
@@ -84,9 +85,7 @@ Public Class PageTests
         Dim look As Timer = Nothing
         Dim shown As Boolean
         Try
-            TestMedia.StartLesson(2)
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
+            TestMedia.StartLesson(2, New String() {sound})
             ' The tour as the language step leaves it; F1 shows it, it closes later, Escape ends.
             ElapsedSeconds.PageViewer = tour
             RemoveHandler tour.Load, AddressOf tour.HandleLoad
@@ -124,7 +123,7 @@ Public Class PageTests
     <Fact>
     Public Sub ResizedWindowIsLaidOutOnce()
         Try
-            TestMedia.StartLesson(4)
+            TestMedia.StartLesson(4, PageTwo)
             ' Escape ends the page once a pass of its loop has laid the window out.
             Using timer As New Timer With {.Interval = 50}
                 AddHandler timer.Tick, Sub() If ClipLimits.LastWidth = 640 Then NavState.EscapePressed = True
@@ -145,11 +144,10 @@ Public Class PageTests
         Dim result As Integer
         Dim started, ended As Long
         Try
+            ' The page's frame plays its clip once, and is not looped.
             TestMedia.StartLesson(1)
             VideoData.Videos = New PieceTypes.EntryRecord() {New PieceTypes.EntryRecord With {.Number = 1, .FilePath = clip}}
             GameBoard.VideoOpening = True
-            GameBoard.VideoLoops = 1
-            GameBoard.StopAtEnd = True
             GameBoard.VideoStatus = -1
             Clock.GetTicks(started)
             General.RunPage(1, 1, 0, -1, result)
@@ -169,7 +167,7 @@ Public Class PageTests
         Dim result As Integer
         Dim started, ended As Long
         Try
-            TestMedia.StartLesson(4)
+            TestMedia.StartLesson(4, PageTwo)
             CryptoSettings2.RedrawPending = True
             ColorDefaults.PendingAction = 5
             Clock.GetTicks(started)
@@ -190,15 +188,15 @@ Public Class PageTests
     Public Sub AutoAdvanceEndsThePageAfterItsDuration()
         Dim started, ended As Long
         Try
-            TestMedia.StartLesson(4)
+            TestMedia.StartLesson(4, PageTwo)
+            ' The page's frame lasts from 100 to 900 ms.
             SessionDefaults.AutoAdvance = True
-            PageControl.PageDuration = 300
             GameBoard.LastTick = 0
             Clock.GetTicks(started)
             Assert.Equal(4, RunPageTwo(Sub()
                                        End Sub))
             Clock.GetTicks(ended)
-            Assert.InRange(ended - started, 280, 3000)
+            Assert.InRange(ended - started, 780, 3000)
         Finally
             GameBoard.LastTick = 0
             TestMedia.EndLesson()
@@ -210,9 +208,7 @@ Public Class PageTests
         Dim sound As String = TestMedia.WriteWave(100)
         Dim look As New Timer With {.Interval = 50}
         Try
-            TestMedia.StartLesson(1)
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
+            TestMedia.StartLesson(1, New String() {sound})
             SoundLoop.Enabled = True
             GameBoard.SoundLooped = False
             ' Escape once the sound has started again, or after 5 s.

@@ -16,10 +16,8 @@ Public Class PlayerButtonTests
         Dim result, outcome As Integer
         Dim nextAction As Integer = -1
         Try
-            TestMedia.StartLesson(3)
+            TestMedia.StartLesson(3, New String() {sound})
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
             Using timer As Timer = TestMedia.After(100, Sub() Click(player.NextButton))
                 General.RunPage(1, 1, 0, -1, result)
             End Using
@@ -51,10 +49,8 @@ Public Class PlayerButtonTests
         Dim sound As String = TestMedia.WriteWave(3000)
         Dim result, held, resumed As Integer
         Try
-            TestMedia.StartLesson(2)
+            TestMedia.StartLesson(2, New String() {sound})
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
             Using pause As Timer = TestMedia.After(100, Sub() Click(player.StopButton)),
                   goOn As Timer = TestMedia.After(300, Sub()
                                                           ChannelStatus.GetStatus(Unused.Handle, held)
@@ -81,10 +77,8 @@ Public Class PlayerButtonTests
         Dim result As Integer
         Dim started, ended As Long
         Try
-            TestMedia.StartLesson(2)
+            TestMedia.StartLesson(2, New String() {sound})
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
             GameBoard.StepMode = True
             ' The page stays after its sound until the step button is clicked.
             Clock.GetTicks(started)

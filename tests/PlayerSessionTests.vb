@@ -10,10 +10,7 @@ Public Class PlayerSessionTests
         Dim started, ended As Long
         Try
             ' Three pages as the loader leaves them: two with a sound, the last with none.
-            TestMedia.StartLesson(3)
-            PageMedia.SoundFiles(1) = sound
-            PageMedia.SoundFiles(2) = sound
-            GameBoard.SoundSync = True
+            TestMedia.StartLesson(3, New String() {sound, sound})
             Dim playerMenuItems As Integer = -1
             Clock.GetTicks(started)
             Using timer As Timer = TestMedia.After(50, Sub() playerMenuItems = FormRegistry.PlayerForm.Menu.MenuItems.Count)
@@ -44,11 +41,7 @@ Public Class PlayerSessionTests
         Dim shown, enabled, hidden As Boolean
         Dim modeAfterClick, leftAfterResize, widthAfterResize As Integer
         Try
-            TestMedia.StartLesson(3)
-            For i As Integer = 1 To 3
-                PageMedia.SoundFiles(i) = sound
-            Next
-            GameBoard.SoundSync = True
+            TestMedia.StartLesson(3, New String() {sound, sound, sound})
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
             Dim stage As Integer = 0
             first = New Timer With {.Interval = 200}
@@ -104,11 +97,7 @@ Public Class PlayerSessionTests
         Dim started, ended As Long
         Dim timer As Timer = Nothing
         Try
-            TestMedia.StartLesson(4)
-            For page As Integer = 1 To 4
-                PageMedia.SoundFiles(page) = sound
-            Next
-            GameBoard.SoundSync = True
+            TestMedia.StartLesson(4, New String() {sound, sound, sound, sound})
             ' A key each time a page plays that the last key has not played yet, after noting it.
             timer = New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
@@ -149,13 +138,7 @@ Public Class PlayerSessionTests
                               End Sub
         Try
             ' A page whose sound carries a slideshow of two pictures, 0 and 1 s after its start.
-            TestMedia.StartLesson(1)
-            PageMedia.SoundFiles(1) = sound
-            GameBoard.SoundSync = True
-            SlideShow.Enabled = True
-            GameBoard.SlideCount = 2
-            GameBoard.SlideDelays = New Integer() {0, 1}
-            GameBoard.SlideFiles = slides
+            TestMedia.StartLesson(1, New String() {sound}, slides)
             look.Start()
             StartUp.StartProgram()
             look.Stop()
@@ -164,8 +147,6 @@ Public Class PlayerSessionTests
             Assert.True(MainHost.Main.Visible)
         Finally
             look.Dispose()
-            GameBoard.SlideDelays = Nothing
-            GameBoard.SlideFiles = Nothing
             TestMedia.EndLesson()
             File.Delete(sound)
             For Each slide As String In slides

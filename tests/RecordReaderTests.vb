@@ -145,7 +145,7 @@ Public Class RecordReaderTests
         w.Write(0.25F)
         w.Write(1.5F)
         w.Write(1) : w.Write(0)
-        w.Write(CByte(0)) : w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CShort(0))
+        w.Write(CByte(0)) : w.Write(CByte(1)) : w.Write(CByte(0)) : w.Write(CShort(1))
         w.Write(CByte(9)) : Str(w, "n") : Str(w, "t") : Str(w, link) : Str(w, "tip")
         Str(w, "comment")
         w.Write(CShort(1)) : w.Write(CShort(2))

@@ -145,10 +145,7 @@ Public Class SymbolPaletteTests
         Dim symbol As Integer
         Try
             ' A lesson of two sound pages, and the session store the start makes.
-            TestMedia.StartLesson(2)
-            PageMedia.SoundFiles(1) = sound
-            PageMedia.SoundFiles(2) = sound
-            GameBoard.SoundSync = True
+            TestMedia.StartLesson(2, New String() {sound, sound})
             StartUp.CreateSessionStore()
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
             Dim symbols As MainForm3 = DocumentForms.ConfirmForm

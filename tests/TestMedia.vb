@@ -51,22 +51,18 @@ Friend Module TestMedia
 
     ''' <summary>
     ''' The main and player windows as the start creates them, and a lesson of pageCount pages
-    ''' with no media, on page 1.
+    ''' as the loader leaves its board entry, the first pages with the given sounds, the slides
+    ''' shown with them, on page 1.
     ''' </summary>
-    Friend Sub StartLesson(ByVal pageCount As Integer)
+    Friend Sub StartLesson(ByVal pageCount As Integer, Optional ByVal sounds() As String = Nothing, Optional ByVal slides() As String = Nothing)
         MainHost.Main = Nothing
         StartUp.CreateWindows()
-        RegionLayout.GrowPageArrays(pageCount)
-        GameBoard.PageCount = pageCount
+        BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(Enumerable.Repeat("", pageCount).ToArray(), "", sounds:=sounds, slides:=slides), Nothing)
         GameBoard.CurrentPage = 1
         SessionAudioSettings.SoundEntries = Nothing
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
-        ' The board's one empty layer, as the loader leaves a lesson with nothing drawn; the
-        ' pointer over the player and the print layout read it.
-        ChartState.ChartCount = 0
-        BoardLoader.LoadBoard()
         GameBoard.CurrentLayer = 0
     End Sub
 
@@ -85,6 +81,8 @@ Friend Module TestMedia
         GameBoard.VideoOpening = False
         GameBoard.VideoStatus = 0
         GameBoard.PageCount = 0
+        RecordHeader.FrameCount = 0
+        FrameCounter.LoadStage = 0
         GameBoard.SlideCount = 0
         GameBoard.SlideIndex = 0
         SlideShow.Enabled = False
@@ -102,6 +100,8 @@ Friend Module TestMedia
         FrameData.Frames = Nothing
         VideoData.Videos = Nothing
         ImageData.Images = Nothing
+        ' No media folders, as before the start sets its paths: a lesson's files are where it names them.
+        AppPaths.BaseFolder = Nothing : LineCounters.FrameFolder = Nothing : ImageFolders.Path = Nothing
         ' The board's one empty layer, current, as the start leaves it with no lesson.
         LayerTable.Layers = New LayerRecord() {New LayerRecord With {.TypeIds = New Integer(80) {}, .SubIds = New Integer(80) {}}}
         GameBoard.CurrentLayer = 0
