@@ -128,8 +128,8 @@ End Module
 Friend Module MediaStarter
     ''' <summary>
     ''' Starts the media GetPageContent found: the sound (Unused.Handle, whose end the page loop
-    ''' watches: GameBoard.SoundSync), the animation (AnimationControl.Handle) and the video (VideoSettings.MediaHandle,
-    ''' the watched clip when the page has no sound).
+    ''' watches: GameBoard.SoundSync), the animation (AnimationControl.Handle) and the video
+    ''' (VideoSettings.MediaHandle, the watched clip when the page has no sound).
     ''' </summary>
     Friend Sub BeginPage(ByVal hasSound As Boolean, ByVal hasAnimation As Boolean, ByVal hasVideo As Boolean)
         Dim result As Integer
