@@ -57,6 +57,8 @@ Friend Module TestMedia
     Friend Sub StartLesson(ByVal pageCount As Integer, Optional ByVal sounds() As String = Nothing, Optional ByVal slides() As String = Nothing)
         MainHost.Main = Nothing
         StartUp.CreateWindows()
+        ' The test's media files are named by their full paths: no media folder before them.
+        AppPaths.BaseFolder = Nothing : LineCounters.FrameFolder = Nothing : ImageFolders.Path = Nothing
         BoardMaintenance.ReadBoardEntry(LoaderTests.BoardEntry(Enumerable.Repeat("", pageCount).ToArray(), "", sounds:=sounds, slides:=slides), Nothing)
         GameBoard.CurrentPage = 1
         SessionAudioSettings.SoundEntries = Nothing
