@@ -100,7 +100,7 @@ Friend Module BoardRoutines
             ' on the zoomed board; the footer, painted after it, cuts it off below.
             picture = GameBoard.SlotBitmapIndex(slot)
             If picture > 0 AndAlso GameBoard.Pictures(picture) IsNot Nothing Then
-                ShadingHelpers.DrawBitmapRegion(GameBoard.Pictures(picture), GameBoard.Canvas, headerRect, 1 / GameBoard.Zoom, 1 / GameBoard.Zoom)
+                ImageRenderer.DrawImage(2, GameBoard.Pictures(picture), GameBoard.Canvas, headerRect, 1 / GameBoard.Zoom, 1 / GameBoard.Zoom)
             End If
             If layerKind = 7 Then
                 MiddlePainter.DrawMiddle(layer, middleRect)

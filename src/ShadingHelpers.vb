@@ -321,7 +321,7 @@ Module ShadingHelpers
     End Sub
 
     Friend Sub DrawBitmapRegion(ByVal sourceBitmap As System.Drawing.Bitmap, ByVal target As System.Drawing.Graphics, ByVal targetRect As System.Drawing.Rectangle, ByVal scaleX As Single, ByVal scaleY As Single)
-        ImageRenderer.DrawImage(2, sourceBitmap, target, targetRect, scaleX, scaleY)
+        ImageRenderer.DrawImage(2, GameBoard.BackBuffer, GameBoard.Canvas, targetRect, scaleX, scaleY)
     End Sub
 
     ''' <summary>
