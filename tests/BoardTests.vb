@@ -583,11 +583,7 @@ Public Class BoardTests
             Assert.NotEqual(Color.Lime.ToArgb(), IconColumns.CanvasBitmap.GetPixel(35, 25).ToArgb())
         Finally
             BoardMaintenance.SetZoom(1)
-            For i As Integer = 1 To 12
-                If GameBoard.Pictures(i) IsNot Nothing Then GameBoard.Pictures(i).Dispose()
-                GameBoard.Pictures(i) = Nothing
-                GameBoard.PicturePaths(i) = Nothing
-            Next
+            TestMedia.ReleasePictures(12)
             CellTable.Cells = savedCells
             GameBoard.SlotCount = 0
             FrameCounter.LoadStage = 0 : SizeColumns.EndStage = 0

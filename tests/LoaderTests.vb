@@ -56,11 +56,7 @@ Public Class LoaderTests
             Assert.Equal("", TempFiles.Paths(2))
             Assert.False(File.Exists(extracted))
         Finally
-            For i As Integer = 1 To 12
-                If GameBoard.Pictures(i) IsNot Nothing Then GameBoard.Pictures(i).Dispose()
-                GameBoard.Pictures(i) = Nothing
-                GameBoard.PicturePaths(i) = Nothing
-            Next
+            TestMedia.ReleasePictures(12)
             CellTable.Cells = savedCells
             GameBoard.SoundIndices(2) = 0
             GameBoard.SlotCount = 0

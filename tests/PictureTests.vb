@@ -39,11 +39,7 @@ Public Class PictureTests
             Assert.Equal(path, GameBoard.PicturePaths(2))
             Assert.StartsWith("missing " & path, GameBoard.PictureMessages(3))
         Finally
-            For i As Integer = 1 To 3
-                If GameBoard.Pictures(i) IsNot Nothing Then GameBoard.Pictures(i).Dispose()
-                GameBoard.Pictures(i) = Nothing
-                GameBoard.PicturePaths(i) = Nothing
-            Next
+            TestMedia.ReleasePictures(3)
             CellTable.Cells = saved
             EncodingOptions.SizeMismatchText = Nothing
             PictureMessages.NotFoundText = Nothing

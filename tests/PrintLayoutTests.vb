@@ -46,6 +46,23 @@ Public Class PrintLayoutTests
         Return DialogHost.Preview
     End Function
 
+    ''' <summary>
+    ''' A new dialog whose Load runs as it does past its language step, with the text that step
+    ''' leaves, after languageStep has done to the form what that step does.
+    ''' </summary>
+    Private Shared Function LoadedPastTheLanguageStep(ByVal languageStep As Action(Of PrintPreviewForm)) As PrintPreviewForm
+        StartUp.CreateWindows()
+        DialogHost.Preview = New PrintPreviewForm()
+        Dim dialog As PrintPreviewForm = DialogHost.Preview
+        RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
+        AddHandler dialog.Load, Sub()
+                                    languageStep(dialog)
+                                    dialog._errorText = " (HHH1 pages)"
+                                    dialog.PrepareDialog()
+                                End Sub
+        Return dialog
+    End Function
+
     Private Shared Sub CloseDialog()
         If DialogHost.Preview IsNot Nothing Then DialogHost.Preview.Dispose()
         If StateMap.SettingsWindow IsNot Nothing Then StateMap.SettingsWindow.Dispose()
@@ -318,16 +335,8 @@ Public Class PrintLayoutTests
             LoadLesson(1)
             ' No reader fills the region kinds of the board's pieces, so the page picture fails.
             GameBoard.RegionKinds = Nothing
-            StartUp.CreateWindows()
-            DialogHost.Preview = New PrintPreviewForm()
-            Dim dialog As PrintPreviewForm = DialogHost.Preview
-            ' Load as it runs past its language step, with the text that step leaves.
-            RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
-            AddHandler dialog.Load, Sub()
-                                        dialog.Enabled = False
-                                        dialog._errorText = " (HHH1 pages)"
-                                        dialog.PrepareDialog()
-                                    End Sub
+            ' Load disables the form while it loads.
+            Dim dialog As PrintPreviewForm = LoadedPastTheLanguageStep(Sub(form) form.Enabled = False)
             ' The Retry/Cancel box is closed, which answers Cancel.
             Using boxes As New Timer With {.Interval = 50}, timeout As Timer = TestMedia.After(3000, Sub()
                                                                                                        stuck = dialog.Visible
@@ -352,16 +361,8 @@ Public Class PrintLayoutTests
     Public Sub TheButtonsStayInsideTheWindowUnderTheCaption()
         Try
             LoadLesson(1)
-            StartUp.CreateWindows()
-            DialogHost.Preview = New PrintPreviewForm()
-            Dim dialog As PrintPreviewForm = DialogHost.Preview
-            ' Load as it runs past its language step, which gives the window its caption.
-            RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
-            AddHandler dialog.Load, Sub()
-                                        dialog.Text = "HHH"
-                                        dialog._errorText = " (HHH1 pages)"
-                                        dialog.PrepareDialog()
-                                    End Sub
+            ' The language step gives the window its caption.
+            Dim dialog As PrintPreviewForm = LoadedPastTheLanguageStep(Sub(form) form.Text = "HHH")
             dialog.Show()
             Application.DoEvents()
             For Each button As Button In New Button() {dialog.ActionButton, dialog.SecondaryButton, dialog.ConfirmButton}

@@ -119,6 +119,17 @@ Friend Module TestMedia
     End Function
 
     ''' <summary>
+    ''' Disposes the board's pictures 1 to count and forgets them with their paths.
+    ''' </summary>
+    Friend Sub ReleasePictures(ByVal count As Integer)
+        For i As Integer = 1 To count
+            If GameBoard.Pictures(i) IsNot Nothing Then GameBoard.Pictures(i).Dispose()
+            GameBoard.Pictures(i) = Nothing
+            GameBoard.PicturePaths(i) = Nothing
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Closes the windows the start made (player, side panel, list, main window, overlay), drops
     ''' the holders that point at them and the board's back buffer.
     ''' </summary>
