@@ -56,13 +56,13 @@ Module AppRoutines
 
         WarningCheck.Evaluate(errorCode, showWarning)
         If showWarning Then
-            message = DrawOptions.Messages.WarningText
+            message = WarningTexts.Warning
             MsgBox(message, MsgBoxStyle.Exclamation)
         End If
 
         EncodingCheck.Evaluate(errorCode, showEncodingWarning)
         If showEncodingWarning Then
-            message = EncodingOptions.WarningText
+            message = WarningTexts.Warning
             MsgBox(message, MsgBoxStyle.Exclamation)
         End If
     End Sub

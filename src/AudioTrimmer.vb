@@ -8,8 +8,9 @@ Module AudioTrimmer
         Dim waveStream As System.IO.FileStream
         Dim lastSample, rangeStart As Integer
         Dim trackIndex, rangeEnd As Integer
-        ' Format type 3 is excluded, so nothing is trimmed or played for it even while recording.
-        If RecorderState.IsActive AndAlso AudioFormat.FormatType <> 3 Then
+        ' Format type 3 is excluded, so nothing is trimmed or played for it even while recording;
+        ' so is an open lesson that has no recorded tracks (TrackList.Names).
+        If RecorderState.IsActive AndAlso AudioFormat.FormatType <> 3 AndAlso TrackList.Names IsNot Nothing Then
             trackIndex = TrackSelection.CurrentTrack
             ' Playback is stopped before the wave file is located, truncated and reopened below.
             If TimerSettings.PlayAfterRecording Then

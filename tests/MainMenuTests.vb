@@ -62,8 +62,12 @@ Public Class MainMenuTests
         ' Mono's file dialog opens on the desktop folder when it keeps no last folder, and warns
         ' in a box of its own when that folder is missing.
         Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop, Environment.SpecialFolderOption.DoNotVerify))
+        ' The warning as language step 1 reads it from the strings file.
+        WarningTexts.Warning = "refused"
+        Dim message As String = Nothing
         Dim shown As List(Of Form) = TestMedia.CloseDialogs(Sub() items(0).PerformClick(),
             Sub(dialog)
+                If dialog.GetType().Name = "MessageBoxForm" Then message = CStr(dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog))
                 Dim name As ComboBox = dialog.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(box) box.GetType() Is GetType(ComboBox) AndAlso box.DropDownStyle = ComboBoxStyle.DropDown)
                 If name Is Nothing Then Return
                 name.Text = path
@@ -72,11 +76,13 @@ Public Class MainMenuTests
         ' The file dialog, then the program's message: the entry's signature is refused.
         Assert.Equal(2, shown.Count)
         Assert.Equal("MessageBoxForm", shown(1).GetType().Name)
+        Assert.Equal("refused", message)
         Assert.Equal(path, ArchiveInfo.FilePath)
         Assert.Equal(1, Catalog.EntryCount)
         Assert.False(RecorderState.IsActive)
         Assert.DoesNotContain(path, PathColumns.Paths)
         Assert.Equal(Cursors.Default, System.Windows.Forms.Cursor.Current)
+        WarningTexts.Warning = Nothing
         File.Delete(path)
     End Sub
 

@@ -174,6 +174,22 @@ Public Class RecordingTests
     End Sub
 
     <Fact>
+    Public Sub TrimOnALessonWithNoRecordingDoesNothing()
+        Try
+            TestMedia.StartLesson(1)
+            ' What opening the lesson's entry does once its checks pass (RegionState.Open, OpenRegion).
+            RecorderState.IsActive = True
+            ToolbarState.SetMode(4)
+            PlayerButtonTests.Click(FormRegistry.PlayerForm.TrimButton)
+            Assert.Null(EncodingOptions.WaveFilePath)
+        Finally
+            ToolbarOptions.ShowTools = False
+            RecorderState.IsActive = False
+            TestMedia.EndLesson()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RefreshSelectionSelectsTheBoardItemInTheList()
         MainHost.Main = Nothing
         Try
