@@ -12,12 +12,6 @@ Friend Class EntryEditorForm
         Next
     End Sub
 
-    ''' <summary>
-    ''' Prepares an entry text for showing in a box, in the given format.
-    ''' </summary>
-    Friend Sub FormatEntryText(ByVal format As Integer, ByRef text As String)
-    End Sub
-
     Friend Sub RefreshEntries()
         For Each box As RichTextBox In EntryBoxes
             If box IsNot Nothing Then box.Refresh()

@@ -115,7 +115,7 @@ ErrorHandler:
         Dim entryText As String
         Dim textIndex As Integer = GameBoard.EntryOrder(entryIndex)
         entryText = TimeColumns.Tables(GameBoard.CurrentTable).Texts(textIndex)
-        FormInstances.EntryEditor.FormatEntryText(3, entryText)
+        FormRegistry.PlayerForm.OnKeyPress(3, entryText)
         With FormInstances.EntryEditor.EntryBoxes(GameBoard.CurrentBox)
             .Text = entryText
             .SelectionLength = 0
