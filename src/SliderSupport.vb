@@ -98,11 +98,6 @@ Friend Module LayerSlicer
     End Sub
 End Module
 
-Friend Module ScaleModule
-    Friend Sub SetScale(ByVal value As Integer)
-    End Sub
-End Module
-
 Friend Module ScaleSettings
     Friend Factor As Single = 1
 End Module

@@ -593,7 +593,7 @@ Partial Friend Class StatusPanel
                 LayerSlicer.SetLevel(CurrentValue)
 
             Case LineTypeScale
-                ScaleModule.SetScale(CurrentValue)
+                BoardMaintenance.SetZoom(CurrentValue)
 
             Case LineTypeRange
                 If iRichting = 1 Then RangeEditor.Current.SetStart(CurrentValue)
