@@ -121,11 +121,6 @@ Friend Module DrawingState
     End Sub
 End Module
 
-Friend Module RedrawControl
-    Friend Sub Redraw(ByVal mode As Integer)
-    End Sub
-End Module
-
 Friend Module RepaintHelpers
     ''' <summary>
     ''' Invalidates the whole picture; with update set it is repainted at once.

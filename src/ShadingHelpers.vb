@@ -51,7 +51,7 @@ Module ShadingHelpers
     Friend Sub ResetPanelScroll()
 
         If (Not RegionPainter.IsSingleView) AndAlso (ViewState.AutoRefresh) Then
-            RedrawControl.Redraw(2)
+            CoreRoutines.RedrawBoard(2)
         End If
 
         ' Layout is updated first, so the info bar position read below is the current one.
