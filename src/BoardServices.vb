@@ -482,7 +482,17 @@ Friend Module ToolBar
 End Module
 
 Friend Module ToolLookup
+    ''' <summary>
+    ''' The tool slot (GameBoard.ToolSelect to ToolImage) whose GameBoard.ToolIds entry is toolId;
+    ''' toolIndex is left as it is when no slot holds it.
+    ''' </summary>
     Friend Sub FindTool(ByVal toolId As Integer, ByRef toolIndex As Integer)
+        For slot As Integer = GameBoard.ToolSelect To GameBoard.ToolImage
+            If GameBoard.ToolIds(slot) = toolId Then
+                toolIndex = slot
+                Exit Sub
+            End If
+        Next
     End Sub
 End Module
 
@@ -493,7 +503,18 @@ End Module
 
 
 Friend Module LineNavigator
+    ''' <summary>
+    ''' Mode 1 (the one CoreRoutines.FindAdjacentEntry uses): the entry of ResourceTables.Entries
+    ''' whose lines, FirstLine to LastLine, hold line; -1 when none does.
+    ''' </summary>
     Friend Sub MoveTo(ByVal mode As Integer, ByVal line As Integer, ByRef target As Integer)
+        target = -1
+        For entry As Integer = 1 To UBound(ResourceTables.Entries)
+            If ResourceTables.Entries(entry).FirstLine <= line AndAlso line <= ResourceTables.Entries(entry).LastLine Then
+                target = entry
+                Exit Sub
+            End If
+        Next
     End Sub
 End Module
 
