@@ -81,7 +81,14 @@ Friend Module CanvasArea
 End Module
 
 Friend Module FrameGeometry
+    ''' <summary>
+    ''' The frame of an item lies on the item's bounds.
+    ''' </summary>
     Friend Sub Measure(ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single, ByRef frameX As Single, ByRef frameY As Single, ByRef frameWidth As Single, ByRef frameHeight As Single)
+        frameX = x
+        frameY = y
+        frameWidth = width
+        frameHeight = height
     End Sub
 End Module
 
@@ -99,7 +106,16 @@ Friend Module PageClipper
     Friend Sub Validate(ByVal kind As Integer, ByVal index As Integer, ByRef valid As Boolean)
     End Sub
 
+    ''' <summary>
+    ''' Adds the entry at the end of the overlay list (GameBoard.OverlayTypes, OverlayIds).
+    ''' </summary>
     Friend Sub AddOverlayEntry(ByVal entryType As Integer, ByVal entryKey As Integer, ByRef added As Boolean)
+        GameBoard.OverlayCount += 1
+        ReDim Preserve GameBoard.OverlayTypes(GameBoard.OverlayCount)
+        ReDim Preserve GameBoard.OverlayIds(GameBoard.OverlayCount)
+        GameBoard.OverlayTypes(GameBoard.OverlayCount) = entryType
+        GameBoard.OverlayIds(GameBoard.OverlayCount) = entryKey
+        added = True
     End Sub
 
     Friend Sub ReleasePlayer()
