@@ -600,7 +600,7 @@ Module General
 			GameBoard.Surface.SetClip(area, CombineMode.Exclude)
 			RegionState.AdjustRectangle(2, area)
 			If Not GameBoard.Surface.IsVisibleClipEmpty Then
-				PageRenderer.DrawFrame(imageIndex, itemRect, area)
+				GameRoutines.DrawInsetFrame(itemRect)
 				If GameBoard.ShowMarks Then
 					MediaUtilities.FindAndMarkEntry(3, imageIndex, 1)
 				End If
@@ -636,7 +636,7 @@ Module General
 				If backgroundKind = 0 Then
 					ImageHelpers.DrawImageFit(pictureRect, GameBoard.BackgroundImages(backgroundIndex))
 				End If
-				MediaTools.DrawCaption(DisplayConfig.Canvas, captionRect)
+				RegionHighlighter.DrawCaption(captionRect, ImageData.Images(imageIndex).Caption)
 				GameBoard.Surface.SetClip(savedClip, CombineMode.Replace)
 				savedClip.Dispose()
 				savedClip = Nothing
@@ -744,7 +744,7 @@ Module General
 			RecordTools.CopyTextBox(box, DisplayConfig.TextBoxes(boxIndex))
 			fontId = box.FontId
 			fontName = box.FontName
-			FontScaler.GetScale(boxIndex, box.FontSize, scale, 2.0F)
+			BoardLayout.GetScaledSize(boxIndex, box.FontSize, scale, 2.0F)
 			textStart = box.TextStart
 			textEnd = box.TextEnd
 			If textStart <> -1 AndAlso textEnd <> -1 Then

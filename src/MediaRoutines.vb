@@ -75,9 +75,6 @@ Partial Friend Module MediaPlayerHelpers
 End Module
 
 Partial Friend Module MediaTools
-    Friend Sub DrawCaption(ByVal canvas As Graphics, ByVal area As Rectangle)
-    End Sub
-
     ''' <summary>
     ''' The tag screen: while playback runs, plays the current page (General.RunPage), then its
     ''' item phases 5, 7, 9 and 11 (MediaPlayerHelpers.RunPlaybackLoop), and goes on as the page

@@ -181,9 +181,6 @@ Friend Module PageRenderer
         If animate Then FormRegistry.PlayerForm.AnimatePageFlip(1, 1)
     End Sub
 
-    Friend Sub DrawFrame(ByVal imageIndex As Integer, ByVal itemRect As Rectangle, ByVal area As Rectangle)
-    End Sub
-
     Friend Sub FindGlyph(ByVal fontId As Integer, ByVal fontName As String, ByVal charCode As Integer, ByRef found As Boolean, ByRef glyphIndex As Integer)
         found = False
         glyphIndex = -1
@@ -318,7 +315,17 @@ Friend Module SlideState
 End Module
 
 Friend Module SlideWindow
+    ''' <summary>
+    ''' The picture file of picture item imageIndex (ImageData.Images), fitted into area; an item
+    ''' whose file is missing or is no picture draws nothing.
+    ''' </summary>
     Friend Sub DrawPicture(ByVal imageIndex As Integer, ByVal area As Rectangle)
+        Dim found, loaded As Boolean
+        Dim picture As Bitmap = Nothing
+        PictureLoader.LoadPicture(ImageData.Images(imageIndex).PictureFile, found, loaded, picture)
+        If Not loaded Then Exit Sub
+        ImageHelpers.DrawImageFit(area, picture)
+        picture.Dispose()
     End Sub
 End Module
 
@@ -726,7 +733,12 @@ End Module
 ' Board item drawing (General.DrawItem)
 
 Friend Module ItemBounds
+    ''' <summary>
+    ''' The item's whole bounds, its border included (BoardLayout.GetInnerBounds gives the part
+    ''' inside the border).
+    ''' </summary>
     Friend Sub GetBounds(ByVal kind As Integer, ByVal index As Integer, ByRef bounds As Rectangle)
+        MediaPlayerHelpers.GetItemBounds(kind, index, bounds)
     End Sub
 End Module
 
@@ -739,7 +751,14 @@ Friend Module PlaceholderPainter
 End Module
 
 Friend Module Backgrounds
+    ''' <summary>
+    ''' Fills area with a gradient from fillColor at the top to white at the bottom.
+    ''' </summary>
     Friend Sub FillGradient(ByVal area As Rectangle, ByVal fillColor As Color)
+        If area.Width <= 0 OrElse area.Height <= 0 Then Exit Sub
+        Using fill As New Drawing2D.LinearGradientBrush(area, fillColor, Color.White, Drawing2D.LinearGradientMode.Vertical)
+            GameBoard.Surface.FillRectangle(fill, area)
+        End Using
     End Sub
 End Module
 
@@ -807,11 +826,6 @@ End Module
 Friend Module RecordTools
     Friend Sub CopyTextBox(ByRef target As PieceTypes.TextBoxRecord, ByVal source As PieceTypes.TextBoxRecord)
         target = source
-    End Sub
-End Module
-
-Friend Module FontScaler
-    Friend Sub GetScale(ByVal boxIndex As Integer, ByVal fontSize As Single, ByRef scale As Single, ByVal baseSize As Single)
     End Sub
 End Module
 
