@@ -31,6 +31,8 @@ Partial Friend Class AudioPlayerForm
             If infoHeight < 80 Then
                 infoHeight = 80
             End If
+            ' the splitter follows the info box's top, the box keeps its bottom
+            SplitBar.Top = DragStartTop + DragStartHeight - infoHeight
             If GameBoard.FixedLayout OrElse LoadCounter.FixedLayout Then
                 available = Me.ClientRectangle.Height - 4 - 4 - StatusHeight
                 boardHeight = available - splitterHeight - infoHeight

@@ -313,7 +313,7 @@ Partial Friend Class AudioPlayerForm
 		
 		If FlipState.IsRunning Then Exit Sub
 		
-		For index = 1 To GameBoard.ItemCount
+		For index = 1 To GameBoard.PageCount
 			If sender.GetType() Is GetType(System.Windows.Forms.TextBox) AndAlso PageBoxes(index) Is CType(sender, System.Windows.Forms.TextBox) Then Exit For
 			If sender.GetType() Is GetType(System.Windows.Forms.Button) AndAlso PageButtons(index) Is CType(sender, System.Windows.Forms.Button) Then Exit For
 		Next

@@ -616,9 +616,9 @@ Friend Module PlaybackController
 End Module
 
 ''' <summary>
-''' The orderly end: the player window hides and the main window closes, which ends the
-''' program's message loop. Running keeps a second request (the player's Closing) from starting
-''' it again.
+''' The orderly end: the player window stops its refresh timer and hides, and the main window
+''' closes, which ends the program's message loop. Running keeps a second request (the player's
+''' Closing) from starting it again.
 ''' </summary>
 Friend Module AppShutdown
     Friend Running As Boolean
@@ -626,7 +626,7 @@ Friend Module AppShutdown
     Friend Sub Begin()
         If Running Then Exit Sub
         Running = True
-        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.Hide()
+        If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.ScrollTimer.Stop() : FormRegistry.PlayerForm.Hide()
         If MainHost.Main IsNot Nothing Then MainHost.Main.Close()
     End Sub
 End Module

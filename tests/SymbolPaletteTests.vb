@@ -5,20 +5,18 @@
 Public Class SymbolPaletteTests
 
     ''' <summary>
-    ''' The windows as the start creates them, a player view and no lesson items; then the palette
-    ''' as the language step leaves it, with what its Load does next.
+    ''' The windows as the start creates them with a two-page lesson, a player view and no lesson
+    ''' items; then the palette as the language step leaves it, with what its Load does next.
     ''' </summary>
     Private Shared Function OpenPalette() As MainForm3
-        StartUp.CreateWindows()
+        TestMedia.StartLesson(2)
         If FormRegistry.PlayerForm.ViewHost Is Nothing Then
             FormRegistry.PlayerForm.ViewHost = New CanvasPanel(2, False, False)
             FormRegistry.PlayerForm.Controls.Add(FormRegistry.PlayerForm.ViewHost)
         End If
-        ' The second answer box of a two-item page is clicked: symbols go there.
-        GameBoard.ItemCount = 2
+        ' The second page box of a two-page lesson is clicked: symbols go there.
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(FormRegistry.PlayerForm.PageBoxes(2), New Object() {EventArgs.Empty})
         Assert.Equal(2, GameBoard.CurrentBoxIndex)
-        GameBoard.ItemCount = 0
         CallCounter.RecentSymbols = Nothing
         DocumentForms.ConfirmForm = New MainForm3()
         DocumentForms.ConfirmForm.PreparePalette()
@@ -31,7 +29,7 @@ Public Class SymbolPaletteTests
         CallCounter.RecentSymbols = Nothing
         DialogBounds.SymbolWindow = Rectangle.Empty
         GameBoard.CurrentBoxIndex = 0
-        TestMedia.CloseWindows()
+        TestMedia.EndLesson()
     End Sub
 
     Private Shared Function PointerAt(ByVal cell As Rectangle) As MouseEventArgs

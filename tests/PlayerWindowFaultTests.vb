@@ -1,0 +1,119 @@
+''' <summary>
+''' The player window as a user drives it: its close, a click on a page box, the splitter's drag.
+''' </summary>
+Public Class PlayerWindowFaultTests
+
+    <Runtime.InteropServices.DllImport("libXtst.so.6")>
+    Private Shared Function XTestFakeButtonEvent(ByVal display As IntPtr, ByVal button As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11")>
+    Private Shared Function XFlush(ByVal display As IntPtr) As Integer
+    End Function
+
+    ''' <summary>
+    ''' Runs the message loop for the given milliseconds.
+    ''' </summary>
+    Private Shared Sub Pump(ByVal milliseconds As Integer)
+        Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        Do While watch.ElapsedMilliseconds < milliseconds
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub ClosingThePlayerStopsItsRefresh()
+        Dim folder As String = SessionTests.UseTemporaryFolders()
+        Try
+            StartUp.CreateSessionStore()
+            StartUp.ProgramState.AdvanceAndRefresh()
+            Dim player As AudioPlayerForm = TestMedia.CreatePlayer()
+            ' The main window and the player shown, as the start shows them; then the player's close.
+            MainHost.Main.Show()
+            player.Show()
+            Pump(200)
+            player.Close()
+            ' The player's refresh (100 ms) no longer reaches the closed main window.
+            Pump(300)
+            Assert.True(MainHost.Main.IsDisposed)
+            Assert.False(player.ScrollTimer.Enabled)
+        Finally
+            AppShutdown.Running = False
+            RegionHolder.ClosingRequested = False
+            TestMedia.EndLesson()
+            SessionTests.RemoveTemporaryFolders(folder)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AClickOnAPageBoxMakesItTheCurrentBox()
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim box As Integer = -1
+        Try
+            TestMedia.StartLesson(5, Enumerable.Repeat(sound, 5).ToArray())
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            Dim stage As Integer = 0
+            Using timer As New Timer With {.Interval = 300}
+                AddHandler timer.Tick, Sub()
+                                           stage += 1
+                                           If stage = 2 Then TestMedia.RealClick(player.PageBoxes(3))
+                                           If stage = 4 Then
+                                               box = GameBoard.CurrentBoxIndex
+                                               TestMedia.Press(Keys.Escape)
+                                           End If
+                                       End Sub
+                timer.Start()
+                StartUp.StartProgram()
+            End Using
+            Assert.Equal(3, box)
+        Finally
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DraggingTheSplitterOfLayoutThreeMovesIt()
+        Dim sound As String = TestMedia.WriteWave(5000)
+        Dim before, after, bottom As Integer
+        Try
+            TestMedia.StartLesson(1, New String() {sound})
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            Dim stage As Integer = 0
+            Using timer As New Timer With {.Interval = 300}
+                AddHandler timer.Tick, Sub()
+                                           stage += 1
+                                           ' The layout button on to layout 3, then a press on the splitter's bar
+                                           ' (inside its sunken border), 40 px up and the release.
+                                           If stage = 2 OrElse stage = 3 Then player.LayoutButton.PerformClick()
+                                           Dim display As IntPtr = CType(GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
+                                           Dim grip As Point = player.SplitBar.PointToScreen(New Point(player.SplitBar.ClientSize.Width \ 2, player.SplitBar.ClientSize.Height \ 2))
+                                           If stage = 5 Then
+                                               before = player.SplitBar.Top
+                                               bottom = player.InfoBox.Bottom
+                                               System.Windows.Forms.Cursor.Position = grip
+                                               XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
+                                               XFlush(display)
+                                           ElseIf stage = 6 Then
+                                               System.Windows.Forms.Cursor.Position = New Point(grip.X, grip.Y - 40)
+                                               XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+                                               XFlush(display)
+                                           ElseIf stage = 8 Then
+                                               after = player.SplitBar.Top
+                                               TestMedia.Press(Keys.Escape)
+                                           End If
+                                       End Sub
+                timer.Start()
+                TestMedia.CloseDialogs(Sub() TestMedia.WithWindowManager(AddressOf StartUp.StartProgram))
+            End Using
+            Assert.Equal(before - 40, after)
+            Assert.Equal(bottom, FormRegistry.PlayerForm.InfoBox.Bottom)
+        Finally
+            ViewSettings.LayoutMode = LayoutGlobals.LayoutMode
+            TestMedia.EndLesson()
+            File.Delete(sound)
+        End Try
+    End Sub
+
+End Class
