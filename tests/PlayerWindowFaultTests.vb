@@ -3,14 +3,6 @@
 ''' </summary>
 Public Class PlayerWindowFaultTests
 
-    <Runtime.InteropServices.DllImport("libXtst.so.6")>
-    Private Shared Function XTestFakeButtonEvent(ByVal display As IntPtr, ByVal button As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
-    End Function
-
-    <Runtime.InteropServices.DllImport("libX11")>
-    Private Shared Function XFlush(ByVal display As IntPtr) As Integer
-    End Function
-
     ''' <summary>
     ''' Runs the message loop for the given milliseconds.
     ''' </summary>
@@ -87,18 +79,15 @@ Public Class PlayerWindowFaultTests
                                            ' The layout button on to layout 3, then a press on the splitter's bar
                                            ' (inside its sunken border), 40 px up and the release.
                                            If stage = 2 OrElse stage = 3 Then player.LayoutButton.PerformClick()
-                                           Dim display As IntPtr = CType(GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
                                            Dim grip As Point = player.SplitBar.PointToScreen(New Point(player.SplitBar.ClientSize.Width \ 2, player.SplitBar.ClientSize.Height \ 2))
                                            If stage = 5 Then
                                                before = player.SplitBar.Top
                                                bottom = player.InfoBox.Bottom
                                                System.Windows.Forms.Cursor.Position = grip
-                                               XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
-                                               XFlush(display)
+                                               TestMedia.PressPointer(True)
                                            ElseIf stage = 6 Then
                                                System.Windows.Forms.Cursor.Position = New Point(grip.X, grip.Y - 40)
-                                               XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
-                                               XFlush(display)
+                                               TestMedia.PressPointer(False)
                                            ElseIf stage = 8 Then
                                                after = player.SplitBar.Top
                                                TestMedia.Press(Keys.Escape)

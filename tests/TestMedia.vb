@@ -173,12 +173,19 @@ Friend Module TestMedia
     ''' A click of the real pointer (the X server's) at the centre of target, as a user makes it.
     ''' </summary>
     Friend Sub RealClick(ByVal target As Control)
-        Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-        Dim display As IntPtr = CType(x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
         System.Windows.Forms.Cursor.Position = target.PointToScreen(New Point(target.Width \ 2, target.Height \ 2))
         Application.DoEvents()
-        XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
-        XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+        PressPointer(True)
+        PressPointer(False)
+    End Sub
+
+    ''' <summary>
+    ''' Presses (or releases) the real pointer's left button where the pointer is.
+    ''' </summary>
+    Friend Sub PressPointer(ByVal press As Boolean)
+        Dim x11 As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+        Dim display As IntPtr = CType(x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
+        XTestFakeButtonEvent(display, 1, press, IntPtr.Zero)
         XFlush(display)
     End Sub
 
