@@ -155,8 +155,8 @@ Module General
 			startMode = -1
 		End If
 		PageFlusher.GetPageContent(pageKey, hasSound, hasAnimation, hasVideo)
-		' A page with no sound, animation or video starts nothing and returns 4.
-		If Not (hasSound OrElse hasAnimation OrElse hasVideo) Then
+		' A page with no sound, animation or video, and no time, starts nothing and returns 4.
+		If Not (hasSound OrElse hasAnimation OrElse hasVideo) AndAlso PageControl.PageDuration <= 0 Then
 			result = 4
 			Exit Sub
 		End If
@@ -387,7 +387,8 @@ Module General
 				result = 1
 				Exit Sub
 			End If
-			If QuitKey.Pressed Then
+			' The options dialog asked for leaves the page, unmoved, for the session loop to show it.
+			If QuitKey.Pressed OrElse MenuFlags.DialogRequested Then
 				PageRenderer.StopPage(hasSound, hasAnimation, hasVideo)
 				result = 1
 				Exit Sub
@@ -416,6 +417,8 @@ Module General
 				End If
 			End If
 			Dim menuIndex As Integer
+			' The work the player's tools queued runs here, as on each pass of the session loop.
+			If PendingWork.HasItems Then WorkQueue.Process()
 			If LayerTable.MenuRequested Then
 				LayerTable.MenuRequested = False
 				Dim menuChoice As Integer
@@ -467,6 +470,9 @@ Module General
 				If stepResult = 1 Then Continue Do
 				If stepResult = 2 Then Exit Do
 			End If
+			' A page with no sound or video ends once its time (its frame's) has passed.
+			Clock.GetTicks(now)
+			If Not (hasSound OrElse hasVideo) AndAlso now - pageStart >= PageControl.PageDuration Then Exit Do
 			If PageControl.EndRequested Then Exit Do
 		Loop
 		' Every way out of the loop stops the page's media before returning 4.

@@ -27,6 +27,7 @@ Module MainWindowLauncher
         DragState.IsDragging = False
         SessionDefaults.AutoAdvance = False
         MenuFlags.DialogRequested = False
+        LayerTable.MenuRequested = False
         Display.Update()
         If AppSettings.LayoutMode = 3 Then
             FormRegistry.PlayerForm.DockPanel(OpenForms.SidePanel.ScrollPanel)
@@ -97,7 +98,8 @@ Module MainWindowLauncher
                 ColorDefaults.DialogChoice = OptionForms.OptionsDialog.Choice
                 OptionForms.OptionsDialog.Dispose()
                 OptionForms.OptionsDialog = Nothing
-                If RunDialogChoice() Then Continue Do
+                ' The session goes on while playback runs or another dialog is asked for.
+                If RunDialogChoice() OrElse PlaybackState.IsRunning OrElse MenuFlags.DialogRequested Then Continue Do
             End If
             Exit Do
         Loop
