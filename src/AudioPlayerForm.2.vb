@@ -11,8 +11,8 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     ''' <summary>
-    ''' The left tool queues the trim of the recording (storage action 47), which the session loop
-    ''' runs on its next pass (WorkQueue.Process).
+    ''' The left tool queues the trim of the recording (storage action 47), which the page loop or
+    ''' the session loop runs on its next pass (WorkQueue.Process).
     ''' </summary>
     Friend Sub ToolButtonLeft_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolButtonLeft.Click
         If IsBusy() Then
