@@ -252,8 +252,9 @@ Module General
 				' The loaded board's pictures and regions are made and the board shown again.
 				If loadFinished Then BoardMaintenance.RestoreBoardView(False, False)
 			End If
-			' While paused, the rest of the pass is skipped, so no key, menu or slide is acted on.
-			If PauseState.Paused Then Continue Do
+			' While paused, the rest of the pass is skipped, so no key, menu or slide is acted on, but
+			' a close is.
+			If PauseState.Paused AndAlso Not RegionHolder.ClosingRequested Then Continue Do
 			If SessionDefaults.AutoAdvance Then ImageHelpers.WaitNextFrame(GameBoard.LastTick)
 			If SoundState.Active AndAlso GameBoard.SoundSync Then
 				FormRegistry.PlayerForm.GetSoundPosition(soundPosition)
@@ -387,8 +388,9 @@ Module General
 				result = 1
 				Exit Sub
 			End If
-			' The options dialog asked for leaves the page, unmoved, for the session loop to show it.
-			If QuitKey.Pressed OrElse MenuFlags.DialogRequested Then
+			' The options dialog asked for leaves the page, unmoved, for the session loop to show it;
+			' a close asked for (the player's OnClosing, AppShutdown) leaves it as Quit does.
+			If QuitKey.Pressed OrElse MenuFlags.DialogRequested OrElse RegionHolder.ClosingRequested Then
 				PageRenderer.StopPage(hasSound, hasAnimation, hasVideo)
 				result = 1
 				Exit Sub

@@ -174,10 +174,11 @@ Partial Friend Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Exit closes the main window, which ends the program (StartUp.EndProgram).
+    ''' Exit closes the main window, which ends the program (StartUp.EndProgram), once a lesson
+    ''' playing in the player has ended (AppShutdown).
     ''' </summary>
     Private Sub ExitMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExitMenu.Click
-        Close()
+        AppShutdown.Begin()
     End Sub
 
     ''' <summary>

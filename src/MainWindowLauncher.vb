@@ -106,6 +106,8 @@ Module MainWindowLauncher
         RegionCache.Clear()
         ToolbarState.SetState(1)
         ViewMode.MainWindowActive = True
+        ' A close asked during the session ends the program now that its lesson has ended.
+        If RegionHolder.ClosingRequested Then AppShutdown.Begin() : Return
         If ScrollSettings.ShouldRestoreScroll() Then
             OpenForms.SidePanel.ResetScroll()
         End If

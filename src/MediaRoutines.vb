@@ -98,7 +98,7 @@ Partial Friend Module MediaTools
                 Next
                 result = outcome
             End If
-            quit = QuitKey.Pressed OrElse ExitState.ExitRequested
+            quit = QuitKey.Pressed OrElse ExitState.ExitRequested OrElse RegionHolder.ClosingRequested
             InputBuffer.Clear(1)
             InputBuffer.Clear(2)
             If result = 3 OrElse quit Then PlaybackState.IsRunning = False

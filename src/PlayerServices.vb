@@ -617,16 +617,19 @@ End Module
 
 ''' <summary>
 ''' The orderly end: the player window stops its refresh timer and hides, and the main window
-''' closes, which ends the program's message loop. Running keeps a second request (the player's
-''' Closing) from starting it again.
+''' closes, which ends the program's message loop. During a player session the main window waits:
+''' the page loop ends the lesson on RegionHolder.ClosingRequested and the session's end comes back
+''' here. Running keeps a second request (the player's Closing) from starting it again.
 ''' </summary>
 Friend Module AppShutdown
     Friend Running As Boolean
 
     Friend Sub Begin()
         If Running Then Exit Sub
-        Running = True
         If FormRegistry.PlayerForm IsNot Nothing Then FormRegistry.PlayerForm.ScrollTimer.Stop() : FormRegistry.PlayerForm.Hide()
+        RegionHolder.ClosingRequested = True
+        If Not ViewMode.MainWindowActive Then Exit Sub
+        Running = True
         If MainHost.Main IsNot Nothing Then MainHost.Main.Close()
     End Sub
 End Module

@@ -36,6 +36,8 @@ Friend Module StartUp
         CreateWindows()
         LanguageHolder.Language.ApplyLanguage(4)
         StartProgram()
+        ' A close asked during the first lesson has ended the program.
+        If AppShutdown.Running Then Return
         PlayerRoutines.FinishSetup()
         Application.Run(MainHost.Main)
     End Sub

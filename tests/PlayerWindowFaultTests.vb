@@ -31,8 +31,6 @@ Public Class PlayerWindowFaultTests
             Assert.True(MainHost.Main.IsDisposed)
             Assert.False(player.ScrollTimer.Enabled)
         Finally
-            AppShutdown.Running = False
-            RegionHolder.ClosingRequested = False
             TestMedia.EndLesson()
             SessionTests.RemoveTemporaryFolders(folder)
         End Try

@@ -111,4 +111,53 @@ Public Class SessionLoopFaultTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A close asked while page 2 of 4 plays, by the player's close box, by its File > Exit or by
+    ''' the close box after Stop, ends the lesson there and then the program: no later page, the
+    ''' main window closed, no exception.
+    ''' </summary>
+    <Theory>
+    <InlineData(False, False)>
+    <InlineData(True, False)>
+    <InlineData(False, True)>
+    Public Sub ACloseDuringTheLessonEndsItAndTheProgram(ByVal byExitMenu As Boolean, ByVal stopped As Boolean)
+        Dim sound As String = TestMedia.WriteWave(1000)
+        Dim folder As String = SessionTests.UseTemporaryFolders()
+        Dim faults As New List(Of Exception)
+        Dim lastPage As Integer
+        Dim record As Threading.ThreadExceptionEventHandler = Sub(sender, e) faults.Add(e.Exception)
+        AddHandler Application.ThreadException, record
+        Try
+            StartUp.CreateSessionStore()
+            StartUp.ProgramState.AdvanceAndRefresh()
+            TestMedia.StartLesson(4, Enumerable.Repeat(sound, 4).ToArray())
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            ' Play after 8 s, should a stopped lesson not end on the close.
+            Using look As New Timer With {.Interval = 50}, giveUp As Timer = TestMedia.After(8000, Sub() player.PlayButton_Click(Nothing, EventArgs.Empty))
+                AddHandler look.Tick, Sub()
+                                          If Not SoundState.Active Then Return
+                                          lastPage = Math.Max(lastPage, GameBoard.CurrentPage)
+                                          If lastPage <> 2 OrElse Not player.Visible Then Return
+                                          If stopped Then player.StopButton.PerformClick()
+                                          If byExitMenu Then player.Menu.MenuItems(0).MenuItems(20).PerformClick() Else player.Close()
+                                      End Sub
+                look.Start()
+                StartUp.StartProgram()
+                Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+                Do While watch.ElapsedMilliseconds < 1500
+                    Application.DoEvents()
+                Loop
+                Assert.True(giveUp.Enabled)
+            End Using
+            Assert.Empty(faults)
+            Assert.Equal(2, lastPage)
+            Assert.True(MainHost.Main.IsDisposed)
+        Finally
+            RemoveHandler Application.ThreadException, record
+            TestMedia.EndLesson()
+            SessionTests.RemoveTemporaryFolders(folder)
+            File.Delete(sound)
+        End Try
+    End Sub
+
 End Class

@@ -97,6 +97,10 @@ Friend Module TestMedia
         PlaybackState.IsRunning = False
         SessionDefaults.AutoAdvance = False
         PauseState.Paused = False
+        GraphicsState2.IsPaused = False
+        ' A close asked for (AppShutdown) ends the program; the next test starts anew.
+        AppShutdown.Running = False
+        RegionHolder.ClosingRequested = False
         RegionLayout.GrowPageArrays(0)
         SessionAudioSettings.SoundEntries = Nothing
         FrameData.Frames = Nothing
