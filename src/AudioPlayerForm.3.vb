@@ -334,6 +334,8 @@ Partial Friend Class AudioPlayerForm
         With SplitBar
             .Visible = False
             .Parent = Me
+            ' In front of the title strip, which it crosses when dragged up.
+            .BringToFront()
             .BorderStyle = BorderStyle.Fixed3D
             .Height = 8
             .Cursor = Cursors.HSplit

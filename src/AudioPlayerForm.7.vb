@@ -472,6 +472,6 @@ Partial Class AudioPlayerForm
 
     Friend Sub SubtractChromeHeight(ByRef Value As Integer)
         ' Example: 600 - (40 + 60) = 500.
-        Value = Value - (HeaderPanel.Height + InfoBox.Height)
+        Value = Value - (HeaderCanvas.Height + InfoBox.Height)
     End Sub
 End Class

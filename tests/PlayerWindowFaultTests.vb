@@ -68,7 +68,9 @@ Public Class PlayerWindowFaultTests
     <Fact>
     Public Sub DraggingTheSplitterOfLayoutThreeMovesIt()
         Dim sound As String = TestMedia.WriteWave(5000)
-        Dim before, after, bottom As Integer
+        Dim tops As New List(Of Integer)
+        Dim bottom As Integer
+        Dim seen As Boolean
         Try
             TestMedia.StartLesson(1, New String() {sound})
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
@@ -76,27 +78,40 @@ Public Class PlayerWindowFaultTests
             Using timer As New Timer With {.Interval = 300}
                 AddHandler timer.Tick, Sub()
                                            stage += 1
-                                           ' The layout button on to layout 3, then a press on the splitter's bar
-                                           ' (inside its sunken border), 40 px up and the release.
-                                           If stage = 2 OrElse stage = 3 Then player.LayoutButton.PerformClick()
+                                           ' The window made about its own size by its top right corner, then the layout
+                                           ' button on to layout 3.
+                                           If stage = 2 Then
+                                               System.Windows.Forms.Cursor.Position = New Point(player.Right - 2, player.Top + 1)
+                                               TestMedia.PressPointer(True)
+                                           ElseIf stage = 3 Then
+                                               System.Windows.Forms.Cursor.Position = New Point(656, 450)
+                                               TestMedia.PressPointer(False)
+                                           ElseIf stage = 4 OrElse stage = 5 Then
+                                               player.LayoutButton.PerformClick()
+                                           End If
+                                           ' Twice a press on the splitter's bar (inside its sunken border), 40 px (then 25 px)
+                                           ' up and the release.
                                            Dim grip As Point = player.SplitBar.PointToScreen(New Point(player.SplitBar.ClientSize.Width \ 2, player.SplitBar.ClientSize.Height \ 2))
-                                           If stage = 5 Then
-                                               before = player.SplitBar.Top
+                                           If stage = 7 Then
+                                               seen = player.ClientRectangle.Contains(player.SplitBar.Bounds)
                                                bottom = player.InfoBox.Bottom
+                                           End If
+                                           If stage = 7 OrElse stage = 10 OrElse stage = 13 Then tops.Add(player.SplitBar.Top)
+                                           If stage = 7 OrElse stage = 10 Then
                                                System.Windows.Forms.Cursor.Position = grip
                                                TestMedia.PressPointer(True)
-                                           ElseIf stage = 6 Then
-                                               System.Windows.Forms.Cursor.Position = New Point(grip.X, grip.Y - 40)
+                                           ElseIf stage = 8 OrElse stage = 11 Then
+                                               System.Windows.Forms.Cursor.Position = New Point(grip.X, grip.Y - If(stage = 8, 40, 25))
                                                TestMedia.PressPointer(False)
-                                           ElseIf stage = 8 Then
-                                               after = player.SplitBar.Top
+                                           ElseIf stage = 13 Then
                                                TestMedia.Press(Keys.Escape)
                                            End If
                                        End Sub
                 timer.Start()
                 TestMedia.CloseDialogs(Sub() TestMedia.WithWindowManager(AddressOf StartUp.StartProgram))
             End Using
-            Assert.Equal(before - 40, after)
+            Assert.True(seen)
+            Assert.Equal(New Integer() {tops(0), tops(0) - 40, tops(0) - 65}, tops.ToArray())
             Assert.Equal(bottom, FormRegistry.PlayerForm.InfoBox.Bottom)
         Finally
             ViewSettings.LayoutMode = LayoutGlobals.LayoutMode
