@@ -450,11 +450,12 @@ Friend Module SlotHistory
 End Module
 
 ''' <summary>
-''' The player's board canvas shows the board the painters drew into GameBoard.BackBuffer.
+''' The player's board canvas shows the board the painters drew into GameBoard.BackBuffer, or
+''' the still picture shown in its place (VideoControl.ShowPicture) while there is one.
 ''' </summary>
 Friend Module BoardRenderer
     Friend Sub Paint(ByVal e As PaintEventArgs)
-        If GameBoard.BackBuffer IsNot Nothing Then e.Graphics.DrawImageUnscaled(GameBoard.BackBuffer, 0, 0)
+        If GameBoard.BackBuffer IsNot Nothing AndAlso FormRegistry.PlayerForm.BoardCanvas.BackgroundImage Is Nothing Then e.Graphics.DrawImageUnscaled(GameBoard.BackBuffer, 0, 0)
     End Sub
 
     ''' <summary>

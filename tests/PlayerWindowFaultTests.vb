@@ -1,5 +1,5 @@
 ''' <summary>
-''' The player window as a user drives it: its close, a click on a page box, the splitter's drag.
+''' The player window as a user drives it: its close, a click on a page box, the slide on its board, the splitter's drag.
 ''' </summary>
 Public Class PlayerWindowFaultTests
 
@@ -62,6 +62,41 @@ Public Class PlayerWindowFaultTests
         Finally
             TestMedia.EndLesson()
             File.Delete(sound)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheSlideIsSeenOnTheBoard()
+        Dim sound As String = TestMedia.WriteWave(1500)
+        Dim slides() As String = {TestMedia.WritePicture(8, 8, Color.Blue)}
+        Dim shown As Integer = 0
+        Dim blue As Integer = -1
+        Try
+            ' Two pages whose sounds show the slide; the lesson's load ends as page 2 starts.
+            TestMedia.StartLesson(2, New String() {sound, sound}, slides)
+            Dim board As Control = FormRegistry.PlayerForm.BoardCanvas
+            Using timer As New Timer With {.Interval = 300}
+                AddHandler timer.Tick, Sub()
+                                           If GameBoard.CurrentPage = 2 AndAlso board.BackgroundImage IsNot Nothing Then shown += 1
+                                           If shown <> 2 Then Return
+                                           ' The slide's pixels on the screen where the board is.
+                                           Dim area As Rectangle = board.RectangleToScreen(board.ClientRectangle)
+                                           Using screen As New Bitmap(area.Width, area.Height)
+                                               Using canvas As Graphics = Graphics.FromImage(screen)
+                                                   canvas.CopyFromScreen(area.Location, Point.Empty, area.Size)
+                                               End Using
+                                               blue = Enumerable.Range(0, area.Width * area.Height).Count(Function(i) screen.GetPixel(i Mod area.Width, i \ area.Width).ToArgb() = Color.Blue.ToArgb())
+                                           End Using
+                                       End Sub
+                timer.Start()
+                StartUp.StartProgram()
+            End Using
+            ' It fills most of the board.
+            Assert.InRange(blue, board.Width * board.Height \ 2, board.Width * board.Height)
+        Finally
+            TestMedia.EndLesson()
+            File.Delete(sound)
+            File.Delete(slides(0))
         End Try
     End Sub
 
