@@ -232,7 +232,7 @@ Partial Friend Class AudioPlayerForm
         PageLabels = New System.Windows.Forms.Label(PlayerGlobals.ItemLimit) {}
         PageButtons = New System.Windows.Forms.Button(PlayerGlobals.ItemLimit) {}
         For i = 1 To PlayerGlobals.ItemLimit
-            PageBoxes(i) = New System.Windows.Forms.TextBox With {.Name = "PageBox" & i}
+            PageBoxes(i) = New System.Windows.Forms.TextBox With {.Name = "PageBox" & i, .Visible = False}
             PageLabels(i) = New System.Windows.Forms.Label With {.Name = "PageLabel" & i}
             PageButtons(i) = New System.Windows.Forms.Button With {.Name = "PageButton" & i, .Visible = False}
             Controls.AddRange(New Control() {PageBoxes(i), PageLabels(i), PageButtons(i)})

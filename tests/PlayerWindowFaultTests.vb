@@ -41,6 +41,9 @@ Public Class PlayerWindowFaultTests
         Dim sound As String = TestMedia.WriteWave(5000)
         Dim box As Integer = -1
         Try
+            ' The start, with no lesson yet; then a lesson of five pages, opened and played.
+            StartUp.CreateWindows()
+            StartUp.StartProgram()
             TestMedia.StartLesson(5, Enumerable.Repeat(sound, 5).ToArray())
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
             Dim stage As Integer = 0

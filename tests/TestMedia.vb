@@ -50,12 +50,11 @@ Friend Module TestMedia
     End Function
 
     ''' <summary>
-    ''' The main and player windows as the start creates them, and a lesson of pageCount pages
-    ''' as the loader leaves its board entry, the first pages with the given sounds, the slides
-    ''' shown with them, on page 1.
+    ''' The main and player windows as the start creates them (kept where it has made them), and a
+    ''' lesson of pageCount pages as the loader leaves its board entry, the first pages with the
+    ''' given sounds, the slides shown with them, on page 1.
     ''' </summary>
     Friend Sub StartLesson(ByVal pageCount As Integer, Optional ByVal sounds() As String = Nothing, Optional ByVal slides() As String = Nothing)
-        MainHost.Main = Nothing
         StartUp.CreateWindows()
         ' The test's media files are named by their full paths: no media folder before them.
         AppPaths.BaseFolder = Nothing : LineCounters.FrameFolder = Nothing : ImageFolders.Path = Nothing
