@@ -3,17 +3,6 @@
 ''' </summary>
 Public Class PlayerWindowFaultTests
 
-    ''' <summary>
-    ''' Runs the message loop for the given milliseconds.
-    ''' </summary>
-    Private Shared Sub Pump(ByVal milliseconds As Integer)
-        Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-        Do While watch.ElapsedMilliseconds < milliseconds
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-    End Sub
-
     <Fact>
     Public Sub ClosingThePlayerStopsItsRefresh()
         Dim folder As String = SessionTests.UseTemporaryFolders()
@@ -24,10 +13,10 @@ Public Class PlayerWindowFaultTests
             ' The main window and the player shown, as the start shows them; then the player's close.
             MainHost.Main.Show()
             player.Show()
-            Pump(200)
+            TestMedia.Pump(200)
             player.Close()
             ' The player's refresh (100 ms) no longer reaches the closed main window.
-            Pump(300)
+            TestMedia.Pump(300)
             Assert.True(MainHost.Main.IsDisposed)
             Assert.False(player.ScrollTimer.Enabled)
         Finally

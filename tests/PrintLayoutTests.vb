@@ -101,10 +101,7 @@ Public Class PrintLayoutTests
         Dim press As Object() = {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)}
         Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         GetType(Control).GetMethod("OnMouseDown", flags).Invoke(button, press)
-        Dim watch As Stopwatch = Stopwatch.StartNew()
-        Do While watch.ElapsedMilliseconds < milliseconds
-            Application.DoEvents()
-        Loop
+        TestMedia.Pump(milliseconds)
         GetType(Control).GetMethod("OnMouseUp", flags).Invoke(button, press)
         Assert.False(dialog.RefreshTimer.Enabled)
     End Sub

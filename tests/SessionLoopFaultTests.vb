@@ -143,10 +143,7 @@ Public Class SessionLoopFaultTests
                                       End Sub
                 look.Start()
                 StartUp.StartProgram()
-                Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-                Do While watch.ElapsedMilliseconds < 1500
-                    Application.DoEvents()
-                Loop
+                TestMedia.Pump(1500)
                 Assert.True(giveUp.Enabled)
             End Using
             Assert.Empty(faults)

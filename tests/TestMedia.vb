@@ -284,6 +284,17 @@ Friend Module TestMedia
     End Function
 
     ''' <summary>
+    ''' Runs the message loop for the given milliseconds.
+    ''' </summary>
+    Friend Sub Pump(ByVal milliseconds As Integer)
+        Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        Do While watch.ElapsedMilliseconds < milliseconds
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    ''' <summary>
     ''' Runs action from the message loop after the given milliseconds, once.
     ''' </summary>
     Friend Function After(ByVal milliseconds As Integer, ByVal action As Action) As Timer
