@@ -602,17 +602,25 @@ Partial Friend Class AudioPlayerForm
         HideOptionalControls()
         InitializeLayout()
         PlaceView()
-        If DisplayDefaults.SavedBounds.IsEmpty Then
-            ResizeToScreen()
-        Else
-            ResizeToFit()
-        End If
+        ResizeForLayout()
         ArrangeLayout(True)
         PositionButtonPanel()
         PaintTimer.Enabled = True
         PageTimer.Enabled = True
         ScrollTimer.Enabled = True
         IsFlipEnabled = True
+    End Sub
+
+    ''' <summary>
+    ''' The window's size for the layout mode: the working area's when no bounds are saved yet,
+    ''' else the saved bounds fitted to it.
+    ''' </summary>
+    Friend Sub ResizeForLayout()
+        If DisplayDefaults.SavedBounds.IsEmpty Then
+            ResizeToScreen()
+        Else
+            ResizeToFit()
+        End If
     End Sub
 
     ''' <summary>

@@ -531,7 +531,7 @@ Friend Module LayoutModule
     Friend Sub ApplyLayout()
         ViewSettings.LayoutMode = ViewSettings.LayoutMode Mod 3 + 1
         ' The window is sized for the new layout before it is arranged, as SetUpWindow does.
-        If DisplayDefaults.SavedBounds.IsEmpty Then FormRegistry.PlayerForm.ResizeToScreen() Else FormRegistry.PlayerForm.ResizeToFit()
+        FormRegistry.PlayerForm.ResizeForLayout()
         FormRegistry.PlayerForm.ArrangeLayout(False)
     End Sub
 End Module
