@@ -54,9 +54,15 @@ Friend Module StartUp
     End Sub
 
     ''' <summary>
-    ''' The close of the main window ends the session: saved, then every global reset.
+    ''' The close of the main window ends the session: the palettes the player owns close and the
+    ''' player window, whose own close only asks the lesson to end, is disposed; then the session is
+    ''' saved and every global reset.
     ''' </summary>
     Friend Sub EndProgram(ByVal sender As Object, ByVal e As FormClosedEventArgs)
+        For Each owned As Form In FormRegistry.PlayerForm.OwnedForms
+            owned.Close()
+        Next
+        FormRegistry.PlayerForm.Dispose()
         ProgramState.Tick()
     End Sub
 

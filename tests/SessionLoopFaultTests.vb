@@ -157,4 +157,41 @@ Public Class SessionLoopFaultTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The program closed by the main window's File > Exit after a lesson closes the player and
+    ''' the palettes it showed during the lesson, so no form is left to its finalizer.
+    ''' </summary>
+    <Fact>
+    Public Sub TheProgramsEndClosesThePlayerAndItsPalettes()
+        Dim sound As String = TestMedia.WriteWave(200)
+        Dim folder As String = SessionTests.UseTemporaryFolders()
+        Try
+            StartUp.CreateSessionStore()
+            StartUp.ProgramState.AdvanceAndRefresh()
+            TestMedia.StartLesson(1, New String() {sound})
+            Dim player As AudioPlayerForm = FormRegistry.PlayerForm
+            Dim symbols As MainForm3 = DocumentForms.ConfirmForm
+            Dim hints As NavigationForm = NavigationHolder.Navigation
+            Dim list As PagedListForm = ListForms.PagedList
+            ' The palettes and the list as the language step leaves them, then what their Load does next.
+            RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
+            AddHandler symbols.Load, Sub() symbols.PreparePalette()
+            RemoveHandler hints.Load, AddressOf hints.OnFormShown
+            AddHandler hints.Load, Sub() hints.PreparePalette()
+            RemoveHandler list.Load, AddressOf list.Form_Load
+            AddHandler list.Load, Sub() list.SetUpList()
+            TestMedia.WithWindowManager(AddressOf StartUp.StartProgram)
+            Assert.Same(player, symbols.Owner)
+            MainHost.Main.Menu.MenuItems(0).MenuItems(20).PerformClick()
+            Assert.True(MainHost.Main.IsDisposed)
+            Assert.True(player.IsDisposed)
+            Assert.True(symbols.IsDisposed)
+            Assert.True(hints.IsDisposed)
+        Finally
+            TestMedia.EndLesson()
+            SessionTests.RemoveTemporaryFolders(folder)
+            File.Delete(sound)
+        End Try
+    End Sub
+
 End Class
