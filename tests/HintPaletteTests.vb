@@ -78,11 +78,7 @@ Public Class HintPaletteTests
         CallCounter.RecentSymbols = Nothing
         Dim symbols As MainForm3 = DocumentForms.ConfirmForm
         Dim hints As NavigationForm = NavigationHolder.Navigation
-        ' Both palettes as the language step leaves them, then what their Load does next.
-        RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
-        AddHandler symbols.Load, Sub() symbols.PreparePalette()
-        RemoveHandler hints.Load, AddressOf hints.OnFormShown
-        AddHandler hints.Load, Sub() hints.PreparePalette()
+        TestMedia.LoadWithoutTexts()
         Try
             PaletteWindows.ShowBesidePlayer()
             Assert.True(symbols.Visible)

@@ -172,14 +172,7 @@ Public Class SessionLoopFaultTests
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
             Dim symbols As MainForm3 = DocumentForms.ConfirmForm
             Dim hints As NavigationForm = NavigationHolder.Navigation
-            Dim list As PagedListForm = ListForms.PagedList
-            ' The palettes and the list as the language step leaves them, then what their Load does next.
-            RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
-            AddHandler symbols.Load, Sub() symbols.PreparePalette()
-            RemoveHandler hints.Load, AddressOf hints.OnFormShown
-            AddHandler hints.Load, Sub() hints.PreparePalette()
-            RemoveHandler list.Load, AddressOf list.Form_Load
-            AddHandler list.Load, Sub() list.SetUpList()
+            TestMedia.LoadWithoutTexts()
             TestMedia.WithWindowManager(AddressOf StartUp.StartProgram)
             Assert.Same(player, symbols.Owner)
             MainHost.Main.Menu.MenuItems(0).MenuItems(20).PerformClick()

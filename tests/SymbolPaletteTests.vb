@@ -148,14 +148,7 @@ Public Class SymbolPaletteTests
             Dim player As AudioPlayerForm = FormRegistry.PlayerForm
             Dim symbols As MainForm3 = DocumentForms.ConfirmForm
             Dim hints As NavigationForm = NavigationHolder.Navigation
-            Dim list As PagedListForm = ListForms.PagedList
-            ' The palettes and the list as the language step leaves them, then what their Load does next.
-            RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
-            AddHandler symbols.Load, Sub() symbols.PreparePalette()
-            RemoveHandler hints.Load, AddressOf hints.OnFormShown
-            AddHandler hints.Load, Sub() hints.PreparePalette()
-            RemoveHandler list.Load, AddressOf list.Form_Load
-            AddHandler list.Load, Sub() list.SetUpList()
+            TestMedia.LoadWithoutTexts()
             AddHandler Application.ThreadException, onError
             Dim stage As Integer = 0
             Using timer As New Timer With {.Interval = 300}

@@ -50,6 +50,22 @@ Friend Module TestMedia
     End Function
 
     ''' <summary>
+    ''' The palettes and the paged list as the language step leaves them: their Load does what
+    ''' follows the step's texts (PreparePalette, SetUpList).
+    ''' </summary>
+    Friend Sub LoadWithoutTexts()
+        Dim symbols As MainForm3 = DocumentForms.ConfirmForm
+        Dim hints As NavigationForm = NavigationHolder.Navigation
+        Dim list As PagedListForm = ListForms.PagedList
+        RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
+        AddHandler symbols.Load, Sub() symbols.PreparePalette()
+        RemoveHandler hints.Load, AddressOf hints.OnFormShown
+        AddHandler hints.Load, Sub() hints.PreparePalette()
+        RemoveHandler list.Load, AddressOf list.Form_Load
+        AddHandler list.Load, Sub() list.SetUpList()
+    End Sub
+
+    ''' <summary>
     ''' The main and player windows as the start creates them (kept where it has made them), and a
     ''' lesson of pageCount pages as the loader leaves its board entry, the first pages with the
     ''' given sounds, the slides shown with them, on page 1.
