@@ -620,7 +620,8 @@ End Module
 
 ''' <summary>
 ''' The orderly end: the player window stops its refresh timer and hides, and the main window
-''' closes, which ends the program's message loop. During a player session the main window waits:
+''' closes, which ends the program's message loop; its close (StartUp.EndProgram) closes the
+''' player and the palettes it owns. During a player session the main window waits:
 ''' the page loop ends the lesson on RegionHolder.ClosingRequested and the session's end comes back
 ''' here. Running keeps a second request (the player's Closing) from starting it again.
 ''' </summary>
