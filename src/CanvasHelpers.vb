@@ -84,7 +84,9 @@ Module CanvasHelpers
         ' painted with the panel background.
         Dim boundsBefore As New Rectangle(0, 0, barWidth, barHeight)
         Dim boundsAfter As New Rectangle(barWidth, 0, barPanel.ClientRectangle.Width - barWidth, barHeight)
-        surface.FillRectangle(New SolidBrush(barPanel.BackColor), boundsAfter)
+        Using background As New SolidBrush(barPanel.BackColor)
+            surface.FillRectangle(background, boundsAfter)
+        End Using
 
         Dim bgBrush As Color
         Dim progressYellow As Color
@@ -113,6 +115,7 @@ Module CanvasHelpers
         ' The step before the last is always yellow. For example, 4 of 5 is 80 percent but still
         ' drawn yellow.
         If (percent >= 90 AndAlso percent < 100) OrElse progress = maximum - 1 Then
+            If drawBrush IsNot Nothing Then drawBrush.Dispose()
             drawBrush = New SolidBrush(progressYellow)
         End If
 

@@ -29,15 +29,15 @@ Module CanvasTools
             Next xy
 
             ' BiggestBarIndex holds the widest first-button width seen so far, and bar is the
-            ' toolbar that has it. Every bar needs a Buttons(0), and strict > keeps the first of
-            ' equal widths.
+            ' toolbar that has it, the first bar while none is wider than zero. Every bar needs a
+            ' Buttons(0), and strict > keeps the first of equal widths.
+            bar = bars(0)
             For xy = 0 To .Length - 1
                 twidth = bars(xy).Buttons(0).Rectangle.Width
                 If twidth > BiggestBarIndex Then BiggestBarIndex = twidth : bar = bars(xy)
             Next xy
         End With
 
-        ' bar is set only when some first button is wider than zero.
         Command = bar.Buttons(0).Text 'Get the command of biggest button
 
         ' The new button goes to the end, so Buttons(0), measured next, is still the one compared

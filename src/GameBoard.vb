@@ -562,6 +562,7 @@ Module GameBoard
     ''' FromArgb takes alpha first, and an alpha of 255 makes this colour fully opaque.
     ''' </summary>
     Friend HighlightColor As Color = Color.FromArgb(255, 255, 255, 128)
+    Friend BackgroundColor As Color = Color.FromArgb(255, 255, 255, 255)
     Friend SelectionColor As Color = BackgroundColor
     ''' <summary>
     ''' The tool constants run from 1 to 6 and the bound here is 6, so ToolImage fits and slot 0
@@ -588,5 +589,4 @@ Module GameBoard
     ''' There are 2001 slots, and every one starts as Nothing rather than an empty string.
     ''' </summary>
     Friend Messages(2000) As String
-    Friend BackgroundColor As Color = Color.FromArgb(255, 255, 255, 255)
 End Module

@@ -634,7 +634,7 @@ Module General
 			If backgroundIndex <> -1 Then
 				' The clip is saved here so that limiting it to the item region affects only the
 				' background and caption.
-				savedClip = GameBoard.Surface.Clip.Clone()
+				savedClip = GameBoard.Surface.Clip
 				GameBoard.Surface.SetClip(GameBoard.ItemRegions(item), CombineMode.Intersect)
 				backgroundKind = GameBoard.BackgroundKinds(backgroundIndex)
 				' Kind 0 draws a background image. Any other kind fills a gradient.

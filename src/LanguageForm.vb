@@ -387,7 +387,7 @@ L3:
                 Exit Sub
             End If
         End If
-        If lcid <> CryptoSettings.DefaultLcid AndAlso lcid <> CurrentLanguage.Lcid Then
+        If loaded AndAlso lcid <> CryptoSettings.DefaultLcid AndAlso lcid <> CurrentLanguage.Lcid Then
             CurrentLanguage.Lcid = lcid
         End If
         If target = 1 Then
@@ -1186,8 +1186,9 @@ L3:
             length = TableB(i)
             stream = New MemoryStream(length)
             stream.Write(ImageData, ImageOffsets(i), length)
+            ' The image is read from the start of its stream, which stays open for the image's life.
+            stream.Position = 0
             images(i) = Image.FromStream(stream)
-            stream.Close()
             stream = Nothing
             tags(i) = ImageTags(i)
         Next

@@ -489,12 +489,16 @@ Friend Class MainForm3
 			Case 1
 				With MainBoard
 					' The main buffer leaves out the scroll bar's width.
-					targetBitmap = New Bitmap(.ClientRectangle.Width - ScrollBarWidth, .ClientRectangle.Height, .CreateGraphics)
+					Using screen As Graphics = .CreateGraphics
+						targetBitmap = New Bitmap(.ClientRectangle.Width - ScrollBarWidth, .ClientRectangle.Height, screen)
+					End Using
 				End With
 				
 			Case 2
 				With OverlayBoard
-					targetBitmap = New Bitmap(.ClientRectangle.Width, .ClientRectangle.Height, .CreateGraphics)
+					Using screen As Graphics = .CreateGraphics
+						targetBitmap = New Bitmap(.ClientRectangle.Width, .ClientRectangle.Height, screen)
+					End Using
 				End With
 				
 		End Select
@@ -731,11 +735,14 @@ Friend Class MainForm3
 				Else
 					PageRegionPrinter.DrawTextBlock(target, SpaceLabel, smallFont, textBrush, CType(cellRects(index), System.Drawing.RectangleF), textFormat)
 				End If
+				textBrush.Dispose()
+				textFormat.Dispose()
 			End If
 		End If
 		
 		symbolFont.Dispose()
 		symbolFont = Nothing
+		smallFont.Dispose()
 		
 	End Sub
 	
@@ -873,8 +880,7 @@ Friend Class MainForm3
 		Dim itemIndex As Integer
 		Dim position, code, offset, startCode, candidate As Integer
 		
-		' Fixed capacity of 2000 entries; a lesson adding more runs than fit raises an index
-		' error.
+		' Room for 2000 entries, grown by 2000 more whenever a lesson's runs fill it.
 		ReDim TargetSymbols(1999)
 		
 		lastFilled = -1
@@ -928,6 +934,7 @@ Friend Class MainForm3
 					
 					For candidate = startCode To startCode + 5 - 1
 						If Array.IndexOf(TargetSymbols, candidate) = -1 Then
+							If lastFilled = UBound(TargetSymbols) Then RegionState.ResizeArray(TargetSymbols, lastFilled + 2000)
 							lastFilled = lastFilled + 1
 							TargetSymbols(lastFilled) = candidate
 						End If

@@ -351,8 +351,10 @@ Friend Class MainForm4
                     Exit For
                 End If
             Next
-            ' After the code is deleted, the link text begins at the marker's own position.
+            ' After the code is deleted, the link text begins at the marker's own position, and
+            ' runs to the end of the text unless a plain character ends it first.
             startPos = pos
+            endPos = box.TextLength - 1
             For i = pos + 1 To box.TextLength - 1
                 ' The format at a caret is that of the character before it, read here from that
                 ' character itself.

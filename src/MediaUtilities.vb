@@ -177,8 +177,8 @@ Module MediaUtilities
 	''' </summary>
 	Friend Sub FindAndMarkEntry(ByVal column As Integer, ByVal row As Integer, ByVal state As Integer)
 		Dim i As Integer
-		Dim stepSize As Integer
-		Dim start As Integer
+		Dim stepSize As Integer = 1
+		Dim start As Integer = 1
 
 		If IconOptions.Enabled Then
 			For i = 1 To GameBoard.IconCount

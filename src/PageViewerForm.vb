@@ -297,7 +297,7 @@ Friend Class PageViewerForm
         End If
         bounds = HighlightRects(CurrentPage)
         bounds.Inflate(4, 4)
-        e.Graphics.FillRegion(brush, New System.Drawing.Region(bounds))
+        e.Graphics.FillRectangle(brush, bounds)
         brush.Dispose()
         brush = Nothing
     End Sub

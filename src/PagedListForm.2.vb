@@ -566,13 +566,15 @@ Partial Friend Class PagedListForm
     End Sub
 
     Friend Sub FillArea(ByVal fillColor As Color, ByVal area As Rectangle)
-        ItemGraphics.FillRectangle(New SolidBrush(fillColor), area)
+        Using brush As New SolidBrush(fillColor)
+            ItemGraphics.FillRectangle(brush, area)
+        End Using
     End Sub
 
     Friend Sub DeleteTempFile()
         If PathTable.CurrentHandle = &H80000000 Then Return
-        AudioLoader.Close(PathTable.CurrentHandle)
         PageFlusher.Flush(PathTable.CurrentHandle)
+        AudioLoader.Close(PathTable.CurrentHandle)
         ' A failed delete is ignored, and the path is still cleared.
         On Error Resume Next
         IO.File.Delete(FileOptions.TempFilePath)

@@ -100,7 +100,9 @@ Partial Class PagedListForm
     End Sub
 
     Friend Sub DrawSeparator(ByVal bounds As Rectangle)
-        ItemGraphics.DrawLine(New Pen(PrimaryForeColor), bounds.Left, bounds.Bottom - 1, bounds.Width - 1, bounds.Bottom - 1)
+        Using linePen As New Pen(PrimaryForeColor)
+            ItemGraphics.DrawLine(linePen, bounds.Left, bounds.Bottom - 1, bounds.Right - 1, bounds.Bottom - 1)
+        End Using
     End Sub
 
     Friend Sub StartResizeTimer()

@@ -107,7 +107,9 @@ Partial Friend Class PagedListForm
     ''' </summary>
     Friend Sub CreateBuffer()
         With Board
-            _backBuffer = New Bitmap(.ClientRectangle.Width, .ClientRectangle.Height, .CreateGraphics)
+            Using screen As Graphics = .CreateGraphics
+                _backBuffer = New Bitmap(.ClientRectangle.Width, .ClientRectangle.Height, screen)
+            End Using
         End With
         ItemGraphics = Graphics.FromImage(_backBuffer)
         ItemGraphics.CompositingMode = Drawing2D.CompositingMode.SourceOver

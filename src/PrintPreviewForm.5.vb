@@ -59,7 +59,7 @@ Partial Friend Class PrintPreviewForm
 		o.TranslateTransform(lTextLeft, lTextTop)
 		o.RotateTransform(270)
 
-		TextPainter.DrawText(o, sFormText, stext, New SolidBrush(Color.Black), 0, 0)
+		TextPainter.DrawText(o, sFormText, stext, Brushes.Black, 0, 0)
 	End Sub
 
 	Friend Sub PrintPreviewForm_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LocationChanged
@@ -376,7 +376,7 @@ L4:
 		lTextLeft = lGapLeft + 6 + 2
 		lTextTop = -1
 
-		TextPainter.DrawText(g, sFormText, stext, New SolidBrush(Color.Black), lTextLeft, lTextTop)
+		TextPainter.DrawText(g, sFormText, stext, Brushes.Black, lTextLeft, lTextTop)
 	End Sub
 
 	Friend Sub StepButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NextButton.MouseUp, FitButton.MouseUp, PreviousButton.MouseUp, CloseButton2.MouseUp, ZoomButton.MouseUp, PrintButton.MouseUp
@@ -388,7 +388,9 @@ L4:
 	''' favour speed over quality.
 	''' </summary>
 	Friend Sub CreatePreviewImage()
-		PreviewImage = New Bitmap(_bottomMargin, MarginPercentLabel, HostControl.CreateGraphics())
+		Using screen As Graphics = HostControl.CreateGraphics()
+			PreviewImage = New Bitmap(_bottomMargin, MarginPercentLabel, screen)
+		End Using
 		_backgroundCanvas = Graphics.FromImage(PreviewImage)
 		With _backgroundCanvas
 			.CompositingMode = CompositingMode.SourceOver

@@ -154,7 +154,9 @@ Module RegionLayout
 	Sub FillClipRegion(ByVal clipRegion As System.Drawing.Region)
 		' Replace drops any earlier clip, so the fill covers only this region.
 		LineCounters.Surface.SetClip(clipRegion, System.Drawing.Drawing2D.CombineMode.Replace)
-		LineCounters.Surface.FillRegion(New System.Drawing.SolidBrush(TitleColumns.MainView.Canvas.BackColor), clipRegion)
+		Using background As New System.Drawing.SolidBrush(TitleColumns.MainView.Canvas.BackColor)
+			LineCounters.Surface.FillRegion(background, clipRegion)
+		End Using
 	End Sub
 
 	''' <summary>
@@ -302,7 +304,6 @@ Module RegionLayout
 		System.Array.Copy(RecentSnapshots.Snapshots, 1, RecentSnapshots.Snapshots, 2, 49)
 		System.Array.Copy(RecentForms.Layouts, 1, RecentForms.Layouts, 2, 49)
 		System.Array.Copy(RecentImages.Images, 1, RecentImages.Images, 2, 49)
-		HistoryList.UpdateList()
 
 		RecentHistory.Names(1) = entryName
 		FileOptions.RecentClips(1) = ClipLimits.Current
@@ -317,6 +318,7 @@ Module RegionLayout
 		RecentForms.Layouts(1) = ResetFormLayout.GetLayout(1)
 		' The clone stops later drawing on the page image from changing the stored history image.
 		RecentImages.Images(1) = CType(CurrentPage.Image.Clone, System.Drawing.Bitmap)
+		HistoryList.UpdateList()
 	End Sub
 
 	Sub CountActiveSlots(ByVal layer As Integer, ByRef activeCount As Integer)

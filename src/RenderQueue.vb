@@ -172,8 +172,8 @@ Module RenderQueue
         BackgroundPainter.PaintBackground(layer, layerRect)
         TilePainter.PaintTiles(layer, layerRect)
 
-        ' The clone is disposed right after Present returns, so Present must not keep it.
-        clipCopy = GameBoard.Surface.Clip.Clone()
+        ' The clip's copy is disposed right after Present returns, so Present must not keep it.
+        clipCopy = GameBoard.Surface.Clip
         ScreenPresenter.Present(screenIndex, clipCopy)
         clipCopy.Dispose()
         clipCopy = Nothing

@@ -321,7 +321,7 @@ Module ShadingHelpers
     End Sub
 
     Friend Sub DrawBitmapRegion(ByVal sourceBitmap As System.Drawing.Bitmap, ByVal target As System.Drawing.Graphics, ByVal targetRect As System.Drawing.Rectangle, ByVal scaleX As Single, ByVal scaleY As Single)
-        ImageRenderer.DrawImage(2, GameBoard.BackBuffer, GameBoard.Canvas, targetRect, scaleX, scaleY)
+        ImageRenderer.DrawImage(2, sourceBitmap, target, targetRect, scaleX, scaleY)
     End Sub
 
     ''' <summary>
@@ -501,10 +501,10 @@ Module ShadingHelpers
             previousIndex = previousIndex + 1
             nextIndex = nextIndex + 1
         Next i
-        ' The last point is closed from the final work value and the last sweep coefficient. Back
-        ' substitution then fills every point below it.
-        SplineX.Derivatives(pointCount) = SplineWorkX.Values(pointCount - 1) / (SplineX.Derivatives(pointCount - 1) + 2.0F)
-        PageState.SplineDerivativesY(pointCount) = FileOptions.SplineWorkY(pointCount - 1) / (PageState.SplineDerivativesY(pointCount - 1) + 2.0F)
+        ' The last point is closed from the final work value and the last sweep coefficient, the
+        ' mirror of the seeded start. Back substitution then fills every point below it.
+        SplineX.Derivatives(pointCount) = -SplineWorkX.Values(pointCount - 1) / (SplineX.Derivatives(pointCount - 1) + 2.0F)
+        PageState.SplineDerivativesY(pointCount) = -FileOptions.SplineWorkY(pointCount - 1) / (PageState.SplineDerivativesY(pointCount - 1) + 2.0F)
         ' Back substitution has to run from the end downward, because each point needs the already
         ' finished value of the point after it.
         For j = pointCount - 1 To 1 Step -1

@@ -35,6 +35,9 @@ Public Class PageTourTests
             Assert.False(tour.PreviousButton.Enabled)
             Assert.True(tour.NextButton.Enabled)
             Assert.Equal(11, tour.HighlightRects.Length)
+            ' The text panel stands 4 px above the top of the explained area.
+            Dim area As Control = player.ViewHost
+            Assert.Equal(tour.RectangleToClient(area.Parent.RectangleToScreen(area.Bounds)).Top - 4, tour.HighlightPanel.Top)
             ' The pages outline the player's controls their fields name, in the tour's client
             ' coordinates: page 1 the back button, page 7 the board and the title strip, page 8
             ' the header with the player's buttons.

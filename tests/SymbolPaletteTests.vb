@@ -126,6 +126,10 @@ Public Class SymbolPaletteTests
             palette.OnScrollBarScroll(palette.PageScrollBar, New ScrollEventArgs(ScrollEventType.ThumbPosition, 6))
             Assert.Equal(palette.TargetSymbols(195), palette.SymbolCells(117))
             Assert.Equal(-1, palette.SymbolCells(122))
+            ' An ideographic text brings more runs than the first 2000 slots hold.
+            ContentLibrary.Sets(0).Texts(0) = String.Concat(Enumerable.Range(0, 450).Select(Function(n) ChrW(&H4E00 + 10 * n)))
+            palette.GenerateSymbolSequence()
+            Assert.Contains(&H4E00 + 10 * 449, palette.TargetSymbols)
         Finally
             GameBoard.ItemCount = 0
             GameBoard.ItemOrder = Nothing
