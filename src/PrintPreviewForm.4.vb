@@ -293,7 +293,9 @@ Partial Class PrintPreviewForm
 
     Friend Sub CreateBackBuffer()
         With HostControl
-            _pageBitmap = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, .CreateGraphics())
+            Using screen As Graphics = .CreateGraphics()
+                _pageBitmap = New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height, screen)
+            End Using
         End With
         _canvas = Graphics.FromImage(_pageBitmap)
         With _canvas
