@@ -376,7 +376,7 @@ Partial Friend Class AudioPlayerForm
 		
 	End Sub
 	
-	Friend Sub OnShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrimaryButton.MouseEnter, SecondButton.MouseEnter, ActionButton1.MouseEnter, ModeButton2.MouseEnter, ModeButton1.MouseEnter, ActionButton3.MouseEnter, ActionButton2.MouseEnter, ModeButton3.MouseEnter, ActionButton4.MouseEnter, MenuButton1.MouseEnter, MenuButton2.MouseEnter
+	Friend Sub OnButtonMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrimaryButton.MouseEnter, SecondButton.MouseEnter, ActionButton1.MouseEnter, ModeButton2.MouseEnter, ModeButton1.MouseEnter, ActionButton3.MouseEnter, ActionButton2.MouseEnter, ModeButton3.MouseEnter, ActionButton4.MouseEnter, MenuButton1.MouseEnter, MenuButton2.MouseEnter
 		Dim hovered As System.Windows.Forms.Control
 		
 		If Not RegionPainter.IsPainting Then RefreshView.Apply(True, True, True)
@@ -552,7 +552,7 @@ Partial Friend Class AudioPlayerForm
 		UpdateNowPlaying()
 	End Sub
 	
-	Friend Sub RefreshLayout(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrimaryButton.MouseLeave, SecondButton.MouseLeave, ActionButton1.MouseLeave, ModeButton2.MouseLeave, ModeButton1.MouseLeave, ActionButton3.MouseLeave, ActionButton2.MouseLeave, ModeButton3.MouseLeave, ActionButton4.MouseLeave, MenuButton1.MouseLeave, MenuButton2.MouseLeave
+	Friend Sub OnButtonMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrimaryButton.MouseLeave, SecondButton.MouseLeave, ActionButton1.MouseLeave, ModeButton2.MouseLeave, ModeButton1.MouseLeave, ActionButton3.MouseLeave, ActionButton2.MouseLeave, ModeButton3.MouseLeave, ActionButton4.MouseLeave, MenuButton1.MouseLeave, MenuButton2.MouseLeave
 		'RINASCONDI IL TOOLTIP
 		ClearHighlight()
 		HideTooltipFor(CType(sender, System.Windows.Forms.Control))

@@ -142,7 +142,7 @@ Partial Friend Class AudioPlayerForm
         AnimationTimer.Enabled = True
     End Sub
 
-    Friend Sub HandleFormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles AnimationTimer.Tick
+    Friend Sub AnimationTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AnimationTimer.Tick
         DisposeFlipTimer()
         AdvanceFlip()
     End Sub
@@ -233,7 +233,7 @@ Partial Friend Class AudioPlayerForm
         End If
     End Sub
 
-    Friend Sub OnFlipTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlipButton.Click
+    Friend Sub FlipButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlipButton.Click
         If IsBusy() Then
             Return
         End If
@@ -310,7 +310,7 @@ Partial Friend Class AudioPlayerForm
         End If
     End Sub
 
-    Friend Sub HandleMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NavigationPanel.MouseUp
+    Friend Sub NavigationPanel_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NavigationPanel.MouseUp
         ProcessClick()
     End Sub
 
@@ -365,7 +365,7 @@ Partial Friend Class AudioPlayerForm
         End If
     End Sub
 
-    Friend Sub OnFlipTimerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EntryBox.LostFocus
+    Friend Sub EntryBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles EntryBox.LostFocus
         FocusedControl = Nothing
         Me.Invalidate()
         ResetFormLayout.Apply()
@@ -469,7 +469,7 @@ Partial Friend Class AudioPlayerForm
         InfoBox.Height = newHeight
     End Sub
 
-    Friend Sub HandleLayoutChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LayoutButton.Click
+    Friend Sub LayoutButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LayoutButton.Click
         If IsBusy() Then
             Return
         End If

@@ -443,7 +443,7 @@ Partial Friend Class AudioPlayerForm
         EndPlayback()
     End Sub
 
-    Friend Sub DrawFrame(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles BoardCanvas.MouseDown
+    Friend Sub OnBoardMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles BoardCanvas.MouseDown
         If Not RegionPainter.IsBusy Then
             If PopupPanel.Visible Then
                 Return

@@ -236,7 +236,7 @@ Partial Friend Class PagedListForm
         ItemPreview.SetActive(newIndex, True)
     End Sub
 
-    Friend Sub OnStatusTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NextButton.Click
+    Friend Sub NextButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NextButton.Click
         RenderQueue.Next()
     End Sub
 
@@ -346,7 +346,7 @@ Partial Friend Class PagedListForm
         FocusControl(sender)
     End Sub
 
-    Friend Sub OnAlternateColorClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BlinkTimer.Tick
+    Friend Sub OnBlinkTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BlinkTimer.Tick
         Dim offColor As Color
         ' Only states 1 and 2 alternate. Any other value leaves the colour as it is.
         If _blinkState = 1 Then
@@ -404,7 +404,7 @@ Partial Friend Class PagedListForm
         End If
     End Sub
 
-    Friend Sub OnSelectButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CursorOverlay.GotFocus, CenterMarker.GotFocus
+    Friend Sub OnMarkerGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles CursorOverlay.GotFocus, CenterMarker.GotFocus
         ' IsDragging is True only while focus is being moved on. The last Select leaves focus on
         ' the main player.
         IsDragging = True
@@ -478,7 +478,7 @@ Partial Friend Class PagedListForm
         PaintBoard(e.Graphics, sender)
     End Sub
 
-    Friend Sub OnResize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Board.SizeChanged
+    Friend Sub OnBoardSizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Board.SizeChanged
         ' Leaves 3 pixels on each side of the scroll bar. This must run before LayoutScrollBars,
         ' which places the bars at _contentWidth + 3.
         _contentWidth = Board.ClientRectangle.Width - 3 - ItemScrollBar.Width - 3

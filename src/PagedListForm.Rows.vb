@@ -66,7 +66,7 @@ Partial Friend Class PagedListForm
         ReDim GameBoard.RowHighlighted(groupCount)
         _selectedRow = -1
         _hasContent = PageCount > 0
-        OnResize(Board, EventArgs.Empty)
+        OnBoardSizeChanged(Board, EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -393,7 +393,7 @@ Partial Friend Class PagedListForm
     End Sub
 
     ''' <summary>
-    ''' Starts the banner label blinking; OnAlternateColorClick swaps its colour on each tick.
+    ''' Starts the banner label blinking; OnBlinkTick swaps its colour on each tick.
     ''' </summary>
     Friend Sub ShowNotice()
         If ActiveLabel Is Nothing Then Return

@@ -5,7 +5,7 @@ Imports System.Globalization
 Partial Class PrintPreviewForm
     Inherits System.Windows.Forms.Form
 
-    Friend Sub HandleMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HostControl.MouseMove
+    Friend Sub HostControl_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HostControl.MouseMove
         If Not _isVisible Then
             OnMouseMoveCursor(e.Button, e.X, e.Y)
         End If
@@ -184,11 +184,11 @@ Partial Class PrintPreviewForm
         SkinManager.Current.ApplyImage(ctl, 1, False, 47, code)
     End Sub
 
-    Friend Sub HandlePrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Document.EndPrint
+    Friend Sub Document_EndPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Document.EndPrint
         GameBoard.CurrentLayer = _keptLayer
     End Sub
 
-    Friend Sub HandleButtonMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviousButton.MouseDown, CloseButton2.MouseDown, ZoomButton.MouseDown, PrintButton.MouseDown, NextButton.MouseDown, FitButton.MouseDown
+    Friend Sub StepButton_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviousButton.MouseDown, CloseButton2.MouseDown, ZoomButton.MouseDown, PrintButton.MouseDown, NextButton.MouseDown, FitButton.MouseDown
         _pageButton = CType(sender, Button)
         _pressedButton = CType(sender, Button)
         _pageButton.Invalidate()
@@ -323,7 +323,7 @@ Partial Class PrintPreviewForm
         DrawControlHighlight(e.Graphics, CType(sender, Control))
     End Sub
 
-    Friend Sub HandleShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles SettingsButton.Click
+    Friend Sub SettingsButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SettingsButton.Click
         CenterPage()
         CalculateMargins()
         RedrawPreview(1)
@@ -346,7 +346,7 @@ Partial Class PrintPreviewForm
         End If
     End Sub
 
-    Friend Sub HandleButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeComboBox.MouseEnter, ActionButton.MouseEnter, SecondaryButton.MouseEnter, ConfirmButton.MouseEnter, PrimaryComboBox.MouseEnter, SecondaryComboBox.MouseEnter, FirstRadioButton.MouseEnter, SecondRadioButton.MouseEnter, ThirdRadioButton.MouseEnter, FourthRadioButton.MouseEnter, PrinterCombo.MouseEnter, FourthComboBox.MouseEnter, PreviousButton.MouseEnter, NextButton.MouseEnter, CloseButton2.MouseEnter, ZoomButton.MouseEnter, FitButton.MouseEnter, PrintButton.MouseEnter, SettingsButton.MouseEnter
+    Friend Sub Control_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles ModeComboBox.MouseEnter, ActionButton.MouseEnter, SecondaryButton.MouseEnter, ConfirmButton.MouseEnter, PrimaryComboBox.MouseEnter, SecondaryComboBox.MouseEnter, FirstRadioButton.MouseEnter, SecondRadioButton.MouseEnter, ThirdRadioButton.MouseEnter, FourthRadioButton.MouseEnter, PrinterCombo.MouseEnter, FourthComboBox.MouseEnter, PreviousButton.MouseEnter, NextButton.MouseEnter, CloseButton2.MouseEnter, ZoomButton.MouseEnter, FitButton.MouseEnter, PrintButton.MouseEnter, SettingsButton.MouseEnter
         Dim ctl As Control
         ctl = CType(sender, Control)
         SelectedControl = ctl

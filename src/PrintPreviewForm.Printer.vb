@@ -154,7 +154,7 @@ Partial Friend Class PrintPreviewForm
         End With
     End Sub
 
-    Friend Sub OnPrintPage(ByVal sender As Object, ByVal e As PrintEventArgs) Handles Document.BeginPrint
+    Friend Sub Document_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles Document.BeginPrint
         ' Pages are counted from the first; the board's layer is given back at EndPrint.
         _pageNumber = 0
         _keptLayer = GameBoard.CurrentLayer
@@ -217,7 +217,7 @@ Partial Friend Class PrintPreviewForm
         UpdateStatusText()
     End Sub
 
-    Friend Sub OnPreviewShown(ByVal sender As Object, ByVal e As EventArgs) Handles ModeComboBox.MouseLeave, _
+    Friend Sub Control_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles ModeComboBox.MouseLeave, _
         ActionButton.MouseLeave, SecondaryButton.MouseLeave, ConfirmButton.MouseLeave, PrimaryComboBox.MouseLeave, _
         SecondaryComboBox.MouseLeave, FirstRadioButton.MouseLeave, SecondRadioButton.MouseLeave, ThirdRadioButton.MouseLeave, _
         FourthRadioButton.MouseLeave, PrinterCombo.MouseLeave, FourthComboBox.MouseLeave, PreviousButton.MouseLeave, _

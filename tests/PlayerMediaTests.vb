@@ -212,7 +212,7 @@ Public Class PlayerMediaTests
             Assert.True(player.HideTimer.Enabled)
             player.RequestFlip(player.PageLabels(1), EventArgs.Empty)
             Assert.NotNull(player.AnimationTimer)
-            player.HandleFormLoad(player.AnimationTimer, EventArgs.Empty)
+            player.AnimationTimer_Tick(player.AnimationTimer, EventArgs.Empty)
             Assert.Null(player.AnimationTimer)
             Assert.Equal(2, GameBoard.ActivePage)
         Finally

@@ -586,8 +586,8 @@ Public Class PlayerWindowTests
             Assert.Equal(1, GameBoard.ActivePage)
             player.OnButtonClick(player.PrimaryButton, EventArgs.Empty)
             Assert.Equal(1, GameBoard.ActivePage)
-            player.OnFlipTick(player.FlipButton, EventArgs.Empty)
-            player.OnFlipTick(player.FlipButton, EventArgs.Empty)
+            player.FlipButton_Click(player.FlipButton, EventArgs.Empty)
+            player.FlipButton_Click(player.FlipButton, EventArgs.Empty)
             Assert.Equal(1, GameBoard.ActivePage)
             ' A click on a page box selects its page.
             player.OnItemSelected(player.PageBoxes(2), EventArgs.Empty)

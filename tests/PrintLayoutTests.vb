@@ -210,7 +210,7 @@ Public Class PrintLayoutTests
             Assert.Equal(width, dialog.RightMargin)
             Assert.Equal(height, dialog.BottomMargin)
             HoldButton(dialog, dialog.CloseButton2, 0)
-            dialog.HandleShown(dialog.SettingsButton, EventArgs.Empty)
+            dialog.SettingsButton_Click(dialog.SettingsButton, EventArgs.Empty)
             Assert.InRange(dialog.LeftMargin + dialog.RightMargin \ 2 - (dialog._handledCount + dialog._lastIndex \ 2), -1, 1)
             Assert.InRange(dialog.ScaledOffsetY + dialog.BottomMargin \ 2 - (dialog._startIndex + dialog._pendingCount \ 2), -1, 1)
         Finally
@@ -224,7 +224,7 @@ Public Class PrintLayoutTests
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
             HoldButton(dialog, dialog.NextButton, 0)
-            dialog.HandleShown(dialog.SettingsButton, EventArgs.Empty)
+            dialog.SettingsButton_Click(dialog.SettingsButton, EventArgs.Empty)
             Dim left As Integer = dialog.LeftMargin
             HoldButton(dialog, dialog.PreviousButton, 0)
             Assert.Equal(left + 4, dialog.LeftMargin)
@@ -301,7 +301,7 @@ Public Class PrintLayoutTests
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
             HoldButton(dialog, dialog.NextButton, 0)
-            dialog.HandleShown(dialog.SettingsButton, EventArgs.Empty)
+            dialog.SettingsButton_Click(dialog.SettingsButton, EventArgs.Empty)
             ' The drag follows the mouse only in the active dialog, shown past its language step.
             RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
             PlayerWindowTests.ShowActive(dialog)
