@@ -4,117 +4,117 @@ Module HistoryModule
     Friend Sub AddToHistory(ByVal filePath As String)
         'moves a file to the top of the history
         Dim i As Integer
-        Dim fullname As String
-        Dim abc As Bitmap
-        Dim Title As String
-        Dim tmparr As System.Array
-        Dim StarValue As Integer
-        Dim cnt As Integer
+        Dim savedNote As String
+        Dim savedPicture As Bitmap
+        Dim savedSubtitle As String
+        Dim column As System.Array
+        Dim savedWidth As Integer
+        Dim savedOrder As Integer
         Dim cnt2 As Integer = CallCounter.vwwvvvwwvvvwvvv
-        Dim Added As Integer
-        Dim StarText As String
-        Dim Lst As Integer
-        Dim Ex As Boolean = False
+        Dim savedDuration As Integer
+        Dim savedTitle As String
+        Dim savedValue As Integer
+        Dim isInHistory As Boolean = False
         For i = 1 To 8
             ' Option Compare Text makes this StrComp ignore case, so paths differing only in
             ' letter case count as the same entry.
             If StrComp(filePath, PathColumns.Paths(i)) = 0 Then
-                Ex = True
+                isInHistory = True
                 Exit For
             End If
         Next
-        If Ex AndAlso i = 1 Then
+        If isInHistory AndAlso i = 1 Then
             'if already at the top - do nothing
         End If
-        Dim Filename As String
-        Dim TablePath As String
-        Dim IconValue As Integer
-        If Ex AndAlso i > 1 Then
+        Dim savedPath As String
+        Dim savedFolder As String
+        Dim savedIcon As Integer
+        If isInHistory AndAlso i > 1 Then
             'if its on history move to the top
-            Filename = PathColumns.Paths(i)
-            StarText = TitleColumns.Titles(i)
-            StarValue = SizeColumns.Widths(i)
-            Title = TitleColumns.Subtitles(i)
-            Lst = ItemValues.Values(i)
-            Added = TimeColumns.Durations(i)
-            IconValue = IconColumns.Icons(i)
-            Dim SizeValue As Integer = SizeColumns.Heights(i)
-            TablePath = PathTable.Folders(i)
-            fullname = NoteColumns.Notes(i)
-            abc = ResourceTables.Fonts(i)
-            cnt = OrderColumns.Orders(i)
+            savedPath = PathColumns.Paths(i)
+            savedTitle = TitleColumns.Titles(i)
+            savedWidth = SizeColumns.Widths(i)
+            savedSubtitle = TitleColumns.Subtitles(i)
+            savedValue = ItemValues.Values(i)
+            savedDuration = TimeColumns.Durations(i)
+            savedIcon = IconColumns.Icons(i)
+            Dim savedHeight As Integer = SizeColumns.Heights(i)
+            savedFolder = PathTable.Folders(i)
+            savedNote = NoteColumns.Notes(i)
+            savedPicture = ResourceTables.Fonts(i)
+            savedOrder = OrderColumns.Orders(i)
             ' Array.Copy handles the overlapping source and target correctly. For example, with i
-            ' = 5, A = 4 moves slots 1-4 into 2-5 and overwrites the old slot 5.
-            Dim A As Integer = i - 1
+            ' = 5, shiftCount = 4 moves slots 1-4 into 2-5 and overwrites the old slot 5.
+            Dim shiftCount As Integer = i - 1
             'move file stuff one down
-            tmparr = PathColumns.Paths
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.Titles
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.Widths
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.Subtitles
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ItemValues.Values
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TimeColumns.Durations
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = IconColumns.Icons
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.Heights
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+            column = PathColumns.Paths
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = TitleColumns.Titles
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = SizeColumns.Widths
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = TitleColumns.Subtitles
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = ItemValues.Values
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = TimeColumns.Durations
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = IconColumns.Icons
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = SizeColumns.Heights
+            System.Array.Copy(column, 1, column, 2, shiftCount)
 
-            tmparr = PathTable.Folders
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = NoteColumns.Notes
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ResourceTables.Fonts
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = OrderColumns.Orders
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+            column = PathTable.Folders
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = NoteColumns.Notes
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = ResourceTables.Fonts
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = OrderColumns.Orders
+            System.Array.Copy(column, 1, column, 2, shiftCount)
 
-            PathColumns.Paths(1) = Filename
-            TitleColumns.Titles(1) = StarText
-            SizeColumns.Widths(1) = StarValue
-            TitleColumns.Subtitles(1) = Title
-            ItemValues.Values(1) = Lst
-            TimeColumns.Durations(1) = Added
-            IconColumns.Icons(1) = IconValue
-            SizeColumns.Heights(1) = SizeValue
-            PathTable.Folders(1) = TablePath
-            NoteColumns.Notes(1) = fullname
-            ResourceTables.Fonts(1) = abc
-            OrderColumns.Orders(1) = cnt
+            PathColumns.Paths(1) = savedPath
+            TitleColumns.Titles(1) = savedTitle
+            SizeColumns.Widths(1) = savedWidth
+            TitleColumns.Subtitles(1) = savedSubtitle
+            ItemValues.Values(1) = savedValue
+            TimeColumns.Durations(1) = savedDuration
+            IconColumns.Icons(1) = savedIcon
+            SizeColumns.Heights(1) = savedHeight
+            PathTable.Folders(1) = savedFolder
+            NoteColumns.Notes(1) = savedNote
+            ResourceTables.Fonts(1) = savedPicture
+            OrderColumns.Orders(1) = savedOrder
         End If
 
-        If Ex = False Then
+        If isInHistory = False Then
             'If its not in the history move everything down removing last item
-            Dim A As Integer = 7
-            tmparr = PathColumns.Paths
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.Titles
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.Widths
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TitleColumns.Subtitles
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ItemValues.Values
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = TimeColumns.Durations
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = IconColumns.Icons
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = SizeColumns.Heights
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+            Dim shiftCount As Integer = 7
+            column = PathColumns.Paths
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = TitleColumns.Titles
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = SizeColumns.Widths
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = TitleColumns.Subtitles
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = ItemValues.Values
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = TimeColumns.Durations
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = IconColumns.Icons
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = SizeColumns.Heights
+            System.Array.Copy(column, 1, column, 2, shiftCount)
 
-            tmparr = PathTable.Folders
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = NoteColumns.Notes
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = ResourceTables.Fonts
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
-            tmparr = OrderColumns.Orders
-            System.Array.Copy(tmparr, 1, tmparr, 2, A)
+            column = PathTable.Folders
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = NoteColumns.Notes
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = ResourceTables.Fonts
+            System.Array.Copy(column, 1, column, 2, shiftCount)
+            column = OrderColumns.Orders
+            System.Array.Copy(column, 1, column, 2, shiftCount)
             LayerDrawer.DrawLayers(1, 1, True)
             ' Only the path column of slot 1 is written here. The other columns keep the values
             ' that were copied down to slot 2.
