@@ -15,66 +15,66 @@ Module CanvasTools
         'Facilite l'initialisation de structure barres d'outils identique dans la même ligne
         'Utile dans Framework pour 3D ou standard.
 
-        Dim xy, twidth As Integer 'To find max button size and then resize
-        Dim PreferredButSize, ButSize As System.Drawing.Size
-        Dim Command As String
-        Dim BiggestBarIndex As Integer
-        Dim bar As System.Windows.Forms.ToolBar
+        Dim i, buttonWidth As Integer 'To find max button size and then resize
+        Dim preferredButtonSize, widestButtonSize As System.Drawing.Size
+        Dim caption As String
+        Dim widestWidth As Integer
+        Dim widestBar As System.Windows.Forms.ToolBar
 
         With bars
             ' Only the button at index 1 is removed, once per bar; any buttons after it shift down
             ' and stay.
-            For xy = 0 To .Length - 1
-                If bars(xy).Buttons.Count > 1 Then Call bars(xy).Buttons.RemoveAt(1) 'Drop the second button of each bar
-            Next xy
+            For i = 0 To .Length - 1
+                If bars(i).Buttons.Count > 1 Then Call bars(i).Buttons.RemoveAt(1) 'Drop the second button of each bar
+            Next i
 
-            ' BiggestBarIndex holds the widest first-button width seen so far, and bar is the
+            ' widestWidth holds the widest first-button width seen so far, and widestBar is the
             ' toolbar that has it, the first bar while none is wider than zero. Every bar needs a
             ' Buttons(0), and strict > keeps the first of equal widths.
-            bar = bars(0)
-            For xy = 0 To .Length - 1
-                twidth = bars(xy).Buttons(0).Rectangle.Width
-                If twidth > BiggestBarIndex Then BiggestBarIndex = twidth : bar = bars(xy)
-            Next xy
+            widestBar = bars(0)
+            For i = 0 To .Length - 1
+                buttonWidth = bars(i).Buttons(0).Rectangle.Width
+                If buttonWidth > widestWidth Then widestWidth = buttonWidth : widestBar = bars(i)
+            Next i
         End With
 
-        Command = bar.Buttons(0).Text 'Get the command of biggest button
+        caption = widestBar.Buttons(0).Text 'Get the command of biggest button
 
         ' The new button goes to the end, so Buttons(0), measured next, is still the one compared
         ' above.
         With bars
-            For xy = 0 To .Length - 1
+            For i = 0 To .Length - 1
                 'This adds to every bar its own class of button
-                bars(xy).Buttons.Add(New System.Windows.Forms.ToolBarButton(Command))
+                bars(i).Buttons.Add(New System.Windows.Forms.ToolBarButton(caption))
             Next
 
             'Make every bar have the biggest button of all 
             'and also fit buttonsizeproperty to really make them appear as wanted.
-            With bar
-                PreferredButSize = .ButtonSize
-                ButSize = .Buttons(0).Rectangle.Size
+            With widestBar
+                preferredButtonSize = .ButtonSize
+                widestButtonSize = .Buttons(0).Rectangle.Size
             End With
 
             'Here we do it
-            For xy = 0 To .Length - 1
+            For i = 0 To .Length - 1
                 ' Every bar takes the widest bar's ButtonSize, and its Size becomes that bar's
                 ' first button rectangle size.
-                With bars(xy)
-                    .ButtonSize = PreferredButSize
-                    .Size = ButSize
+                With bars(i)
+                    .ButtonSize = preferredButtonSize
+                    .Size = widestButtonSize
                 End With
-            Next xy
+            Next i
         End With
 
     End Sub
 
     Friend Sub FlushPendingSteps()
-        Dim ii As Integer
+        Dim advanced As Integer
         ' Zero pending steps skips both the advance and the view update.
         If EditorState.PendingSteps = 0 Then Exit Sub
-        RefreshView.Advance(EditorState.PendingSteps, StepSettings.StepSize, 1.0F, ii)
+        RefreshView.Advance(EditorState.PendingSteps, StepSettings.StepSize, 1.0F, advanced)
         ViewUpdater.Update(1)
-        Unused.TotalAdvance += ii
+        Unused.TotalAdvance += advanced
         ' Cleared only after the advance, so a second call finds nothing pending.
         EditorState.PendingSteps = 0
     End Sub
@@ -84,7 +84,7 @@ Module CanvasTools
             ' Clipping to the invalidated rectangle limits the full-board draw at 0,0 to the area
             ' that needs repainting.
             TitleColumns.Editor.CanvasGraphics.SetClip(e.ClipRectangle)
-            TitleColumns.Editor.CanvasGraphics.DrawImage(CType(GameBoard.BoardImage, System.Drawing.Image), 0, 0)
+            TitleColumns.Editor.CanvasGraphics.DrawImage(GameBoard.BoardImage, 0, 0)
         End If
     End Sub
 
