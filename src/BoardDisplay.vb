@@ -168,14 +168,10 @@ Module BoardDisplay
 
 
     Friend Function IsOverlayVisible() As Boolean
-        Dim result As Boolean
-
         ' Not binds tighter than And, and And binds tighter than Or, so this means Pinned Or form
         ' visible. Both operands are always evaluated, so OverlayForm is read even when the
         ' overlay is pinned.
-        result = Not OverlayState.Pinned And RefreshOverlay.Instance.Visible Or OverlayState.Pinned
-
-        IsOverlayVisible = result
+        Return Not OverlayState.Pinned And RefreshOverlay.Instance.Visible Or OverlayState.Pinned
     End Function
 
 

@@ -240,15 +240,11 @@ Module MainWindowLauncher
         Dim minutes As Integer
         Dim totalSeconds As Integer
         Dim seconds As Integer
-        Dim minutesPart As Integer
-        Dim result As String
         totalSeconds = milliseconds \ 1000 '1000 ms = 1 sec
         minutes = milliseconds \ 60000 '60000 ms = 1 min
         millis = milliseconds - (totalSeconds * 1000)
         seconds = totalSeconds - (minutes * 60)
-        minutesPart = minutes
-        result = Format(minutesPart, "##00") & ":" & Format(seconds, "00") & "." & Format(millis, "000")
-        Return result
+        Return Format(minutes, "##00") & ":" & Format(seconds, "00") & "." & Format(millis, "000")
     End Function
 
     Friend Sub BuildRegionRectangles(ByVal useLineWidths As Boolean, ByVal usePenWidths As Boolean, ByVal styleIndex As Integer)
