@@ -55,7 +55,7 @@ Friend Module PenSerializer
                 If (penStyle = Drawing2D.DashStyle.Solid) Then
                     'if solid pen style save color object(long)
                     itemSize = 4
-                    Array.Copy(BitConverter.GetBytes(CInt(pictureCopy.PenColor(strokeIndex))), 0, bytes, byteIndex, itemSize)
+                    Array.Copy(BitConverter.GetBytes(pictureCopy.PenColor(strokeIndex)), 0, bytes, byteIndex, itemSize)
                     byteIndex += itemSize
                     itemSize = 4
                     Array.Copy(BitConverter.GetBytes(CInt(pictureCopy.PenWidth(strokeIndex))), 0, bytes, byteIndex, itemSize)
@@ -72,10 +72,10 @@ Friend Module PenSerializer
                     byteIndex += itemSize
                     'and save each of the custom coloring values ARGB
                     itemSize = 4
-                    Array.Copy(BitConverter.GetBytes(CInt(pictureCopy.PenColor(strokeIndex))), 0, bytes, byteIndex, itemSize)
+                    Array.Copy(BitConverter.GetBytes(pictureCopy.PenColor(strokeIndex)), 0, bytes, byteIndex, itemSize)
                     byteIndex += itemSize
                     itemSize = 4
-                    Array.Copy(BitConverter.GetBytes(CInt(pictureCopy.DashColor(strokeIndex))), 0, bytes, byteIndex, itemSize)
+                    Array.Copy(BitConverter.GetBytes(pictureCopy.DashColor(strokeIndex)), 0, bytes, byteIndex, itemSize)
                     byteIndex += itemSize
                     itemSize = 4
                     Array.Copy(BitConverter.GetBytes(CInt(pictureCopy.PenWidth(strokeIndex))), 0, bytes, byteIndex, itemSize)
