@@ -107,17 +107,17 @@ Module AppHelpers
 		FloatDefaults.MessageWeight = weight + 1
 
 		PageIndexState.CurrentIndex = i + CInt(weight)
-		Dim msg_type As Microsoft.VisualBasic.MsgBoxStyle
+		Dim boxStyle As Microsoft.VisualBasic.MsgBoxStyle
 		' Any iconKind other than 1 or 2 leaves the style at zero, so the box shows no icon.
 		If iconKind = 1 Then
-			msg_type = Microsoft.VisualBasic.MsgBoxStyle.Critical
+			boxStyle = Microsoft.VisualBasic.MsgBoxStyle.Critical
 		End If
 		If iconKind = 2 Then
-			msg_type = Microsoft.VisualBasic.MsgBoxStyle.Exclamation
+			boxStyle = Microsoft.VisualBasic.MsgBoxStyle.Exclamation
 		End If
-		msg_type = msg_type Or Microsoft.VisualBasic.MsgBoxStyle.OkOnly Or Microsoft.VisualBasic.MsgBoxStyle.OkOnly Or Microsoft.VisualBasic.MsgBoxStyle.OkOnly
+		boxStyle = boxStyle Or Microsoft.VisualBasic.MsgBoxStyle.OkOnly Or Microsoft.VisualBasic.MsgBoxStyle.OkOnly Or Microsoft.VisualBasic.MsgBoxStyle.OkOnly
 
-		MsgBox(message, msg_type)
+		MsgBox(message, boxStyle)
 
 	End Sub
 
@@ -155,19 +155,19 @@ Module AppHelpers
 		LoadCounter.Count = LoadCounter.Count + 1
 		LoadTiming.Weight = loadWeight + 1
 		CallCounter.Total = i + CInt(loadWeight)
-		Dim oFStream As FileStream
-		Dim br As BinaryReader
+		Dim input As FileStream
+		Dim reader As BinaryReader
 		' Set after the counter updates, so those run even when the load fails.
 		On Error GoTo error_handler
-		oFStream = New FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read)
-		br = New BinaryReader(oFStream)
+		input = New FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+		reader = New BinaryReader(input)
 
 		' CInt overflows for files longer than Integer.MaxValue bytes, and that error goes to the
 		' handler.
-		TextFormatter.ProcessDataFromByteRange(oFStream, br, False, False, 0L, CInt(oFStream.Length), 0L, 0, 0, 0, 0, 0, 2, success, resultText)
+		TextFormatter.ProcessDataFromByteRange(input, reader, False, False, 0L, CInt(input.Length), 0L, 0, 0, 0, 0, 0, 2, success, resultText)
 
-		br.Close()
-		oFStream.Close()
+		reader.Close()
+		input.Close()
 		Exit Sub
 
 error_exit:
@@ -179,7 +179,7 @@ error_exit:
 ' resultText.
 error_resume_next:
 		On Error Resume Next
-		MediaTools.CloseReader(oFStream, br)
+		MediaTools.CloseReader(input, reader)
 		GoTo error_exit
 
 error_handler:
