@@ -459,9 +459,7 @@ Module CoreRoutines
         Next i
 
         If found AndAlso GameBoard.MarkLevels(i + SheetViews.ActiveView.PageOffset()) > 0 Then
-            Dim transparent As Color
-            transparent = Color.FromArgb(0, pixelColor.R, pixelColor.G, pixelColor.B)
-            pixelColor = transparent
+            pixelColor = Color.FromArgb(0, pixelColor.R, pixelColor.G, pixelColor.B)
         End If
     End Sub
 

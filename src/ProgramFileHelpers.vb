@@ -98,7 +98,6 @@ ErrorHandler:
     End Sub
 
     Friend Sub DrawText(ByVal text As String, ByVal textFont As System.Drawing.Font, ByVal textColor As System.Drawing.Color, ByVal layoutRect As System.Drawing.RectangleF, ByVal format As System.Drawing.StringFormat, ByRef textHeight As Single, ByRef charactersFitted As Integer)
-        Dim textSize As System.Drawing.SizeF
         Dim linesFilled As Integer
         Dim textBrush As New System.Drawing.SolidBrush(textColor)
 
@@ -107,8 +106,7 @@ ErrorHandler:
         textBrush = Nothing
         ' Measuring uses the same rectangle and format as drawing, so the height and fitted
         ' character count describe what was drawn.
-        textSize = GameBoard.BoardGraphics.MeasureString(text, textFont, layoutRect.Size, format, charactersFitted, linesFilled)
-        textHeight = textSize.Height
+        textHeight = GameBoard.BoardGraphics.MeasureString(text, textFont, layoutRect.Size, format, charactersFitted, linesFilled).Height
     End Sub
 
     Friend Sub ShowEntryText(ByVal entryIndex As Integer)
