@@ -140,9 +140,9 @@ RetrySave:
         MediaTools.WriteString(writer, SessionAudioSettings.Session2bRoot)
 
         ' Reserve the positions of the data blocks
-        stream.Position = 56
+        stream.Position = DataOffset
         ' Placeholder zeros reserve 8 bytes at offset 56, so the first block starts at 64.
-        For index = 1 To 2
+        For index = 1 To RecordCount
             writer.Write(positions(index))
         Next
 
@@ -154,8 +154,8 @@ RetrySave:
         WriteEntries(writer)
 
         ' Write the positions of the data blocks
-        stream.Position = 56
-        For index = 1 To 2
+        stream.Position = DataOffset
+        For index = 1 To RecordCount
             writer.Write(positions(index))
         Next
 
@@ -257,8 +257,8 @@ ErrorHandler:
         End If
 
         ' Positions of the data blocks
-        stream.Position = 56
-        For index = 1 To 2
+        stream.Position = DataOffset
+        For index = 1 To RecordCount
             positions(index) = reader.ReadInt32()
         Next
 
