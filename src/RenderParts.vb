@@ -37,7 +37,7 @@ End Module
 
 Partial Friend Module CanvasTools
 
-    Friend Declare Function mciSendCommandPlay Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal myMessage As Integer, ByVal Param1 As Integer, ByRef Param2 As MciCommands.PlayParams) As Integer
+    Friend Declare Function mciSendCommandPlay Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal command As Integer, ByVal flags As Integer, ByRef parameters As MciCommands.PlayParams) As Integer
 
 End Module
 

@@ -40,7 +40,7 @@ Module MciStatusGlobals
     ''' Aliased to the ANSI entry point. A separate Declare for each parameter structure lets each
     ''' pass its own type by reference. 0 means success.
     ''' </summary>
-    Friend Declare Function mciSendCommandStatus Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal myMessage As Integer, ByVal Param1 As Integer, ByRef Param2 As MciCommands.StatusParams) As Integer
+    Friend Declare Function mciSendCommandStatus Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal command As Integer, ByVal flags As Integer, ByRef parameters As MciCommands.StatusParams) As Integer
     Friend MciErrors(46) As String
 End Module
 
@@ -64,7 +64,7 @@ Module LineCounters
     Friend FrameCounter As Integer
     Friend LineBounds As Rectangle
     Friend LineCaption As String
-    Friend Declare Function mciSendCommandSet Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal myMessage As Integer, ByVal Param1 As Integer, ByRef Param2 As MciCommands.SetParams) As Integer
+    Friend Declare Function mciSendCommandSet Lib "winmm.dll" Alias "mciSendCommandA" (ByVal deviceId As Integer, ByVal command As Integer, ByVal flags As Integer, ByRef parameters As MciCommands.SetParams) As Integer
     Friend LineOffsets(0) As Integer
     Friend LineBitmaps(50) As Bitmap
     Friend LineLoaded As Boolean = False
