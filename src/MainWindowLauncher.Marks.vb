@@ -1,6 +1,6 @@
 Partial Module MainWindowLauncher
     ''' <summary>
-    ''' Marks board image i with state, like IconMarker.Mark and TextLayer.Mark do for icons and
+    ''' Marks board image index with state, like IconMarker.Mark and TextLayer.Mark do for icons and
     ''' texts (MediaUtilities.FindAndMarkEntry).
     ''' </summary>
     Friend Sub MarkImage(ByVal index As Integer, ByVal state As Integer)

@@ -469,7 +469,7 @@ Friend Class PageViewerForm
     Friend Sub HandleActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         ActivityMonitor.Touch()
         ' CurrentIndex moves from 0 to 1, so this branch runs once. Later activations only notify
-        ' ActivationMonitor.
+        ' ActivityMonitor.
         If IsLoaded AndAlso CurrentIndex = 0 Then
             CurrentIndex = 1
             Me.Enabled = True
