@@ -95,7 +95,7 @@ Module AppRoutines
         If style <> 0 AndAlso lineColor.A <> 0 Then
             Dim cellWidth, cellHeight, pos As Single
             Dim bottomEdge, x, leftEdge As Integer
-            Dim isScaled As Boolean
+            Dim useCellSize As Boolean
             Dim borderPen As New Pen(lineColor)
 
             cellWidth = LayerStore.Layers(layerIndex).CellWidth / GameBoard.Zoom
@@ -104,14 +104,14 @@ Module AppRoutines
             topEdge = bounds.Top
             rightEdge = bounds.Right - 1
             bottomEdge = bounds.Bottom - 1
-            isScaled = LayerStore.Layers(layerIndex).UseCellSize
-            If isScaled Then offset = 0
-            If Not isScaled Then LineMetrics.GetOffset(2, offset)
+            useCellSize = LayerStore.Layers(layerIndex).UseCellSize
+            If useCellSize Then offset = 0
+            If Not useCellSize Then LineMetrics.GetOffset(2, offset)
 
             Select Case style
                 Case 1, 4, 5
-                    If isScaled Then startPos = topEdge + cellHeight - 1
-                    If Not isScaled Then startPos = topEdge + offset - 1
+                    If useCellSize Then startPos = topEdge + cellHeight - 1
+                    If Not useCellSize Then startPos = topEdge + offset - 1
                     endPos = bottomEdge - 1
                     For pos = startPos To endPos Step cellHeight
                         y = CInt(Fix(pos))
@@ -130,12 +130,12 @@ Module AppRoutines
                     steps(2) = 3 * cellHeight / 17
                     steps(3) = steps(1)
                 End If
-                If isScaled Then startPos = topEdge + steps(1) - 1
-                If Not isScaled Then startPos = topEdge + offset - 1
+                If useCellSize Then startPos = topEdge + steps(1) - 1
+                If Not useCellSize Then startPos = topEdge + offset - 1
                 endPos = bottomEdge - 1
                 pos = startPos
-                If isScaled Then stepIndex = 2
-                If Not isScaled Then stepIndex = 1
+                If useCellSize Then stepIndex = 2
+                If Not useCellSize Then stepIndex = 1
                 Do
                     y = CInt(Fix(pos))
                     GameBoard.Canvas.DrawLine(borderPen, leftEdge, y, rightEdge, y)
@@ -148,8 +148,8 @@ Module AppRoutines
             If style = 4 OrElse style = 5 Then
                 If style = 4 Then stepX = cellHeight
                 If style = 5 Then stepX = cellWidth
-                If isScaled Then startPos = leftEdge + stepX - 1
-                If Not isScaled Then startPos = leftEdge + offset - 1
+                If useCellSize Then startPos = leftEdge + stepX - 1
+                If Not useCellSize Then startPos = leftEdge + offset - 1
                 endPos = rightEdge - 1
                 For pos = startPos To endPos Step stepX
                     x = CInt(Fix(pos))
