@@ -295,7 +295,8 @@ End Module
 Friend Module Unused
     Friend LanguageWindow As LanguageChooserForm
     ''' <summary>
-    ''' Sound handle of the start-up sound; Integer.MinValue means none.
+    ''' Handle of the sound the player plays for the page (MediaStarter.BeginPage,
+    ''' AudioPlayerForm.PlaySound); Integer.MinValue means none.
     ''' </summary>
     Friend Handle As Integer = Integer.MinValue
     Friend Offset As Integer
