@@ -154,10 +154,10 @@ Module BoardDisplay
     ''' <summary>
     ''' Returns entry 1 of each table, because the tables are 1-based.
     ''' </summary>
-    Friend Sub GetFirstEntries(ByRef position As Long, ByRef row As Integer, ByRef column As Integer, ByRef flags As Short)
+    Friend Sub GetFirstEntries(ByRef position As Long, ByRef row As Integer, ByRef width As Integer, ByRef flags As Short)
         position = PageState.Offsets(1)
         row = GameBoard.StartRows(1)
-        column = ColumnData.Widths(1)
+        width = ColumnData.Widths(1)
         flags = ShortData.Flags(1)
     End Sub
 
