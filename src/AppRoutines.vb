@@ -162,7 +162,7 @@ Module AppRoutines
         End If
     End Sub
 
-    Friend Sub OnFormActivated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub OnRefreshTimerTick(ByVal sender As Object, ByVal e As System.EventArgs)
         If GameBoard.NeedsRefresh Then
             GameBoard.NeedsRefresh = False
             If Form.ActiveForm Is FormRegistry.PlayerForm OrElse Form.ActiveForm Is EditorForms.EditorWindow OrElse Form.ActiveForm Is DialogHost.Preview Then

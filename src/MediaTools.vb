@@ -270,7 +270,7 @@ Done:
 		RangeStart.Offset = offset + 1
 		If ItemValues.RefreshTimer Is Nothing Then
 			ItemValues.RefreshTimer = New System.Windows.Forms.Timer
-			AddHandler ItemValues.RefreshTimer.Tick, AddressOf AppRoutines.OnFormActivated
+			AddHandler ItemValues.RefreshTimer.Tick, AddressOf AppRoutines.OnRefreshTimerTick
 			ItemValues.RefreshTimer.Interval = 100
 			ItemValues.RefreshTimer.Enabled = True
 		End If

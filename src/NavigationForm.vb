@@ -130,7 +130,7 @@ Friend Class NavigationForm
         End If
     End Sub
 
-    Friend Sub OnButtonActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.GotFocus, SuggestionsBar.GotFocus, PlainFacilitationBar.GotFocus, SolutionBar.GotFocus, ProcedureBar.GotFocus, ExplainedFacilitationBar.GotFocus
+    Friend Sub OnToolBarGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.GotFocus, SuggestionsBar.GotFocus, PlainFacilitationBar.GotFocus, SolutionBar.GotFocus, ProcedureBar.GotFocus, ExplainedFacilitationBar.GotFocus
         Dim target As System.Windows.Forms.Control
         target = CType(sender, System.Windows.Forms.Control)
         ' The focused bar is recorded before animating, so the animator and the painter see the
@@ -141,7 +141,7 @@ Friend Class NavigationForm
         ActivityLog.Record(Me.Name & "-" & target.Name)
     End Sub
 
-    Friend Sub OnButtonReset(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.LostFocus, SuggestionsBar.LostFocus, PlainFacilitationBar.LostFocus, SolutionBar.LostFocus, ProcedureBar.LostFocus, ExplainedFacilitationBar.LostFocus
+    Friend Sub OnToolBarLostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.LostFocus, SuggestionsBar.LostFocus, PlainFacilitationBar.LostFocus, SolutionBar.LostFocus, ProcedureBar.LostFocus, ExplainedFacilitationBar.LostFocus
         Dim target As System.Windows.Forms.Control
         target = CType(sender, System.Windows.Forms.Control)
         ' Cleared before animating, so the focus highlight is no longer painted for this bar.
@@ -192,7 +192,7 @@ Friend Class NavigationForm
     ''' <summary>
     ''' A bar's MouseEnter also runs OnToolBarMouseEnterSelect and OnToolBarMouseEnterFocus.
     ''' </summary>
-    Friend Sub OnToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.MouseEnter, SuggestionsBar.MouseEnter, PlainFacilitationBar.MouseEnter, SolutionBar.MouseEnter, ProcedureBar.MouseEnter, ExplainedFacilitationBar.MouseEnter
+    Friend Sub OnToolBarMouseEnterHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.MouseEnter, SuggestionsBar.MouseEnter, PlainFacilitationBar.MouseEnter, SolutionBar.MouseEnter, ProcedureBar.MouseEnter, ExplainedFacilitationBar.MouseEnter
         Dim target As System.Windows.Forms.Control
         target = CType(sender, System.Windows.Forms.Control)
         ' The hovered bar is stored before animating, so the hover highlight can be drawn for it.
@@ -202,7 +202,7 @@ Friend Class NavigationForm
         HoverFeedback.Notify()
     End Sub
 
-    Friend Sub OnFormClickSetup(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
+    Friend Sub OnFormDeactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
         MediaUtilities.ProcessFrame(True)
     End Sub
 
@@ -288,7 +288,7 @@ Friend Class NavigationForm
         End If
     End Sub
 
-    Friend Sub OnFormShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Friend Sub OnFormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MediaUtilities.ApplyOffset()
         ' The form stays disabled with a wait cursor until the first activation, so no button can
         ' be used while setup is running.
@@ -402,7 +402,7 @@ Friend Class NavigationForm
     ''' <summary>
     ''' Runs together with OnToolBarMouseLeave on every bar's MouseLeave.
     ''' </summary>
-    Friend Sub OnFormClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.MouseLeave, SuggestionsBar.MouseLeave, PlainFacilitationBar.MouseLeave, SolutionBar.MouseLeave, ProcedureBar.MouseLeave, ExplainedFacilitationBar.MouseLeave
+    Friend Sub OnToolBarMouseLeaveReset(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrerequisitesBar.MouseLeave, SuggestionsBar.MouseLeave, PlainFacilitationBar.MouseLeave, SolutionBar.MouseLeave, ProcedureBar.MouseLeave, ExplainedFacilitationBar.MouseLeave
         ResetNavigation()
     End Sub
 End Class

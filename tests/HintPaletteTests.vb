@@ -45,7 +45,7 @@ Public Class HintPaletteTests
             Assert.False(palette.SuggestionsButton.Enabled)
             Assert.False(palette.SuggestionsBar.Enabled)
             ' Keys reach the palette with a bar under the pointer and none focused.
-            palette.OnToolBarClick(palette.SolutionBar, EventArgs.Empty)
+            palette.OnToolBarMouseEnterHover(palette.SolutionBar, EventArgs.Empty)
             palette._activeControl = Nothing
             palette.OnFormKeyDown(palette, New KeyEventArgs(Keys.Return))
             ' Selecting the next page moves the progress on, and the list view shows it selected.

@@ -59,7 +59,7 @@ Friend Module TestMedia
         Dim list As PagedListForm = ListForms.PagedList
         RemoveHandler symbols.Load, AddressOf symbols.OnFormLoad
         AddHandler symbols.Load, Sub() symbols.PreparePalette()
-        RemoveHandler hints.Load, AddressOf hints.OnFormShown
+        RemoveHandler hints.Load, AddressOf hints.OnFormLoad
         AddHandler hints.Load, Sub() hints.PreparePalette()
         RemoveHandler list.Load, AddressOf list.Form_Load
         AddHandler list.Load, Sub() list.SetUpList()
