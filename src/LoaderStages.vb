@@ -1,4 +1,4 @@
-' The staged loader's pieces (RenderQueue.ContinueLoading, stages 2 to 11).
+' State and helpers that the staged loader (RenderQueue.ContinueLoading) uses in its stages 2 to 11.
 
 Friend Module LoadProgress
     ''' <summary>
