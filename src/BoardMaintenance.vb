@@ -12,8 +12,8 @@ Module BoardMaintenance
     Friend Sub RefreshBoardResources(ByVal mode As Integer)
         Dim textVariant As Integer
         Dim text As String
-        Dim e As Integer
-        Dim o As Boolean
+        Dim cacheIndex As Integer
+        Dim textMatches As Boolean
         Dim found As Boolean
         Dim kind, index, id As Integer
         NoteColumns.RefreshCount = NoteColumns.RefreshCount + 1
@@ -26,15 +26,15 @@ Module BoardMaintenance
             id = GameBoard.PieceIds(index)
             If kind = 1 Then
                 found = False
-                For e = 1 To GameBoard.CachedPieceCount
-                    If kind = GameBoard.CachedPieceKinds(e) AndAlso id = GameBoard.CachedPieceIds(e) Then
+                For cacheIndex = 1 To GameBoard.CachedPieceCount
+                    If kind = GameBoard.CachedPieceKinds(cacheIndex) AndAlso id = GameBoard.CachedPieceIds(cacheIndex) Then
                         found = True
                         Exit For
                     End If
                 Next
                 If found Then
-                    GameBoard.PieceHandles(index) = GameBoard.CachedPieceHandles(e)
-                    GameBoard.CachedPieceHandles(e) = -1
+                    GameBoard.PieceHandles(index) = GameBoard.CachedPieceHandles(cacheIndex)
+                    GameBoard.CachedPieceHandles(cacheIndex) = -1
                 Else
                     GameBoard.PieceHandles(index) = -2
                 End If
@@ -55,10 +55,10 @@ Module BoardMaintenance
                     TextFormatter.FormatText(id, TitleColumns.Entries(id).SecondaryText, text)
                 End If
                 found = False
-                For e = 1 To GameBoard.CachedPieceCount
-                    If kind = GameBoard.CachedPieceKinds(e) AndAlso id = GameBoard.CachedPieceIds(e) Then
-                        o = GameBoard.CachedTextHandles(e) <> -1 AndAlso text = GameBoard.HandleTexts(GameBoard.CachedTextHandles(e))
-                        If o Then
+                For cacheIndex = 1 To GameBoard.CachedPieceCount
+                    If kind = GameBoard.CachedPieceKinds(cacheIndex) AndAlso id = GameBoard.CachedPieceIds(cacheIndex) Then
+                        textMatches = GameBoard.CachedTextHandles(cacheIndex) <> -1 AndAlso text = GameBoard.HandleTexts(GameBoard.CachedTextHandles(cacheIndex))
+                        If textMatches Then
                             found = True
                             Exit For
                         End If
@@ -71,11 +71,11 @@ Module BoardMaintenance
                         End If
                     End If
                 Next
-                ' e is read only when found is True. A loop that runs to the end leaves e one past
-                ' CachedPieceCount.
+                ' cacheIndex is read only when found is True. A loop that runs to the end leaves
+                ' cacheIndex one past CachedPieceCount.
                 If found Then
-                    GameBoard.PieceTextHandles(index) = GameBoard.CachedTextHandles(e)
-                    GameBoard.CachedTextHandles(e) = -1
+                    GameBoard.PieceTextHandles(index) = GameBoard.CachedTextHandles(cacheIndex)
+                    GameBoard.CachedTextHandles(cacheIndex) = -1
                 ElseIf TemplateStrings.LanguageIndex > textVariant Then
                     GameBoard.PieceTextHandles(index) = -3
                 Else
@@ -90,15 +90,15 @@ Module BoardMaintenance
             ' held by the previous cursor is tried next.
             If kind = 41 OrElse kind = 42 OrElse kind = 43 Then
                 found = False
-                For e = 1 To GameBoard.CachedSpriteCount
-                    If kind = GameBoard.CachedSpriteKinds(e) AndAlso id = GameBoard.CachedSpriteIds(e) Then
+                For cacheIndex = 1 To GameBoard.CachedSpriteCount
+                    If kind = GameBoard.CachedSpriteKinds(cacheIndex) AndAlso id = GameBoard.CachedSpriteIds(cacheIndex) Then
                         found = True
                         Exit For
                     End If
                 Next
                 If found Then
-                    GameBoard.SpriteImageIds(index) = GameBoard.CachedSpriteImageIds(e)
-                    GameBoard.CachedSpriteImageIds(e) = -1
+                    GameBoard.SpriteImageIds(index) = GameBoard.CachedSpriteImageIds(cacheIndex)
+                    GameBoard.CachedSpriteImageIds(cacheIndex) = -1
                 ElseIf kind = GameBoard.CachedCursorKind AndAlso id = GameBoard.CachedCursorId Then
                     GameBoard.SpriteImageIds(index) = GameBoard.CachedCursorImageId
                     GameBoard.CachedCursorImageId = -1
@@ -113,15 +113,15 @@ Module BoardMaintenance
             id = GameBoard.CursorId
             If kind = 41 OrElse kind = 42 OrElse kind = 43 Then
                 found = False
-                For e = 1 To GameBoard.CachedSpriteCount
-                    If kind = GameBoard.CachedSpriteKinds(e) AndAlso id = GameBoard.CachedSpriteIds(e) Then
+                For cacheIndex = 1 To GameBoard.CachedSpriteCount
+                    If kind = GameBoard.CachedSpriteKinds(cacheIndex) AndAlso id = GameBoard.CachedSpriteIds(cacheIndex) Then
                         found = True
                         Exit For
                     End If
                 Next
                 If found Then
-                    GameBoard.CursorImageId = GameBoard.CachedSpriteImageIds(e)
-                    GameBoard.CachedSpriteImageIds(e) = -1
+                    GameBoard.CursorImageId = GameBoard.CachedSpriteImageIds(cacheIndex)
+                    GameBoard.CachedSpriteImageIds(cacheIndex) = -1
                 ElseIf kind = GameBoard.CachedCursorKind AndAlso id = GameBoard.CachedCursorId Then
                     GameBoard.CursorImageId = GameBoard.CachedCursorImageId
                     GameBoard.CachedCursorImageId = -1
@@ -135,15 +135,15 @@ Module BoardMaintenance
             kind = GameBoard.SpriteKinds(index)
             id = GameBoard.SpriteIds(index)
             found = False
-            For e = 1 To GameBoard.CachedSpriteCount
-                If kind = GameBoard.CachedSpriteKinds(e) AndAlso id = GameBoard.CachedSpriteIds(e) Then
+            For cacheIndex = 1 To GameBoard.CachedSpriteCount
+                If kind = GameBoard.CachedSpriteKinds(cacheIndex) AndAlso id = GameBoard.CachedSpriteIds(cacheIndex) Then
                     found = True
                     Exit For
                 End If
             Next
             If found Then
-                GameBoard.SpriteRegions(index) = GameBoard.CachedSpriteRegions(e)
-                GameBoard.CachedSpriteRegions(e) = Nothing
+                GameBoard.SpriteRegions(index) = GameBoard.CachedSpriteRegions(cacheIndex)
+                GameBoard.CachedSpriteRegions(cacheIndex) = Nothing
             ElseIf kind = GameBoard.CachedCursorKind AndAlso id = GameBoard.CachedCursorId Then
                 GameBoard.SpriteRegions(index) = GameBoard.CachedCursorRegion
                 GameBoard.CachedCursorRegion = Nothing
@@ -153,8 +153,8 @@ Module BoardMaintenance
             kind = GameBoard.LabelKinds(index)
             id = GameBoard.LabelIds(index)
             found = False
-            For e = 1 To GameBoard.CachedLabelCount
-                If kind = GameBoard.CachedLabelKinds(e) AndAlso id = GameBoard.CachedLabelIds(e) Then
+            For cacheIndex = 1 To GameBoard.CachedLabelCount
+                If kind = GameBoard.CachedLabelKinds(cacheIndex) AndAlso id = GameBoard.CachedLabelIds(cacheIndex) Then
                     found = True
                     Exit For
                 End If
@@ -162,40 +162,40 @@ Module BoardMaintenance
             ' The label region and label image are moved together. Only a missing region triggers
             ' RenderLabel further down, so they must stay paired.
             If found Then
-                GameBoard.LabelRegions(index) = GameBoard.CachedLabelRegions(e)
-                GameBoard.CachedLabelRegions(e) = Nothing
-                GameBoard.LabelImages(index) = GameBoard.CachedLabelImages(e)
-                GameBoard.CachedLabelImages(e) = Nothing
+                GameBoard.LabelRegions(index) = GameBoard.CachedLabelRegions(cacheIndex)
+                GameBoard.CachedLabelRegions(cacheIndex) = Nothing
+                GameBoard.LabelImages(index) = GameBoard.CachedLabelImages(cacheIndex)
+                GameBoard.CachedLabelImages(cacheIndex) = Nothing
             End If
         Next
         For index = 1 To GameBoard.PanelCount
             kind = GameBoard.PanelKinds(index)
             id = GameBoard.PanelIds(index)
             found = False
-            For e = 1 To GameBoard.CachedPanelCount
-                If kind = GameBoard.CachedPanelKinds(e) AndAlso id = GameBoard.CachedPanelIds(e) Then
+            For cacheIndex = 1 To GameBoard.CachedPanelCount
+                If kind = GameBoard.CachedPanelKinds(cacheIndex) AndAlso id = GameBoard.CachedPanelIds(cacheIndex) Then
                     found = True
                     Exit For
                 End If
             Next
             If found Then
-                GameBoard.PanelRegions(index) = GameBoard.CachedPanelRegions(e)
-                GameBoard.CachedPanelRegions(e) = Nothing
+                GameBoard.PanelRegions(index) = GameBoard.CachedPanelRegions(cacheIndex)
+                GameBoard.CachedPanelRegions(cacheIndex) = Nothing
             End If
         Next
         If GameBoard.CursorKind <> 0 Then
             kind = GameBoard.CursorKind
             id = GameBoard.CursorId
             found = False
-            For e = 1 To GameBoard.CachedSpriteCount
-                If kind = GameBoard.CachedSpriteKinds(e) AndAlso id = GameBoard.CachedSpriteIds(e) Then
+            For cacheIndex = 1 To GameBoard.CachedSpriteCount
+                If kind = GameBoard.CachedSpriteKinds(cacheIndex) AndAlso id = GameBoard.CachedSpriteIds(cacheIndex) Then
                     found = True
                     Exit For
                 End If
             Next
             If found Then
-                GameBoard.CursorRegion = GameBoard.CachedSpriteRegions(e)
-                GameBoard.CachedSpriteRegions(e) = Nothing
+                GameBoard.CursorRegion = GameBoard.CachedSpriteRegions(cacheIndex)
+                GameBoard.CachedSpriteRegions(cacheIndex) = Nothing
             ElseIf kind = GameBoard.CachedCursorKind AndAlso id = GameBoard.CachedCursorId Then
                 GameBoard.CursorRegion = GameBoard.CachedCursorRegion
                 GameBoard.CachedCursorRegion = Nothing
@@ -205,9 +205,9 @@ Module BoardMaintenance
         ResetFormLayout.Apply()
         ' Only images not handed over, that is not -1, are released here. Releasing before this
         ' point would free images the new board is using.
-        For e = 1 To GameBoard.CachedSpriteCount
-            If GameBoard.CachedSpriteImageIds(e) <> -1 Then
-                BoardLayout.ReleaseImage(GameBoard.CachedSpriteImageIds(e))
+        For cacheIndex = 1 To GameBoard.CachedSpriteCount
+            If GameBoard.CachedSpriteImageIds(cacheIndex) <> -1 Then
+                BoardLayout.ReleaseImage(GameBoard.CachedSpriteImageIds(cacheIndex))
             End If
         Next
         If GameBoard.CachedCursorKind <> 0 AndAlso GameBoard.CachedCursorImageId <> -1 Then
@@ -218,40 +218,40 @@ Module BoardMaintenance
         End If
         ' Sprite regions of kind 11 survive unless mode is 1 or 2. All other cached sprite regions
         ' are always disposed. Transferred regions are Nothing and are skipped.
-        For e = 1 To GameBoard.CachedSpriteCount
-            If GameBoard.CachedSpriteRegions(e) IsNot Nothing Then
-                kind = GameBoard.CachedSpriteKinds(e)
+        For cacheIndex = 1 To GameBoard.CachedSpriteCount
+            If GameBoard.CachedSpriteRegions(cacheIndex) IsNot Nothing Then
+                kind = GameBoard.CachedSpriteKinds(cacheIndex)
                 If kind = 11 Then
                     If mode = 1 OrElse mode = 2 Then
-                        GameBoard.CachedSpriteRegions(e).Dispose()
-                        GameBoard.CachedSpriteRegions(e) = Nothing
+                        GameBoard.CachedSpriteRegions(cacheIndex).Dispose()
+                        GameBoard.CachedSpriteRegions(cacheIndex) = Nothing
                     End If
                 End If
                 If kind <> 11 Then
-                    GameBoard.CachedSpriteRegions(e).Dispose()
-                    GameBoard.CachedSpriteRegions(e) = Nothing
+                    GameBoard.CachedSpriteRegions(cacheIndex).Dispose()
+                    GameBoard.CachedSpriteRegions(cacheIndex) = Nothing
                 End If
             End If
         Next
         ' Leftover label and panel regions, and label images, are kept in the cache unless mode is
         ' 1 or 2.
         If mode = 1 OrElse mode = 2 Then
-            For e = 1 To GameBoard.CachedLabelCount
-                If GameBoard.CachedLabelRegions(e) IsNot Nothing Then
-                    GameBoard.CachedLabelRegions(e).Dispose()
-                    GameBoard.CachedLabelRegions(e) = Nothing
+            For cacheIndex = 1 To GameBoard.CachedLabelCount
+                If GameBoard.CachedLabelRegions(cacheIndex) IsNot Nothing Then
+                    GameBoard.CachedLabelRegions(cacheIndex).Dispose()
+                    GameBoard.CachedLabelRegions(cacheIndex) = Nothing
                 End If
-                If GameBoard.CachedLabelImages(e) IsNot Nothing Then
-                    GameBoard.CachedLabelImages(e).Dispose()
-                    GameBoard.CachedLabelImages(e) = Nothing
+                If GameBoard.CachedLabelImages(cacheIndex) IsNot Nothing Then
+                    GameBoard.CachedLabelImages(cacheIndex).Dispose()
+                    GameBoard.CachedLabelImages(cacheIndex) = Nothing
                 End If
             Next
         End If
         If mode = 1 OrElse mode = 2 Then
-            For e = 1 To GameBoard.CachedPanelCount
-                If GameBoard.CachedPanelRegions(e) IsNot Nothing Then
-                    GameBoard.CachedPanelRegions(e).Dispose()
-                    GameBoard.CachedPanelRegions(e) = Nothing
+            For cacheIndex = 1 To GameBoard.CachedPanelCount
+                If GameBoard.CachedPanelRegions(cacheIndex) IsNot Nothing Then
+                    GameBoard.CachedPanelRegions(cacheIndex).Dispose()
+                    GameBoard.CachedPanelRegions(cacheIndex) = Nothing
                 End If
             Next
         End If
@@ -329,9 +329,8 @@ Module BoardMaintenance
 
     Friend Sub SetZoom(ByVal level As Integer)
         Dim previousCount As Single
-        Dim clickCount As Integer = OnOverlayClick.ClickCount
         previousCount = GameBoard.ZoomChangeCount
-        OnOverlayClick.ClickCount = clickCount + 1
+        OnOverlayClick.ClickCount += 1
         GameBoard.ZoomChangeCount = previousCount + 1.0F
         GameBoard.ZoomLevel = level
         ' The scaled zoom is clamped to the range 1 to 21. For example, with BaseScale 0.5, level
@@ -348,8 +347,7 @@ Module BoardMaintenance
     End Sub
 
     Friend Sub SetEditMode(ByVal mode As Integer)
-        Dim switchCount As Integer = ScreenLayout.ModeSwitchCount
-        ScreenLayout.ModeSwitchCount = switchCount + 1
+        ScreenLayout.ModeSwitchCount += 1
         ' Mode 1 clears the selection and undo history, stops any drag and turns editing on. Any
         ' value other than 1 or 2 changes only the counter and the audio check below.
         If mode = 1 Then
@@ -408,8 +406,7 @@ Module BoardMaintenance
     End Sub
 
     Friend Sub ClearLists()
-        Dim loadCount As Integer = LoadCounter.Count
-        LoadCounter.Count = loadCount + 1
+        LoadCounter.Count += 1
         LanguageSettings.ItemCount = 0
         TrackList.TrackCount = 0
         PlayList.SelectTrack(0)
@@ -462,8 +459,7 @@ Module BoardMaintenance
     ''' </summary>
     Friend Sub ComputeShapeBounds()
         Dim point, lastPoint, x, y As Integer
-        Dim updateCount As Integer = FrameIndex.UpdateCount
-        FrameIndex.UpdateCount = updateCount + 1
+        FrameIndex.UpdateCount += 1
         Dim group, top, firstPoint, lastPolygon, polygon, left, firstPolygon, bottom, right As Integer
         For group = 1 To GameBoard.PolygonGroupCount
             firstPolygon = GameBoard.GroupFirstPolygon(group)
@@ -543,9 +539,8 @@ Module BoardMaintenance
 
     Friend Sub FillSoundRegion(ByVal entryIndex As Integer, ByVal fillRegion As Region, ByVal outlineRegion As Region)
         Dim previousCount As Single
-        Dim clickCount As Integer = OnOverlayClick.ClickCount
         previousCount = FileOptions.FillCount
-        OnOverlayClick.ClickCount = clickCount + 1
+        OnOverlayClick.ClickCount += 1
         FileOptions.FillCount = previousCount + 1.0F
         Dim fillColor As Color = SessionAudioSettings.SoundEntries(entryIndex).FillColor
         ' The override colour is never used while printing. Printed output always shows the
