@@ -77,9 +77,9 @@ Failed:
     Friend Sub HitTest(ByVal kind As Integer, ByVal target As Integer, ByRef index As Integer)
         index = -1
         If kind = 0 Then Exit Sub
-        For region As Integer = GameBoard.RegionCount To 1 Step -1
-            If GameBoard.RegionKinds(region) = kind AndAlso Val(GameBoard.RegionTargets(region)) = target Then
-                index = region
+        For regionNumber As Integer = GameBoard.RegionCount To 1 Step -1
+            If GameBoard.RegionKinds(regionNumber) = kind AndAlso Val(GameBoard.RegionTargets(regionNumber)) = target Then
+                index = regionNumber
                 Exit Sub
             End If
         Next
@@ -221,13 +221,13 @@ Friend Module SpriteCache
     Friend Sub Flush(ByVal mode As Integer)
         Dim kept As Integer
         If mode <> 1 Then Exit Sub
-        For e As Integer = 1 To GameBoard.CachedSpriteCount
-            If GameBoard.CachedSpriteImageIds(e) <> -1 OrElse GameBoard.CachedSpriteRegions(e) IsNot Nothing Then
+        For cacheIndex As Integer = 1 To GameBoard.CachedSpriteCount
+            If GameBoard.CachedSpriteImageIds(cacheIndex) <> -1 OrElse GameBoard.CachedSpriteRegions(cacheIndex) IsNot Nothing Then
                 kept += 1
-                GameBoard.CachedSpriteKinds(kept) = GameBoard.CachedSpriteKinds(e)
-                GameBoard.CachedSpriteIds(kept) = GameBoard.CachedSpriteIds(e)
-                GameBoard.CachedSpriteImageIds(kept) = GameBoard.CachedSpriteImageIds(e)
-                GameBoard.CachedSpriteRegions(kept) = GameBoard.CachedSpriteRegions(e)
+                GameBoard.CachedSpriteKinds(kept) = GameBoard.CachedSpriteKinds(cacheIndex)
+                GameBoard.CachedSpriteIds(kept) = GameBoard.CachedSpriteIds(cacheIndex)
+                GameBoard.CachedSpriteImageIds(kept) = GameBoard.CachedSpriteImageIds(cacheIndex)
+                GameBoard.CachedSpriteRegions(kept) = GameBoard.CachedSpriteRegions(cacheIndex)
             End If
         Next
         GameBoard.CachedSpriteCount = kept
