@@ -128,9 +128,7 @@ Module MediaUtilities
 	''' half to even. Equal from and to positions make CInt throw OverflowException.
 	''' </summary>
 	Friend Function InterpolateValue(ByVal startValue As Integer, ByVal endValue As Integer, ByVal position As Integer, ByVal fromPosition As Integer, ByVal toPosition As Integer) As Integer
-		Dim result As Integer
-		result = startValue + CInt(((position - fromPosition) * (endValue - startValue)) / (toPosition - fromPosition))
-		Return result
+		Return startValue + CInt(((position - fromPosition) * (endValue - startValue)) / (toPosition - fromPosition))
 	End Function
 
 	Friend Sub RefreshLayout(ByRef item As LayoutTypes.ItemLayout)
@@ -285,9 +283,9 @@ Module MediaUtilities
 			Call RegionLayout.ResolveFlags(itemType, index, mirrorX, mirrorY, rotated, angle, useTransform)
 		End If
 
-		Dim emptyRect As System.Drawing.Rectangle
+		Dim labelBounds As System.Drawing.Rectangle
 		If useTransform Then
-			GameBoard.Canvas.Transform = TransformBuilder.Build(itemType, index, emptyRect, mirrorX, mirrorY, rotated, angle)
+			GameBoard.Canvas.Transform = TransformBuilder.Build(itemType, index, labelBounds, mirrorX, mirrorY, rotated, angle)
 		End If
 
 		Call PageRegionPrinter.DrawTextBlock(GameBoard.Canvas, SkinSettings.skinVIS(index).text2Display, textFont, brush, bounds, format)
