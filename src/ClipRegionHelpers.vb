@@ -4,8 +4,7 @@ Imports System.Security
 
 Module ClipRegionHelpers
     Friend Sub DrawIndexedColor(ByVal index As Integer, ByVal sourceBounds As Rectangle, ByVal targetBounds As Rectangle)
-        Dim itemColor As Color = ColorTable.Entries(index).ItemColor
-        ColorPainter.DrawColor(itemColor, sourceBounds, targetBounds)
+        ColorPainter.DrawColor(ColorTable.Entries(index).ItemColor, sourceBounds, targetBounds)
     End Sub
 
     Friend Sub RefreshLayout()
@@ -106,20 +105,20 @@ Module ClipRegionHelpers
     Friend Sub GenerateUniqueFileName(ByVal basePath As String, ByVal baseName As String, _
     ByVal extension As String, ByRef Filename As String)
 
-        Dim MinIncrementer As Integer = 1
+        Dim suffix As Integer = 1
         Dim candidate As String
 
         Do
             ' Plain concatenation, so basePath and LogFolder must carry their own separators.
             candidate = basePath & AppState.LogFolder & baseName & _
-            MinIncrementer.ToString & extension
+            suffix.ToString & extension
 
             If Not System.IO.File.Exists(candidate) Then
                 Exit Do
             End If
 
-            MinIncrementer = MinIncrementer + 1
-        Loop While MinIncrementer <= Int32.MaxValue
+            suffix = suffix + 1
+        Loop While suffix <= Int32.MaxValue
 
         Filename = candidate
     End Sub
