@@ -36,19 +36,13 @@ Partial Friend Class StatusPanel
 
     Friend Sub UpdateLabel()
 
-        Dim iType As Integer
-
-        iType = Surface.LineType
-        Select Case iType
+        Select Case Surface.LineType
 
             Case 22, 23, 24, LineTypeFrame
                 Label = CurrentValue.ToString()
 
             Case LineTypeLayer
-                Dim flWaarde As Single
-
-                flWaarde = GameBoard.Values(CurrentValue - 1)
-                Label = flWaarde.ToString()
+                Label = GameBoard.Values(CurrentValue - 1).ToString()
 
             Case LineTypeScale
 
@@ -94,11 +88,11 @@ Partial Friend Class StatusPanel
 
     Friend Function IsOnBar(ByVal x As Integer, ByVal y As Integer) As Boolean
 
-        Dim rectTemp As Rectangle
-        rectTemp = BarRect
-        rectTemp.Inflate(3, 5)
+        Dim hitArea As Rectangle
+        hitArea = BarRect
+        hitArea.Inflate(3, 5)
 
-        Return rectTemp.Contains(x, y)
+        Return hitArea.Contains(x, y)
 
     End Function
 
@@ -328,7 +322,7 @@ Partial Friend Class StatusPanel
             End If
             align = StringAlignment.Far
             alignRegel = StringAlignment.Center
-            iFlags = 4096
+            iFlags = StringFormatFlags.NoWrap
             TextPainter.DrawText(BufferGraphics, sTekst, 1, 8.0F, 0, Color.Black, rectTekst, align, alignRegel, iFlags, 0)
         End If
 
@@ -348,7 +342,7 @@ Partial Friend Class StatusPanel
             End If
             align = StringAlignment.Far
             alignRegel = StringAlignment.Center
-            iFlags = 4096
+            iFlags = StringFormatFlags.NoWrap
             TextPainter.DrawText(BufferGraphics, sTekst, 1, 8.0F, 0, Color.Black, rectTekst, align, alignRegel, iFlags, 0)
         End If
 
@@ -378,7 +372,7 @@ Partial Friend Class StatusPanel
             End If
             align = StringAlignment.Far
             alignRegel = StringAlignment.Center
-            iFlags = 4096
+            iFlags = StringFormatFlags.NoWrap
             TextPainter.DrawText(BufferGraphics, Label, 1, 8.0F, 0, Color.Black, rectTekst, align, alignRegel, iFlags, 0)
         End If
 
@@ -447,10 +441,7 @@ Partial Friend Class StatusPanel
         End Select
 
         If iType = 23 Then
-            Dim B1 As Integer = 1
-            Dim B2 As Integer = PlayerState.LineTotal
-
-            CurrentValue = SliderMath.PositionToValue(MouseX, BarRect.Left, BarRect.Right - 1, B1, B2)
+            CurrentValue = SliderMath.PositionToValue(MouseX, BarRect.Left, BarRect.Right - 1, 1, PlayerState.LineTotal)
         End If
         If iType = LineTypeLayer Then
             CurrentValue = SliderMath.PositionToValue(MouseX, BarRect.Left, BarRect.Right - 1, 1, 19)
@@ -575,10 +566,7 @@ Partial Friend Class StatusPanel
 
     Friend Sub ApplyValue(ByVal iRichting As Integer)
 
-        Dim iBalk As Integer
-        iBalk = Surface.LineType
-
-        Select Case iBalk
+        Select Case Surface.LineType
             Case 22
                 LinePainter.SetValue(1, CurrentValue)
 
@@ -698,10 +686,10 @@ Partial Friend Class StatusPanel
 
     Friend Function IsOnKnob(ByVal x As Integer, ByVal y As Integer) As Boolean
 
-        Dim rectTemp As Rectangle
-        rectTemp = KnobRect
-        rectTemp.Inflate(0, 2)
-        Return rectTemp.Contains(x, y)
+        Dim hitArea As Rectangle
+        hitArea = KnobRect
+        hitArea.Inflate(0, 2)
+        Return hitArea.Contains(x, y)
     End Function
 
 
