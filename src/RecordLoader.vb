@@ -15,7 +15,6 @@ Friend Module RecordLoader
 		Dim linkType As Integer
 		Dim frame As PieceTypes.FrameRecord
 		Dim lastIndex As Integer
-		Dim transparency As Single
 		PageNumberState.LoadCount += 1
 		GameBoard.LoadProgress += 1
 
@@ -165,8 +164,7 @@ Friend Module RecordLoader
 				' as a 0 to 255 level, so "128" gives 1 - 128/255 ≈ 0.498. A non-numeric value
 				' makes CSng throw.
 				CellTable.Frames(i).Caption = "Giel che scompare - guarda " & text.Remove(0, 44)
-				transparency = 1 - CSng(text.Substring(position + 38, 3)) / 255
-				CellTable.Frames(i).Transparency = transparency
+				CellTable.Frames(i).Transparency = 1 - CSng(text.Substring(position + 38, 3)) / 255
 			End If
 		Next
 
