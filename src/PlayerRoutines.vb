@@ -139,7 +139,6 @@ CultureFound:
             height = picture.Height
             Dim bytesPerPixel As Integer
             bytesPerPixel = 3
-            Dim scan0 As IntPtr
 
             Dim stride As Integer
             stride = ((width * bytesPerPixel) + 3) And &HFFFC
@@ -147,12 +146,9 @@ CultureFound:
             byteCount = stride * height
             ReDim bytes(byteCount - 1)
             bitmapData = New System.Drawing.Imaging.BitmapData
-            Dim Rect As Rectangle
             With picture
-                Rect = New Rectangle(0, 0, width, height)
-                bitmapData = .LockBits(Rect, Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format24bppRgb)
-                scan0 = bitmapData.Scan0
-                System.Runtime.InteropServices.Marshal.Copy(scan0, bytes, _
+                bitmapData = .LockBits(New Rectangle(0, 0, width, height), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format24bppRgb)
+                System.Runtime.InteropServices.Marshal.Copy(bitmapData.Scan0, bytes, _
                         0, byteCount)
                 .UnlockBits(bitmapData)
             End With
