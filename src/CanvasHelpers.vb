@@ -88,40 +88,40 @@ Module CanvasHelpers
             surface.FillRectangle(background, boundsAfter)
         End Using
 
-        Dim bgBrush As Color
-        Dim progressYellow As Color
-        Dim progressRed As Color
+        Dim lowColor As Color
+        Dim nearFullColor As Color
+        Dim fullColor As Color
 
         'BACK Colours.
         If drawColour = 1 Then
             ' Colour set 1 runs green, then yellow, then red at 100 percent. Set 2 swaps green and
             ' red. Any other value leaves all three colours at their default.
-            bgBrush = Color.FromArgb(255, 0, 180, 0)
-            progressYellow = Color.FromArgb(255, 255, 160, 32)
-            progressRed = Color.FromArgb(255, 240, 0, 0)
+            lowColor = Color.FromArgb(255, 0, 180, 0)
+            nearFullColor = Color.FromArgb(255, 255, 160, 32)
+            fullColor = Color.FromArgb(255, 240, 0, 0)
         End If
 
         'FORE Colours
         If drawColour = 2 Then
-            bgBrush = Color.FromArgb(255, 240, 0, 0)
-            progressYellow = Color.FromArgb(255, 255, 160, 32)
-            progressRed = Color.FromArgb(255, 0, 180, 0)
+            lowColor = Color.FromArgb(255, 240, 0, 0)
+            nearFullColor = Color.FromArgb(255, 255, 160, 32)
+            fullColor = Color.FromArgb(255, 0, 180, 0)
         End If
 
         Dim drawBrush As SolidBrush = Nothing
 
-        If percent < 90 Then drawBrush = New SolidBrush(bgBrush)
+        If percent < 90 Then drawBrush = New SolidBrush(lowColor)
 
         ' The step before the last is always yellow. For example, 4 of 5 is 80 percent but still
         ' drawn yellow.
         If (percent >= 90 AndAlso percent < 100) OrElse progress = maximum - 1 Then
             If drawBrush IsNot Nothing Then drawBrush.Dispose()
-            drawBrush = New SolidBrush(progressYellow)
+            drawBrush = New SolidBrush(nearFullColor)
         End If
 
         ' Red at 100 percent overrides the earlier choices.
         If percent = 100 Then
-            drawBrush = New SolidBrush(progressRed)
+            drawBrush = New SolidBrush(fullColor)
         End If
 
         surface.FillRectangle(drawBrush, boundsBefore)
@@ -235,12 +235,12 @@ ErrorHandler:
     ''' Splits a colour packed as &amp;HBBGGRR into 0-255 channels. For example, &amp;H123456 gives
     ''' red 86, green 52 and blue 18.
     ''' </summary>
-    Friend Sub SplitColorChannels(ByVal index As Integer, ByRef red As Single, _
+    Friend Sub SplitColorChannels(ByVal packedColor As Integer, ByRef red As Single, _
     ByRef green As Single, ByRef blue As Single)
-        red = (index And &HFF&) / 1
+        red = (packedColor And &HFF&) / 1
 
-        green = (index And &HFF00&) / &H100
+        green = (packedColor And &HFF00&) / &H100
 
-        blue = (index And &HFF0000) / &H10000
+        blue = (packedColor And &HFF0000) / &H10000
     End Sub
 End Module
