@@ -97,9 +97,9 @@ Friend Class MainForm3
 		
 		Dim symbol As Integer
 		
-		If SelectedOverlayCell <> -1 Then
+		If SelectedOverlayCell <> NoCell Then
 			symbol = RecentSymbols(SelectedOverlayCell)
-			If symbol <> -1 Then
+			If symbol <> NoSymbol Then
 				' A symbol already at the front needs no reorder or overlay redraw.
 				If symbol <> RecentSymbols(0) Then
 					RemoveSymbolAt(symbol)
@@ -173,7 +173,7 @@ Friend Class MainForm3
 		
 		Dim hitRect, cellRect As Rectangle
 		
-		SelectedOverlayCell = -1
+		SelectedOverlayCell = NoCell
 		For cellIndex As Integer = 0 To OverlayCellRects.Length - 1
 			cellRect = OverlayCellRects(cellIndex)
 			' Widens the cell by one pixel to the left and top only, so the grid line above and
@@ -226,7 +226,7 @@ Friend Class MainForm3
 		' by hand.
 		PageScrollBar.Value = newValue
 		
-		SelectedCell = -1
+		SelectedCell = NoCell
 		' The symbols under the pointer changed, so the highlight is hit-tested again.
 		For cellIndex = 0 To SymbolCellRects.Length - 1
 			If SymbolCellRects(cellIndex).Contains(e.X, e.Y) Then SelectedCell = cellIndex
@@ -239,7 +239,7 @@ Friend Class MainForm3
 	
 	Friend Sub OnOverlayMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles OverlayBoard.MouseLeave
 		
-		SelectedOverlayCell = -1
+		SelectedOverlayCell = NoCell
 		RedrawOverlay()
 		
 	End Sub
@@ -261,9 +261,9 @@ Friend Class MainForm3
 		
 		Dim symbol As Integer
 		
-		If SelectedCell <> -1 Then
+		If SelectedCell <> NoCell Then
 			symbol = SymbolCells(SelectedCell)
-			If symbol <> -1 Then
+			If symbol <> NoSymbol Then
 				If symbol <> RecentSymbols(0) Then
 					RemoveSymbolAt(symbol)
 					RedrawOverlay()
@@ -286,7 +286,7 @@ Friend Class MainForm3
 		
 		Dim hitRect, cellRect As Rectangle
 		
-		SelectedCell = -1
+		SelectedCell = NoCell
 		For cellIndex As Integer = 0 To SymbolCellRects.Length - 1
 			cellRect = SymbolCellRects(cellIndex)
 			hitRect = New Rectangle(cellRect.Left - 1, cellRect.Top - 1, cellRect.Width + 1, cellRect.Height + 1)
@@ -328,7 +328,7 @@ Friend Class MainForm3
 	
 	Friend Sub OnConfirmClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainBoard.MouseLeave
 		
-		SelectedCell = -1
+		SelectedCell = NoCell
 		UpdateScrollRange()
 		
 	End Sub
@@ -373,7 +373,7 @@ Friend Class MainForm3
 			If symbolIndex <= lastIndex Then
 				SymbolCells(cellIndex) = TargetSymbols(symbolIndex)
 			Else
-				SymbolCells(cellIndex) = -1
+				SymbolCells(cellIndex) = NoSymbol
 			End If
 			symbolIndex += 1
 		Next 
@@ -541,7 +541,7 @@ Friend Class MainForm3
 			If foundIndex = -1 Then Exit While
 			
 			If foundIndex < symbolCount - 1 Then Array.Copy(RecentSymbols, foundIndex + 1, RecentSymbols, foundIndex, symbolCount - (foundIndex + 1))
-			If foundIndex = symbolCount - 1 Then RecentSymbols(foundIndex) = -1
+			If foundIndex = symbolCount - 1 Then RecentSymbols(foundIndex) = NoSymbol
 			
 		End While
 		
@@ -695,7 +695,7 @@ Friend Class MainForm3
 		
 		For index = 0 To cellRects.Length - 1
 			' A space glyph would be invisible, so space cells show SpaceLabel in the small font.
-			If symbols(index) = -1 Then
+			If symbols(index) = NoSymbol Then
 				' Empty cells (recent symbols not used yet, cells past the list) stay blank.
 			ElseIf symbols(index) <> 32 Then
 				
@@ -715,8 +715,8 @@ Friend Class MainForm3
 		
 		index = selectedIndex
 		' The selected cell is redrawn inverted, white on black, over the normal pass.
-		If index <> -1 Then
-			If symbols(index) <> -1 Then
+		If index <> NoCell Then
+			If symbols(index) <> NoSymbol Then
 				
 				target.FillRectangle(Brushes.Black, cellRects(index))
 				
@@ -763,8 +763,8 @@ Friend Class MainForm3
 		LayoutMainGrid()
 		LayoutOverlayGrid()
 		
-		SelectedCell = -1
-		SelectedOverlayCell = -1
+		SelectedCell = NoCell
+		SelectedOverlayCell = NoCell
 		
 		ResetSelection()
 		RedrawOverlay()
@@ -878,6 +878,7 @@ Friend Class MainForm3
 		Dim lastFilled As Integer
 		Dim charCode As Integer
 		Dim itemIndex As Integer
+		Dim itemNumber As Integer
 		Dim position, code, offset, startCode, candidate As Integer
 		
 		' Room for 2000 entries, grown by 2000 more whenever a lesson's runs fill it.
@@ -901,14 +902,14 @@ Friend Class MainForm3
 		
 		' Digit 0 is added here after 1 to 9, so it sits with the signs rather than the digits.
 		extraChars = "0 '"",;:.!+−×⋅/÷%°()[]{}±=≠<>≤≥∀|∊∉∃∄∞∧∨∩∪"
-		For charCode = 0 To extraChars.Length - 1
+		For position = 0 To extraChars.Length - 1
 			lastFilled = lastFilled + 1
-			TargetSymbols(lastFilled) = AscW(extraChars.Substring(charCode, 1))
-		Next charCode
+			TargetSymbols(lastFilled) = AscW(extraChars.Substring(position, 1))
+		Next position
 		
-		For charCode = 1 To GameBoard.ItemCount
+		For itemNumber = 1 To GameBoard.ItemCount
 			
-			itemIndex = GameBoard.ItemOrder(charCode)
+			itemIndex = GameBoard.ItemOrder(itemNumber)
 			
 			itemText = ContentLibrary.Sets(GameBoard.CurrentSetIndex).Texts(itemIndex)
 			
