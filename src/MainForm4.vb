@@ -15,10 +15,10 @@ Friend Class MainForm4
 #Region "Form"
 
     Friend Sub OnControlHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseEnter, MainTabControl.MouseEnter
-        Dim ci As System.Windows.Forms.Control
-        ci = CType(sender, System.Windows.Forms.Control)
-        Me.ActiveControl = ci
-        FocusAnimator.Animate(3, ci, Me.ActiveControl, Me.PreviousControl)
+        Dim hoveredControl As System.Windows.Forms.Control
+        hoveredControl = CType(sender, System.Windows.Forms.Control)
+        Me.ActiveControl = hoveredControl
+        FocusAnimator.Animate(3, hoveredControl, Me.ActiveControl, Me.PreviousControl)
         MediaUtilities.ProcessFrame(False)
         HoverFeedback.Notify()
     End Sub
@@ -54,29 +54,29 @@ Friend Class MainForm4
     Friend Sub OnTextMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ReferenceText.MouseMove, FeatureText.MouseMove, LicenseText.MouseMove, IntroText.MouseMove, CreditText.MouseMove
         Dim box As System.Windows.Forms.RichTextBox
         box = CType(sender, System.Windows.Forms.RichTextBox)
-        Dim cmd_url() As String
-        Dim i_start() As Integer, i_end() As Integer
-        LoadHighlightSets(i_start, i_end, cmd_url)
+        Dim urls() As String
+        Dim linkStarts() As Integer, linkEnds() As Integer
+        LoadHighlightSets(linkStarts, linkEnds, urls)
 
-        Dim recCharIndex, i As Integer, sel As Boolean
+        Dim charIndex, i As Integer, overLink As Boolean
 
-        recCharIndex = box.GetCharIndexFromPosition(New System.Drawing.Point(e.X, e.Y))
+        charIndex = box.GetCharIndexFromPosition(New System.Drawing.Point(e.X, e.Y))
 
-        sel = False
+        overLink = False
 
-        If Not i_start Is Nothing Then
+        If Not linkStarts Is Nothing Then
 
-            For i = 0 To i_start.Length - 1
+            For i = 0 To linkStarts.Length - 1
 
                 ' Both range ends are inclusive. A tab without links leaves the cursor unchanged.
-                If i_start(i) <= recCharIndex And recCharIndex <= i_end(i) Then
-                    sel = True
+                If linkStarts(i) <= charIndex And charIndex <= linkEnds(i) Then
+                    overLink = True
                     Exit For
                 End If
 
             Next
 
-            If sel = False Then
+            If overLink = False Then
                 box.Cursor = System.Windows.Forms.Cursors.IBeam
             Else
                 box.Cursor = System.Windows.Forms.Cursors.Hand
@@ -88,11 +88,11 @@ Friend Class MainForm4
 
     Friend Sub OnButtonGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.LostFocus, MainTabControl.LostFocus
 
-        Dim ci As System.Windows.Forms.Control
-        ci = CType(sender, System.Windows.Forms.Control)
+        Dim lostControl As System.Windows.Forms.Control
+        lostControl = CType(sender, System.Windows.Forms.Control)
         ' PreviousControl is cleared before the call, so the call receives Nothing for it.
         PreviousControl = Nothing
-        FocusAnimator.Animate(2, ci, Me.ActiveControl, Me.PreviousControl)
+        FocusAnimator.Animate(2, lostControl, Me.ActiveControl, Me.PreviousControl)
         ResetFormLayout.Apply()
 
     End Sub
@@ -123,44 +123,44 @@ Friend Class MainForm4
 
     Friend Sub OnTabClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.GotFocus, MainTabControl.GotFocus
 
-        Dim ci As Control
-        ci = CType(sender, Control)
-        Me.PreviousControl = ci
-        FocusAnimator.Animate(1, ci, Me.ActiveControl, Me.PreviousControl)
+        Dim focusedControl As Control
+        focusedControl = CType(sender, Control)
+        Me.PreviousControl = focusedControl
+        FocusAnimator.Animate(1, focusedControl, Me.ActiveControl, Me.PreviousControl)
         MediaUtilities.ProcessFrame(False)
 
-        If ci Is MainTabControl Then
+        If focusedControl Is MainTabControl Then
             ' For the tab control the key includes the selected tab, for example
             ' "MainForm4-MainTabControl2".
-            ActivityLog.Record(Me.Name & "-" & ci.Name & MainTabControl.SelectedIndex.ToString)
+            ActivityLog.Record(Me.Name & "-" & focusedControl.Name & MainTabControl.SelectedIndex.ToString)
         End If
-        If ci IsNot MainTabControl Then
-            ActivityLog.Record(Me.Name & "-" & ci.Name)
+        If focusedControl IsNot MainTabControl Then
+            ActivityLog.Record(Me.Name & "-" & focusedControl.Name)
         End If
 
     End Sub
 
     Friend Sub OnTextMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ReferenceText.MouseUp, FeatureText.MouseUp, LicenseText.MouseUp, IntroText.MouseUp, CreditText.MouseUp
 
-        Dim i As Integer
-        Dim rsMenus() As String
-        Dim i_start(), i_end() As Integer
+        Dim charIndex As Integer
+        Dim urls() As String
+        Dim linkStarts(), linkEnds() As Integer
 
         Dim box As System.Windows.Forms.RichTextBox
         box = CType(sender, System.Windows.Forms.RichTextBox)
 
-        LoadHighlightSets(i_start, i_end, rsMenus)
-        i = box.GetCharIndexFromPosition(New System.Drawing.Point(e.X, e.Y))
+        LoadHighlightSets(linkStarts, linkEnds, urls)
+        charIndex = box.GetCharIndexFromPosition(New System.Drawing.Point(e.X, e.Y))
 
-        Dim sel As Boolean = False
+        Dim overLink As Boolean = False
 
-        If Not i_start Is Nothing Then
+        If Not linkStarts Is Nothing Then
 
             Dim k As Integer
-            For k = 0 To i_start.Length - 1
+            For k = 0 To linkStarts.Length - 1
 
-                If i_start(k) <= i And i <= i_end(k) Then
-                    sel = True
+                If linkStarts(k) <= charIndex And charIndex <= linkEnds(k) Then
+                    overLink = True
                     Exit For
                 End If
 
@@ -168,11 +168,10 @@ Friend Class MainForm4
 
             ' After Exit For, k is the index of the matching range, which is also the index of its
             ' URL.
-            If sel = True Then
-                i = k
+            If overLink = True Then
                 ' Process.Start hands the URL to the shell, which opens it with the default
                 ' handler.
-                Process.Start(rsMenus(i))
+                Process.Start(urls(k))
             End If
 
         End If
@@ -201,10 +200,10 @@ Friend Class MainForm4
     End Sub
 
     Friend Sub OnTabLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
-        Dim ci As System.Windows.Forms.Control
-        ci = CType(sender, System.Windows.Forms.Control)
+        Dim leftControl As System.Windows.Forms.Control
+        leftControl = CType(sender, System.Windows.Forms.Control)
         Me.ActiveControl = Nothing
-        FocusAnimator.Animate(4, ci, Me.ActiveControl, Me.PreviousControl)
+        FocusAnimator.Animate(4, leftControl, Me.ActiveControl, Me.PreviousControl)
         StatusDisplay.UpdateStatus()
     End Sub
 
