@@ -6,11 +6,11 @@ Module WindowLayoutHelpers
     ''' value reads one mask into that slot, with no count.
     ''' </summary>
     Friend Sub ReadMasks(ByVal reader As System.IO.BinaryReader, ByVal maskIndex As Integer)
-        Dim lngUptoIndex As Integer
-        Dim udtMask As PieceTypes.VertexMaskTyp
-        Dim lngMaskType As Integer
-        Dim I As Integer
-        Dim lngStartIndex As Integer
+        Dim lastMask As Integer
+        Dim mask As PieceTypes.VertexMaskTyp
+        Dim maskType As Integer
+        Dim i As Integer
+        Dim firstMask As Integer
         'történik Bin olvasás
         If maskIndex = -1 Then ScreenLayout.MaskCount = reader.ReadInt16()
         ' Counts outside 0..1000 raise error 4008 before anything is resized. A count of 0 reads
@@ -19,34 +19,34 @@ Module WindowLayoutHelpers
         If maskIndex = -1 Then LayerSlicer.ResizeMasks(ScreenLayout.MaskCount)
 
         If maskIndex = -1 Then
-            lngStartIndex = 1
-            lngUptoIndex = ScreenLayout.MaskCount
+            firstMask = 1
+            lastMask = ScreenLayout.MaskCount
         End If
         If maskIndex <> -1 Then
-            lngStartIndex = maskIndex
-            lngUptoIndex = maskIndex
+            firstMask = maskIndex
+            lastMask = maskIndex
         End If
-        For I = lngStartIndex To lngUptoIndex
-            ' udtMask is reused, so fields a mask type does not read are reset rather than kept
+        For i = firstMask To lastMask
+            ' mask is reused, so fields a mask type does not read are reset rather than kept
             ' from the previous record.
-            udtMask.ImageIndex = 0
-            udtMask.ForeColor = System.Drawing.Color.Black 'ForeColor
-            udtMask.OverBackColor = System.Drawing.Color.Black 'OverBackColor
-            udtMask.ValueA = 0
-            udtMask.ValueB = 0
+            mask.ImageIndex = 0
+            mask.ForeColor = System.Drawing.Color.Black 'ForeColor
+            mask.OverBackColor = System.Drawing.Color.Black 'OverBackColor
+            mask.ValueA = 0
+            mask.ValueB = 0
             ' Read order must match the writer: flags byte, vertex Int16, type byte, then by type
             ' 1 an image Int16 and fore color, 2 the over-back color, 3 one Single, 4 two Singles,
             ' other types nothing. A type 4 record takes 1+2+1+4+4 = 12 bytes.
-            udtMask.Flags = reader.ReadByte
-            udtMask.VertexIndex = reader.ReadInt16
-            lngMaskType = reader.ReadByte
-            udtMask.MaskType = lngMaskType
-            If lngMaskType = 1 Then udtMask.ImageIndex = reader.ReadInt16 : Call ColorReader.ReadColor(reader, udtMask.ForeColor)
-            If lngMaskType = 2 Then Call ColorReader.ReadColor(reader, udtMask.OverBackColor)
-            If lngMaskType = 3 Then udtMask.ValueA = reader.ReadSingle
-            If lngMaskType = 4 Then udtMask.ValueA = reader.ReadSingle : udtMask.ValueB = reader.ReadSingle
-            FrameCounter.Masks(I) = udtMask
-        Next I
+            mask.Flags = reader.ReadByte
+            mask.VertexIndex = reader.ReadInt16
+            maskType = reader.ReadByte
+            mask.MaskType = maskType
+            If maskType = 1 Then mask.ImageIndex = reader.ReadInt16 : Call ColorReader.ReadColor(reader, mask.ForeColor)
+            If maskType = 2 Then Call ColorReader.ReadColor(reader, mask.OverBackColor)
+            If maskType = 3 Then mask.ValueA = reader.ReadSingle
+            If maskType = 4 Then mask.ValueA = reader.ReadSingle : mask.ValueB = reader.ReadSingle
+            FrameCounter.Masks(i) = mask
+        Next i
     End Sub
 
     ''' <summary>
@@ -64,9 +64,9 @@ Module WindowLayoutHelpers
     End Sub
 
     Friend Sub LayoutPanels(ByVal mode As Integer)
-        Dim HotSpotBounds As System.Drawing.Rectangle
-        Dim PanelBounds As System.Drawing.Rectangle
-        Dim hostWnd As System.Windows.Forms.Form
+        Dim hotSpotBounds As System.Drawing.Rectangle
+        Dim hostArea As System.Drawing.Rectangle
+        Dim editorHost As System.Windows.Forms.Form
 
         ' Mode 4 turns alpha mode on; any other mode turns it off.
         If RegionPainter.IsEditing = True Then TitleColumns.Editor.SetMaskState(2) : TitleColumns.Editor.SetAlphaMode(mode = 4) : TitleColumns.Editor.ResetTools() : TitleColumns.Editor.RefreshMenus() : TitleColumns.Editor.RebuildGrid() : TitleColumns.Editor.ShowEditor()
@@ -78,21 +78,21 @@ Module WindowLayoutHelpers
             If RegionPainter.IsEditing = False Then ZoomTools.Zoomer.SetZoom(AnimatorHost.Animator, 1.0F) : RefreshOverlay.Rulers.SetZoom(AnimatorHost.Animator, 1.0F)
         End If
         If DockSettings.Docked = True Then
-            If RegionPainter.IsEditing = True Then hostWnd = TitleColumns.Editor : PanelBounds = TitleColumns.Editor.CanvasPanel.Bounds
-            If RegionPainter.IsEditing = False Then hostWnd = AnimatorHost.Animator : PanelBounds = AnimatorHost.Animator.AnimationPanel.Bounds
+            If RegionPainter.IsEditing = True Then editorHost = TitleColumns.Editor : hostArea = TitleColumns.Editor.CanvasPanel.Bounds
+            If RegionPainter.IsEditing = False Then editorHost = AnimatorHost.Animator : hostArea = AnimatorHost.Animator.AnimationPanel.Bounds
 
-            Dim frmOrg_Panel, frmNew_Panel, frmTool_Panel As System.Windows.Forms.Panel
-            Dim PanelBnd, OverlayBnd As System.Drawing.Rectangle
+            Dim mainDockPanel, hotSpotDockPanel, toolDockPanel As System.Windows.Forms.Panel
+            Dim mainPanelBounds, overlayBounds As System.Drawing.Rectangle
 
-            ' PanelBnd, HotSpotBounds and OverlayBnd come back from SplitBounds and size the three
-            ' panels below; zoom fits PanelBnd.
-            Call DockLayout.SplitBounds(hostWnd, PanelBounds, PanelBnd, HotSpotBounds, OverlayBnd)
-            Call ZoomTools.Zoomer.FitTo(PanelBnd)
+            ' mainPanelBounds, hotSpotBounds and overlayBounds come back from SplitBounds and size
+            ' the three panels below; zoom fits mainPanelBounds.
+            Call DockLayout.SplitBounds(editorHost, hostArea, mainPanelBounds, hotSpotBounds, overlayBounds)
+            Call ZoomTools.Zoomer.FitTo(mainPanelBounds)
             Call DisplayConfig.Host.Reattach()
-            frmOrg_Panel = DockPanels.MainPanel : frmOrg_Panel.Bounds = PanelBnd : frmOrg_Panel.Visible = True : frmOrg_Panel = Nothing
-            frmNew_Panel = ScreenLayout.HotSpotPanel : frmNew_Panel.Bounds = HotSpotBounds : frmNew_Panel.Visible = True : frmNew_Panel = Nothing
-            frmTool_Panel = EditorState.ToolPanel : frmTool_Panel.Bounds = OverlayBnd : frmTool_Panel.Visible = True : frmTool_Panel = Nothing
-            hostWnd.Activate()
+            mainDockPanel = DockPanels.MainPanel : mainDockPanel.Bounds = mainPanelBounds : mainDockPanel.Visible = True : mainDockPanel = Nothing
+            hotSpotDockPanel = ScreenLayout.HotSpotPanel : hotSpotDockPanel.Bounds = hotSpotBounds : hotSpotDockPanel.Visible = True : hotSpotDockPanel = Nothing
+            toolDockPanel = EditorState.ToolPanel : toolDockPanel.Bounds = overlayBounds : toolDockPanel.Visible = True : toolDockPanel = Nothing
+            editorHost.Activate()
 
         End If
         ' Runs last for both docked and undocked layouts.
