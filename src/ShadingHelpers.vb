@@ -59,13 +59,11 @@ Module ShadingHelpers
 
         With MainHost.Main
             Dim contentPanel As System.Windows.Forms.Panel = .ContentArea
-            Dim scrollX As Integer = 0
             Dim infoBarTop As Integer = .InfoBar.Top
             Dim currentScroll As System.Drawing.Point = .ContentArea.AutoScrollPosition
             ' AutoScrollPosition reads back as negative values but is set with positive ones.
             ' Subtracting the current Y adds the distance already scrolled to the info bar's top.
-            Dim newScroll As New System.Drawing.Point(scrollX, infoBarTop - currentScroll.Y)
-            contentPanel.AutoScrollPosition = newScroll
+            contentPanel.AutoScrollPosition = New System.Drawing.Point(0, infoBarTop - currentScroll.Y)
         End With
 
         If RegionPainter.IsSingleView Then
