@@ -203,7 +203,7 @@ Friend Module ModelReader
     Friend Sub BuildRegions()
         Dim typeId As Integer
         Dim subId As Integer
-        Dim e As Integer
+        Dim listIndex As Integer
         Dim tags As String
         Dim level As Integer
         Dim region As Region
@@ -246,31 +246,31 @@ Friend Module ModelReader
                 ' Lists are searched in order: units, buildings, turrets, vehicles, then the base.
                 ' The first match wins. A unit's id is its list position, while the other lists
                 ' use their stored ids.
-                For e = 1 To GameBoard.UnitCount
-                    If typeId = GameBoard.UnitTypes(e) AndAlso subId = GameBoard.UnitSubTypes(e) Then
-                        id = e
-                        region = GameBoard.UnitRegions(e).Clone()
+                For listIndex = 1 To GameBoard.UnitCount
+                    If typeId = GameBoard.UnitTypes(listIndex) AndAlso subId = GameBoard.UnitSubTypes(listIndex) Then
+                        id = listIndex
+                        region = GameBoard.UnitRegions(listIndex).Clone()
                         GoTo Found
                     End If
                 Next
-                For e = 1 To GameBoard.BuildingCount
-                    If typeId = GameBoard.BuildingTypes(e) AndAlso subId = GameBoard.BuildingSubTypes(e) Then
-                        id = GameBoard.BuildingIds(e)
-                        region = GameBoard.BuildingRegions(e).Clone()
+                For listIndex = 1 To GameBoard.BuildingCount
+                    If typeId = GameBoard.BuildingTypes(listIndex) AndAlso subId = GameBoard.BuildingSubTypes(listIndex) Then
+                        id = GameBoard.BuildingIds(listIndex)
+                        region = GameBoard.BuildingRegions(listIndex).Clone()
                         GoTo Found
                     End If
                 Next
-                For e = 1 To GameBoard.TurretCount
-                    If typeId = GameBoard.TurretTypes(e) AndAlso subId = GameBoard.TurretSubTypes(e) Then
-                        id = GameBoard.TurretIds(e)
-                        region = GameBoard.TurretRegions(e).Clone()
+                For listIndex = 1 To GameBoard.TurretCount
+                    If typeId = GameBoard.TurretTypes(listIndex) AndAlso subId = GameBoard.TurretSubTypes(listIndex) Then
+                        id = GameBoard.TurretIds(listIndex)
+                        region = GameBoard.TurretRegions(listIndex).Clone()
                         GoTo Found
                     End If
                 Next
-                For e = 1 To GameBoard.VehicleCount
-                    If typeId = GameBoard.VehicleTypes(e) AndAlso subId = GameBoard.VehicleSubTypes(e) Then
-                        id = GameBoard.VehicleIds(e)
-                        region = GameBoard.VehicleRegions(e).Clone()
+                For listIndex = 1 To GameBoard.VehicleCount
+                    If typeId = GameBoard.VehicleTypes(listIndex) AndAlso subId = GameBoard.VehicleSubTypes(listIndex) Then
+                        id = GameBoard.VehicleIds(listIndex)
+                        region = GameBoard.VehicleRegions(listIndex).Clone()
                         GoTo Found
                     End If
                 Next

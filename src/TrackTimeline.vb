@@ -3,22 +3,20 @@ Module TrackTimeline
     Friend Function FormatTime(ByVal milliseconds As Integer) As String
         Dim totalSeconds As Integer
         Dim totalMinutes As Integer
-        Dim Seconds, Minutes As Integer
-        Dim mms As Integer
+        Dim Seconds As Integer
+        Dim tenths As Integer
 
         SizeColumns.FormatTimeCalls += 1
 
-        ' mms ends up as tenths of a second. For 125678 ms: tenths is 1256 - 1250 = 6, seconds is
-        ' 125 - 120 = 5 and minutes is 2, giving "02:05.6". Minutes never wrap, and a value of 100
-        ' or more prints three digits.
-        mms = milliseconds \ 100
+        ' For 125678 ms: tenths is 1256 - 1250 = 6, seconds is 125 - 120 = 5 and minutes is 2,
+        ' giving "02:05.6". Minutes never wrap, and a value of 100 or more prints three digits.
+        tenths = milliseconds \ 100
         totalSeconds = milliseconds \ 1000
         totalMinutes = milliseconds \ 60000
-        mms = mms - totalSeconds * 10
+        tenths = tenths - totalSeconds * 10
         Seconds = totalSeconds - totalMinutes * 60
-        Minutes = totalMinutes
 
-        Return (Format(Minutes, "00") & ":" & Format(Seconds, "00") & "." & Format(mms, "0"))
+        Return (Format(totalMinutes, "00") & ":" & Format(Seconds, "00") & "." & Format(tenths, "0"))
 
     End Function
     Friend Sub WriteSnapshot(ByVal cellCount As Integer, ByVal frameCount As Integer)
