@@ -538,7 +538,7 @@ Friend Class MainForm3
 			
 			foundIndex = Array.IndexOf(RecentSymbols, symbol, 0)
 			
-			If foundIndex = -1 Then Exit While
+			If foundIndex = GameBoard.NotFound Then Exit While
 			
 			If foundIndex < symbolCount - 1 Then Array.Copy(RecentSymbols, foundIndex + 1, RecentSymbols, foundIndex, symbolCount - (foundIndex + 1))
 			If foundIndex = symbolCount - 1 Then RecentSymbols(foundIndex) = NoSymbol
@@ -925,7 +925,7 @@ Friend Class MainForm3
 				' codes. The run starts 0 to 2 below it at random, so the character lands at
 				' position 0, 1 or 2. Example: code 1000 with offset 1 adds 999 to 1003, skipping
 				' codes already present.
-				If Array.IndexOf(TargetSymbols, code) = -1 Then
+				If Array.IndexOf(TargetSymbols, code) = GameBoard.NotFound Then
 					
 					offset = SharedRandom.Generator.Next(0, 3)
 					startCode = code - offset
@@ -934,7 +934,7 @@ Friend Class MainForm3
 					If startCode > 65530 Then startCode = 65530
 					
 					For candidate = startCode To startCode + 5 - 1
-						If Array.IndexOf(TargetSymbols, candidate) = -1 Then
+						If Array.IndexOf(TargetSymbols, candidate) = GameBoard.NotFound Then
 							If lastFilled = UBound(TargetSymbols) Then RegionState.ResizeArray(TargetSymbols, lastFilled + 2000)
 							lastFilled = lastFilled + 1
 							TargetSymbols(lastFilled) = candidate

@@ -339,7 +339,7 @@ Friend Class MainForm4
         pos = 0
         Do
             pos = box.Text.IndexOf("HHH", pos)
-            If pos = -1 Then
+            If pos = GameBoard.NotFound Then
                 Exit Do
             End If
             For k = 0 To HelpCodes.Length - 1
