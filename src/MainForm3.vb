@@ -443,10 +443,10 @@ Friend Class MainForm3
 		Dim minRow, maxRow As Integer
 		Dim smallStep, largeStep As Integer
 		
-		minRow = 0
+		minRow = FirstRow
 		maxRow = rowCount - MainRowCount
 		If maxRow < minRow Then maxRow = minRow
-		smallStep = 1
+		smallStep = ScrollStep
 		largeStep = 9
 		' LargeChange is capped so Maximum - LargeChange + 1 still equals maxRow on short lists.
 		If largeStep > maxRow - minRow + 1 Then largeStep = maxRow - minRow + 1
