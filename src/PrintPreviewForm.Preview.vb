@@ -12,54 +12,54 @@ Partial Friend Class PrintPreviewForm
 	''' for the rotated measurement text.
 	''' </summary>
 	Friend Sub FirstPanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles FirstPanel.Paint
-		Dim o As Graphics
-		Dim lCenterBarValue, lHalfFormTextWidth, lArrowLeft As Integer
-		Dim lTextLeft, lCenterBarTop As Integer
-		o = e.Graphics
-		Dim stext As Font = MarginPanel.Font
+		Dim g As Graphics
+		Dim lTop, lTextWidth, lArrowLeft As Integer
+		Dim lTextLeft, lArrowRight As Integer
+		g = e.Graphics
+		Dim textFont As Font = MarginPanel.Font
 		Dim lTextTop As Integer
 		Dim lPanelHeight As Integer = FirstPanel.ClientRectangle.Height
-		Dim lGapTop, lCenterBarLeft As Integer
-		Dim sFormText As String = Nothing
-		FormatMeasure(Bounds.Height, sFormText)
+		Dim lGapTop, lCenterX As Integer
+		Dim sMeasureText As String = Nothing
+		FormatMeasure(Bounds.Height, sMeasureText)
 
 		If Not _isCompleted Then
-			sFormText = sFormText & _pathPrefix
+			sMeasureText = sMeasureText & _pathPrefix
 		Else
-			sFormText = sFormText & _keyword
+			sMeasureText = sMeasureText & _keyword
 		End If
 
-		lHalfFormTextWidth = CInt(o.MeasureString(sFormText, stext, MarginPanel.ClientRectangle.Width).Width)
-		lCenterBarValue = 0
+		lTextWidth = CInt(g.MeasureString(sMeasureText, textFont, MarginPanel.ClientRectangle.Width).Width)
+		lTop = 0
 		' The gap spans the measured text length plus 6 px on each side, centred on the panel
 		' height. For example, a height of 300 and text of 80 give a gap from 104 to 196.
-		lGapTop = (lPanelHeight \ 2) - (lHalfFormTextWidth \ 2) - 6
-		Dim lCenterBarBottom As Integer = (lPanelHeight \ 2) + (lHalfFormTextWidth \ 2) + 6
+		lGapTop = (lPanelHeight \ 2) - (lTextWidth \ 2) - 6
+		Dim lGapBottom As Integer = (lPanelHeight \ 2) + (lTextWidth \ 2) + 6
 
-		Dim lFromHero As Integer = lPanelHeight - 1
+		Dim lBottom As Integer = lPanelHeight - 1
 
-		lCenterBarLeft = FirstPanel.ClientRectangle.Width \ 2
-		lArrowLeft = lCenterBarLeft - 4
-		lCenterBarTop = lCenterBarLeft + 4
+		lCenterX = FirstPanel.ClientRectangle.Width \ 2
+		lArrowLeft = lCenterX - 4
+		lArrowRight = lCenterX + 4
 
-		o.DrawLine(Pens.Black, lCenterBarLeft, lCenterBarValue, lCenterBarLeft, lGapTop)
-		o.DrawLine(Pens.Black, lCenterBarLeft, lCenterBarBottom, lCenterBarLeft, lFromHero)
-		o.DrawLine(Pens.Black, lArrowLeft, lCenterBarValue, lCenterBarTop, lCenterBarValue)
-		o.DrawLine(Pens.Black, lArrowLeft, lFromHero, lCenterBarTop, lFromHero)
-		o.DrawLine(Pens.Black, lArrowLeft, lCenterBarValue + 8, lCenterBarLeft, lCenterBarValue + 1)
-		o.DrawLine(Pens.Black, lCenterBarTop, lCenterBarValue + 8, lCenterBarLeft, lCenterBarValue + 1)
-		o.DrawLine(Pens.Black, lArrowLeft, lFromHero - 8, lCenterBarLeft, lFromHero - 1)
-		o.DrawLine(Pens.Black, lCenterBarTop, lFromHero - 8, lCenterBarLeft, lFromHero - 1)
+		g.DrawLine(Pens.Black, lCenterX, lTop, lCenterX, lGapTop)
+		g.DrawLine(Pens.Black, lCenterX, lGapBottom, lCenterX, lBottom)
+		g.DrawLine(Pens.Black, lArrowLeft, lTop, lArrowRight, lTop)
+		g.DrawLine(Pens.Black, lArrowLeft, lBottom, lArrowRight, lBottom)
+		g.DrawLine(Pens.Black, lArrowLeft, lTop + 8, lCenterX, lTop + 1)
+		g.DrawLine(Pens.Black, lArrowRight, lTop + 8, lCenterX, lTop + 1)
+		g.DrawLine(Pens.Black, lArrowLeft, lBottom - 8, lCenterX, lBottom - 1)
+		g.DrawLine(Pens.Black, lArrowRight, lBottom - 8, lCenterX, lBottom - 1)
 
 		lTextLeft = 0
-		lTextTop = lCenterBarBottom - 6 - 1
+		lTextTop = lGapBottom - 6 - 1
 
 		' Moves the origin to the bottom of the text gap and rotates 270 degrees, so the text
 		' reads bottom to top inside the gap.
-		o.TranslateTransform(lTextLeft, lTextTop)
-		o.RotateTransform(270)
+		g.TranslateTransform(lTextLeft, lTextTop)
+		g.RotateTransform(270)
 
-		TextPainter.DrawText(o, sFormText, stext, Brushes.Black, 0, 0)
+		TextPainter.DrawText(g, sMeasureText, textFont, Brushes.Black, 0, 0)
 	End Sub
 
 	Friend Sub PrintPreviewForm_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LocationChanged
@@ -341,19 +341,19 @@ L4:
 		Dim lTextLeft, lArrowTop As Integer
 		g = e.Graphics
 		Dim lPanelWidth, lGapRight As Integer
-		Dim stext As Font = MarginPanel.Font
+		Dim textFont As Font = MarginPanel.Font
 		lPanelWidth = MarginPanel.ClientRectangle.Width
 		Dim lTextTop, lRight, lLeft As Integer
-		Dim sFormText As String = Nothing
-		FormatMeasure(Bounds.Width, sFormText)
+		Dim sMeasureText As String = Nothing
+		FormatMeasure(Bounds.Width, sMeasureText)
 
 		If Not _isCompleted Then
-			sFormText = sFormText & _pathPrefix
+			sMeasureText = sMeasureText & _pathPrefix
 		Else
-			sFormText = sFormText & _keyword
+			sMeasureText = sMeasureText & _keyword
 		End If
 
-		lTextWidth = CInt(g.MeasureString(sFormText, stext, lPanelWidth).Width)
+		lTextWidth = CInt(g.MeasureString(sMeasureText, textFont, lPanelWidth).Width)
 		lLeft = 0
 		lGapLeft = (lPanelWidth \ 2) - (lTextWidth \ 2) - 6
 		lGapRight = (lPanelWidth \ 2) + (lTextWidth \ 2) + 6
@@ -376,7 +376,7 @@ L4:
 		lTextLeft = lGapLeft + 6 + 2
 		lTextTop = -1
 
-		TextPainter.DrawText(g, sFormText, stext, Brushes.Black, lTextLeft, lTextTop)
+		TextPainter.DrawText(g, sMeasureText, textFont, Brushes.Black, lTextLeft, lTextTop)
 	End Sub
 
 	Friend Sub StepButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NextButton.MouseUp, FitButton.MouseUp, PreviousButton.MouseUp, CloseButton2.MouseUp, ZoomButton.MouseUp, PrintButton.MouseUp
@@ -490,14 +490,14 @@ L4:
 		' landscape width of 800 with _yOffset 400 gives 273. The other side keeps the page's
 		' aspect ratio. A square page takes the landscape branch.
 		If lPageWidth >= lPageHeight Then
-			lPreviewWidth = _yOffset * lPageWidth \ 1169
+			lPreviewWidth = _yOffset * lPageWidth \ A4HeightHundredths
 			If lPreviewWidth > _yOffset Then
 				lPreviewWidth = _yOffset
 			End If
 			lPreviewHeight = lPageHeight * lPreviewWidth \ lPageWidth
 		End If
 		If lPageWidth < lPageHeight Then
-			lPreviewHeight = _totalLines * lPageHeight \ 1169
+			lPreviewHeight = _totalLines * lPageHeight \ A4HeightHundredths
 			If lPreviewHeight > _totalLines Then
 				lPreviewHeight = _totalLines
 			End If
