@@ -28,8 +28,8 @@ Partial Friend Class PrintPreviewForm
         PhysicalHeight = GetDeviceCaps(hdc, MaxLength)
         PageOffsetX = GetDeviceCaps(hdc, PhysicalOffsetXIndex)
         PhysicalOffsetY = GetDeviceCaps(hdc, PhysicalOffsetYIndex)
-        HorizontalResolution = GetDeviceCaps(hdc, 8)
-        VerticalResolution = GetDeviceCaps(hdc, 10)
+        HorizontalResolution = GetDeviceCaps(hdc, HorzResIndex)
+        VerticalResolution = GetDeviceCaps(hdc, VertResIndex)
         PageOffsetY = LeftMarginPixels - HorizontalResolution - PageOffsetX
         PrintableHeight = PhysicalHeight - VerticalResolution - PhysicalOffsetY
         LeftMargin2 = CSng(PageOffsetX * PercentScale / dpiX)
