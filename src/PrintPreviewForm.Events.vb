@@ -99,11 +99,11 @@ Partial Class PrintPreviewForm
 
     Friend Sub ResizeOnMouse(ByVal button As System.Windows.Forms.MouseButtons, ByVal x As Integer, ByVal y As Integer)
         If Form.ActiveForm Is Me AndAlso _isVisible Then
-            Dim maxBox As Integer = Math.Max(HostControl.Width, HostControl.Height)
-            Dim maxCtl As Integer = Math.Max(Bounds.Width, Bounds.Height)
-            Dim deltaWidth As Integer = maxCtl * (x - _dragOriginX) \ maxBox
-            Dim deltaHeight As Integer = maxCtl * (y - _x) \ maxBox
-            UpdateMarginOffsets(deltaWidth, deltaHeight)
+            Dim hostExtent As Integer = Math.Max(HostControl.Width, HostControl.Height)
+            Dim pageExtent As Integer = Math.Max(Bounds.Width, Bounds.Height)
+            Dim deltaX As Integer = pageExtent * (x - _dragOriginX) \ hostExtent
+            Dim deltaY As Integer = pageExtent * (y - _x) \ hostExtent
+            UpdateMarginOffsets(deltaX, deltaY)
         End If
     End Sub
 
