@@ -3,20 +3,20 @@ Imports System.IO
 Partial Class AudioPlayerForm
     Inherits Form
 
-    Friend Sub SyncPosition(ByVal Index As Integer, ByVal Rate As Double)
+    Friend Sub SyncPosition(ByVal Index As Integer, ByVal Position As Double)
         Dim Paused As Boolean = PlayerPaused(Index)
         '-- sync
         If Not Paused Then
-            Players(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.currentPosition = Position
         End If
         ' While paused, the position is set around a short play and pause so that the player ends
-        ' up paused at Rate.
+        ' up paused at Position.
         If Paused Then
-            Players(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.currentPosition = Position
             Players(Index).Ctlcontrols.play()
-            Players(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.currentPosition = Position
             Players(Index).Ctlcontrols.pause()
-            Players(Index).Ctlcontrols.currentPosition = Rate
+            Players(Index).Ctlcontrols.currentPosition = Position
         End If
         Viewers(Index).SetDoneSet(True)
     End Sub
@@ -98,87 +98,87 @@ Partial Class AudioPlayerForm
     End Sub
 
     Friend Sub NavigateByKey(ByVal KeyCode As System.Windows.Forms.Keys)
-        Dim N As Int32
-        Dim Y As Int32
+        Dim Item As Int32
+        Dim PointY As Int32
         Dim r As Region
-        Dim Stp As Int32
+        Dim Direction As Int32
         ' Home and PageUp start at item 0 and search backward with wrap. End and PageDown start at
-        ' the last item and search forward. Any other key leaves N and Stp at 0, so only item 0 is
-        ' checked.
+        ' the last item and search forward. Any other key leaves Item and Direction at 0, so only
+        ' item 0 is checked.
         If KeyCode = Keys.Home Or KeyCode = Keys.PageUp Then
-            N = 0
-            Stp = -1
+            Item = 0
+            Direction = -1
         End If
         If KeyCode = Keys.End Or KeyCode = Keys.PageDown Then
-            N = GameBoard.LastItemIndex
-            Stp = 1
+            Item = GameBoard.LastItemIndex
+            Direction = 1
         End If
-        Dim X As Int32
-        Dim H As Int32
-        Dim F As Boolean
-        Dim lm As Int32
+        Dim ItemX As Int32
+        Dim ItemY As Int32
+        Dim Found As Boolean
+        Dim Current As Int32
         If KeyCode = Keys.Up Or KeyCode = Keys.Left Or KeyCode = Keys.Down Or KeyCode = Keys.Right Then
-            lm = GameBoard.CurrentJumpPosition
+            Current = GameBoard.CurrentJumpPosition
             ' -1 means no item has focus yet, as set by ResetNavigation, so the search starts at
             ' item 0.
-            If lm = -1 Then
-                N = 0
-                Stp = 1
+            If Current = -1 Then
+                Item = 0
+                Direction = 1
             End If
-            If lm <> -1 Then
+            If Current <> -1 Then
                 If KeyCode = Keys.Up Or KeyCode = Keys.Left Then
-                    N = lm - 1
-                    Stp = -1
-                    If N < 0 Then
-                        N = GameBoard.LastItemIndex
+                    Item = Current - 1
+                    Direction = -1
+                    If Item < 0 Then
+                        Item = GameBoard.LastItemIndex
                     End If
                 End If
                 If KeyCode = Keys.Down Or KeyCode = Keys.Right Then
-                    N = lm + 1
-                    Stp = 1
-                    If N > GameBoard.LastItemIndex Then
-                        N = 0
+                    Item = Current + 1
+                    Direction = 1
+                    If Item > GameBoard.LastItemIndex Then
+                        Item = 0
                     End If
                 End If
             End If
         End If
-        Dim CX As Int32
+        Dim PointX As Int32
         Dim P As Point
-        Dim Swi As Int32
+        Dim Flags As Int32
         ' Gives up after LastItemIndex + 1 failed probes (5 when LastItemIndex is 4), so each item
         ' is tried at most once and the pointer stays put when no item has a hotspot.
         Dim j As Integer = 0 ' security counter to avoid dead-lock
         Do
-            r = GameBoard.ItemRegions(N)
-            X = GameBoard.ItemLeft(N)
-            H = GameBoard.ItemTop(N)
-            Swi = GameBoard.ItemFlags(N)
-            ColorReader.FindVisiblePoint(r, X, H, Swi, F, CX, Y)
-            If F Then
+            r = GameBoard.ItemRegions(Item)
+            ItemX = GameBoard.ItemLeft(Item)
+            ItemY = GameBoard.ItemTop(Item)
+            Flags = GameBoard.ItemFlags(Item)
+            ColorReader.FindVisiblePoint(r, ItemX, ItemY, Flags, Found, PointX, PointY)
+            If Found Then
                 Exit Do
             End If
             j = j + 1
             If j = 1 + GameBoard.LastItemIndex Then
                 Exit Sub
             End If
-            N = N + Stp
-            If N < 0 Then
-                N = GameBoard.LastItemIndex
+            Item = Item + Direction
+            If Item < 0 Then
+                Item = GameBoard.LastItemIndex
             End If
-            If N > GameBoard.LastItemIndex Then
-                N = 0
+            If Item > GameBoard.LastItemIndex Then
+                Item = 0
             End If
         Loop
-        If F Then
-            P = ViewHost.PointToScreen(New Point(CX, Y))
+        If Found Then
+            P = ViewHost.PointToScreen(New Point(PointX, PointY))
             '-- to make sure focus comes in for the next keypress
-            If Cursor.Position = P And CX = 0 Then
+            If Cursor.Position = P And PointX = 0 Then
                 P.Offset(1, 0)
                 Cursor.Position = P
                 P.Offset(-1, 0)
                 Cursor.Position = P
             End If
-            If Cursor.Position = P And CX > 0 Then
+            If Cursor.Position = P And PointX > 0 Then
                 P.Offset(-1, 0)
                 Cursor.Position = P
                 P.Offset(1, 0)
@@ -191,19 +191,19 @@ Partial Class AudioPlayerForm
     End Sub
 
     Friend Sub PlaceAtCurrentCell()
-        Dim CX As Int32 = CurrentPage
-        Dim YPos As Int32 = CurrentRow
-        HandleClick(CX, YPos)
-        Dim GPLI As Integer
-        RegionState.CanBeOnFormOnlyCopy(FlipDirection, TargetPage, GPLI)
+        Dim X As Int32 = CurrentPage
+        Dim Y As Int32 = CurrentRow
+        HandleClick(X, Y)
+        Dim Cell As Integer
+        RegionState.CanBeOnFormOnlyCopy(FlipDirection, TargetPage, Cell)
         ' -1 means there is no cell to mark.
-        If GPLI <> -1 Then
+        If Cell <> -1 Then
             SetDirty(True)
-            GameBoard.CellUsed(GPLI) = True
+            GameBoard.CellUsed(Cell) = True
             Effects.Play(7, 3)
-            GameBoard.CellUsed(GPLI) = True
+            GameBoard.CellUsed(Cell) = True
             Effects.Play(7, 3)
-            MarkerLog.Add(CX, YPos, GPLI)
+            MarkerLog.Add(X, Y, Cell)
         End If
     End Sub
 
