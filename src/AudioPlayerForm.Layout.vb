@@ -373,12 +373,12 @@ Partial Friend Class AudioPlayerForm
 #Region " Drawing Functions "
 
     Friend Sub ClearSurface()
-        Dim arm_g As Graphics
+        Dim g As Graphics
 
-        arm_g = Me.CreateGraphics
-        arm_g.Clear(Me.BackColor)
-        arm_g.Dispose()
-        arm_g = Nothing
+        g = Me.CreateGraphics
+        g.Clear(Me.BackColor)
+        g.Dispose()
+        g = Nothing
         BackgroundDrawn = False
     End Sub
 
@@ -436,12 +436,12 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     Friend Sub DrawFrame(ByVal g As Graphics)
-        Dim g3 As Point
-        Dim g1, g2 As Point
-        RefreshView.GetFramePoints(ViewHost, g1, g2, g3)
-        g.DrawImage(TeacherPlayerSettings.CurrentRecord.FrameImages.Images(0), g1)
-        g.DrawImage(TeacherPlayerSettings.CurrentRecord.FrameImages.Images(1), g2)
-        g.DrawImage(TeacherPlayerSettings.CurrentRecord.CornerImages.Images(0), g3)
+        Dim cornerPoint As Point
+        Dim firstPoint, secondPoint As Point
+        RefreshView.GetFramePoints(ViewHost, firstPoint, secondPoint, cornerPoint)
+        g.DrawImage(TeacherPlayerSettings.CurrentRecord.FrameImages.Images(0), firstPoint)
+        g.DrawImage(TeacherPlayerSettings.CurrentRecord.FrameImages.Images(1), secondPoint)
+        g.DrawImage(TeacherPlayerSettings.CurrentRecord.CornerImages.Images(0), cornerPoint)
     End Sub
 
 #End Region
