@@ -20,16 +20,16 @@ Partial Friend Class AudioPlayerForm
     Friend WithEvents PagePanel As System.Windows.Forms.Panel
 
     Friend Sub MoveCursorByKey(ByVal key As Keys, ByVal isShift As Boolean, ByVal isControl As Boolean)
-        Dim cursorPosi As Point = ViewHost.PointToClient(Cursor.Position)
-        If ViewHost.ClientRectangle.Contains(cursorPosi) Then
-            Dim nSnapSize, nSnapSizeY As Integer
-            If Not isShift And Not isControl Then nSnapSize = SmallScrollStep : nSnapSizeY = 50
-            If isShift And Not isControl Then nSnapSize = 1 : nSnapSizeY = 50
+        Dim cursorPoint As Point = ViewHost.PointToClient(Cursor.Position)
+        If ViewHost.ClientRectangle.Contains(cursorPoint) Then
+            Dim nSnapSize, nLargeSnapSize As Integer
+            If Not isShift And Not isControl Then nSnapSize = SmallScrollStep : nLargeSnapSize = 50
+            If isShift And Not isControl Then nSnapSize = 1 : nLargeSnapSize = 50
             If Not isShift Then
-                If isControl Then nSnapSize = 50 : nSnapSizeY = 50
+                If isControl Then nSnapSize = 50 : nLargeSnapSize = 50
             End If
             If isShift Then
-                If isControl Then nSnapSize = SmallScrollStep : nSnapSizeY = 50
+                If isControl Then nSnapSize = SmallScrollStep : nLargeSnapSize = 50
             End If
 
             Dim addCursorX, addCursorY As Integer
@@ -48,31 +48,31 @@ Partial Friend Class AudioPlayerForm
             End If
 
             If (key = Keys.Home) Then
-                addCursorX = -nSnapSizeY : addCursorY = 0
+                addCursorX = -nLargeSnapSize : addCursorY = 0
             End If
             If (key = Keys.End) Then
-                addCursorX = nSnapSizeY : addCursorY = 0
+                addCursorX = nLargeSnapSize : addCursorY = 0
             End If
             If (key = Keys.PageUp) Then
-                addCursorX = 0 : addCursorY = -nSnapSizeY
+                addCursorX = 0 : addCursorY = -nLargeSnapSize
             End If
             If (key = Keys.PageDown) Then
-                addCursorX = 0 : addCursorY = nSnapSizeY
+                addCursorX = 0 : addCursorY = nLargeSnapSize
             End If
 
             If addCursorX <> 0 OrElse addCursorY <> 0 Then
-                Dim xx, yy As Integer
-                xx = cursorPosi.X + addCursorX
-                yy = cursorPosi.Y + addCursorY
+                Dim newX, newY As Integer
+                newX = cursorPoint.X + addCursorX
+                newY = cursorPoint.Y + addCursorY
 
-                If xx < 0 Then xx = 0
-                If yy < 0 Then yy = 0
+                If newX < 0 Then newX = 0
+                If newY < 0 Then newY = 0
 
-                Dim pcr As Rectangle
-                pcr = ViewHost.ClientRectangle
-                If xx > pcr.Width - 1 Then xx = pcr.Width - 1
-                If yy > pcr.Height - 1 Then yy = pcr.Height - 1
-                Cursor.Position = ViewHost.PointToScreen(New Point(xx, yy))
+                Dim clientRect As Rectangle
+                clientRect = ViewHost.ClientRectangle
+                If newX > clientRect.Width - 1 Then newX = clientRect.Width - 1
+                If newY > clientRect.Height - 1 Then newY = clientRect.Height - 1
+                Cursor.Position = ViewHost.PointToScreen(New Point(newX, newY))
 
             End If
         End If
@@ -96,18 +96,18 @@ Partial Friend Class AudioPlayerForm
         Dim minLeft As Integer
         minLeft = GameBoard.LabelRects(GameBoard.ActivePage).Right + 2 + CrossRadius
 
-        Dim nmWidth, nmHeight As Integer
-        nmWidth = Math.Max(CrossRadius + r.Width + CrossRadius, szIcon.Width)
-        nmHeight = Math.Max(CrossRadius + r.Height + CrossRadius, szIcon.Height)
+        Dim panelWidth, panelHeight As Integer
+        panelWidth = Math.Max(CrossRadius + r.Width + CrossRadius, szIcon.Width)
+        panelHeight = Math.Max(CrossRadius + r.Height + CrossRadius, szIcon.Height)
 
-        Dim nmLeft As Integer
-        nmLeft = r.Left + (r.Width - nmWidth) \ 2
-        If nmLeft < minLeft Then nmLeft = minLeft
-        Dim nmTop As Integer
-        nmTop = r.Top + (r.Height - nmHeight) \ 2
+        Dim panelLeft As Integer
+        panelLeft = r.Left + (r.Width - panelWidth) \ 2
+        If panelLeft < minLeft Then panelLeft = minLeft
+        Dim panelTop As Integer
+        panelTop = r.Top + (r.Height - panelHeight) \ 2
 
         Dim body As Rectangle
-        body = New Rectangle(nmLeft, nmTop, nmWidth, nmHeight)
+        body = New Rectangle(panelLeft, panelTop, panelWidth, panelHeight)
         With PagePanel
             .Bounds = body
             .BackColor = ThemeTable.Themes(GameBoard.ColorIndex).Title
@@ -292,19 +292,19 @@ Partial Friend Class AudioPlayerForm
             entryIndex = itemIndex + (GameBoard.PageOffset - 1)
             If GameBoard.HasQuestions Then
                 itemId = GameBoard.QuestionIds(entryIndex)
-                audioFile = GameBoard.QuestionText(entryIndex)
-                imageFile = GameBoard.QuestionAudio(entryIndex)
-                If audioFile.Length > 0 OrElse imageFile.Length > 0 Then
-                    PopupHost.ItemTip.ShowItem(itemId, imageFile, "", audioFile, "", GameBoard.EntryFlags(entryIndex), 1, x, y)
+                noteText = GameBoard.QuestionText(entryIndex)
+                audioFile = GameBoard.QuestionAudio(entryIndex)
+                If noteText.Length > 0 OrElse audioFile.Length > 0 Then
+                    PopupHost.ItemTip.ShowItem(itemId, audioFile, "", noteText, "", GameBoard.EntryFlags(entryIndex), 1, x, y)
                 End If
             End If
             If GameBoard.HasAnswers Then
                 itemId = GameBoard.AnswerIds(entryIndex)
-                audioFile = GameBoard.AnswerText(entryIndex)
-                imageFile = GameBoard.AnswerAudio(entryIndex)
-                If audioFile.Length > 0 OrElse imageFile.Length > 0 Then
+                noteText = GameBoard.AnswerText(entryIndex)
+                audioFile = GameBoard.AnswerAudio(entryIndex)
+                If noteText.Length > 0 OrElse audioFile.Length > 0 Then
                     GameBoard.TooltipPending = False
-                    PopupHost.ItemTip.ShowItem(itemId, imageFile, "", audioFile, "", GameBoard.EntryFlags(entryIndex), 1, x, y)
+                    PopupHost.ItemTip.ShowItem(itemId, audioFile, "", noteText, "", GameBoard.EntryFlags(entryIndex), 1, x, y)
                 End If
             End If
         End If
