@@ -114,31 +114,31 @@ Partial Friend Class PagedListForm
         '重新调整滚动条尺寸
         Dim x As Integer
         Dim y As Integer
-        Dim h1 As Integer
-        Dim h2 As Integer
+        Dim bottomBarHeight As Integer
+        Dim itemBarHeight As Integer
         Dim y1 As Integer '滚动条1按钮的纵坐标
         Dim y2 As Integer '滚动条2按钮的纵坐标
 
         x = _contentWidth + 3
-        Dim iButtonHeight As Integer
-        iButtonHeight = 15 + TitleLabel.Height + 3
+        Dim reservedHeight As Integer
+        reservedHeight = 15 + TitleLabel.Height + 3
         ' Two thirds of the space goes to ItemScrollBar and the remainder to BottomScrollBar, so
         ' the two always add up. E.g. height 300 and title 20 give 174 and 88.
-        h2 = (Board.ClientRectangle.Height - iButtonHeight) * 2 \ 3
-        h1 = Board.ClientRectangle.Height - iButtonHeight - h2
+        itemBarHeight = (Board.ClientRectangle.Height - reservedHeight) * 2 \ 3
+        bottomBarHeight = Board.ClientRectangle.Height - reservedHeight - itemBarHeight
 
         y1 = 3
         ' 6 pixels separate each bar from the next, giving tops of 3, 183 and 277 in the example.
-        y2 = y1 + h2 + 6
-        y = y2 + h1 + 6
+        y2 = y1 + itemBarHeight + 6
+        y = y2 + bottomBarHeight + 6
 
         With ItemScrollBar
-            .Bounds = New Rectangle(x, y1, .Width, h2)
+            .Bounds = New Rectangle(x, y1, .Width, itemBarHeight)
             .Update()
         End With
 
         With BottomScrollBar
-            .Bounds = New Rectangle(x, y2, .Width, h1)
+            .Bounds = New Rectangle(x, y2, .Width, bottomBarHeight)
             .Update()
         End With
 
@@ -264,7 +264,7 @@ Partial Friend Class PagedListForm
         Dim x As Integer
         ' The image's right edge sits on the stored point, e.g. ScaledX 10 at zoom 2 gives -12,
         ' which is clamped to 0 below.
-        x = CInt(GameBoard.ScaledX * RegionPainter.ZoomFactors(_zoomIndex) - 32)
+        x = CInt(GameBoard.ScaledX * RegionPainter.ZoomFactors(_zoomIndex) - ImageSize)
         If x < 0 Then
             x = 0
         End If
@@ -490,37 +490,37 @@ Partial Friend Class PagedListForm
 
     Friend Sub UpdateScrollBar()
         '处理垂直方向
-        Dim i, b, d As Integer
-        Dim h As Integer
+        Dim pageStep, lastValue, firstValue As Integer
+        Dim clientHeight As Integer
 
-        h = Board.ClientRectangle.Height
+        clientHeight = Board.ClientRectangle.Height
 
         If PageCount = 0 Then
-            d = 0
-            b = 0
+            firstValue = 0
+            lastValue = 0
         End If
         If PageCount > 0 Then
-            d = 0
-            ' Bottom scroll position b is the content height minus the whole rows that fit, e.g.
+            firstValue = 0
+            ' The last scroll position is the content height minus the whole rows that fit, e.g.
             ' 10 pages of 20 and height 130 give 200 - 6*20 = 80. ItemsPerPage must be nonzero or
             ' these divisions throw.
-            b = PageCount * ItemsPerPage - (h \ ItemsPerPage) * ItemsPerPage
-            If b < d Then b = d
+            lastValue = PageCount * ItemsPerPage - (clientHeight \ ItemsPerPage) * ItemsPerPage
+            If lastValue < firstValue Then lastValue = firstValue
         End If
 
-        i = (Board.ClientRectangle.Height \ ItemsPerPage) * ItemsPerPage
-        If i < ItemsPerPage Then i = ItemsPerPage
+        pageStep = (Board.ClientRectangle.Height \ ItemsPerPage) * ItemsPerPage
+        If pageStep < ItemsPerPage Then pageStep = ItemsPerPage
         ' The page step never exceeds the scroll range plus one, so with no pages the step is 1
         ' and the range is 0 to 0.
-        If i > b - d + 1 Then i = b - d + 1
+        If pageStep > lastValue - firstValue + 1 Then pageStep = lastValue - firstValue + 1
 
         With ItemScrollBar
-            .Minimum = d
-            ' A scroll bar can reach only Maximum - LargeChange + 1, so adding i - 1 makes b the
-            ' last reachable value. In the example, Maximum is 80 + 81 - 1 = 160.
-            .Maximum = b + i - 1
+            .Minimum = firstValue
+            ' A scroll bar can reach only Maximum - LargeChange + 1, so adding pageStep - 1 makes
+            ' lastValue the last reachable value. In the example, Maximum is 80 + 81 - 1 = 160.
+            .Maximum = lastValue + pageStep - 1
             .SmallChange = ItemsPerPage
-            .LargeChange = i
+            .LargeChange = pageStep
         End With
 
         With ItemScrollBar
@@ -534,35 +534,35 @@ Partial Friend Class PagedListForm
     End Sub
 
     Friend Sub RefreshPageView(ByVal openNow As Boolean)
-        Dim ii As Integer
-        Dim jj As Integer
-        Dim kk As Integer
-        ii = _mouseX
-        jj = _mouseY
-        HitTestRow(ii, jj, kk)
-        GameBoard.ScaledX = ii / RegionPainter.ZoomFactors(_zoomIndex)
-        GameBoard.CurrentRow = kk
-        Dim d As Integer
-        d = (kk - 1) * ItemsPerPage - ItemScrollBar.Value
+        Dim x As Integer
+        Dim y As Integer
+        Dim row As Integer
+        x = _mouseX
+        y = _mouseY
+        HitTestRow(x, y, row)
+        GameBoard.ScaledX = x / RegionPainter.ZoomFactors(_zoomIndex)
+        GameBoard.CurrentRow = row
+        Dim rowTop As Integer
+        rowTop = (row - 1) * ItemsPerPage - ItemScrollBar.Value
         ' Stores the position as a fraction of a row, so DrawPageImage can place the image again
         ' after a scroll or zoom change.
-        GameBoard.RowOffset = (jj - d) / ItemsPerPage
+        GameBoard.RowOffset = (y - rowTop) / ItemsPerPage
 
-        Dim k As Integer
+        Dim item As Integer
         ' When no row is hit, -1 and an empty path are passed on.
-        If kk = -1 Then
-            k = -1
+        If row = -1 Then
+            item = -1
         End If
-        If kk <> -1 Then
-            k = PageStarts(kk)
+        If row <> -1 Then
+            item = PageStarts(row)
         End If
-        Dim strItemWhere As String
-        If k = -1 Then strItemWhere = ""
-        If k <> -1 Then
-            strItemWhere = GameBoard.ItemPaths(k)
+        Dim itemPath As String
+        If item = -1 Then itemPath = ""
+        If item <> -1 Then
+            itemPath = GameBoard.ItemPaths(item)
         End If
 
-        Navigator.OpenItem(2, 0, 0, k, strItemWhere, openNow)
+        Navigator.OpenItem(2, 0, 0, item, itemPath, openNow)
     End Sub
 
     Friend Sub FillArea(ByVal fillColor As Color, ByVal area As Rectangle)
