@@ -304,8 +304,8 @@ Partial Friend Class PagedListForm
         GameBoard.ScaledX = 0
         GameBoard.CurrentRow = _selectedRow
         GameBoard.RowOffset = 0.5
-        Dim k As Integer = PageStarts(_selectedRow)
-        Navigator.OpenItem(2, 0, 0, k, GameBoard.ItemPaths(k), True)
+        Dim item As Integer = PageStarts(_selectedRow)
+        Navigator.OpenItem(2, 0, 0, item, GameBoard.ItemPaths(item), True)
         RedrawItems()
     End Sub
 

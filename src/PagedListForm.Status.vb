@@ -40,8 +40,8 @@ Partial Class PagedListForm
         'make the item itemIndex visible in the list view
         Dim RowStart As Integer = ItemScrollBar.Value
         Dim RowEnd As Integer = ItemScrollBar.Value + Board.ClientRectangle.Height - 1
-        Dim IScroll As Integer
-        Dim IScroll2 As Integer
+        Dim ScrollValue As Integer
+        Dim RowBottom As Integer
         ' Scroll values count pixels, and each row is ItemsPerPage pixels tall, so these are
         ' 1-based numbers of the first and last visible rows. Example: Value 100, height 200 and
         ' ItemsPerPage 20 give rows 6 to 15.
@@ -59,28 +59,28 @@ Partial Class PagedListForm
         Next
         ' Rows on either edge count as out of view, because they may be only partly shown.
         If Idx <= RowStartVirtual OrElse Idx >= RowEndVirtual Then
-            If Idx <= RowStartVirtual Then IScroll = ItemsPerPage * (Idx - 1)
+            If Idx <= RowStartVirtual Then ScrollValue = ItemsPerPage * (Idx - 1)
             ' In the example, Idx 17 gives 20 * (16 - 9) = 140, so row 17 becomes the last visible
             ' row.
-            If Idx >= RowEndVirtual Then IScroll = ItemsPerPage * (Idx - 1 - (RowEndVirtual - RowStartVirtual))
+            If Idx >= RowEndVirtual Then ScrollValue = ItemsPerPage * (Idx - 1 - (RowEndVirtual - RowStartVirtual))
 
             With ItemScrollBar
-                If IScroll < .Minimum Then IScroll = .Minimum
+                If ScrollValue < .Minimum Then ScrollValue = .Minimum
                 ' Maximum - LargeChange + 1 is the highest Value a user can reach, so the result
                 ' stays inside the usual scroll range.
-                If IScroll > .Maximum - .LargeChange + 1 Then IScroll = .Maximum - .LargeChange + 1
-                .Value = IScroll
+                If ScrollValue > .Maximum - .LargeChange + 1 Then ScrollValue = .Maximum - .LargeChange + 1
+                .Value = ScrollValue
             End With
         End If
         ' This is the bottom pixel of the target row. If that pixel is still below the view,
         ' scroll one more row.
-        IScroll2 = (Idx - 1) * ItemsPerPage + (ItemsPerPage - 1)
-        If IScroll2 > ItemScrollBar.Value + Board.ClientRectangle.Height - 1 Then
+        RowBottom = (Idx - 1) * ItemsPerPage + (ItemsPerPage - 1)
+        If RowBottom > ItemScrollBar.Value + Board.ClientRectangle.Height - 1 Then
 
             With ItemScrollBar
-                IScroll = .Value + ItemsPerPage
-                If IScroll > .Maximum - .LargeChange + 1 Then IScroll = .Maximum - .LargeChange + 1
-                .Value = IScroll
+                ScrollValue = .Value + ItemsPerPage
+                If ScrollValue > .Maximum - .LargeChange + 1 Then ScrollValue = .Maximum - .LargeChange + 1
+                .Value = ScrollValue
             End With
         End If
     End Sub
