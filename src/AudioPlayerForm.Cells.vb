@@ -332,9 +332,7 @@ Partial Friend Class AudioPlayerForm
             If cell > GameBoard.CellCount Then cell -= GameBoard.CellCount
         Loop
         If found Then
-            Dim host As CanvasPanel = ViewHost
-            Dim origin As New System.Drawing.Point(pointX, pointY)
-            target = host.PointToScreen(origin)
+            target = ViewHost.PointToScreen(New System.Drawing.Point(pointX, pointY))
             ' When the cursor is already on the target, it is moved one pixel away and back so
             ' that the position still changes. At x = 0 it steps right, so it never goes left of
             ' the host's origin.
