@@ -42,8 +42,8 @@ Partial Friend Class AudioPlayerForm
                     infoHeight = available - boardHeight - splitterHeight
                 End If
                 ' don't allow the board's height to become greater than 2048 pixels
-                If boardHeight > 2048 Then
-                    boardHeight = 2048
+                If boardHeight > GameBoard.MaxBoardHeight Then
+                    boardHeight = GameBoard.MaxBoardHeight
                     infoHeight = available - boardHeight - splitterHeight
                 End If
                 SplitBar.Top = 4 + boardHeight
