@@ -169,7 +169,7 @@ Friend Class MainForm3
 		
 	End Sub
 	
-	Friend Sub OnOverlayMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles OverlayBoard.MouseMove
+	Friend Sub OnOverlayMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles OverlayBoard.MouseMove
 		
 		Dim hitRect, cellRect As Rectangle
 		
@@ -187,7 +187,7 @@ Friend Class MainForm3
 		
 	End Sub
 	
-	Friend Sub OnAnswerButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfirmButton.LostFocus, CancelButton.LostFocus, PageScrollBar.LostFocus, OverlayBoard.LostFocus, MainBoard.LostFocus
+	Friend Sub OnControlLostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfirmButton.LostFocus, CancelButton.LostFocus, PageScrollBar.LostFocus, OverlayBoard.LostFocus, MainBoard.LostFocus
 		
 		Dim lostControl As Control
 		
@@ -282,7 +282,7 @@ Friend Class MainForm3
 		
 	End Sub
 	
-	Friend Sub OnBoardMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainBoard.MouseMove
+	Friend Sub OnBoardMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainBoard.MouseMove
 		
 		Dim hitRect, cellRect As Rectangle
 		
@@ -320,13 +320,13 @@ Friend Class MainForm3
 		
 	End Sub
 	
-	Friend Sub OnCancelClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfirmButton.MouseEnter, CancelButton.MouseEnter, PageScrollBar.MouseEnter, OverlayBoard.MouseEnter, MainBoard.MouseEnter
+	Friend Sub UpdateImageOnMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles ConfirmButton.MouseEnter, CancelButton.MouseEnter, PageScrollBar.MouseEnter, OverlayBoard.MouseEnter, MainBoard.MouseEnter
 		
 		UpdateControlImage(sender)
 		
 	End Sub
 	
-	Friend Sub OnConfirmClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainBoard.MouseLeave
+	Friend Sub OnBoardMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainBoard.MouseLeave
 		
 		SelectedCell = NoCell
 		UpdateScrollRange()

@@ -47,7 +47,7 @@ Friend Class MainForm4
         End If
     End Sub
 
-    Friend Overloads Sub OnDeactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
+    Friend Sub ApplyStylesOnLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
         Me.ApplyStyles()
     End Sub
 
@@ -86,7 +86,7 @@ Friend Class MainForm4
 
     End Sub
 
-    Friend Sub OnButtonGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.LostFocus, MainTabControl.LostFocus
+    Friend Sub OnControlLostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.LostFocus, MainTabControl.LostFocus
 
         Dim lostControl As System.Windows.Forms.Control
         lostControl = CType(sender, System.Windows.Forms.Control)
@@ -121,7 +121,7 @@ Friend Class MainForm4
 
     End Sub
 
-    Friend Sub OnTabClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.GotFocus, MainTabControl.GotFocus
+    Friend Sub OnControlGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.GotFocus, MainTabControl.GotFocus
 
         Dim focusedControl As Control
         focusedControl = CType(sender, Control)
@@ -191,7 +191,7 @@ Friend Class MainForm4
         End With
     End Sub
 
-    Friend Sub OnIdleTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
+    Friend Sub OnFormDeactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         MediaUtilities.ProcessFrame(False)
     End Sub
 

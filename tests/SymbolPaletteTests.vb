@@ -56,7 +56,7 @@ Public Class SymbolPaletteTests
                 Next
             Next
             Dim args As MouseEventArgs = PointerAt(palette.SymbolCellRects(15))
-            palette.OnBoardMouseDown(palette.MainBoard, args)
+            palette.OnBoardMouseMove(palette.MainBoard, args)
             Assert.Equal(15, palette.SelectedCell)
             ' The cell under the pointer is drawn inverted.
             Assert.Equal(Color.Black.ToArgb(), palette.MainBitmap.GetPixel(52, 30).ToArgb())
@@ -65,15 +65,15 @@ Public Class SymbolPaletteTests
             Assert.Equal(AscW("P"c), palette.RecentSymbols(0))
             Assert.Same(palette.RecentSymbols, CallCounter.RecentSymbols)
             ' A recent symbol typed again is not moved or repeated.
-            palette.OnOverlayMouseDown(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(0)))
+            palette.OnOverlayMouseMove(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(0)))
             palette.InsertOverlaySymbol(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(0)))
             Assert.Equal("aPPb", box.Text)
             Assert.Equal(AscW("P"c), palette.RecentSymbols(0))
             Assert.Equal(-1, palette.RecentSymbols(1))
             ' Another symbol goes first; an older one used again comes back to the front.
-            palette.OnBoardMouseDown(palette.MainBoard, PointerAt(palette.SymbolCellRects(16)))
+            palette.OnBoardMouseMove(palette.MainBoard, PointerAt(palette.SymbolCellRects(16)))
             palette.InsertBoardSymbol(palette.MainBoard, PointerAt(palette.SymbolCellRects(16)))
-            palette.OnOverlayMouseDown(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(1)))
+            palette.OnOverlayMouseMove(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(1)))
             palette.InsertOverlaySymbol(palette.OverlayBoard, PointerAt(palette.OverlayCellRects(1)))
             Assert.Equal("aPPQPb", box.Text)
             Assert.Equal(New Integer() {AscW("P"c), AscW("Q"c), -1}, palette.RecentSymbols.Take(3).ToArray())
