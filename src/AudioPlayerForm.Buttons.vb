@@ -195,7 +195,7 @@ Partial Class AudioPlayerForm
         Dim Y As Int32 = CurrentRow
         HandleClick(X, Y)
         Dim Cell As Integer
-        RegionState.CanBeOnFormOnlyCopy(FlipDirection, TargetPage, Cell)
+        RegionState.FindMarkableCell(FlipDirection, TargetPage, Cell)
         ' -1 means there is no cell to mark.
         If Cell <> -1 Then
             SetDirty(True)

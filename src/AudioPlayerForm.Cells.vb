@@ -273,8 +273,8 @@ Partial Friend Class AudioPlayerForm
         Dim stepSize As Integer
         Dim cellRegion As System.Drawing.Region
         Dim direction As Integer
-        Dim clickCount As Integer = OnOverlayClick.Count
-        OnOverlayClick.Count = clickCount + 1
+        Dim clickCount As Integer = ActivityCounters.Count
+        ActivityCounters.Count = clickCount + 1
         If Not KeyState.FastStep Then stepSize = 1
         If KeyState.FastStep Then stepSize = 5
         ' Home and Prior start at cell 1 with a negative step, so if cell 1 has no visible point

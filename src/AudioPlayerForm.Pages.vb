@@ -372,9 +372,9 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     Friend Sub ReleaseSample()
-        If LookupTables.ChecksumSeed <> Integer.MinValue Then
-            AudioTrimmer.SendCommand(3, LookupTables.ChecksumSeed, LookupTables.ChecksumSeed)
-            PageFlusher.Close(LookupTables.ChecksumSeed)
+        If LookupTables.SlideSoundHandle <> Integer.MinValue Then
+            AudioTrimmer.SendCommand(3, LookupTables.SlideSoundHandle, LookupTables.SlideSoundHandle)
+            PageFlusher.Close(LookupTables.SlideSoundHandle)
             On Error Resume Next
             System.IO.File.Delete(TempFiles.CurrentPath)
             TempFiles.CurrentPath = ""
@@ -482,9 +482,9 @@ Partial Friend Class AudioPlayerForm
         CanvasHelpers.ReadFileContents(fileName, 1, found, TempFiles.CurrentPath)
         If found Then
             ShowSlidePicture(TempFiles.CurrentPath)
-            AudioLoader.Load(TempFiles.CurrentPath, 1, LookupTables.ChecksumSeed)
-            If LookupTables.ChecksumSeed <> Integer.MinValue Then
-                AudioPlayer.Play(LookupTables.ChecksumSeed, page, -1, result)
+            AudioLoader.Load(TempFiles.CurrentPath, 1, LookupTables.SlideSoundHandle)
+            If LookupTables.SlideSoundHandle <> Integer.MinValue Then
+                AudioPlayer.Play(LookupTables.SlideSoundHandle, page, -1, result)
                 If result = 0 Then
                     Return
                 End If

@@ -330,7 +330,7 @@ Module BoardMaintenance
     Friend Sub SetZoom(ByVal level As Integer)
         Dim previousCount As Single
         previousCount = GameBoard.ZoomChangeCount
-        OnOverlayClick.ClickCount += 1
+        ActivityCounters.ClickCount += 1
         GameBoard.ZoomChangeCount = previousCount + 1.0F
         GameBoard.ZoomLevel = level
         ' The scaled zoom is clamped to the range 1 to 21. For example, with BaseScale 0.5, level
@@ -540,7 +540,7 @@ Module BoardMaintenance
     Friend Sub FillSoundRegion(ByVal entryIndex As Integer, ByVal fillRegion As Region, ByVal outlineRegion As Region)
         Dim previousCount As Single
         previousCount = FileOptions.FillCount
-        OnOverlayClick.ClickCount += 1
+        ActivityCounters.ClickCount += 1
         FileOptions.FillCount = previousCount + 1.0F
         Dim fillColor As Color = SessionAudioSettings.SoundEntries(entryIndex).FillColor
         ' The override colour is never used while printing. Printed output always shows the

@@ -129,9 +129,9 @@ Friend Module BoardRoutines
 
     Friend Sub PlaceLayers(ByVal slotIndex As Integer, ByVal kind As Integer, ByVal x As Long, ByVal y As Long)
         Dim offsetX, offsetY As Integer
-        Dim calls As Integer = OnOverlayClick.CallCount
+        Dim calls As Integer = ActivityCounters.CallCount
         Dim weight As Single = OverlayWeights.Total
-        OnOverlayClick.CallCount = calls + 1
+        ActivityCounters.CallCount = calls + 1
         OverlayWeights.Total = weight + 1
         SizeColumns.LastTotal = calls + CInt(weight)
         ' Redraw stays suspended while several layers are placed, so that only one repaint

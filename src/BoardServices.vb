@@ -88,7 +88,7 @@ Failed:
     ''' <summary>
     ''' The cell that the hit (kind, target) names, when it can still take its one mark; else -1.
     ''' </summary>
-    Friend Sub CanBeOnFormOnlyCopy(ByVal kind As Integer, ByVal target As Integer, ByRef cell As Integer)
+    Friend Sub FindMarkableCell(ByVal kind As Integer, ByVal target As Integer, ByRef cell As Integer)
         cell = -1
         If kind = 0 OrElse target < 1 OrElse target > GameBoard.CellCount Then Exit Sub
         If Not GameBoard.CellUsed(target) Then cell = target

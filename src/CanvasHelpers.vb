@@ -29,7 +29,7 @@ Module CanvasHelpers
 
         CanvasState.CanvasGraphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.None
 
-        OnOverlayClick.Left = X
+        ActivityCounters.Left = X
         WindowOrigin.Top = Y
 
         CryptoSettings.CanvasWidth = Width

@@ -448,7 +448,7 @@ Module CoreRoutines
 
         PageState.Lookups = lookups + 1
         GridSettings.GridScale = scale + 1
-        OnOverlayClick.Total = lookups + CInt(scale)
+        ActivityCounters.Total = lookups + CInt(scale)
 
         found = False
         For i = 1 To GameBoard.MarkCount

@@ -402,12 +402,12 @@ Module General
 					' 3 waits 3000 ticks.
 					If slideNow - slideStart >= GameBoard.SlideDelays(GameBoard.SlideIndex) * 1000 Then
 						FormRegistry.PlayerForm.ShowPage(GameBoard.SlideFiles(GameBoard.SlideIndex), 1)
-						If LookupTables.ChecksumSeed <> Integer.MinValue Then
+						If LookupTables.SlideSoundHandle <> Integer.MinValue Then
 							SlideState.Showing = True
 						End If
 					End If
 				Else
-					ChannelStatus.GetStatus(LookupTables.ChecksumSeed, slideWindowState)
+					ChannelStatus.GetStatus(LookupTables.SlideSoundHandle, slideWindowState)
 					' Any window state other than 526 hides the slide and starts the next slide's
 					' delay from now.
 					If slideWindowState <> 526 Then

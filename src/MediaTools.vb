@@ -28,7 +28,7 @@ Module MediaTools
 		Dim factor As Single
 		Dim elapsed As Single
 		Dim flags As Integer
-		Dim clicks As Integer = OnOverlayClick.ClickCount
+		Dim clicks As Integer = ActivityCounters.ClickCount
 		elapsed = FrameIndex.Elapsed
 		If ModeState.CurrentMode = 10 OrElse ModeState.CurrentMode = 3 Then
 			TimerSettings.Interval = RangeStart.Value

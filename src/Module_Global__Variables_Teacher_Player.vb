@@ -22,7 +22,7 @@ Friend Module LookupTables
     Friend RecordCount As Int32
     Friend HasIndex As Boolean
     Friend BlockSize As Int32
-    Friend ChecksumSeed As Int32
+    Friend SlideSoundHandle As Int32
     Friend EntryNames() As String
     Friend Const MaxEntries As Int32 = 65
     Friend SampleValues() As Int16

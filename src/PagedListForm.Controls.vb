@@ -341,7 +341,7 @@ Partial Friend Class PagedListForm
         PlaceholderButton = Nothing
     End Sub
 
-    Friend Sub OnOverlayClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Board.MouseEnter, NextButton.MouseEnter, RestartButton.MouseEnter
+    Friend Sub OnControlMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Board.MouseEnter, NextButton.MouseEnter, RestartButton.MouseEnter
         RefreshView.Apply(True, True, True)
         FocusControl(sender)
     End Sub

@@ -278,7 +278,7 @@ Module RenderQueue
         Dim reserved As Integer
         Dim remaining As Integer
 
-        OnOverlayClick.Count += 1
+        ActivityCounters.Count += 1
         ScreenLayout.FrameTime += 1.0F
         LoadScreen.Begin()
         LayoutConfig.IsLoading = True

@@ -278,7 +278,7 @@ Friend Module SizeStats
 End Module
 
 
-Friend Module OnOverlayClick
+Friend Module ActivityCounters
     Friend ClickCount As Integer
     Friend CallCount As Integer
     Friend Count As Integer

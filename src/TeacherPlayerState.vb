@@ -228,7 +228,7 @@ Friend Class TeacherPlayerState
         ListState.FirstIndex = Integer.MinValue
         SelectionRange.StartIndex = Integer.MinValue
         PathTable.CurrentIndex = Integer.MinValue
-        LookupTables.ChecksumSeed = Integer.MinValue
+        LookupTables.SlideSoundHandle = Integer.MinValue
         For index = 1 To 5
             ArrayStore.Offsets(index) = Integer.MinValue
         Next
@@ -395,8 +395,8 @@ Friend Class TeacherPlayerState
     End Sub
 
     Friend Sub StartCounting()
-        Dim count As Integer = OnOverlayClick.ClickCount
-        OnOverlayClick.ClickCount = count + 1
+        Dim count As Integer = ActivityCounters.ClickCount
+        ActivityCounters.ClickCount = count + 1
         NavigationState.[Step] = 1
     End Sub
 

@@ -137,10 +137,10 @@ Public Class PlayerMediaTests
             Dim done As Boolean
             player.CheckStatus(done)
             Assert.True(done)
-            LookupTables.ChecksumSeed = Integer.MinValue
+            LookupTables.SlideSoundHandle = Integer.MinValue
             player.ShowPage(IO.Path.Combine(IO.Path.GetTempPath(), "no such sample.ogg"), 1)
-            Assert.Equal(Integer.MinValue, LookupTables.ChecksumSeed)
-            LookupTables.ChecksumSeed = 0
+            Assert.Equal(Integer.MinValue, LookupTables.SlideSoundHandle)
+            LookupTables.SlideSoundHandle = 0
             TempFiles.CurrentPath = temp
             player.ReleaseSample()
             Assert.False(File.Exists(temp))
@@ -163,7 +163,7 @@ Public Class PlayerMediaTests
             Assert.NotEqual(0L, position)
         Finally
             Unused.Handle = Integer.MinValue
-            LookupTables.ChecksumSeed = Integer.MinValue
+            LookupTables.SlideSoundHandle = Integer.MinValue
             TempFiles.CurrentPath = ""
             If File.Exists(temp) Then File.Delete(temp)
         End Try
