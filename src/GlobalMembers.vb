@@ -1,5 +1,5 @@
 ''' <summary>
-''' Members of the declaration modules of Module1.vb, modKey.vb, modMP_Sound.vb, Globals_.vb and
+''' Members of the declaration modules of OptionsGlobals.vb, modKey.vb, modMP_Sound.vb, ViewerSettings.vb and
 ''' DisplayDefaults.vb that the rest of the program uses.
 ''' </summary>
 Partial Friend Module ColumnPosition
