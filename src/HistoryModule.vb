@@ -41,7 +41,7 @@ Module HistoryModule
             Dim savedHeight As Integer = SizeColumns.Heights(i)
             savedFolder = PathTable.Folders(i)
             savedNote = NoteColumns.Notes(i)
-            savedPicture = ResourceTables.Fonts(i)
+            savedPicture = ResourceTables.RecentPictures(i)
             savedOrder = OrderColumns.Orders(i)
             ' Array.Copy handles the overlapping source and target correctly. For example, with i
             ' = 5, shiftCount = 4 moves slots 1-4 into 2-5 and overwrites the old slot 5.
@@ -68,7 +68,7 @@ Module HistoryModule
             System.Array.Copy(column, 1, column, 2, shiftCount)
             column = NoteColumns.Notes
             System.Array.Copy(column, 1, column, 2, shiftCount)
-            column = ResourceTables.Fonts
+            column = ResourceTables.RecentPictures
             System.Array.Copy(column, 1, column, 2, shiftCount)
             column = OrderColumns.Orders
             System.Array.Copy(column, 1, column, 2, shiftCount)
@@ -83,7 +83,7 @@ Module HistoryModule
             SizeColumns.Heights(1) = savedHeight
             PathTable.Folders(1) = savedFolder
             NoteColumns.Notes(1) = savedNote
-            ResourceTables.Fonts(1) = savedPicture
+            ResourceTables.RecentPictures(1) = savedPicture
             OrderColumns.Orders(1) = savedOrder
         End If
 
@@ -111,7 +111,7 @@ Module HistoryModule
             System.Array.Copy(column, 1, column, 2, shiftCount)
             column = NoteColumns.Notes
             System.Array.Copy(column, 1, column, 2, shiftCount)
-            column = ResourceTables.Fonts
+            column = ResourceTables.RecentPictures
             System.Array.Copy(column, 1, column, 2, shiftCount)
             column = OrderColumns.Orders
             System.Array.Copy(column, 1, column, 2, shiftCount)

@@ -183,7 +183,7 @@ Friend Module ResourceTables
     ''' <summary>
     ''' The picture of each recent file.
     ''' </summary>
-    Friend Fonts(8) As Bitmap
+    Friend RecentPictures(8) As Bitmap
     ''' <summary>
     ''' One record per page, sized with the page arrays (RegionLayout.GrowPageArrays).
     ''' </summary>
@@ -229,8 +229,8 @@ Friend Module EntrySounds
     Friend Sounds() As String
 End Module
 
-Friend Module EntryFonts
-    Friend Fonts() As Bitmap
+Friend Module EntryPictures
+    Friend Pictures() As Bitmap
 End Module
 
 Friend Module SessionEntries
@@ -249,7 +249,7 @@ Friend Module SessionEntries
         ReDim ColorDefaults.Colors(count)
         ReDim EntryLinks.Links(count)
         ReDim EntrySounds.Sounds(count)
-        ReDim EntryFonts.Fonts(count)
+        ReDim EntryPictures.Pictures(count)
     End Sub
 End Module
 
@@ -269,12 +269,12 @@ Friend Module FixedTextReader
     End Sub
 End Module
 
-Friend Module StyleReader
+Friend Module BitmapReader
     ''' <summary>
     ''' Reads a picture written by PlayerRoutines.WriteBitmap: width (0 for none), height, byte
     ''' count, then the rows of 3 bytes per pixel.
     ''' </summary>
-    Friend Sub ReadStyle(ByVal reader As BinaryReader, ByRef picture As Bitmap)
+    Friend Sub ReadBitmap(ByVal reader As BinaryReader, ByRef picture As Bitmap)
         Dim width As Integer = reader.ReadInt32()
         If width = 0 Then
             picture = Nothing

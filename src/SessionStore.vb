@@ -57,7 +57,7 @@ Friend Class SessionStore
             writer.Write(SizeColumns.Heights(index))
             MediaTools.WriteString(writer, PathTable.Folders(index))
             MediaTools.WriteString(writer, NoteColumns.Notes(index))
-            PlayerRoutines.WriteBitmap(writer, ResourceTables.Fonts(index))
+            PlayerRoutines.WriteBitmap(writer, ResourceTables.RecentPictures(index))
             writer.Write(OrderColumns.Orders(index))
         Next
     End Sub
@@ -80,7 +80,7 @@ Friend Class SessionStore
             SizeColumns.Heights(index) = reader.ReadInt32()
             LabelPainter.ReadString(reader, PathTable.Folders(index))
             LabelPainter.ReadString(reader, NoteColumns.Notes(index))
-            StyleReader.ReadStyle(reader, ResourceTables.Fonts(index))
+            BitmapReader.ReadBitmap(reader, ResourceTables.RecentPictures(index))
             OrderColumns.Orders(index) = reader.ReadInt32()
         Next
     End Sub
@@ -107,7 +107,7 @@ Friend Class SessionStore
             ColorDefaults.Colors(index) = reader.ReadInt32()
             LabelPainter.ReadString(reader, EntryLinks.Links(index))
             LabelPainter.ReadString(reader, EntrySounds.Sounds(index))
-            StyleReader.ReadStyle(reader, EntryFonts.Fonts(index))
+            BitmapReader.ReadBitmap(reader, EntryPictures.Pictures(index))
         Next
     End Sub
 
@@ -240,7 +240,7 @@ ErrorHandler:
             writer.Write(ColorDefaults.Colors(index))
             MediaTools.WriteString(writer, EntryLinks.Links(index))
             MediaTools.WriteString(writer, EntrySounds.Sounds(index))
-            PlayerRoutines.WriteBitmap(writer, EntryFonts.Fonts(index))
+            PlayerRoutines.WriteBitmap(writer, EntryPictures.Pictures(index))
         Next
     End Sub
 

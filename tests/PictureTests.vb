@@ -62,9 +62,9 @@ Public Class PictureTests
         data.Position = 0
         Dim reader As New BinaryReader(data)
         Dim copy As Bitmap = Nothing
-        StyleReader.ReadStyle(reader, copy)
+        BitmapReader.ReadBitmap(reader, copy)
         Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), copy.GetPixel(1, 1).ToArgb())
-        StyleReader.ReadStyle(reader, copy)
+        BitmapReader.ReadBitmap(reader, copy)
         Assert.Null(copy)
     End Sub
 

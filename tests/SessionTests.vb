@@ -90,10 +90,10 @@ Public Class SessionTests
             For index As Integer = 1 To 8
                 PathColumns.Paths(index) = "lesson" & index & ".dat"
                 SizeColumns.Heights(index) = 200 + index
-                ResourceTables.Fonts(index) = Nothing
+                ResourceTables.RecentPictures(index) = Nothing
             Next
-            ResourceTables.Fonts(2) = New Bitmap(3, 2)
-            ResourceTables.Fonts(2).SetPixel(1, 1, Color.Red)
+            ResourceTables.RecentPictures(2) = New Bitmap(3, 2)
+            ResourceTables.RecentPictures(2).SetPixel(1, 1, Color.Red)
             SessionEntries.Allocate(4)
             EntryPaths.Paths(1) = "first"
             EntryPaths.Paths(2) = "second"
@@ -115,14 +115,14 @@ Public Class SessionTests
                 PathColumns.Paths(index) = Nothing
                 SizeColumns.Heights(index) = 0
             Next
-            ResourceTables.Fonts(2) = Nothing
+            ResourceTables.RecentPictures(2) = Nothing
             SessionEntries.Allocate(0)
             ReloadHelper.Reload()
             Assert.True(SessionFlags.LastSessionFound)
             Assert.Equal("lesson8.dat", PathColumns.Paths(8))
             Assert.Equal(205, SizeColumns.Heights(5))
-            Assert.Equal(Color.Red.ToArgb(), ResourceTables.Fonts(2).GetPixel(1, 1).ToArgb())
-            Assert.Null(ResourceTables.Fonts(3))
+            Assert.Equal(Color.Red.ToArgb(), ResourceTables.RecentPictures(2).GetPixel(1, 1).ToArgb())
+            Assert.Null(ResourceTables.RecentPictures(3))
             Assert.Equal(2, UBound(EntryPaths.Paths))
             Assert.Equal("second", EntryPaths.Paths(2))
             Assert.Equal(42, EntryNumbers.Numbers(2))
@@ -131,7 +131,7 @@ Public Class SessionTests
             SizeColumns.Heights = heights
             SessionEntries.Allocate(0)
             For index As Integer = 1 To 8
-                ResourceTables.Fonts(index) = Nothing
+                ResourceTables.RecentPictures(index) = Nothing
             Next
             RemoveTemporaryFolders(folder)
         End Try
