@@ -27,12 +27,12 @@ Partial Friend Class PageViewerForm
         ToolTipBounds = titleArea
         StatusBounds = infoArea
         ButtonBounds = infoArea
-        PageTextB = infoArea
+        PaintBounds = infoArea
         AnchorBounds = listArea
         MarginBounds = listArea
         GridBounds = listArea
-        PageTextR = listArea
-        PageTextS = listArea
+        PageBoxBounds = listArea
+        PageListBounds = listArea
         SidebarBounds = listArea
         ListBounds = listArea
         NavigationBounds = listArea
@@ -65,15 +65,15 @@ Partial Friend Class PageViewerForm
             CaptionBounds = ShownBounds(.TitleStrip, HeaderBounds)
             StatusBounds = ShownBounds(.InfoBox, HeaderBounds)
             DetailBounds = StatusBounds
-            PageTextB = GetPanelClientBounds(.PaintPanel)
+            PaintBounds = GetPanelClientBounds(.PaintPanel)
             ButtonBounds = System.Drawing.Rectangle.Union(GetButtonClientBounds(.ToolButtons(1)), GetButtonClientBounds(.ToolButtons(.ToolButtons.Length - 1)))
             AnchorBounds = GetButtonClientBounds(.PrimaryButton)
             MarginBounds = GetButtonClientBounds(.SecondButton)
             NavigationBounds = System.Drawing.Rectangle.Union(AnchorBounds, MarginBounds)
             GridBounds = System.Drawing.Rectangle.Union(ShownBounds(.PageBoxes(1), NavigationBounds), ShownBounds(.PageBoxes(System.Math.Max(1, GameBoard.PageCount)), NavigationBounds))
             ListBounds = GridBounds
-            PageTextR = GridBounds
-            PageTextS = GridBounds
+            PageBoxBounds = GridBounds
+            PageListBounds = GridBounds
             SidebarBounds = ShownBounds(.SidePanel, GridBounds)
             ZoomBounds = ShownBounds(.ZoomBar, ViewportBounds)
         End With

@@ -18,7 +18,7 @@ Friend Class PageViewerForm
     Friend NavigationBounds As System.Drawing.Rectangle
     Friend PageTextE As String = "9d1692b57a4"
     Friend PreviousBounds As System.Drawing.Rectangle
-    Friend PageTextB As System.Drawing.Rectangle
+    Friend PaintBounds As System.Drawing.Rectangle
     Friend CurrentIndex As Integer = 0
     Friend PageTextF As String = "dc07b2865b95a1"
     Friend ButtonBounds As System.Drawing.Rectangle
@@ -76,7 +76,7 @@ Friend Class PageViewerForm
     Friend AnchorBounds As System.Drawing.Rectangle
     Friend ExtraText15 As String = "3de93ab398148"
     Friend PageTextO As String = "234e9982c5a"
-    Friend PageTextS As System.Drawing.Rectangle
+    Friend PageListBounds As System.Drawing.Rectangle
     Friend PageTextP As String = "8943fcd38b"
     Friend InfoBounds As System.Drawing.Rectangle
     Friend IsLoading As Boolean = False
@@ -84,7 +84,7 @@ Friend Class PageViewerForm
     Friend ExtraText17 As String = "190205dbbbeb2ee"
     Friend ZoomBounds As System.Drawing.Rectangle
     Friend ToolTipBounds As System.Drawing.Rectangle
-    Friend PageTextR As System.Drawing.Rectangle
+    Friend PageBoxBounds As System.Drawing.Rectangle
     Friend Page7Text As String
     Friend Page6Text As String
 
@@ -320,7 +320,7 @@ Friend Class PageViewerForm
         LastHighlightBounds = HighlightPanel.Bounds
         FooterBounds = AnchorBounds
         PanelBounds = MarginBounds
-        ImageBounds = PageTextB
+        ImageBounds = PaintBounds
         ContentBounds = StatusBounds
         ' Rectangle.Union does not skip empty rectangles, so a field still at its default pulls
         ' the union out to the client origin.
@@ -332,8 +332,8 @@ Friend Class PageViewerForm
         ' This area is widened by 4 more pixels, so its frame sits 8 pixels outside the unioned
         ' controls.
         InfoBounds.Inflate(4, 4)
-        PreviousBounds = System.Drawing.Rectangle.Union(GridBounds, PageTextR)
-        PreviousBounds = System.Drawing.Rectangle.Union(PreviousBounds, PageTextS)
+        PreviousBounds = System.Drawing.Rectangle.Union(GridBounds, PageBoxBounds)
+        PreviousBounds = System.Drawing.Rectangle.Union(PreviousBounds, PageListBounds)
         PreviousBounds = System.Drawing.Rectangle.Union(PreviousBounds, SidebarBounds)
         PreviousBounds = System.Drawing.Rectangle.Union(PreviousBounds, FormBounds)
         HighlightBounds = System.Drawing.Rectangle.Union(CanvasBounds, TitleBounds)
