@@ -34,7 +34,7 @@ Module AppHelpers
 		GameBoard.ItemCount = GameBoard.ItemCount + GameBoard.ItemsPerColumn
 		GameBoard.LinkCount = GameBoard.LinkCount + GameBoard.LinksPerColumn
 
-		RenderQueue.ApplyPlayerStats(GameBoard.FaceCount, GameBoard.ColumnCount, GameBoard.CellCount, GameBoard.ItemCount, GameBoard.LinkCount)
+		RenderQueue.ResizeLevels(GameBoard.FaceCount, GameBoard.ColumnCount, GameBoard.CellCount, GameBoard.ItemCount, GameBoard.LinkCount)
 
 		' On the right, the new face covers only the new column. Otherwise the last face's end
 		' moves out to the new column.

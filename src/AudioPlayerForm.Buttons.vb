@@ -18,7 +18,7 @@ Partial Class AudioPlayerForm
             Players(Index).Ctlcontrols.pause()
             Players(Index).Ctlcontrols.currentPosition = Position
         End If
-        Viewers(Index).SetDoneSet(True)
+        Viewers(Index).SetDone(True)
     End Sub
 
     Friend Sub OnRefreshTick(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -399,7 +399,7 @@ Partial Class AudioPlayerForm
         Dim i As Integer
         For i = 1 To 4
             If GameBoard.VideoSlots(i) <> -1 AndAlso TrackEnabled(i) Then
-                Viewers(i).SetDoneSet(True)
+                Viewers(i).SetDone(True)
             End If
         Next i
         ' Every active video is marked done before any is hidden, and all are hidden before any

@@ -4,7 +4,7 @@
 ''' </summary>
 ''' <remarks>
 ''' AppHelpers.AddBoardColumn fills the same five levels under the names Face, Column, Cell, Item
-''' and Link, and RenderQueue.ApplyPlayerStats resizes five levels named Player, Team, Board,
+''' and Link, and RenderQueue.ResizeLevels resizes five levels named Player, Team, Board,
 ''' Piece and Effect (2, 4, 4, 17 and 2 arrays in each set).
 ''' </remarks>
 Partial Friend Module GameBoard
@@ -141,7 +141,7 @@ Partial Friend Module GameBoard
 End Module
 
 ''' <summary>
-''' Per-cell and per-frame data written by TrackTimeline.WriteSnapshot, the cell grid of the main
+''' Per-cell and per-frame data sized by TrackTimeline.ResizeCellArrays, the cell grid of the main
 ''' window's groups, and the row stack of the track timeline.
 ''' </summary>
 Partial Friend Module GameBoard

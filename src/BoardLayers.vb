@@ -21,7 +21,7 @@ Friend Module LayoutTypes
         Friend FillColors() As Color
         Friend TextColors() As Color
         Friend BorderColors() As Color
-        Friend CellMedia() As Drawing2D.DashStyle
+        Friend CellDashStyles() As Drawing2D.DashStyle
         Friend PenWidths() As Single
         Friend EndCaps() As Drawing2D.DashCap
         Friend DashOffsets() As Single

@@ -260,7 +260,7 @@ Friend Module BoardLayout
         GameBoard.TileCount = GameBoard.TileCount - removedTiles
         GameBoard.LayerCount = GameBoard.LayerCount - removedLayers
 
-        RenderQueue.ApplyPlayerStats(GameBoard.SectionCount, GameBoard.RowCount, GameBoard.CellCount, GameBoard.TileCount, GameBoard.LayerCount)
+        RenderQueue.ResizeLevels(GameBoard.SectionCount, GameBoard.RowCount, GameBoard.CellCount, GameBoard.TileCount, GameBoard.LayerCount)
 
         ' Only entries after the gap moved, so only their child indexes drop. If sections with
         ' rows 4..6 are removed, a section that had rows 7..9 now has rows 4..6.

@@ -352,7 +352,7 @@ Done:
 			RegionState.ResizeArray(layout.CellX, cellCount)
 			RegionState.ResizeArray(layout.CellY, cellCount)
 			ClipRegionHelpers.ResizeColorArray(layout.FillColors, cellCount)
-			MediaPlayerHelpers.ResizeDashStyles(layout.CellMedia, cellCount)
+			MediaPlayerHelpers.ResizeDashStyles(layout.CellDashStyles, cellCount)
 			RegionState.ResizeArray(layout.CellWidth, cellCount)
 			RegionState.ResizeArray(layout.CellHeight, cellCount)
 			MathHelpers.ResizeArray(layout.PenWidths, cellCount)

@@ -47,7 +47,7 @@ Friend Class SlotViewer
         IsActive = False
     End Sub
 
-    Friend Sub SetDoneSet(ByVal done As Boolean)
+    Friend Sub SetDone(ByVal done As Boolean)
         IsDone = done
     End Sub
 

@@ -48,7 +48,7 @@ Module RenderQueue
     ''' Arrays that share a count are indexed together, so every per-piece array must be resized to
     ''' pieceCount here. A new per-piece array needs its own line.
     ''' </summary>
-    Friend Sub ApplyPlayerStats(ByVal playerCount As Integer, ByVal teamCount As Integer, ByVal boardCount As Integer, ByVal pieceCount As Integer, ByVal effectCount As Integer)
+    Friend Sub ResizeLevels(ByVal playerCount As Integer, ByVal teamCount As Integer, ByVal boardCount As Integer, ByVal pieceCount As Integer, ByVal effectCount As Integer)
         RegionState.ResizeArray(GameBoard.PlayerScores, playerCount)
         RegionState.ResizeArray(GameBoard.PlayerLives, playerCount)
 

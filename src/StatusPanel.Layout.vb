@@ -11,7 +11,7 @@ Partial Friend Class StatusPanel
     ''' </summary>
     Friend Sub Reset()
         CurrentValue = StartValue()
-        SelectionActive = False
+        KnobDragging = False
         ClearLabel()
         Surface.Invalidate()
     End Sub

@@ -13,7 +13,7 @@ Partial Friend Class StatusPanel
 
     Friend ActiveBackColor As Color = Color.FromArgb(255, 128, 128, 128)
 
-    Friend SelectionActive As Boolean = False
+    Friend KnobDragging As Boolean = False
 
     Friend InactiveBackColor As Color = Color.FromArgb(255, 192, 192, 192) ' Rest
     Friend BlueFillColor As Color = Color.FromArgb(255, 0, 128, 255) ' Gekleurd vak
@@ -72,8 +72,8 @@ Partial Friend Class StatusPanel
                 ColorPalette.NeedsRedraw = False
             End If
         End If
-        If SelectionActive Then 'Wat aan het slepen was deze weer loslaten
-            SelectionActive = False
+        If KnobDragging Then 'Wat aan het slepen was deze weer loslaten
+            KnobDragging = False
             If Surface.LineType = 23 Then LineEditor.Current.EndDrag()
             If Surface.LineType = LineTypeRange Then RangeEditor.Current.EndDrag(CurrentValue)
         End If
@@ -215,7 +215,7 @@ Partial Friend Class StatusPanel
             BufferGraphics.FillRectangle(New SolidBrush(kleurVak), New Rectangle(BarRect.Left, BarRect.Top, KnobRect.Left - BarRect.Left, BarRect.Height))
         End If
 
-        bMuisOver = IsOnKnob(MouseX, MouseY) Or SelectionActive
+        bMuisOver = IsOnKnob(MouseX, MouseY) Or KnobDragging
 
         If iType = 22 Then
             If Not bMuisOver Then
@@ -417,7 +417,7 @@ Partial Friend Class StatusPanel
             End If
 
             If IsOnKnob(MouseX, MouseY) Then ' Begin een rechthoek of een waarde
-                SelectionActive = True
+                KnobDragging = True
                 Return
             End If
 
@@ -484,7 +484,7 @@ Partial Friend Class StatusPanel
             .Visible = True
         End With
 
-        SelectionActive = False
+        KnobDragging = False
 
         If Regeltype = 22 Then CurrentValue = SpeedSettings.StartValue
         If Regeltype = 23 Then CurrentValue = LineSettings.StartValue
@@ -606,7 +606,7 @@ Partial Friend Class StatusPanel
         MouseX = e.X
         MouseY = e.Y
 
-        If SelectionActive = False Then
+        If KnobDragging = False Then
             Lverandering = IsOnBar(MouseX, MouseY) Or IsOnKnob(MouseX, MouseY)
 
             If Lverandering = True Then
@@ -624,7 +624,7 @@ Partial Friend Class StatusPanel
                     Surface.Update()
                 End If
             End If
-        ElseIf SelectionActive = True Then
+        ElseIf KnobDragging = True Then
             UpdateValue() ' Set new start-values
             UpdateLabel() ' Set new text
             ValidateValues() ' Check Values

@@ -19,7 +19,7 @@ Module TrackTimeline
         Return (Format(totalMinutes, "00") & ":" & Format(Seconds, "00") & "." & Format(tenths, "0"))
 
     End Function
-    Friend Sub WriteSnapshot(ByVal cellCount As Integer, ByVal frameCount As Integer)
+    Friend Sub ResizeCellArrays(ByVal cellCount As Integer, ByVal frameCount As Integer)
 
         DisplayConfig.SnapshotCalls += 1
 

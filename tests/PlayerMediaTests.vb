@@ -71,7 +71,7 @@ Public Class PlayerMediaTests
             player.UpdateReadyState()
             Assert.True(PlaybackState.Ready)
             ' The restart hides and restarts the active videos from one start tick.
-            player.Viewers(1).SetDoneSet(True)
+            player.Viewers(1).SetDone(True)
             player.ResetVideos()
             Assert.True(player.Viewers(1).IsActive)
             Assert.False(player.Viewers(1).IsDone)
