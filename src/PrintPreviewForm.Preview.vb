@@ -193,7 +193,7 @@ Partial Friend Class PrintPreviewForm
 			ApplyMargins()
 		End If
 		ResizeMargin(0, 0)
-		PageRegionPrinter.AdvancePage()
+		PageRegionPrinter.RepaintPreviewPage()
 		UpdateControlsState()
 		failed = False
 		Exit Sub

@@ -65,7 +65,7 @@ Friend Module PageRegionPrinter
     ''' Paints the page picture of the print layout dialog (DialogHost.Preview) into its preview
     ''' picture (PreviewImage, the board's image while the dialog is open) and shows it.
     ''' </summary>
-    Friend Sub AdvancePage()
+    Friend Sub RepaintPreviewPage()
         With DialogHost.Preview
             .DisposeImages()
             .CreatePreviewImage()
