@@ -32,16 +32,16 @@ Partial Friend Class PagedListForm
     Friend _backBuffer As Bitmap
     Friend _hasContent As Boolean
     Friend _blinkLabel As Label
-    Friend ItemsPerPage As Integer
+    Friend RowHeight As Integer
 
     Friend IsScrollLocked As Boolean
     Friend _blinkState As Integer
-    Friend PageCount As Integer
+    Friend RowCount As Integer
     Friend IsDragging As Boolean
     Friend ItemGraphics As Graphics
 
     Friend Const ImageSize As Integer = 32
-    Friend PageStarts() As Integer
+    Friend RowGroups() As Integer
 
     Friend _pendingImageIndex As Integer
     Friend _selectedRow As Integer
@@ -210,11 +210,11 @@ Partial Friend Class PagedListForm
         ' The new row is stored before any early return, so the next move compares against it.
         _selectedRow = row
         If oldRow <> -1 Then
-            ' HitTestRow must give -1 or a valid index into PageStarts.
-            oldIndex = PageStarts(oldRow)
+            ' HitTestRow must give -1 or a valid index into RowGroups.
+            oldIndex = RowGroups(oldRow)
         End If
         If newRow <> -1 Then
-            newIndex = PageStarts(newRow)
+            newIndex = RowGroups(newRow)
         End If
         If oldRow = -1 AndAlso newRow = -1 Then Return
         If oldRow <> -1 AndAlso newRow = -1 Then
@@ -272,12 +272,12 @@ Partial Friend Class PagedListForm
         If x + ImageSize > _contentWidth Then
             x = _contentWidth - ImageSize
         End If
-        y = (GameBoard.CurrentRow - 1) * ItemsPerPage - ItemScrollBar.Value
+        y = (GameBoard.CurrentRow - 1) * RowHeight - ItemScrollBar.Value
         Dim img As Image
-        ' Inverts RefreshPageView: with ItemsPerPage 20, row 3 and scroll 10, y is 30; RowOffset
+        ' Inverts RefreshPageView: with RowHeight 20, row 3 and scroll 10, y is 30; RowOffset
         ' 0.75 gives top 30 + 15 - 16 = 29, so the 32 pixel image is centred on the clicked
         ' height.
-        Dim top As Integer = CInt(y + GameBoard.RowOffset * ItemsPerPage - 16)
+        Dim top As Integer = CInt(y + GameBoard.RowOffset * RowHeight - 16)
         rect = New Rectangle(x, top, ImageSize, ImageSize)
         If GameBoard.IsPlaying Then
             img = TeacherPlayerSettings.CurrentRecord.PlayingImages.Images(FontSettings.PlayingIconIndex)
@@ -495,21 +495,21 @@ Partial Friend Class PagedListForm
 
         clientHeight = Board.ClientRectangle.Height
 
-        If PageCount = 0 Then
+        If RowCount = 0 Then
             firstValue = 0
             lastValue = 0
         End If
-        If PageCount > 0 Then
+        If RowCount > 0 Then
             firstValue = 0
             ' The last scroll position is the content height minus the whole rows that fit, e.g.
-            ' 10 pages of 20 and height 130 give 200 - 6*20 = 80. ItemsPerPage must be nonzero or
+            ' 10 rows of 20 and height 130 give 200 - 6*20 = 80. RowHeight must be nonzero or
             ' these divisions throw.
-            lastValue = PageCount * ItemsPerPage - (clientHeight \ ItemsPerPage) * ItemsPerPage
+            lastValue = RowCount * RowHeight - (clientHeight \ RowHeight) * RowHeight
             If lastValue < firstValue Then lastValue = firstValue
         End If
 
-        pageStep = (Board.ClientRectangle.Height \ ItemsPerPage) * ItemsPerPage
-        If pageStep < ItemsPerPage Then pageStep = ItemsPerPage
+        pageStep = (Board.ClientRectangle.Height \ RowHeight) * RowHeight
+        If pageStep < RowHeight Then pageStep = RowHeight
         ' The page step never exceeds the scroll range plus one, so with no pages the step is 1
         ' and the range is 0 to 0.
         If pageStep > lastValue - firstValue + 1 Then pageStep = lastValue - firstValue + 1
@@ -519,7 +519,7 @@ Partial Friend Class PagedListForm
             ' A scroll bar can reach only Maximum - LargeChange + 1, so adding pageStep - 1 makes
             ' lastValue the last reachable value. In the example, Maximum is 80 + 81 - 1 = 160.
             .Maximum = lastValue + pageStep - 1
-            .SmallChange = ItemsPerPage
+            .SmallChange = RowHeight
             .LargeChange = pageStep
         End With
 
@@ -543,10 +543,10 @@ Partial Friend Class PagedListForm
         GameBoard.ScaledX = x / RegionPainter.ZoomFactors(_zoomIndex)
         GameBoard.CurrentRow = row
         Dim rowTop As Integer
-        rowTop = (row - 1) * ItemsPerPage - ItemScrollBar.Value
+        rowTop = (row - 1) * RowHeight - ItemScrollBar.Value
         ' Stores the position as a fraction of a row, so DrawPageImage can place the image again
         ' after a scroll or zoom change.
-        GameBoard.RowOffset = (y - rowTop) / ItemsPerPage
+        GameBoard.RowOffset = (y - rowTop) / RowHeight
 
         Dim item As Integer
         ' When no row is hit, -1 and an empty path are passed on.
@@ -554,7 +554,7 @@ Partial Friend Class PagedListForm
             item = -1
         End If
         If row <> -1 Then
-            item = PageStarts(row)
+            item = RowGroups(row)
         End If
         Dim itemPath As String
         If item = -1 Then itemPath = ""

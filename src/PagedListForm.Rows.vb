@@ -56,16 +56,16 @@ Partial Friend Class PagedListForm
         _zoomIndex = Math.Min(Math.Max(FileOptions.ZoomIndex, BottomScrollBar.Minimum), BottomScrollBar.Maximum)
         BottomScrollBar.Value = _zoomIndex
         SetRowHeight()
-        PageCount = groupCount
-        ReDim PageStarts(PageCount)
-        For row As Integer = 1 To PageCount
-            PageStarts(row) = row
+        RowCount = groupCount
+        ReDim RowGroups(RowCount)
+        For row As Integer = 1 To RowCount
+            RowGroups(row) = row
         Next
-        ReDim Preserve GameBoard.Checked(PageCount)
+        ReDim Preserve GameBoard.Checked(RowCount)
         ReDim Preserve GameBoard.GroupSolved(groupCount)
         ReDim GameBoard.RowHighlighted(groupCount)
         _selectedRow = -1
-        _hasContent = PageCount > 0
+        _hasContent = RowCount > 0
         OnBoardSizeChanged(Board, EventArgs.Empty)
     End Sub
 
@@ -74,7 +74,7 @@ Partial Friend Class PagedListForm
     ''' </summary>
     Friend Sub SetRowHeight()
         Using rowFont As New Font("Arial", RegionPainter.Sizes(_zoomIndex))
-            ItemsPerPage = rowFont.Height + 6
+            RowHeight = rowFont.Height + 6
         End Using
     End Sub
 
@@ -94,7 +94,7 @@ Partial Friend Class PagedListForm
             If Not ListLayout.Bounds.IsEmpty Then Me.DesktopBounds = ListLayout.Bounds
             If ListState.FirstIndex <> Integer.MinValue Then
                 With ItemScrollBar
-                    .Value = Math.Min(Math.Max((ListState.FirstIndex - 1) * ItemsPerPage, .Minimum), .Maximum - .LargeChange + 1)
+                    .Value = Math.Min(Math.Max((ListState.FirstIndex - 1) * RowHeight, .Minimum), .Maximum - .LargeChange + 1)
                 End With
             End If
         End If
@@ -120,14 +120,14 @@ Partial Friend Class PagedListForm
     End Sub
 
     ''' <summary>
-    ''' Rows are 1-based and ItemsPerPage pixels tall, scrolled by ItemScrollBar.Value. Gives -1
+    ''' Rows are 1-based and RowHeight pixels tall, scrolled by ItemScrollBar.Value. Gives -1
     ''' outside the rows or left of the list.
     ''' </summary>
     Friend Sub HitTestRow(ByVal x As Integer, ByVal y As Integer, ByRef row As Integer)
         row = -1
-        If ItemsPerPage <= 0 OrElse x < 0 OrElse y < 0 OrElse x > _contentWidth - 1 Then Return
-        Dim hit As Integer = (y + ItemScrollBar.Value) \ ItemsPerPage + 1
-        If hit <= PageCount Then row = hit
+        If RowHeight <= 0 OrElse x < 0 OrElse y < 0 OrElse x > _contentWidth - 1 Then Return
+        Dim hit As Integer = (y + ItemScrollBar.Value) \ RowHeight + 1
+        If hit <= RowCount Then row = hit
     End Sub
 
     ''' <summary>
@@ -141,7 +141,7 @@ Partial Friend Class PagedListForm
     ''' The bounds of a row on the board, after scrolling.
     ''' </summary>
     Friend Function RowBounds(ByVal row As Integer) As Rectangle
-        Return New Rectangle(0, (row - 1) * ItemsPerPage - ItemScrollBar.Value, _contentWidth, ItemsPerPage)
+        Return New Rectangle(0, (row - 1) * RowHeight - ItemScrollBar.Value, _contentWidth, RowHeight)
     End Function
 
     ''' <summary>
@@ -150,16 +150,16 @@ Partial Friend Class PagedListForm
     ''' icon at the opened item, and copies the buffer to the board.
     ''' </summary>
     Friend Sub PaintBoard(ByVal g As Graphics, ByVal sender As Object)
-        If ItemsPerPage <= 0 OrElse Board.ClientRectangle.Width <= 0 OrElse Board.ClientRectangle.Height <= 0 Then Return
+        If RowHeight <= 0 OrElse Board.ClientRectangle.Width <= 0 OrElse Board.ClientRectangle.Height <= 0 Then Return
         If _backBuffer Is Nothing OrElse _backBuffer.Size <> Board.ClientRectangle.Size Then
             ReleaseGraphics()
             CreateBuffer()
         End If
         ItemGraphics.Clear(Board.BackColor)
         Dim group As Integer = -1
-        If _selectedRow > 0 AndAlso _selectedRow <= PageCount Then group = PageStarts(_selectedRow)
+        If _selectedRow > 0 AndAlso _selectedRow <= RowCount Then group = RowGroups(_selectedRow)
         Dim rowBack, rowFore As Color
-        For row As Integer = 1 To PageCount
+        For row As Integer = 1 To RowCount
             Dim bounds As Rectangle = RowBounds(row)
             If bounds.Bottom > 0 AndAlso bounds.Top < Board.ClientRectangle.Height Then
                 GetRowColors(row, group, rowBack, rowFore)
@@ -168,7 +168,7 @@ Partial Friend Class PagedListForm
                 DrawSeparator(bounds)
             End If
         Next
-        If GameBoard.CurrentRow > 0 AndAlso GameBoard.CurrentRow <= PageCount Then DrawPageImage()
+        If GameBoard.CurrentRow > 0 AndAlso GameBoard.CurrentRow <= RowCount Then DrawPageImage()
         g.DrawImageUnscaled(_backBuffer, 0, 0)
     End Sub
 
@@ -195,8 +195,8 @@ Partial Friend Class PagedListForm
     ''' starts the hint for the item at the pointer (x, y on the board).
     ''' </summary>
     Friend Sub HighlightRow(ByVal index As Integer, ByVal x As Integer, ByVal y As Integer)
-        For row As Integer = 1 To PageCount
-            If PageStarts(row) = index Then RowPainter.PaintRow(row, True)
+        For row As Integer = 1 To RowCount
+            If RowGroups(row) = index Then RowPainter.PaintRow(row, True)
         Next
         If HintOptions.Enabled Then
             _hintPoint = New Point(x, y)
@@ -262,7 +262,7 @@ Partial Friend Class PagedListForm
         If row = oldRow Then Return
         _selectedRow = row
         If oldRow <> -1 Then
-            ItemPreview.SetActive(PageStarts(oldRow), False)
+            ItemPreview.SetActive(RowGroups(oldRow), False)
             ClearHighlight()
         End If
         If row = -1 Then
@@ -270,10 +270,10 @@ Partial Friend Class PagedListForm
             UpdateStatus(False, 0, False, False)
             Return
         End If
-        HighlightRow(PageStarts(row), x, y)
-        GameBoard.RowHighlighted(PageStarts(row)) = True
+        HighlightRow(RowGroups(row), x, y)
+        GameBoard.RowHighlighted(RowGroups(row)) = True
         UpdateStatus(False, 0, False, False)
-        ItemPreview.SetActive(PageStarts(row), True)
+        ItemPreview.SetActive(RowGroups(row), True)
     End Sub
 
     Friend Sub TrackFileHover(ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
@@ -281,7 +281,7 @@ Partial Friend Class PagedListForm
     End Sub
 
     Friend Sub MarkSelection()
-        If _selectedRow < 1 OrElse _selectedRow > PageCount Then Return
+        If _selectedRow < 1 OrElse _selectedRow > RowCount Then Return
         GameBoard.Checked(_selectedRow) = Not GameBoard.Checked(_selectedRow)
         RedrawItems()
     End Sub
@@ -290,8 +290,8 @@ Partial Friend Class PagedListForm
     ''' Mode 4: the clicked row's item becomes the selected item and the review banner is shown.
     ''' </summary>
     Friend Sub ShowReview()
-        If _selectedRow < 1 OrElse _selectedRow > PageCount Then Return
-        GameBoard.SelectedItem = PageStarts(_selectedRow)
+        If _selectedRow < 1 OrElse _selectedRow > RowCount Then Return
+        GameBoard.SelectedItem = RowGroups(_selectedRow)
         UpdateStatus(False, 0, False, True)
     End Sub
 
@@ -300,11 +300,11 @@ Partial Friend Class PagedListForm
     ''' the icon at the row's start.
     ''' </summary>
     Friend Sub OpenSelectedItem()
-        If _selectedRow < 1 OrElse _selectedRow > PageCount Then Return
+        If _selectedRow < 1 OrElse _selectedRow > RowCount Then Return
         GameBoard.ScaledX = 0
         GameBoard.CurrentRow = _selectedRow
         GameBoard.RowOffset = 0.5
-        Dim item As Integer = PageStarts(_selectedRow)
+        Dim item As Integer = RowGroups(_selectedRow)
         Navigator.OpenItem(2, 0, 0, item, GameBoard.ItemPaths(item), True)
         RedrawItems()
     End Sub
@@ -324,8 +324,8 @@ Partial Friend Class PagedListForm
     ''' the ends; the new row is scrolled into view.
     ''' </summary>
     Friend Sub MoveSelection(ByVal key As Keys)
-        If PageCount = 0 OrElse ItemsPerPage <= 0 Then Return
-        Dim shown As Integer = Math.Max(1, Board.ClientRectangle.Height \ ItemsPerPage)
+        If RowCount = 0 OrElse RowHeight <= 0 Then Return
+        Dim shown As Integer = Math.Max(1, Board.ClientRectangle.Height \ RowHeight)
         Dim row As Integer = Math.Max(_selectedRow, 1)
         Select Case key
             Case Keys.Up, Keys.Left
@@ -339,10 +339,10 @@ Partial Friend Class PagedListForm
             Case Keys.Home
                 row = 1
             Case Keys.End
-                row = PageCount
+                row = RowCount
         End Select
-        _selectedRow = Math.Min(Math.Max(row, 1), PageCount)
-        ScrollToItem(PageStarts(_selectedRow))
+        _selectedRow = Math.Min(Math.Max(row, 1), RowCount)
+        ScrollToItem(RowGroups(_selectedRow))
         RedrawItems()
     End Sub
 
@@ -357,7 +357,7 @@ Partial Friend Class PagedListForm
     ''' </summary>
     Friend Sub SaveState()
         ListLayout.Bounds = Me.DesktopBounds
-        ListState.FirstIndex = ItemScrollBar.Value \ ItemsPerPage + 1
+        ListState.FirstIndex = ItemScrollBar.Value \ RowHeight + 1
     End Sub
 
     ''' <summary>

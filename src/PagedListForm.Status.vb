@@ -42,27 +42,27 @@ Partial Class PagedListForm
         Dim RowEnd As Integer = ItemScrollBar.Value + Board.ClientRectangle.Height - 1
         Dim ScrollValue As Integer
         Dim RowBottom As Integer
-        ' Scroll values count pixels, and each row is ItemsPerPage pixels tall, so these are
+        ' Scroll values count pixels, and each row is RowHeight pixels tall, so these are
         ' 1-based numbers of the first and last visible rows. Example: Value 100, height 200 and
-        ' ItemsPerPage 20 give rows 6 to 15.
-        Dim RowStartVirtual As Integer = RowStart \ ItemsPerPage + 1
-        Dim RowEndVirtual As Integer = RowEnd \ ItemsPerPage + 1
-        If RowEndVirtual > PageCount Then RowEndVirtual = PageCount
+        ' RowHeight 20 give rows 6 to 15.
+        Dim RowStartVirtual As Integer = RowStart \ RowHeight + 1
+        Dim RowEndVirtual As Integer = RowEnd \ RowHeight + 1
+        If RowEndVirtual > RowCount Then RowEndVirtual = RowCount
         Dim Idx As Integer
         ' If no entry matches, Idx stays 0; it then falls below the first row, and the clamp below
         ' scrolls to Minimum.
-        For I As Integer = 1 To PageCount
-            If PageStarts(I) = itemIndex Then
+        For I As Integer = 1 To RowCount
+            If RowGroups(I) = itemIndex Then
                 Idx = I
                 Exit For
             End If
         Next
         ' Rows on either edge count as out of view, because they may be only partly shown.
         If Idx <= RowStartVirtual OrElse Idx >= RowEndVirtual Then
-            If Idx <= RowStartVirtual Then ScrollValue = ItemsPerPage * (Idx - 1)
+            If Idx <= RowStartVirtual Then ScrollValue = RowHeight * (Idx - 1)
             ' In the example, Idx 17 gives 20 * (16 - 9) = 140, so row 17 becomes the last visible
             ' row.
-            If Idx >= RowEndVirtual Then ScrollValue = ItemsPerPage * (Idx - 1 - (RowEndVirtual - RowStartVirtual))
+            If Idx >= RowEndVirtual Then ScrollValue = RowHeight * (Idx - 1 - (RowEndVirtual - RowStartVirtual))
 
             With ItemScrollBar
                 If ScrollValue < .Minimum Then ScrollValue = .Minimum
@@ -74,11 +74,11 @@ Partial Class PagedListForm
         End If
         ' This is the bottom pixel of the target row. If that pixel is still below the view,
         ' scroll one more row.
-        RowBottom = (Idx - 1) * ItemsPerPage + (ItemsPerPage - 1)
+        RowBottom = (Idx - 1) * RowHeight + (RowHeight - 1)
         If RowBottom > ItemScrollBar.Value + Board.ClientRectangle.Height - 1 Then
 
             With ItemScrollBar
-                ScrollValue = .Value + ItemsPerPage
+                ScrollValue = .Value + RowHeight
                 If ScrollValue > .Maximum - .LargeChange + 1 Then ScrollValue = .Maximum - .LargeChange + 1
                 .Value = ScrollValue
             End With

@@ -202,7 +202,7 @@ Partial Friend Class PagedListForm
         Dim isSolved As Boolean
         Dim back As System.Drawing.Color
         If RenderFlags.IsActive Then
-            rowGroup = PageStarts(index)
+            rowGroup = RowGroups(index)
             If rowGroup = group Then
                 back = _highlightBackColor
                 fore = _highlightForeColor
@@ -232,7 +232,7 @@ Partial Friend Class PagedListForm
         ' the row under the pointer is highlighted. With a group selected, every row of that group
         ' is highlighted.
         If StatusFlags.IsActive Then
-            rowGroup = PageStarts(index)
+            rowGroup = RowGroups(index)
             isSolved = GameBoard.GroupSolved(rowGroup)
             If GameBoard.SelectedGroup = -1 Then
                 If isSolved = False Then
@@ -274,7 +274,7 @@ Partial Friend Class PagedListForm
             End If
         End If
         If MessageFlags.IsActive Then
-            rowGroup = PageStarts(index)
+            rowGroup = RowGroups(index)
             If rowGroup = group Then
                 back = _highlightBackColor
                 fore = _highlightForeColor
@@ -374,7 +374,7 @@ Partial Friend Class PagedListForm
         Dim group As Integer
         ' The row shows the name of its page's group rather than per-item text, drawn on one
         ' unwrapped line.
-        group = PageStarts(index)
+        group = RowGroups(index)
         Dim rowText As String = GameBoard.GroupNames(group)
         Dim fontSize As Integer = RegionPainter.Sizes(_zoomIndex)
         TextPainter.DrawText(ItemGraphics, rowText, 1, fontSize, 0, textColor, rowBounds, StringAlignment.Near, StringAlignment.Center, StringFormatFlags.NoWrap, 3)

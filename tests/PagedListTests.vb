@@ -76,7 +76,7 @@ Public Class PagedListTests
     End Sub
 
     Private Shared Sub MoveTo(ByVal form As PagedListForm, ByVal x As Integer, ByVal row As Integer)
-        Raise(form.Board, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, x, (row - 1) * form.ItemsPerPage + form.ItemsPerPage \ 2, 0))
+        Raise(form.Board, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, x, (row - 1) * form.RowHeight + form.RowHeight \ 2, 0))
     End Sub
 
     Private Shared Function Paint(ByVal form As PagedListForm) As Bitmap
@@ -99,7 +99,7 @@ Public Class PagedListTests
             Dim centre As New Point(form.RestartButton.Left + form.RestartButton.Width \ 2, form.RestartButton.Top + form.RestartButton.Height \ 2)
             Assert.Equal(New Rectangle(centre, New Size(1, 1)), form.CenterMarker.Bounds)
             Assert.Equal(New Rectangle(centre, New Size(1, 1)), form.CursorOverlay.Bounds)
-            Assert.Equal(3, form.PageCount)
+            Assert.Equal(3, form.RowCount)
             Assert.True(form.ToolBarButton2.Pushed)
             Assert.False(form._selectPageButton.Pushed)
             Assert.True(form.ToolBar2.Enabled)
@@ -340,7 +340,7 @@ Public Class PagedListTests
     Public Sub ScrollRangeCountsWholeRows()
         Dim form As PagedListForm = OpenList(10, 2)
         Try
-            form.ItemsPerPage = 20
+            form.RowHeight = 20
             form.Board.Height = 130
             form.UpdateScrollBar()
             ' Six whole rows fit, so the last position shows rows 5 to 10.
@@ -355,11 +355,11 @@ Public Class PagedListTests
     Public Sub ScrollToItemShowsTheThirdGroupOnATwoRowBoard()
         Dim form As PagedListForm = OpenList(3, 2)
         Try
-            form.Board.Height = 2 * form.ItemsPerPage
+            form.Board.Height = 2 * form.RowHeight
             form.UpdateScrollBar()
             form.ScrollToItem(3)
-            Assert.Equal(form.ItemsPerPage, form.ItemScrollBar.Value)
-            Raise(form.ItemScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.SmallDecrement, form.ItemsPerPage, 0))
+            Assert.Equal(form.RowHeight, form.ItemScrollBar.Value)
+            Raise(form.ItemScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.SmallDecrement, form.RowHeight, 0))
             Assert.Equal(0, form.ItemScrollBar.Value)
         Finally
             CloseList(form)
@@ -370,10 +370,10 @@ Public Class PagedListTests
     Public Sub SizeBarSetsTheTextSizeShownInTheTitle()
         Dim form As PagedListForm = OpenList(3, 2)
         Try
-            Dim rowHeight As Integer = form.ItemsPerPage
+            Dim oldHeight As Integer = form.RowHeight
             Raise(form.BottomScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.ThumbPosition, 0, 5))
             Assert.Equal("14", form.TitleLabel.Text)
-            Assert.True(form.ItemsPerPage > rowHeight)
+            Assert.True(form.RowHeight > oldHeight)
         Finally
             CloseList(form)
         End Try
@@ -415,7 +415,7 @@ Public Class PagedListTests
         Try
             GameBoard.Checked(2) = True
             MoveTo(form, 20, 1)
-            Dim r As Integer = form.ItemsPerPage
+            Dim r As Integer = form.RowHeight
             Dim image As Bitmap = Paint(form)
             Assert.Equal(form._highlightBackColor.ToArgb(), image.GetPixel(form._contentWidth - 2, r \ 2).ToArgb())
             Assert.Equal(form._checkedBackColor.ToArgb(), image.GetPixel(form._contentWidth - 2, r + r \ 2).ToArgb())
