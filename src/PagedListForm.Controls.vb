@@ -34,10 +34,10 @@ Partial Friend Class PagedListForm
     Friend _blinkLabel As Label
     Friend RowHeight As Integer
 
-    Friend IsScrollLocked As Boolean
+    Friend IsSizeMoving As Boolean
     Friend _blinkState As Integer
     Friend RowCount As Integer
-    Friend IsDragging As Boolean
+    Friend IsForwardingFocus As Boolean
     Friend ItemGraphics As Graphics
 
     Friend Const ImageSize As Integer = 32
@@ -110,7 +110,7 @@ Partial Friend Class PagedListForm
     End Sub
 
     Friend Sub LayoutScrollBars()
-        If IsScrollLocked = True Then Return
+        If IsSizeMoving = True Then Return
         '重新调整滚动条尺寸
         Dim x As Integer
         Dim y As Integer
@@ -405,9 +405,9 @@ Partial Friend Class PagedListForm
     End Sub
 
     Friend Sub OnMarkerGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles CursorOverlay.GotFocus, CenterMarker.GotFocus
-        ' IsDragging is True only while focus is being moved on. The last Select leaves focus on
-        ' the main player.
-        IsDragging = True
+        ' IsForwardingFocus is True only while focus is being moved on. The last Select leaves
+        ' focus on the main player.
+        IsForwardingFocus = True
         Dim ctl As Control
         ctl = sender
         If ctl Is CenterMarker Then
@@ -418,7 +418,7 @@ Partial Friend Class PagedListForm
             RestartButton.Select()
             FormRegistry.PlayerForm.StopButton.Select()
         End If
-        IsDragging = False
+        IsForwardingFocus = False
     End Sub
 
     Friend Sub ConfigureScrollBar()

@@ -348,8 +348,8 @@ Partial Friend Class PagedListForm
 
     Friend Sub FocusControl(ByVal sender As Object)
         Dim target As Control = CType(sender, Control)
-        ItemPanel = target
-        FocusAnimator.Animate(3, target, ItemPanel, ActiveControl)
+        HoveredControl = target
+        FocusAnimator.Animate(3, target, HoveredControl, FocusedControl)
     End Sub
 
     ''' <summary>

@@ -10,7 +10,7 @@ Partial Class PagedListForm
     Friend WarningMessage As String
     Friend IsRefreshing As Boolean
     Friend ActiveItemName As String
-    Friend Shadows ActiveControl As Control
+    Friend FocusedControl As Control
     Friend HasPendingRefresh As Boolean
     Friend SecondaryMessage As String
     Friend SecondaryWarning As String
@@ -22,7 +22,7 @@ Partial Class PagedListForm
     Friend PrimaryTextColor As Color
     Friend CurrentStatus As String
     Friend NoteText As String
-    Friend ItemPanel As Control
+    Friend HoveredControl As Control
     Friend SeparatorColor As Color
     Friend DetailTitle As String
     Friend CurrentPage As Integer
@@ -86,15 +86,15 @@ Partial Class PagedListForm
     End Sub
 
     Friend Sub OnControlSelected(ByVal sender As Object, ByVal e As System.EventArgs) Handles ItemScrollBar.GotFocus, RestartButton.GotFocus, ExplainButton.GotFocus, Board.GotFocus, ToolBar1.GotFocus, ToolBar2.GotFocus, ToolBar3.GotFocus, ToolBar4.GotFocus
-        ' Focus changes are ignored while the window is resized or something is dragged.
-        If IsScrollLocked Or IsDragging Then Exit Sub
+        ' Focus changes are ignored while the window is sized or moved or a marker forwards focus.
+        If IsSizeMoving Or IsForwardingFocus Then Exit Sub
         Dim ctl As Control
         ctl = sender
         ' Focus on the scroll bar counts as focus on Board.
         If ctl Is ItemScrollBar Then ctl = Board
-        ' This sets the shadowing field, not Form.ActiveControl.
-        ActiveControl = ctl
-        FocusAnimator.Animate(1, ctl, ItemPanel, ActiveControl)
+        ' This records the focused control only; Form.ActiveControl is left as it is.
+        FocusedControl = ctl
+        FocusAnimator.Animate(1, ctl, HoveredControl, FocusedControl)
         MediaUtilities.ProcessFrame(True)
         UsageLog.Write(Name + "-" & ctl.Name)
     End Sub
@@ -269,9 +269,9 @@ Partial Class PagedListForm
 
         Select Case m.Msg
             ' Moving controls far off screen hides them during the drag without changing Visible.
-            ' IsScrollLocked also blocks focus handling.
+            ' IsSizeMoving also blocks focus handling.
             Case wm_enterSizeMove
-                IsScrollLocked = True
+                IsSizeMoving = True
                 ItemScrollBar.Top = -10000
                 BottomScrollBar.Top = -10000
                 TitleLabel.Top = -10000
@@ -279,7 +279,7 @@ Partial Class PagedListForm
                 Update()
                 RedrawItems()
             Case wm_exitSizeMove
-                IsScrollLocked = False
+                IsSizeMoving = False
                 LayoutScrollBars()
                 Invalidate()
                 Update()

@@ -338,22 +338,22 @@ Partial Friend Class PagedListForm
             Exit Sub
         End If
         pressedKey = e.KeyCode
-        If ItemPanel IsNot Nothing Then
-            If TypeOf ActiveControl Is System.Windows.Forms.ToolBar Then
+        If HoveredControl IsNot Nothing Then
+            If TypeOf FocusedControl Is System.Windows.Forms.ToolBar Then
                 If pressedKey = Keys.Enter Then
                     Me.Activate()
-                    Me.ActiveControl.Select()
+                    Me.FocusedControl.Select()
                 End If
             End If
         End If
         ' Enter on either custom button clicks it and marks the key handled.
-        If (Me.ActiveControl Is ExplainButton) Then
+        If (Me.FocusedControl Is ExplainButton) Then
             If (pressedKey = Keys.Enter) Then
                 ExplainButton.PerformClick()
                 e.Handled = True
             End If
         End If
-        If (Me.ActiveControl Is RestartButton) Then
+        If (Me.FocusedControl Is RestartButton) Then
             If (pressedKey = Keys.Enter) Then
                 RestartButton.PerformClick()
                 e.Handled = True
@@ -409,7 +409,7 @@ Partial Friend Class PagedListForm
         ' The default cursor is captured after the cursor overlay is added.
         _defaultCursor = Me.Cursor
         _isLoaded = True
-        IsDragging = False
+        IsForwardingFocus = False
         ' Called directly with no sender to draw the first page.
         OnPageChanged(Nothing, New System.EventArgs)
     End Sub

@@ -291,10 +291,10 @@ Public Class PagedListTests
             Raise(form.RestartButton, "OnGotFocus", EventArgs.Empty)
             Trace.Flush()
             Assert.Contains("PagedListForm-ButtonRicominciaFase", log.ToString())
-            Assert.Same(form.RestartButton, form.ActiveControl)
+            Assert.Same(form.RestartButton, form.FocusedControl)
             ' The sentinel moves the focus on without logging it.
             Raise(form.CursorOverlay, "OnGotFocus", EventArgs.Empty)
-            Assert.False(form.IsDragging)
+            Assert.False(form.IsForwardingFocus)
             Assert.Same(form.RestartButton, DirectCast(form, ContainerControl).ActiveControl)
         Finally
             Trace.Listeners.Remove(listener)
@@ -386,10 +386,10 @@ Public Class PagedListTests
             Dim wndProc As MethodInfo = GetType(Form).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic)
             Dim barTop As Integer = form.ItemScrollBar.Top
             wndProc.Invoke(form, New Object() {System.Windows.Forms.Message.Create(form.Handle, &H231, IntPtr.Zero, IntPtr.Zero)})
-            Assert.True(form.IsScrollLocked)
+            Assert.True(form.IsSizeMoving)
             Assert.Equal(-10000, form.ItemScrollBar.Top)
             wndProc.Invoke(form, New Object() {System.Windows.Forms.Message.Create(form.Handle, &H232, IntPtr.Zero, IntPtr.Zero)})
-            Assert.False(form.IsScrollLocked)
+            Assert.False(form.IsSizeMoving)
             Assert.Equal(barTop, form.ItemScrollBar.Top)
             ' Each resize that settles ends its timer, so the next resize starts a new one.
             Raise(form, "OnResize", EventArgs.Empty)
