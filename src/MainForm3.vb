@@ -42,7 +42,7 @@ Friend Class MainForm3
 	
 	Friend OverlayGraphics As Graphics
 	
-	Friend ControlsHaveDisplay As Control
+	Friend HoveredControl As Control
 	
 	Friend Const FormPadding As Integer = 6
 	
@@ -102,7 +102,7 @@ Friend Class MainForm3
 			If symbol <> NoSymbol Then
 				' A symbol already at the front needs no reorder or overlay redraw.
 				If symbol <> RecentSymbols(0) Then
-					RemoveSymbolAt(symbol)
+					MoveSymbolToFront(symbol)
 					RedrawOverlay()
 				End If
 				FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex).SelectedText = ChrW(symbol)
@@ -125,9 +125,9 @@ Friend Class MainForm3
 		
 		enteredControl = sender
 		
-		ControlsHaveDisplay = enteredControl
+		HoveredControl = enteredControl
 		
-		FocusAnimator.Animate(3, enteredControl, ControlsHaveDisplay, FocusedItem)
+		FocusAnimator.Animate(3, enteredControl, HoveredControl, FocusedItem)
 		
 		MediaUtilities.ProcessFrame(False)
 		
@@ -194,7 +194,7 @@ Friend Class MainForm3
 		lostControl = sender
 		
 		FocusedItem = Nothing
-		FocusAnimator.Animate(2, lostControl, ControlsHaveDisplay, FocusedItem)
+		FocusAnimator.Animate(2, lostControl, HoveredControl, FocusedItem)
 		
 		ResetFormLayout.Apply()
 		
@@ -203,7 +203,7 @@ Friend Class MainForm3
 	Friend Sub OnScrollBarScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles PageScrollBar.Scroll
 		
 		RefreshVisibleSymbols()
-		UpdateScrollRange()
+		RedrawMainBoard()
 		
 	End Sub
 	
@@ -233,7 +233,7 @@ Friend Class MainForm3
 		Next 
 		
 		RefreshVisibleSymbols()
-		UpdateScrollRange()
+		RedrawMainBoard()
 		
 	End Sub
 	
@@ -250,8 +250,8 @@ Friend Class MainForm3
 		
 		leftControl = sender
 		
-		ControlsHaveDisplay = Nothing
-		FocusAnimator.Animate(4, leftControl, ControlsHaveDisplay, FocusedItem)
+		HoveredControl = Nothing
+		FocusAnimator.Animate(4, leftControl, HoveredControl, FocusedItem)
 		
 		StatusDisplay.UpdateStatus()
 		
@@ -265,7 +265,7 @@ Friend Class MainForm3
 			symbol = SymbolCells(SelectedCell)
 			If symbol <> NoSymbol Then
 				If symbol <> RecentSymbols(0) Then
-					RemoveSymbolAt(symbol)
+					MoveSymbolToFront(symbol)
 					RedrawOverlay()
 				End If
 				FormRegistry.PlayerForm.PageBoxes(GameBoard.CurrentBoxIndex).SelectedText = ChrW(symbol)
@@ -293,7 +293,7 @@ Friend Class MainForm3
 			If hitRect.Contains(e.X, e.Y) Then SelectedCell = cellIndex
 		Next 
 		
-		UpdateScrollRange()
+		RedrawMainBoard()
 		
 	End Sub
 	
@@ -304,7 +304,7 @@ Friend Class MainForm3
 		focusedControl = sender
 		
 		FocusedItem = focusedControl
-		FocusAnimator.Animate(1, focusedControl, ControlsHaveDisplay, FocusedItem)
+		FocusAnimator.Animate(1, focusedControl, HoveredControl, FocusedItem)
 		
 		MediaUtilities.ProcessFrame(False)
 		
@@ -329,7 +329,7 @@ Friend Class MainForm3
 	Friend Sub OnBoardMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainBoard.MouseLeave
 		
 		SelectedCell = NoCell
-		UpdateScrollRange()
+		RedrawMainBoard()
 		
 	End Sub
 	
@@ -467,7 +467,7 @@ Friend Class MainForm3
 		
 	End Sub
 	
-	Friend Sub UpdateScrollRange()
+	Friend Sub RedrawMainBoard()
 		
 		' Buffers are made on first draw at the board's current size; a later size change needs
 		' ReleaseBackBuffers first.
@@ -528,7 +528,7 @@ Friend Class MainForm3
 	''' one drops off. Example: {5, 7, 9, -1} with 9 gives {9, 5, 7, -1}; with 4 it gives {4, 5, 7,
 	''' 9}.
 	''' </summary>
-	Friend Sub RemoveSymbolAt(ByVal symbol As Integer)
+	Friend Sub MoveSymbolToFront(ByVal symbol As Integer)
 		
 		Dim symbolCount, foundIndex As Integer
 		
@@ -612,7 +612,7 @@ Friend Class MainForm3
 	''' The first time the palette opens, the recent symbols are an empty row of 21 cells, kept in
 	''' CallCounter.RecentSymbols for the next opening.
 	''' </summary>
-	Friend Sub ResetSelection()
+	Friend Sub EnsureRecentSymbols()
 		
 		If RecentSymbols Is Nothing Then
 			RecentSymbols = New Integer(OverlayCellCount - 1) {}
@@ -766,12 +766,12 @@ Friend Class MainForm3
 		SelectedCell = NoCell
 		SelectedOverlayCell = NoCell
 		
-		ResetSelection()
+		EnsureRecentSymbols()
 		RedrawOverlay()
 		GenerateSymbolSequence()
 		ConfigureScrollBar()
 		RefreshVisibleSymbols()
-		UpdateScrollRange()
+		RedrawMainBoard()
 		
 		' Set last, so closing before setup finished skips FinishSession.
 		IsComplete = True
@@ -959,8 +959,8 @@ Friend Class MainForm3
 			HighlightPainter.Draw(1, target, FocusedItem, FocusedItem)
 		End If
 		
-		If ControlsHaveDisplay IsNot Nothing AndAlso ControlsHaveDisplay.Parent Is host Then
-			HighlightPainter.Draw(2, target, ControlsHaveDisplay, FocusedItem)
+		If HoveredControl IsNot Nothing AndAlso HoveredControl.Parent Is host Then
+			HighlightPainter.Draw(2, target, HoveredControl, FocusedItem)
 		End If
 		
 	End Sub
