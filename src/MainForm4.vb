@@ -23,7 +23,7 @@ Friend Class MainForm4
         HoverFeedback.Notify()
     End Sub
 
-    Friend Sub UpdateNavigationState(ByVal target As System.Windows.Forms.Control)
+    Friend Sub UpdateControlImage(ByVal target As System.Windows.Forms.Control)
 
         ' 0 for the tab control and 2 for the exit button, plus 1 when disabled. A disabled exit
         ' button gives 3, and any other control gives 0 or 1.
@@ -48,7 +48,7 @@ Friend Class MainForm4
     End Sub
 
     Friend Sub ApplyStylesOnLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
-        Me.ApplyStyles()
+        Me.ResetStatus()
     End Sub
 
     Friend Sub OnTextMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ReferenceText.MouseMove, FeatureText.MouseMove, LicenseText.MouseMove, IntroText.MouseMove, CreditText.MouseMove
@@ -56,7 +56,7 @@ Friend Class MainForm4
         box = CType(sender, System.Windows.Forms.RichTextBox)
         Dim urls() As String
         Dim linkStarts() As Integer, linkEnds() As Integer
-        LoadHighlightSets(linkStarts, linkEnds, urls)
+        LoadLinkRanges(linkStarts, linkEnds, urls)
 
         Dim charIndex, i As Integer, overLink As Boolean
 
@@ -117,7 +117,7 @@ Friend Class MainForm4
 
     Friend Sub OnTabEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseEnter, MainTabControl.MouseEnter
 
-        Me.UpdateNavigationState(CType(sender, System.Windows.Forms.Control))
+        Me.UpdateControlImage(CType(sender, System.Windows.Forms.Control))
 
     End Sub
 
@@ -149,7 +149,7 @@ Friend Class MainForm4
         Dim box As System.Windows.Forms.RichTextBox
         box = CType(sender, System.Windows.Forms.RichTextBox)
 
-        LoadHighlightSets(linkStarts, linkEnds, urls)
+        LoadLinkRanges(linkStarts, linkEnds, urls)
         charIndex = box.GetCharIndexFromPosition(New System.Drawing.Point(e.X, e.Y))
 
         Dim overLink As Boolean = False
@@ -209,31 +209,31 @@ Friend Class MainForm4
 
     ''' <summary>
     ''' Set 0 to 4 follow the order in which the tabs are added to MainTabControl and the order of
-    ''' the ShowSettings calls. For any other index the arguments are left untouched, so the mouse
+    ''' the ExtractLinks calls. For any other index the arguments are left untouched, so the mouse
     ''' handlers find Nothing and do nothing.
     ''' </summary>
-    Friend Sub LoadHighlightSets(ByRef starts As Integer(), ByRef ends As Integer(), ByRef words As String())
+    Friend Sub LoadLinkRanges(ByRef starts As Integer(), ByRef ends As Integer(), ByRef words As String())
         Select Case MainTabControl.SelectedIndex
             Case 0
-                starts = KeywordStarts0
-                ends = KeywordEnds0
-                words = KeywordWords0
+                starts = LinkStarts0
+                ends = LinkEnds0
+                words = LinkUrls0
             Case 1
-                starts = KeywordStarts1
-                ends = KeywordEnds1
-                words = KeywordWords1
+                starts = LinkStarts1
+                ends = LinkEnds1
+                words = LinkUrls1
             Case 2
-                starts = KeywordStarts2
-                ends = KeywordEnds2
-                words = KeywordWords2
+                starts = LinkStarts2
+                ends = LinkEnds2
+                words = LinkUrls2
             Case 3
-                starts = KeywordStarts3
-                ends = KeywordEnds3
-                words = KeywordWords3
+                starts = LinkStarts3
+                ends = LinkEnds3
+                words = LinkUrls3
             Case 4
-                starts = KeywordStarts4
-                ends = KeywordEnds4
-                words = KeywordWords4
+                starts = LinkStarts4
+                ends = LinkEnds4
+                words = LinkUrls4
         End Select
     End Sub
 
@@ -267,21 +267,21 @@ Friend Class MainForm4
         LayoutTextBox(CreditText, CreditTab)
         ExitButton.BackColor = PrimaryColors.ButtonBack
         ScreenFitter.FitToScreen(2, 2, Me, ElapsedSeconds.Bounds)
-        ' The RTF must be loaded before ShowSettings, which scans the box text for markers.
+        ' The RTF must be loaded before ExtractLinks, which scans the box text for markers.
         IntroText.Rtf = IntroRtf
         ReferenceText.Rtf = ReferenceRtf
         FeatureText.Rtf = FeatureRtf
         LicenseText.Rtf = LicenseRtf
         CreditText.Rtf = CreditRtf
-        ShowSettings(IntroText, KeywordStarts0, KeywordEnds0, KeywordWords0)
-        ShowSettings(ReferenceText, KeywordStarts1, KeywordEnds1, KeywordWords1)
-        ShowSettings(FeatureText, KeywordStarts2, KeywordEnds2, KeywordWords2)
-        ShowSettings(LicenseText, KeywordStarts3, KeywordEnds3, KeywordWords3)
-        ShowSettings(CreditText, KeywordStarts4, KeywordEnds4, KeywordWords4)
+        ExtractLinks(IntroText, LinkStarts0, LinkEnds0, LinkUrls0)
+        ExtractLinks(ReferenceText, LinkStarts1, LinkEnds1, LinkUrls1)
+        ExtractLinks(FeatureText, LinkStarts2, LinkEnds2, LinkUrls2)
+        ExtractLinks(LicenseText, LinkStarts3, LinkEnds3, LinkUrls3)
+        ExtractLinks(CreditText, LinkStarts4, LinkEnds4, LinkUrls4)
         MainTabControl.SelectedIndex = 0
     End Sub
 
-    Friend Sub ApplyStyles()
+    Friend Sub ResetStatus()
         SkinManager.Current.ResetStatus()
     End Sub
 
@@ -329,7 +329,7 @@ Friend Class MainForm4
     ''' Finds each "HHH" marker in the loaded text, deletes the matching help code and records the
     ''' underlined run that follows it as a link range with its URL.
     ''' </summary>
-    Friend Sub ShowSettings(ByVal box As System.Windows.Forms.RichTextBox, ByRef starts As Integer(), ByRef ends As Integer(), ByRef words As String())
+    Friend Sub ExtractLinks(ByVal box As System.Windows.Forms.RichTextBox, ByRef starts As Integer(), ByRef ends As Integer(), ByRef words As String())
         Dim pos As Integer, count As Integer, endPos As Integer
         Dim i As Integer, k As Integer, startPos As Integer, keyLen As Integer
         Dim wasReadOnly As Boolean = box.ReadOnly
@@ -401,9 +401,9 @@ Friend Class MainForm4
     ''' </summary>
     Friend Shadows ActiveControl As System.Windows.Forms.Control
     Friend Const StartupMode As Integer = 2
-    Friend KeywordStarts0 As Integer()
-    Friend KeywordEnds0 As Integer()
-    Friend KeywordWords0 As String()
+    Friend LinkStarts0 As Integer()
+    Friend LinkEnds0 As Integer()
+    Friend LinkUrls0 As String()
     Friend ConfigValue2 As String = "2a698d61"
     Friend ConfigValue3 As String = "eddc54fe513fba"
     Friend ConfigValue4 As String = "18339cab119977d"
@@ -412,23 +412,23 @@ Friend Class MainForm4
     Friend ConfigValue7 As String = "9de1768d4ea9"
     Friend ConfigValue8 As String = "77e7c5270759f39"
     Friend ConfigValue9 As String = "d79a78f3c7f2e"
-    Friend KeywordStarts1 As Integer()
-    Friend KeywordEnds1 As Integer()
-    Friend KeywordWords1 As String()
+    Friend LinkStarts1 As Integer()
+    Friend LinkEnds1 As Integer()
+    Friend LinkUrls1 As String()
     Friend ConfigValue10 As String = "f89d0231"
     Friend PreviousControl As System.Windows.Forms.Control
     Friend ConfigValue11 As String = "f8d3cb0d"
     Friend ConfigValue12 As String = "2d99c69"
-    Friend KeywordStarts3 As Integer()
-    Friend KeywordEnds3 As Integer()
-    Friend KeywordWords3 As String()
+    Friend LinkStarts3 As Integer()
+    Friend LinkEnds3 As Integer()
+    Friend LinkUrls3 As String()
     Friend ConfigValue13 As String = "9be2"
     Friend ConfigValue14 As String = "84350d0be2fd0"
     Friend ConfigValue15 As String = "ae59dbce8b4cd58"
     Friend ConfigValue16 As String = "625736c6b"
-    Friend KeywordStarts2 As Integer()
-    Friend KeywordEnds2 As Integer()
-    Friend KeywordWords2 As String()
+    Friend LinkStarts2 As Integer()
+    Friend LinkEnds2 As Integer()
+    Friend LinkUrls2 As String()
     Friend ConfigValue17 As String = "09981fc580a9"
     Friend ConfigValue18 As String = "93fd97bca0"
     Friend ConfigValue19 As String = "996930f8cb6968c"
@@ -437,9 +437,9 @@ Friend Class MainForm4
     Friend ConfigValue22 As String = "e4376a1c"
     Friend Const InitialSelection As Integer = 0
     Friend ConfigValue23 As String = "ee9f378"
-    Friend KeywordStarts4 As Integer()
-    Friend KeywordEnds4 As Integer()
-    Friend KeywordWords4 As String()
+    Friend LinkStarts4 As Integer()
+    Friend LinkEnds4 As Integer()
+    Friend LinkUrls4 As String()
     Friend ConfigValue24 As String = "87c481c"
     Friend IntroRtf As String
     Friend ReferenceRtf As String

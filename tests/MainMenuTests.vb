@@ -172,18 +172,18 @@ Public Class MainMenuTests
                     Assert.Equal(ElapsedSeconds.Bounds.Location, .DesktopLocation)
                     Assert.True(.IntroText.ReadOnly)
                     Assert.StartsWith("See site now.", .IntroText.Text)
-                    Assert.Equal({4}, .KeywordStarts0)
-                    Assert.Equal({7}, .KeywordEnds0)
-                    Assert.Equal({"http://www.sns.it"}, .KeywordWords0)
-                    Assert.Equal({0, 8}, .KeywordStarts3)
-                    Assert.Equal({2, 10}, .KeywordEnds3)
-                    Assert.Equal({"http://www.vorbis.com", "http://www.speex.org"}, .KeywordWords3)
-                    Assert.Null(.KeywordStarts1)
+                    Assert.Equal({4}, .LinkStarts0)
+                    Assert.Equal({7}, .LinkEnds0)
+                    Assert.Equal({"http://www.sns.it"}, .LinkUrls0)
+                    Assert.Equal({0, 8}, .LinkStarts3)
+                    Assert.Equal({2, 10}, .LinkEnds3)
+                    Assert.Equal({"http://www.vorbis.com", "http://www.speex.org"}, .LinkUrls3)
+                    Assert.Null(.LinkStarts1)
                     ' The mouse handlers read the ranges of the tab shown.
                     Dim starts() As Integer = Nothing, ends() As Integer = Nothing, words() As String = Nothing
                     .MainTabControl.SelectedIndex = 3
-                    .LoadHighlightSets(starts, ends, words)
-                    Assert.Same(.KeywordWords3, words)
+                    .LoadLinkRanges(starts, ends, words)
+                    Assert.Same(.LinkUrls3, words)
                     .ExitButton.PerformClick()
                 End With
             End Sub)
