@@ -17,8 +17,8 @@ Friend Class MainForm4
     Friend Sub OnControlHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseEnter, MainTabControl.MouseEnter
         Dim hoveredControl As System.Windows.Forms.Control
         hoveredControl = CType(sender, System.Windows.Forms.Control)
-        Me.ActiveControl = hoveredControl
-        FocusAnimator.Animate(3, hoveredControl, Me.ActiveControl, Me.PreviousControl)
+        Me.ControlUnderPointer = hoveredControl
+        FocusAnimator.Animate(3, hoveredControl, Me.ControlUnderPointer, Me.ControlWithFocus)
         MediaUtilities.ProcessFrame(False)
         HoverFeedback.Notify()
     End Sub
@@ -90,9 +90,9 @@ Friend Class MainForm4
 
         Dim lostControl As System.Windows.Forms.Control
         lostControl = CType(sender, System.Windows.Forms.Control)
-        ' PreviousControl is cleared before the call, so the call receives Nothing for it.
-        PreviousControl = Nothing
-        FocusAnimator.Animate(2, lostControl, Me.ActiveControl, Me.PreviousControl)
+        ' ControlWithFocus is cleared before the call, so the call receives Nothing for it.
+        ControlWithFocus = Nothing
+        FocusAnimator.Animate(2, lostControl, Me.ControlUnderPointer, Me.ControlWithFocus)
         ResetFormLayout.Apply()
 
     End Sub
@@ -125,8 +125,8 @@ Friend Class MainForm4
 
         Dim focusedControl As Control
         focusedControl = CType(sender, Control)
-        Me.PreviousControl = focusedControl
-        FocusAnimator.Animate(1, focusedControl, Me.ActiveControl, Me.PreviousControl)
+        Me.ControlWithFocus = focusedControl
+        FocusAnimator.Animate(1, focusedControl, Me.ControlUnderPointer, Me.ControlWithFocus)
         MediaUtilities.ProcessFrame(False)
 
         If focusedControl Is MainTabControl Then
@@ -202,8 +202,8 @@ Friend Class MainForm4
     Friend Sub OnTabLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
         Dim leftControl As System.Windows.Forms.Control
         leftControl = CType(sender, System.Windows.Forms.Control)
-        Me.ActiveControl = Nothing
-        FocusAnimator.Animate(4, leftControl, Me.ActiveControl, Me.PreviousControl)
+        Me.ControlUnderPointer = Nothing
+        FocusAnimator.Animate(4, leftControl, Me.ControlUnderPointer, Me.ControlWithFocus)
         StatusDisplay.UpdateStatus()
     End Sub
 
@@ -238,13 +238,13 @@ Friend Class MainForm4
     End Sub
 
     Friend Sub DrawTabSelection(ByVal g As System.Drawing.Graphics, ByVal container As System.Windows.Forms.Control)
-        ' Only controls placed directly on the painted container are drawn, with the previous
-        ' control first and the active one over it.
-        If PreviousControl IsNot Nothing AndAlso PreviousControl.Parent Is container Then
-            HighlightPainter.Draw(1, g, PreviousControl, PreviousControl)
+        ' Only controls placed directly on the painted container are drawn, with the focused
+        ' control first and the one under the pointer over it.
+        If ControlWithFocus IsNot Nothing AndAlso ControlWithFocus.Parent Is container Then
+            HighlightPainter.Draw(1, g, ControlWithFocus, ControlWithFocus)
         End If
-        If Me.ActiveControl IsNot Nothing AndAlso Me.ActiveControl.Parent Is container Then
-            HighlightPainter.Draw(2, g, Me.ActiveControl, PreviousControl)
+        If Me.ControlUnderPointer IsNot Nothing AndAlso Me.ControlUnderPointer.Parent Is container Then
+            HighlightPainter.Draw(2, g, Me.ControlUnderPointer, ControlWithFocus)
         End If
     End Sub
 
@@ -396,10 +396,10 @@ Friend Class MainForm4
 #Region "Pannello Parametri"
     Friend ConfigValue1 As String = "cf6ed2"
     ''' <summary>
-    ''' This shadows Form.ActiveControl, so assigning it only records the hovered control for
-    ''' drawing and never moves keyboard focus.
+    ''' The control under the pointer, recorded for drawing; assigning it never moves keyboard
+    ''' focus.
     ''' </summary>
-    Friend Shadows ActiveControl As System.Windows.Forms.Control
+    Friend ControlUnderPointer As System.Windows.Forms.Control
     Friend Const StartupMode As Integer = 2
     Friend LinkStarts0 As Integer()
     Friend LinkEnds0 As Integer()
@@ -416,7 +416,7 @@ Friend Class MainForm4
     Friend LinkEnds1 As Integer()
     Friend LinkUrls1 As String()
     Friend ConfigValue10 As String = "f89d0231"
-    Friend PreviousControl As System.Windows.Forms.Control
+    Friend ControlWithFocus As System.Windows.Forms.Control
     Friend ConfigValue11 As String = "f8d3cb0d"
     Friend ConfigValue12 As String = "2d99c69"
     Friend LinkStarts3 As Integer()
