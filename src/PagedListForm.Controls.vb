@@ -258,7 +258,7 @@ Partial Friend Class PagedListForm
         End With
     End Sub
 
-    Friend Sub DrawPageImage()
+    Friend Sub DrawOpenItemIcon()
         Dim y As Integer
         Dim rect As Rectangle
         Dim x As Integer
@@ -274,7 +274,7 @@ Partial Friend Class PagedListForm
         End If
         y = (GameBoard.CurrentRow - 1) * RowHeight - ItemScrollBar.Value
         Dim img As Image
-        ' Inverts RefreshPageView: with RowHeight 20, row 3 and scroll 10, y is 30; RowOffset
+        ' Inverts OpenItemAtPointer: with RowHeight 20, row 3 and scroll 10, y is 30; RowOffset
         ' 0.75 gives top 30 + 15 - 16 = 29, so the 32 pixel image is centred on the clicked
         ' height.
         Dim top As Integer = CInt(y + GameBoard.RowOffset * RowHeight - 16)
@@ -299,7 +299,7 @@ Partial Friend Class PagedListForm
     End Sub
 
     Friend Sub OnMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Board.MouseMove
-        ' Kept for RefreshPageView, which opens the item under the last mouse position when Enter
+        ' Kept for OpenItemAtPointer, which opens the item under the last mouse position when Enter
         ' is pressed.
         _mouseX = e.X
         _mouseY = e.Y
@@ -466,7 +466,7 @@ Partial Friend Class PagedListForm
                 e.Handled = True
             End If
             If StatusFlags.IsActive Then
-                RefreshPageView(True)
+                OpenItemAtPointer(True)
                 e.Handled = True
             End If
             If MessageFlags.IsActive Then
@@ -533,7 +533,7 @@ Partial Friend Class PagedListForm
 
     End Sub
 
-    Friend Sub RefreshPageView(ByVal openNow As Boolean)
+    Friend Sub OpenItemAtPointer(ByVal openNow As Boolean)
         Dim x As Integer
         Dim y As Integer
         Dim row As Integer
@@ -544,7 +544,7 @@ Partial Friend Class PagedListForm
         GameBoard.CurrentRow = row
         Dim rowTop As Integer
         rowTop = (row - 1) * RowHeight - ItemScrollBar.Value
-        ' Stores the position as a fraction of a row, so DrawPageImage can place the image again
+        ' Stores the position as a fraction of a row, so DrawOpenItemIcon can place the image again
         ' after a scroll or zoom change.
         GameBoard.RowOffset = (y - rowTop) / RowHeight
 

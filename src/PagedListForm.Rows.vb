@@ -44,7 +44,7 @@ Partial Friend Class PagedListForm
     ''' One row per group of the lesson (GameBoard.GroupNames, 1-based), the size saved at the last
     ''' close, and the list arrays sized to the rows and groups.
     ''' </summary>
-    Friend Sub LoadPages()
+    Friend Sub LoadRows()
         Dim groupCount As Integer = 0
         If GameBoard.GroupNames IsNot Nothing Then groupCount = GameBoard.GroupNames.Length - 1
         RegionPainter.Sizes = SizeSteps
@@ -168,7 +168,7 @@ Partial Friend Class PagedListForm
                 DrawSeparator(bounds)
             End If
         Next
-        If GameBoard.CurrentRow > 0 AndAlso GameBoard.CurrentRow <= RowCount Then DrawPageImage()
+        If GameBoard.CurrentRow > 0 AndAlso GameBoard.CurrentRow <= RowCount Then DrawOpenItemIcon()
         g.DrawImageUnscaled(_backBuffer, 0, 0)
     End Sub
 
@@ -296,7 +296,7 @@ Partial Friend Class PagedListForm
     End Sub
 
     ''' <summary>
-    ''' Mode 2: opens the selected row's item as RefreshPageView opens the one under the pointer,
+    ''' Mode 2: opens the selected row's item as OpenItemAtPointer opens the one under the pointer,
     ''' the icon at the row's start.
     ''' </summary>
     Friend Sub OpenSelectedItem()

@@ -126,7 +126,7 @@ Partial Friend Class PagedListForm
             MarkSelection()
         End If
         If StatusFlags.IsActive Then
-            RefreshPageView(True)
+            OpenItemAtPointer(True)
         End If
         If MessageFlags.IsActive Then
             ShowReview()
@@ -404,7 +404,7 @@ Partial Friend Class PagedListForm
         ' This depends on RestartButton, which was created on the line above.
         CreateCenterMarker()
         AddCursorOverlay()
-        LoadPages()
+        LoadRows()
         ApplyToolBarState()
         ' The default cursor is captured after the cursor overlay is added.
         _defaultCursor = Me.Cursor
