@@ -47,7 +47,7 @@ Friend Class MainForm4
         End If
     End Sub
 
-    Friend Sub ApplyStylesOnLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
+    Friend Sub ResetStatusOnLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitButton.MouseLeave, MainTabControl.MouseLeave
         Me.ResetStatus()
     End Sub
 
