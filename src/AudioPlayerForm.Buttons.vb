@@ -191,8 +191,8 @@ Partial Class AudioPlayerForm
     End Sub
 
     Friend Sub PlaceAtCurrentCell()
-        Dim X As Int32 = CurrentPage
-        Dim Y As Int32 = CurrentRow
+        Dim X As Int32 = PointerX
+        Dim Y As Int32 = PointerY
         HandleClick(X, Y)
         Dim Cell As Integer
         RegionState.FindMarkableCell(FlipDirection, TargetPage, Cell)
@@ -227,8 +227,8 @@ Partial Class AudioPlayerForm
                     X = (Box.Right + PageLabels(Idx).Left) \ 2
                     Y = Box.Top + Box.Height \ 2
                     Cursor.Position = ViewHost.PointToScreen(New Point(X, Y))
-                    CurrentPage = X
-                    CurrentRow = Y
+                    PointerX = X
+                    PointerY = Y
                     SimulateClick(MouseButtons.Left, X, Y)
                 End If
                 ' State 3 becomes 1 and the slot is unlocked.

@@ -38,8 +38,8 @@ Partial Friend Class AudioPlayerForm
         Dim row As Integer
         Dim entry As Integer
         Dim loadCount As Integer = LoadCounter.Loads
-        Dim page As Integer = CurrentPage
-        row = CurrentRow
+        Dim page As Integer = PointerX
+        row = PointerY
         HandleClick(page, row)
         LineBuffer.FindIndex(FlipDirection, TargetPage, entry)
         ' An entry of -1 means no playlist entry at this cell, so the highlight is cleared and
@@ -379,8 +379,8 @@ Partial Friend Class AudioPlayerForm
         Dim row As Integer
         Dim entry As Integer
         Dim pageCount As Integer = PageNumberState.Count
-        Dim page As Integer = CurrentPage
-        row = CurrentRow
+        Dim page As Integer = PointerX
+        row = PointerY
         HandleClick(page, row)
         LineBuffer.FindIndex(FlipDirection, TargetPage, entry)
         ' Nothing is marked when FindEntry returns -1.

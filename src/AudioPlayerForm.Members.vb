@@ -77,7 +77,7 @@ Partial Friend Class AudioPlayerForm
     Friend PointerHeld As Boolean
 
     Friend Sub ProcessClick()
-        HandleClick(CurrentPage, CurrentRow)
+        HandleClick(PointerX, PointerY)
     End Sub
 
     Friend Sub ReadPageLink(ByVal target As Integer, ByVal index As Integer, ByVal x As Integer, ByVal y As Integer, ByRef hit As Integer, ByRef hitId As Integer)
@@ -146,7 +146,7 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     Friend Sub GetCellHit(ByVal cell As Integer, ByRef isOver As Boolean, ByRef hitState As Integer)
-        isOver = PageBoxes(cell).Bounds.Contains(CurrentPage, CurrentRow)
+        isOver = PageBoxes(cell).Bounds.Contains(PointerX, PointerY)
         hitState = If(isOver, 1, 0)
     End Sub
 

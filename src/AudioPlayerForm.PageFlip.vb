@@ -3,10 +3,10 @@ Option Explicit On
 Partial Friend Class AudioPlayerForm
     Inherits System.Windows.Forms.Form
     Friend FlipPhase As Integer
-    Friend CurrentPage As Integer
+    Friend PointerX As Integer
     Friend Const SmallScrollStep As Integer = 10
     Friend StartTicks As Long
-    Friend CurrentRow As Integer
+    Friend PointerY As Integer
     Friend FlipDirection As Integer
     Friend IsFlipEnabled As Boolean
     Friend PageBoxes() As TextBox
@@ -119,8 +119,8 @@ Partial Friend Class AudioPlayerForm
     Friend Sub ShowCurrentPage(ByVal animate As Boolean)
         Dim row As Integer
         Dim lineIndex As Integer
-        Dim page As Integer = CurrentPage
-        row = CurrentRow
+        Dim page As Integer = PointerX
+        row = PointerY
         HitTest(page, row)
         LineBuffer.FindIndex(FlipDirection, TargetPage, lineIndex)
         Dim title As String = Nothing

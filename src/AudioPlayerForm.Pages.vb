@@ -448,8 +448,8 @@ Partial Friend Class AudioPlayerForm
             If PopupPanel.Visible Then
                 Return
             End If
-            CurrentPage = e.X
-            CurrentRow = e.Y
+            PointerX = e.X
+            PointerY = e.Y
         End If
     End Sub
 

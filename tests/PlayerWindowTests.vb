@@ -362,7 +362,7 @@ Public Class PlayerWindowTests
         LayoutState.MarkPrimary = True
         Try
             Raise(player.BoardCanvas, "OnMouseDown", Mouse(MouseButtons.Left, 110, 10))
-            Assert.Equal(110, player.CurrentPage)
+            Assert.Equal(110, player.PointerX)
             player.MarkEntry()
             Assert.True(GameBoard.PrimaryMarks(2))
             Assert.False(GameBoard.PrimaryMarks(1))
