@@ -193,9 +193,9 @@ Partial Class AudioPlayerForm
     Friend Sub PlaceAtCurrentCell()
         Dim X As Int32 = PointerX
         Dim Y As Int32 = PointerY
-        HandleClick(X, Y)
+        HitTestPoint(X, Y)
         Dim Cell As Integer
-        RegionState.FindMarkableCell(FlipDirection, TargetPage, Cell)
+        RegionState.FindMarkableCell(HitKind, HitTarget, Cell)
         ' -1 means there is no cell to mark.
         If Cell <> -1 Then
             SetDirty(True)
@@ -431,8 +431,8 @@ Partial Class AudioPlayerForm
     End Sub
 
     Friend Sub ResetNavigation()
-        FlipDirection = 0
-        TargetPage = -1
+        HitKind = 0
+        HitTarget = -1
         GameBoard.HoverIndex = -1
         GameBoard.CurrentJumpPosition = -1
     End Sub
@@ -449,7 +449,7 @@ Partial Class AudioPlayerForm
     End Sub
 
     Friend Sub IsAtTarget(ByRef Result As Boolean)
-        Result = (FlipDirection = 5 And TargetPage = GameBoard.TargetIndex)
+        Result = (HitKind = 5 And HitTarget = GameBoard.TargetIndex)
     End Sub
 
     Friend Sub FindButtonAt(ByVal Layer As Integer, ByVal X As Integer, ByVal Y As Integer, ByRef Kind As Integer, ByRef Id As Integer)

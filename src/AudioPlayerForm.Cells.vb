@@ -40,8 +40,8 @@ Partial Friend Class AudioPlayerForm
         Dim loadCount As Integer = LoadCounter.Loads
         Dim page As Integer = PointerX
         row = PointerY
-        HandleClick(page, row)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, entry)
+        HitTestPoint(page, row)
+        LineBuffer.FindIndex(HitKind, HitTarget, entry)
         ' An entry of -1 means no playlist entry at this cell, so the highlight is cleared and
         ' nothing toggles.
         If entry = -1 Then
@@ -381,8 +381,8 @@ Partial Friend Class AudioPlayerForm
         Dim pageCount As Integer = PageNumberState.Count
         Dim page As Integer = PointerX
         row = PointerY
-        HandleClick(page, row)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, entry)
+        HitTestPoint(page, row)
+        LineBuffer.FindIndex(HitKind, HitTarget, entry)
         ' Nothing is marked when FindEntry returns -1.
         If entry <> -1 Then
             SetDirty(True)

@@ -449,7 +449,7 @@ Partial Friend Class AudioPlayerForm
 	Friend Sub GetTargetRegion(ByRef result As Integer)
 		Dim region As Integer
 		
-		RegionState.HitTest(FlipDirection, TargetPage, region)
+		RegionState.HitTest(HitKind, HitTarget, region)
 		result = region
 	End Sub
 	

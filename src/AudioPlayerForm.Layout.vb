@@ -143,9 +143,9 @@ Partial Friend Class AudioPlayerForm
         Dim newIndex As Integer
         Dim oldIndex As Integer
 
-        LineBuffer.FindIndex(FlipDirection, TargetPage, oldIndex)
-        HandleClick(x, y)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, newIndex)
+        LineBuffer.FindIndex(HitKind, HitTarget, oldIndex)
+        HitTestPoint(x, y)
+        LineBuffer.FindIndex(HitKind, HitTarget, newIndex)
 
         If oldIndex = -1 AndAlso newIndex = -1 Then
             Return
@@ -190,9 +190,9 @@ Partial Friend Class AudioPlayerForm
             End If
         End If
 
-        LineBuffer.FindIndex(FlipDirection, TargetPage, oldIndex)
-        HandleClick(x, y)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, newIndex)
+        LineBuffer.FindIndex(HitKind, HitTarget, oldIndex)
+        HitTestPoint(x, y)
+        LineBuffer.FindIndex(HitKind, HitTarget, newIndex)
 
         If oldIndex = -1 AndAlso newIndex = -1 Then
             ResetPointer(x, y)
@@ -221,9 +221,9 @@ Partial Friend Class AudioPlayerForm
         Dim oldIndex As Integer
         Dim newIndex As Integer
 
-        RegionState.HitTest(FlipDirection, TargetPage, oldIndex)
-        HandleClick(x, y)
-        RegionState.HitTest(FlipDirection, TargetPage, newIndex)
+        RegionState.HitTest(HitKind, HitTarget, oldIndex)
+        HitTestPoint(x, y)
+        RegionState.HitTest(HitKind, HitTarget, newIndex)
 
         If oldIndex = -1 AndAlso newIndex = -1 Then
             Return

@@ -55,29 +55,29 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     Friend Sub HitTest(ByVal x As Integer, ByVal y As Integer)
-        HandleClick(x, y)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, GameBoard.HoverIndex)
+        HitTestPoint(x, y)
+        LineBuffer.FindIndex(HitKind, HitTarget, GameBoard.HoverIndex)
     End Sub
 
     ''' <summary>
-    ''' The press keeps its hit apart from the pointer's (HandleClick): pressing takes over the
+    ''' The press keeps its hit apart from the pointer's (HitTestPoint): pressing takes over the
     ''' page the pointer is on, so the pointer's hit is none until the release finds the page
     ''' under it again. ProcessMouseDown so opens the page pressed and ProcessMouseUp marks it.
     ''' </summary>
     Friend Sub TrackPointer(ByVal x As Integer, ByVal y As Integer)
         PointerHeld = Not PointerHeld
         If PointerHeld Then
-            FlipDirection = 0
-            TargetPage = -1
+            HitKind = 0
+            HitTarget = -1
         Else
-            HandleClick(x, y)
+            HitTestPoint(x, y)
         End If
     End Sub
 
     Friend PointerHeld As Boolean
 
     Friend Sub ProcessClick()
-        HandleClick(PointerX, PointerY)
+        HitTestPoint(PointerX, PointerY)
     End Sub
 
     Friend Sub ReadPageLink(ByVal target As Integer, ByVal index As Integer, ByVal x As Integer, ByVal y As Integer, ByRef hit As Integer, ByRef hitId As Integer)

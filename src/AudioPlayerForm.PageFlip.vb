@@ -7,11 +7,11 @@ Partial Friend Class AudioPlayerForm
     Friend Const SmallScrollStep As Integer = 10
     Friend StartTicks As Long
     Friend PointerY As Integer
-    Friend FlipDirection As Integer
+    Friend HitKind As Integer
     Friend IsFlipEnabled As Boolean
     Friend PageBoxes() As TextBox
     Friend PageStates() As Integer
-    Friend TargetPage As Integer
+    Friend HitTarget As Integer
     Friend FocusedControl As Control
     Private _isLayoutReady As Boolean
     Private _layoutVersion As Integer
@@ -122,7 +122,7 @@ Partial Friend Class AudioPlayerForm
         Dim page As Integer = PointerX
         row = PointerY
         HitTest(page, row)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, lineIndex)
+        LineBuffer.FindIndex(HitKind, HitTarget, lineIndex)
         Dim title As String = Nothing
         If lineIndex = -1 Then
             title = ""

@@ -62,7 +62,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub GetPageIndex(ByRef pageIndex As Integer)
         Dim result As Integer
-        LineBuffer.FindIndex(FlipDirection, TargetPage, result)
+        LineBuffer.FindIndex(HitKind, HitTarget, result)
         pageIndex = result
     End Sub
 
@@ -181,9 +181,9 @@ Partial Friend Class AudioPlayerForm
         HighlightControl(CType(sender, Control))
     End Sub
 
-    Friend Sub HandleClick(ByVal x As Integer, ByVal y As Integer)
-        FlipDirection = 0
-        TargetPage = -1
+    Friend Sub HitTestPoint(ByVal x As Integer, ByVal y As Integer)
+        HitKind = 0
+        HitTarget = -1
         BuildRegions()
         For index As Integer = GameBoard.RegionCount To 1 Step -1
             If GameBoard.Regions(index).IsVisible(CSng(x), CSng(y)) Then
@@ -192,32 +192,32 @@ Partial Friend Class AudioPlayerForm
                 target = GameBoard.RegionTargets(index)
                 Select Case kind
                     Case 1
-                        ReadSetting(target, index, x, y, FlipDirection, TargetPage)
+                        ReadSetting(target, index, x, y, HitKind, HitTarget)
                         Exit For
                     Case 2
-                        ReadPageLink(target, index, x, y, FlipDirection, TargetPage)
+                        ReadPageLink(target, index, x, y, HitKind, HitTarget)
                         Exit For
                     Case 3
-                        FlipDirection = kind
-                        TargetPage = target
+                        HitKind = kind
+                        HitTarget = target
                         Exit For
                     Case 5
-                        FlipDirection = kind
-                        TargetPage = target
+                        HitKind = kind
+                        HitTarget = target
                         Exit For
                     Case 6
-                        FlipDirection = kind
-                        TargetPage = target
+                        HitKind = kind
+                        HitTarget = target
                         Exit For
                     Case 7
-                        FlipDirection = kind
-                        TargetPage = target
+                        HitKind = kind
+                        HitTarget = target
                         Exit For
                 End Select
             End If
         Next
         If ClickOptions.ShowFeedback Then
-            ShowClickFeedback(FlipDirection, TargetPage, x, y)
+            ShowClickFeedback(HitKind, HitTarget, x, y)
         End If
     End Sub
 

@@ -68,9 +68,9 @@ Partial Friend Class AudioPlayerForm
         End If
 
         ' The index is read before and after TrackPointer so the pointer move can be compared.
-        LineBuffer.FindIndex(FlipDirection, TargetPage, firstIndex)
+        LineBuffer.FindIndex(HitKind, HitTarget, firstIndex)
         TrackPointer(x, y)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, secondIndex)
+        LineBuffer.FindIndex(HitKind, HitTarget, secondIndex)
 
         ' A page opens only when one was found before the move and the pointer then left it or
         ' reached a different one. The page opened is always firstIndex, the one under the start
@@ -119,9 +119,9 @@ Partial Friend Class AudioPlayerForm
         Dim loadCount As Integer = LoadCounter.Count
         LoadCounter.Count = loadCount + 1
 
-        LineBuffer.FindIndex(FlipDirection, TargetPage, firstIndex)
+        LineBuffer.FindIndex(HitKind, HitTarget, firstIndex)
         TrackPointer(x, y)
-        LineBuffer.FindIndex(FlipDirection, TargetPage, secondIndex)
+        LineBuffer.FindIndex(HitKind, HitTarget, secondIndex)
 
         If firstIndex = -1 AndAlso secondIndex = -1 Then
             Exit Sub

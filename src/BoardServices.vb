@@ -71,7 +71,7 @@ Failed:
     End Sub
 
     ''' <summary>
-    ''' The board region that the hit (kind, target) of the player's HandleClick came from: the
+    ''' The board region that the hit (kind, target) of the player's HitTestPoint came from: the
     ''' topmost region of that kind and target, or -1 (no hit, or a hit on no region).
     ''' </summary>
     Friend Sub HitTest(ByVal kind As Integer, ByVal target As Integer, ByRef index As Integer)

@@ -298,15 +298,15 @@ Public Class PlayerWindowTests
         GameBoard.ButtonRegions = GameBoard.ShapeRegions
         GameBoard.ButtonIds = New Integer() {0, 21, 22}
         Try
-            player.HandleClick(30, 30)
-            Assert.Equal(2, player.FlipDirection)
-            Assert.Equal(2, player.TargetPage)
-            player.HandleClick(5, 5)
-            Assert.Equal(1, player.TargetPage)
+            player.HitTestPoint(30, 30)
+            Assert.Equal(2, player.HitKind)
+            Assert.Equal(2, player.HitTarget)
+            player.HitTestPoint(5, 5)
+            Assert.Equal(1, player.HitTarget)
             ' A miss names nothing, not the last hit.
-            player.HandleClick(90, 90)
-            Assert.Equal(0, player.FlipDirection)
-            Assert.Equal(-1, player.TargetPage)
+            player.HitTestPoint(90, 90)
+            Assert.Equal(0, player.HitKind)
+            Assert.Equal(-1, player.HitTarget)
             Dim kind As Integer = 0, id As Integer = 0
             player.FindShapeAt(1, 30, 30, kind, id)
             Assert.Equal(12, id)
@@ -316,7 +316,7 @@ Public Class PlayerWindowTests
             ' With click feedback on, the place of a click goes to the remote client.
             ClickOptions.ShowFeedback = True
             RemoteLink.Client = New RemoteClient
-            player.HandleClick(30, 40)
+            player.HitTestPoint(30, 40)
             Dim sent As RemoteClient.Command = RemoteLink.Client.Sent.Dequeue()
             Assert.Equal(New Point(30, 40), New Point(sent.X, sent.Y))
         Finally
