@@ -6,7 +6,7 @@ Partial Friend Class AudioPlayerForm
     Friend DragStartTop As Integer
     Friend DragStartHeight As Integer
     Friend DragStartY As Integer
-    Friend TrackIndex As Integer
+    Friend SplitterGrabY As Integer
     Friend SplitterDragging As Boolean
     Friend StatusHeight As Integer
     Friend IsArmed As Boolean

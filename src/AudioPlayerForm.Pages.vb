@@ -15,7 +15,7 @@ Partial Friend Class AudioPlayerForm
             ' convert from window coordinates
             ' into screen coordinates
             Dim mousePoint As New Point(e.X, e.Y)
-            newY = SplitBar.PointToScreen(mousePoint).Y - TrackIndex
+            newY = SplitBar.PointToScreen(mousePoint).Y - SplitterGrabY
             ' keep the mouse within the window
             If LayoutState.AnchoredBottom Then
                 maxUp = ScreenInfo.WorkingArea.Height - Me.Height
@@ -145,7 +145,7 @@ Partial Friend Class AudioPlayerForm
         ' convert from window coordinates
         ' into screen coordinates
         Dim mousePoint As New Point(e.X, e.Y)
-        Me.TrackIndex = SplitBar.PointToScreen(mousePoint).Y
+        Me.SplitterGrabY = SplitBar.PointToScreen(mousePoint).Y
     End Sub
 
     Friend Sub OnPaintTimerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PaintTimer.Tick
