@@ -410,7 +410,7 @@ Partial Class AudioPlayerForm
             End If
         Next i
         ' One start tick is taken before the restarts so all of them share the same base.
-        Clock.GetTicks(StartTicks2)
+        Clock.GetTicks(MediaStartTicks)
         For i = 1 To 4
             If GameBoard.VideoSlots(i) <> -1 AndAlso TrackEnabled(i) Then
                 Viewers(i).Restart()

@@ -18,7 +18,7 @@ Partial Friend Class AudioPlayerForm
     Friend FocusHost As Control
     Friend RemoteX As Integer
     Friend RemoteY As Integer
-    Friend StartTicks2 As Long
+    Friend MediaStartTicks As Long
     ''' <summary>
     ''' Per player slot, 1 to 4.
     ''' </summary>
@@ -547,7 +547,7 @@ Partial Friend Class AudioPlayerForm
     ''' </summary>
     Friend Sub StartSound(ByVal mode As Integer)
         UpdateNowPlaying()
-        Clock.GetTicks(StartTicks2)
+        Clock.GetTicks(MediaStartTicks)
         PlaySound()
     End Sub
 
@@ -563,7 +563,7 @@ Partial Friend Class AudioPlayerForm
     ''' The clock tick at which the current sound started.
     ''' </summary>
     Friend Sub GetSoundPosition(ByRef position As Long)
-        position = StartTicks2
+        position = MediaStartTicks
     End Sub
 
     ''' <summary>

@@ -356,7 +356,7 @@ Partial Friend Class AudioPlayerForm
         End If
         If Not ready Then
             Clock.GetTicks(nowTicks)
-            If nowTicks - StartTicks2 > 500L Then
+            If nowTicks - MediaStartTicks > 500L Then
                 ready = True
             End If
         End If

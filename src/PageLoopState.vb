@@ -153,7 +153,7 @@ Friend Module MediaStarter
             AudioPlayer.Play(VideoSettings.MediaHandle, 3, -1, result)
             GameBoard.VideoPlaying = result = 0
         End If
-        Clock.GetTicks(FormRegistry.PlayerForm.StartTicks2)
+        Clock.GetTicks(FormRegistry.PlayerForm.MediaStartTicks)
     End Sub
 End Module
 
@@ -264,7 +264,7 @@ Friend Module VideoControl
         AudioPlayer.Play(VideoSettings.MediaHandle, 3, -1, result)
         GameBoard.VideoPlaying = result = 0
         GameBoard.VideoPhase = 2
-        Clock.GetTicks(FormRegistry.PlayerForm.StartTicks2)
+        Clock.GetTicks(FormRegistry.PlayerForm.MediaStartTicks)
     End Sub
 
     Friend Sub CloseVideo()
@@ -361,12 +361,12 @@ Friend Module SoundSync
         Clock.GetTicks(nowTicks)
         If Not finished Then
             ChannelStatus.GetPosition(Unused.Handle, position)
-            FormRegistry.PlayerForm.StartTicks2 = nowTicks - position
+            FormRegistry.PlayerForm.MediaStartTicks = nowTicks - position
             Return
         End If
         If SoundLoop.Enabled Then
             AudioPlayer.Play(Unused.Handle, 1, -1, result)
-            FormRegistry.PlayerForm.StartTicks2 = nowTicks
+            FormRegistry.PlayerForm.MediaStartTicks = nowTicks
             GameBoard.SoundLooped = True
             Return
         End If

@@ -60,13 +60,13 @@ Public Class PlayerMediaTests
         GameBoard.VideoSlots = New Integer() {-1, 3, -1, -1, -1}
         Try
             player.TrackEnabled(1) = True
-            Clock.GetTicks(player.StartTicks2)
+            Clock.GetTicks(player.MediaStartTicks)
             player.UpdateReadyState()
             Assert.False(PlaybackState.Ready)
-            player.StartTicks2 -= 501
+            player.MediaStartTicks -= 501
             player.UpdateReadyState()
             Assert.True(PlaybackState.Ready)
-            Clock.GetTicks(player.StartTicks2)
+            Clock.GetTicks(player.MediaStartTicks)
             player.IsRepeating(1) = True
             player.UpdateReadyState()
             Assert.True(PlaybackState.Ready)
@@ -154,7 +154,7 @@ Public Class PlayerMediaTests
             Assert.False(File.Exists(temp))
             Assert.Equal("", LineCounters.CurrentFile)
             ' The page's sound takes the place of the one before and is timed from its start.
-            player.StartTicks2 = 0
+            player.MediaStartTicks = 0
             Unused.Handle = 4
             player.StartSound(1)
             Assert.Equal(Integer.MinValue, Unused.Handle)
