@@ -13,7 +13,7 @@ Partial Friend Class AudioPlayerForm
     Friend LyricsText As String
     Friend ChannelFlags() As Boolean
     Friend IsShuffled As Boolean
-    Friend IsRepeating() As Boolean
+    Friend HasStartedPlaying() As Boolean
     Friend ToolButtons() As System.Windows.Forms.Button
     Friend SlotPanels() As System.Windows.Forms.Panel
     Friend IsLayoutEnabled As Boolean
@@ -147,16 +147,16 @@ Partial Friend Class AudioPlayerForm
             If sender Is Players(index) Then Exit For
         Next index
 
-        ' IsRepeating latches on the first time the player reaches Playing, and the panel is shown
-        ' only at that point.
-        If Not IsRepeating(index) AndAlso Players(index).playState = WMPPlayState.wmppsPlaying Then
-            IsRepeating(index) = True
+        ' HasStartedPlaying latches on the first time the player reaches Playing, and the panel is
+        ' shown only at that point.
+        If Not HasStartedPlaying(index) AndAlso Players(index).playState = WMPPlayState.wmppsPlaying Then
+            HasStartedPlaying(index) = True
             If PlaybackOptions.AutoShow Then ShowPanel(index)
         End If
 
         ' A Stopped state sets the channel flag only after the player has played once, so a stop
         ' before any playback is ignored.
-        If IsRepeating(index) AndAlso Players(index).playState = WMPPlayState.wmppsStopped Then
+        If HasStartedPlaying(index) AndAlso Players(index).playState = WMPPlayState.wmppsStopped Then
             ChannelFlags(index) = True
         End If
     End Sub

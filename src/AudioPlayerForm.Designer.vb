@@ -238,7 +238,7 @@ Partial Friend Class AudioPlayerForm
             Controls.AddRange(New Control() {PageBoxes(i), PageLabels(i), PageButtons(i)})
         Next
         PageStates = New Integer(4) {}
-        IsRepeating = New Boolean(4) {}
+        HasStartedPlaying = New Boolean(4) {}
         ChannelFlags = New Boolean(4) {}
         ToolButtons = New System.Windows.Forms.Button() {Nothing, ExtraButton, FlipButton, LayoutButton, TrimButton}
         SlotItems = New ItemSlot() {Nothing, Slot1, Slot2, Slot3, Slot4}

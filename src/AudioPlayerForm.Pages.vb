@@ -348,7 +348,7 @@ Partial Friend Class AudioPlayerForm
         Dim nowTicks As Long
         For index As Integer = 1 To 4
             If GameBoard.VideoSlots(index) <> -1 AndAlso TrackEnabled(index) Then
-                ready = ready And IsRepeating(index)
+                ready = ready And HasStartedPlaying(index)
             End If
         Next
         If ready Then

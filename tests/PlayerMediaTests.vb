@@ -28,9 +28,9 @@ Public Class PlayerMediaTests
         PlaybackOptions.AutoShow = True
         Try
             player.Players(1).URL = wave
-            Assert.True(player.IsRepeating(1))
+            Assert.True(player.HasStartedPlaying(1))
             Assert.True(player.Viewers(1).IsActive)
-            Assert.False(player.IsRepeating(2))
+            Assert.False(player.HasStartedPlaying(2))
             player.PauseMedia(1)
             player.StepSizes(1) = 1
             player.MinPositions(1) = 2
@@ -67,7 +67,7 @@ Public Class PlayerMediaTests
             player.UpdateReadyState()
             Assert.True(PlaybackState.Ready)
             Clock.GetTicks(player.MediaStartTicks)
-            player.IsRepeating(1) = True
+            player.HasStartedPlaying(1) = True
             player.UpdateReadyState()
             Assert.True(PlaybackState.Ready)
             ' The restart hides and restarts the active videos from one start tick.
