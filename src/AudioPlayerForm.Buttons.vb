@@ -238,7 +238,7 @@ Partial Class AudioPlayerForm
                     Effects.Play(13, 2)
                     Effects.Play(13, 5)
                     SlotHistory.Record(2, Idx)
-                    CreateSplitter(False, False, True, True)
+                    ClearAndRedraw(False, False, True, True)
                 End If
                 BoardRenderer.Redraw()
             End If

@@ -102,7 +102,7 @@ Partial Friend Class AudioPlayerForm
         End If
         If cellState = 2 Then isOver = True
 
-        CreateSplitter(True, False, True, True)
+        ClearAndRedraw(True, False, True, True)
         Dim menuLeft As Integer
         If isOver Then
             box.[ReadOnly] = True

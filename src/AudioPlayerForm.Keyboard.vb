@@ -356,7 +356,7 @@ Partial Friend Class AudioPlayerForm
 		tooFar = Math.Sqrt(dx * dx + dy * dy) > 15
 		
 		If tooFar Then
-			CreateSplitter(False, False, True, True)
+			ClearAndRedraw(False, False, True, True)
 		End If
 	End Sub
 	

@@ -51,7 +51,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend Sub SetView(ByVal view As Integer)
         GameBoard.ViewMode = view
-        CreateSplitter(False, False, False, True)
+        ClearAndRedraw(False, False, False, True)
     End Sub
 
     Friend Sub HitTest(ByVal x As Integer, ByVal y As Integer)
@@ -177,7 +177,7 @@ Partial Friend Class AudioPlayerForm
     End Sub
 
     Friend Sub RebuildList()
-        CreateSplitter(False, False, False, True)
+        ClearAndRedraw(False, False, False, True)
     End Sub
 
     ''' <summary>

@@ -186,19 +186,19 @@ Partial Friend Class AudioPlayerForm
             If mode = 4 AndAlso GameBoard.DragIndex = -1 AndAlso GameBoard.EditMode Then
                 CheckDragDistance(x, y)
             End If
-            CreateSplitter(True, True, False, False)
+            ClearAndRedraw(True, True, False, False)
         ElseIf before <> -1 AndAlso after = -1 Then
             If before = 0 OrElse before > 0 AndAlso Not locked Then
-                CreateSplitter(True, True, False, False)
+                ClearAndRedraw(True, True, False, False)
                 SelectionModule.SetSelection(2, before)
             End If
             If before > 0 AndAlso locked Then
                 editing = GameBoard.EditMode
                 If Not editing Then
-                    CreateSplitter(True, False, False, False)
+                    ClearAndRedraw(True, False, False, False)
                 End If
                 If editing Then
-                    CreateSplitter(True, False, True, True)
+                    ClearAndRedraw(True, False, True, True)
                     EditorModule.BeginEdit(1, 0, 1)
                 End If
             End If
@@ -208,22 +208,22 @@ Partial Friend Class AudioPlayerForm
             End If
         Else
             If before = 0 OrElse before > 0 AndAlso Not locked Then
-                CreateSplitter(True, True, False, False)
+                ClearAndRedraw(True, True, False, False)
                 SelectionModule.SetSelection(2, before)
             End If
             If before > 0 Then
                 If locked Then
                     editing = GameBoard.EditMode
                     If Not editing Then
-                        CreateSplitter(True, False, False, False)
+                        ClearAndRedraw(True, False, False, False)
                     End If
                     If editing Then
-                        CreateSplitter(True, False, True, True)
+                        ClearAndRedraw(True, False, True, True)
                         EditorModule.BeginEdit(1, 0, 1)
                     End If
                 End If
             End If
-            CreateSplitter(True, True, False, False)
+            ClearAndRedraw(True, True, False, False)
         End If
     End Sub
 
@@ -398,42 +398,42 @@ Partial Friend Class AudioPlayerForm
         End If
 
         If before = -1 AndAlso after <> -1 Then
-            CreateSplitter(True, True, False, False)
+            ClearAndRedraw(True, True, False, False)
         ElseIf before <> -1 AndAlso after = -1 Then
             If before = 0 OrElse before <> 0 AndAlso status = 1 Then
-                CreateSplitter(True, True, False, False)
+                ClearAndRedraw(True, True, False, False)
                 SelectionModule.SetSelection(2, before)
             End If
             If before <> 0 Then
                 If status = 2 OrElse status = 3 Then
                     editing = GameBoard.EditMode
                     If Not editing Then
-                        CreateSplitter(True, False, False, False)
+                        ClearAndRedraw(True, False, False, False)
                     End If
                     If editing Then
-                        CreateSplitter(True, False, True, True)
+                        ClearAndRedraw(True, False, True, True)
                         EditorModule.BeginEdit(1, 0, 1)
                     End If
                 End If
             End If
         ElseIf before <> after Then
             If before = 0 OrElse before <> 0 AndAlso status = 1 Then
-                CreateSplitter(True, True, False, False)
+                ClearAndRedraw(True, True, False, False)
                 SelectionModule.SetSelection(2, before)
             End If
             If before <> 0 Then
                 If status = 2 OrElse status = 3 Then
                     editing = GameBoard.EditMode
                     If Not editing Then
-                        CreateSplitter(True, False, False, False)
+                        ClearAndRedraw(True, False, False, False)
                     End If
                     If editing Then
-                        CreateSplitter(True, False, True, True)
+                        ClearAndRedraw(True, False, True, True)
                         EditorModule.BeginEdit(1, 0, 1)
                     End If
                 End If
             End If
-            CreateSplitter(True, True, False, False)
+            ClearAndRedraw(True, True, False, False)
         End If
     End Sub
 

@@ -302,14 +302,14 @@ Partial Friend Class AudioPlayerForm
             IsArmed = True
             Return
         End If
-        CreateSplitter(True, True, True, True)
+        ClearAndRedraw(True, True, True, True)
     End Sub
 
     Friend Sub ApplyZoom() Handles ZoomBar.ValueChanged
         InfoBox.ZoomFactor = ZoomTable.Factors(ZoomBar.Value)
     End Sub
 
-    Friend Sub CreateSplitter(ByVal clearTexts As Boolean, ByVal clearSelection As Boolean, ByVal clearBoard As Boolean, ByVal redraw As Boolean)
+    Friend Sub ClearAndRedraw(ByVal clearTexts As Boolean, ByVal clearSelection As Boolean, ByVal clearBoard As Boolean, ByVal redraw As Boolean)
         Dim viewMode As Integer
         If clearTexts Then
             ResetPageTexts()

@@ -285,7 +285,7 @@ Module General
 					If soundFinished OrElse elapsed >= SyncLimits.MaxDrift Then
 						GameBoard.VideoPlaying = False
 						StatusDisplay.SetState(13, 6)
-						FormRegistry.PlayerForm.CreateSplitter(False, False, True, True)
+						FormRegistry.PlayerForm.ClearAndRedraw(False, False, True, True)
 						If videoEnded Then
 							ClickSound.Play(1, 0, 1)
 						End If

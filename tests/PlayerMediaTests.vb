@@ -248,7 +248,7 @@ Public Class PlayerMediaTests
             player.PageTexts(1) = "text"
             player.LyricsText = "sound"
             GameBoard.NeedsRedraw = True
-            player.CreateSplitter(True, False, True, True)
+            player.ClearAndRedraw(True, False, True, True)
             Assert.Equal("", player.PageTexts(1))
             Assert.Equal("", player.LyricsText)
             Assert.False(GameBoard.NeedsRedraw)
