@@ -11,7 +11,7 @@ Partial Friend Class AudioPlayerForm
     Inherits System.Windows.Forms.Form
 
     Friend LyricsText As String
-    Friend ChannelFlags() As Boolean
+    Friend HasStoppedPlaying() As Boolean
     Friend IsShuffled As Boolean
     Friend HasStartedPlaying() As Boolean
     Friend ToolButtons() As System.Windows.Forms.Button
@@ -154,10 +154,10 @@ Partial Friend Class AudioPlayerForm
             If PlaybackOptions.AutoShow Then ShowPanel(index)
         End If
 
-        ' A Stopped state sets the channel flag only after the player has played once, so a stop
+        ' A Stopped state sets HasStoppedPlaying only after the player has played once, so a stop
         ' before any playback is ignored.
         If HasStartedPlaying(index) AndAlso Players(index).playState = WMPPlayState.wmppsStopped Then
-            ChannelFlags(index) = True
+            HasStoppedPlaying(index) = True
         End If
     End Sub
 

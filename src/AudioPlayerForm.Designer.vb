@@ -239,7 +239,7 @@ Partial Friend Class AudioPlayerForm
         Next
         PageStates = New Integer(4) {}
         HasStartedPlaying = New Boolean(4) {}
-        ChannelFlags = New Boolean(4) {}
+        HasStoppedPlaying = New Boolean(4) {}
         ToolButtons = New System.Windows.Forms.Button() {Nothing, ExtraButton, FlipButton, LayoutButton, TrimButton}
         SlotItems = New ItemSlot() {Nothing, Slot1, Slot2, Slot3, Slot4}
         SlotPanels = New System.Windows.Forms.Panel(4) {}

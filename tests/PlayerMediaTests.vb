@@ -42,9 +42,9 @@ Public Class PlayerMediaTests
             Assert.Equal(2.0, player.Players(1).Ctlcontrols.currentPosition)
             player.PlayTrack(1, False)
             Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, player.Players(1).playState)
-            Assert.False(player.ChannelFlags(1))
+            Assert.False(player.HasStoppedPlaying(1))
             player.Players(1).Ctlcontrols.stop()
-            Assert.True(player.ChannelFlags(1))
+            Assert.True(player.HasStoppedPlaying(1))
             ' A file that cannot be read is tagged with its name.
             player.MediaPlayer.URL = IO.Path.Combine(IO.Path.GetTempPath(), "no such clip.wav")
             Assert.EndsWith("MediaError / AxWmp5 / no such clip.wav", TemplateStrings.CurrentTag)
