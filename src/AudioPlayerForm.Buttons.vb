@@ -217,7 +217,7 @@ Partial Class AudioPlayerForm
                 Exit Sub
             End If
             Effects.Play(13, 4)
-            If IsShuffled Then
+            If CanAutoSelect Then
                 Idx = GameBoard.SelectedIndex
                 If GameBoard.CurrentJumpPosition = 0 Then
                     Box = PageBoxes(Idx).Bounds

@@ -12,7 +12,7 @@ Partial Friend Class AudioPlayerForm
 
     Friend LyricsText As String
     Friend HasStoppedPlaying() As Boolean
-    Friend IsShuffled As Boolean
+    Friend CanAutoSelect As Boolean
     Friend HasStartedPlaying() As Boolean
     Friend ToolButtons() As System.Windows.Forms.Button
     Friend SlotPanels() As System.Windows.Forms.Panel
@@ -109,10 +109,10 @@ Partial Friend Class AudioPlayerForm
             itemIndex = GameBoard.CellItems(cell)
             lineText = record.Lines(itemIndex)
             OnKeyPress(3, lineText)
-            ' IsShuffled is False only while box.Text is assigned and True again right after.
-            IsShuffled = False
+            ' CanAutoSelect is False only while box.Text is assigned and True again right after.
+            CanAutoSelect = False
             box.Text = lineText
-            IsShuffled = True
+            CanAutoSelect = True
             ' The caret goes to the end of the text with nothing selected.
             With box
                 .SelectionLength = 0
@@ -452,7 +452,7 @@ Partial Friend Class AudioPlayerForm
                 .MaxLength = 2000
             End With
         Next
-        IsShuffled = True
+        CanAutoSelect = True
         For index = 1 To ToolButtons.Length - 1
             ToolButtons(index).Parent = ViewHost
         Next

@@ -423,7 +423,7 @@ Public Class PlayerWindowTests
             Assert.True(player.PageBoxes(1).ReadOnly)
             Assert.Equal("a b", player.PageBoxes(1).Text)
             Assert.Equal(3, player.PageBoxes(1).SelectionStart)
-            Assert.True(player.IsShuffled)
+            Assert.True(player.CanAutoSelect)
             Assert.Same(player.PageBoxes(2), player.FocusHost)
             ' The popup stands centred 20 px above the box.
             Dim box As TextBox = player.PageBoxes(1)
