@@ -201,17 +201,17 @@ Partial Class PrintPreviewForm
         Dim minY As Integer = _startIndex
         Dim maxWidth As Integer = _lastIndex
         Dim maxHeight As Integer = _pendingCount
-        If LeftMargin < minX Then
-            LeftMargin = minX
+        If PictureLeft < minX Then
+            PictureLeft = minX
         End If
-        If ScaledOffsetY < minY Then
-            ScaledOffsetY = minY
+        If PictureTop < minY Then
+            PictureTop = minY
         End If
-        If LeftMargin + RightMargin > minX + maxWidth Then
-            LeftMargin = minX + maxWidth - RightMargin
+        If PictureLeft + PictureWidth > minX + maxWidth Then
+            PictureLeft = minX + maxWidth - PictureWidth
         End If
-        If ScaledOffsetY + BottomMargin > minY + maxHeight Then
-            ScaledOffsetY = minY + maxHeight - BottomMargin
+        If PictureTop + PictureHeight > minY + maxHeight Then
+            PictureTop = minY + maxHeight - PictureHeight
         End If
     End Sub
 

@@ -267,7 +267,7 @@ Partial Friend Class PrintPreviewForm
     Friend Sub Document_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles Document.PrintPage
         _pageNumber += 1
         If _targetCount > 0 Then GameBoard.CurrentLayer = TargetLayer(_pageNumber)
-        PaintPagePicture(e.Graphics, New Rectangle(LeftMargin - CInt(e.PageSettings.HardMarginX), ScaledOffsetY - CInt(e.PageSettings.HardMarginY), RightMargin, BottomMargin))
+        PaintPagePicture(e.Graphics, New Rectangle(PictureLeft - CInt(e.PageSettings.HardMarginX), PictureTop - CInt(e.PageSettings.HardMarginY), PictureWidth, PictureHeight))
         e.HasMorePages = _pageNumber < _targetCount
     End Sub
 
@@ -281,8 +281,8 @@ Partial Friend Class PrintPreviewForm
         If hit AndAlso e.Button = MouseButtons.Left Then
             _dragOriginX = e.X
             _x = e.Y
-            _printCopies = LeftMargin
-            _tabOrder = ScaledOffsetY
+            _printCopies = PictureLeft
+            _tabOrder = PictureTop
             _isVisible = True
         End If
     End Sub
@@ -296,8 +296,8 @@ Partial Friend Class PrintPreviewForm
     ''' Centres the picture in the allowed area.
     ''' </summary>
     Friend Sub CenterPage()
-        LeftMargin = _handledCount + (_lastIndex - RightMargin) \ 2
-        ScaledOffsetY = _startIndex + (_pendingCount - BottomMargin) \ 2
+        PictureLeft = _handledCount + (_lastIndex - PictureWidth) \ 2
+        PictureTop = _startIndex + (_pendingCount - PictureHeight) \ 2
     End Sub
 
     ''' <summary>
@@ -305,12 +305,12 @@ Partial Friend Class PrintPreviewForm
     ''' allowed area.
     ''' </summary>
     Friend Sub ResizeMargin(ByVal deltaWidth As Integer, ByVal deltaHeight As Integer)
-        RightMargin += deltaWidth
-        BottomMargin += deltaHeight
-        If RightMargin > _lastIndex Then RightMargin = _lastIndex
-        If BottomMargin > _pendingCount Then BottomMargin = _pendingCount
-        If RightMargin < MinPictureWidth Then RightMargin = MinPictureWidth
-        If BottomMargin < MinPictureHeight Then BottomMargin = MinPictureHeight
+        PictureWidth += deltaWidth
+        PictureHeight += deltaHeight
+        If PictureWidth > _lastIndex Then PictureWidth = _lastIndex
+        If PictureHeight > _pendingCount Then PictureHeight = _pendingCount
+        If PictureWidth < MinPictureWidth Then PictureWidth = MinPictureWidth
+        If PictureHeight < MinPictureHeight Then PictureHeight = MinPictureHeight
         ClampBounds()
         CalculateMargins()
         RedrawPreview(1)
@@ -363,12 +363,12 @@ Partial Friend Class PrintPreviewForm
         PrimaryComboBox.Enabled = idle
         FourthComboBox.Enabled = idle
         SecondaryComboBox.Enabled = idle
-        CloseButton2.Enabled = idle AndAlso LeftMargin > _handledCount
-        PreviousButton.Enabled = idle AndAlso LeftMargin + RightMargin < _handledCount + _lastIndex
-        ZoomButton.Enabled = idle AndAlso ScaledOffsetY > _startIndex
-        PrintButton.Enabled = idle AndAlso ScaledOffsetY + BottomMargin < _startIndex + _pendingCount
-        NextButton.Enabled = idle AndAlso RightMargin > MinPictureWidth AndAlso BottomMargin > MinPictureHeight
-        FitButton.Enabled = idle AndAlso RightMargin < _lastIndex AndAlso BottomMargin < _pendingCount
+        CloseButton2.Enabled = idle AndAlso PictureLeft > _handledCount
+        PreviousButton.Enabled = idle AndAlso PictureLeft + PictureWidth < _handledCount + _lastIndex
+        ZoomButton.Enabled = idle AndAlso PictureTop > _startIndex
+        PrintButton.Enabled = idle AndAlso PictureTop + PictureHeight < _startIndex + _pendingCount
+        NextButton.Enabled = idle AndAlso PictureWidth > MinPictureWidth AndAlso PictureHeight > MinPictureHeight
+        FitButton.Enabled = idle AndAlso PictureWidth < _lastIndex AndAlso PictureHeight < _pendingCount
         SettingsButton.Enabled = idle
         ActionButton.Enabled = idle AndAlso IsReady
     End Sub

@@ -30,14 +30,14 @@ Partial Friend Class PrintPreviewForm
             hostHeight = .Height
         End With
 
-        leftValue = LeftMargin
-        topValue = ScaledOffsetY
+        leftValue = PictureLeft
+        topValue = PictureTop
 
         ' Nothing clamps this, so margins wider than the page give a negative width. For example,
         ' 850 - 25 - 25 = 800.
-        printableWidth = pageWidth - LeftMargin - RightMargin
-        ' ScaledOffsetY serves as the top margin here, matching topValue above.
-        printableHeight = pageHeight - ScaledOffsetY - BottomMargin
+        printableWidth = pageWidth - PictureLeft - PictureWidth
+        ' PictureTop serves as the top margin here, matching topValue above.
+        printableHeight = pageHeight - PictureTop - PictureHeight
 
         ShowMeasure(leftValue, WarningLabel)
         ShowMeasure(topValue, NoteLabel)
@@ -47,8 +47,8 @@ Partial Friend Class PrintPreviewForm
         ' Outside this case all three parts are empty strings, so the label is cleared rather than
         ' left showing stale text.
         If _isSelected = True And _isPrinting = False Then
-            widthValue = RightMargin
-            heightValue = BottomMargin
+            widthValue = PictureWidth
+            heightValue = PictureHeight
             FormatMeasure(widthValue, widthText)
             separatorText = " x "
             FormatMeasure(heightValue, heightText)

@@ -188,8 +188,8 @@ Partial Friend Class PrintPreviewForm
 		ScaleMargins(_lastIndex, _pendingCount, _dragOffset, _gridRows)
 		' The scaled right and bottom values become the margins only when defaults are requested.
 		If applyDefaults Then
-			RightMargin = _dragOffset
-			BottomMargin = _gridRows
+			PictureWidth = _dragOffset
+			PictureHeight = _gridRows
 			ApplyMargins()
 		End If
 		ResizeMargin(0, 0)
@@ -472,8 +472,8 @@ L4:
 	End Sub
 
 	Friend Sub MoveMargin(ByVal deltaX As Integer, ByVal deltaY As Integer)
-		LeftMargin += deltaX
-		ScaledOffsetY += deltaY
+		PictureLeft += deltaX
+		PictureTop += deltaY
 		' The offsets are clamped before the margins are recalculated from them.
 		ClampBounds()
 		CalculateMargins()

@@ -116,8 +116,8 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     Friend Sub UpdateMarginOffsets(ByVal offsetX As Integer, ByVal offsetY As Integer)
-        LeftMargin = _printCopies + offsetX
-        ScaledOffsetY = _tabOrder + offsetY
+        PictureLeft = _printCopies + offsetX
+        PictureTop = _tabOrder + offsetY
         ClampBounds()
         CalculateMargins()
         RedrawPreview(1)
@@ -147,10 +147,10 @@ Partial Friend Class PrintPreviewForm
             VerticalMarginStore.HardMarginY = HardMarginY
             RightMarginStore.RightMarginRounded = RightMarginRounded
             TitleColumns.BottomMarginRounded = BottomMarginRounded
-            LeftOffsetStore.LeftMargin = LeftMargin
-            TopOffsetStore.ScaledOffsetY = ScaledOffsetY
-            RightOffsetStore.RightMargin = RightMargin
-            VerticalMarginStore.BottomMargin = BottomMargin
+            LeftOffsetStore.PictureLeft = PictureLeft
+            TopOffsetStore.PictureTop = PictureTop
+            RightOffsetStore.PictureWidth = PictureWidth
+            VerticalMarginStore.PictureHeight = PictureHeight
         End With
     End Sub
 
@@ -183,10 +183,10 @@ Partial Friend Class PrintPreviewForm
         Dim client As Rectangle = HostControl.ClientRectangle
         clientWidth = client.Width
         clientHeight = client.Height
-        _pixelHeight = CInt(LeftMargin * clientWidth / boundsWidth)
-        _marginTop = CInt(ScaledOffsetY * clientHeight / boundsHeight)
-        _bottomMargin = CInt(RightMargin * clientWidth / boundsWidth)
-        MarginPercentLabel = CInt(BottomMargin * clientHeight / boundsHeight)
+        _pixelHeight = CInt(PictureLeft * clientWidth / boundsWidth)
+        _marginTop = CInt(PictureTop * clientHeight / boundsHeight)
+        _bottomMargin = CInt(PictureWidth * clientWidth / boundsWidth)
+        MarginPercentLabel = CInt(PictureHeight * clientHeight / boundsHeight)
     End Sub
 
     Friend Sub OnActionButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles ActionButton.Click
@@ -344,10 +344,10 @@ Partial Friend Class PrintPreviewForm
                 HardMarginY = VerticalMarginStore.HardMarginY
                 RightMarginRounded = RightMarginStore.RightMarginRounded
                 BottomMarginRounded = TitleColumns.BottomMarginRounded
-                LeftMargin = LeftOffsetStore.LeftMargin
-                ScaledOffsetY = TopOffsetStore.ScaledOffsetY
-                RightMargin = RightOffsetStore.RightMargin
-                BottomMargin = VerticalMarginStore.BottomMargin
+                PictureLeft = LeftOffsetStore.PictureLeft
+                PictureTop = TopOffsetStore.PictureTop
+                PictureWidth = RightOffsetStore.PictureWidth
+                PictureHeight = VerticalMarginStore.PictureHeight
                 Return
             End If
         End With

@@ -76,8 +76,8 @@ Partial Friend Class PrintPreviewForm
 
     Friend _encodedText1 As String = "2adf2a7698580f"
     Friend Const AspectXIndex As Integer = 40
-    Friend ScaledOffsetY As Integer
-    Friend RightMargin As Integer
+    Friend PictureTop As Integer
+    Friend PictureWidth As Integer
     Friend _selectedIndex As Integer
     Friend Const HeaderOffset As Integer = 52
     Friend _activeControl As System.Windows.Forms.Control
@@ -202,7 +202,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const UnitStep As Integer = 1
     Friend _columnIndex As Integer = 0
     Friend _title As String
-    Friend BottomMargin As Integer
+    Friend PictureHeight As Integer
     Friend _description As String
     Friend _columnCount As Integer
     Friend _isReadOnly As Boolean
@@ -224,7 +224,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const TechnologyIndex2 As Integer = 2
     Friend _tooltipText As String = "752771d9"
     Friend VerticalResolution As Integer
-    Friend LeftMargin As Integer
+    Friend PictureLeft As Integer
     Friend _dpi As Integer
     Friend PhysicalOffsetY As Integer
     Friend Const DriverVersionIndex As Integer = 0

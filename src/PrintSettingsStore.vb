@@ -31,28 +31,28 @@ Friend Module VerticalMarginStore
     ''' <summary>
     ''' The picture's height.
     ''' </summary>
-    Friend BottomMargin As Integer
+    Friend PictureHeight As Integer
 End Module
 
 Friend Module LeftOffsetStore
     ''' <summary>
     ''' The picture's left edge.
     ''' </summary>
-    Friend LeftMargin As Integer
+    Friend PictureLeft As Integer
 End Module
 
 Friend Module TopOffsetStore
     ''' <summary>
     ''' The picture's top edge.
     ''' </summary>
-    Friend ScaledOffsetY As Integer
+    Friend PictureTop As Integer
 End Module
 
 Friend Module RightOffsetStore
     ''' <summary>
     ''' The picture's width.
     ''' </summary>
-    Friend RightMargin As Integer
+    Friend PictureWidth As Integer
 End Module
 
 Friend Module TextResources

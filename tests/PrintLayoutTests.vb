@@ -181,14 +181,14 @@ Public Class PrintLayoutTests
             Dim metric As Boolean = Globalization.RegionInfo.CurrentRegion.IsMetric
             Dim shown As Func(Of Integer, String) = Function(value) If(metric, Format(value * 0.0254, "##0.0"), Format(value / 100.0, "##0.00"))
             Assert.EndsWith(If(metric, " (cm)", " (in)"), dialog.DetailsGroupBox.Text)
-            Assert.Equal(shown(dialog.LeftMargin), dialog.WarningLabel.Text)
-            Assert.Equal(shown(dialog.ScaledOffsetY), dialog.NoteLabel.Text)
-            Assert.Equal(shown(dialog.Bounds.Width - dialog.LeftMargin - dialog.RightMargin), dialog.InfoLabel.Text)
-            Assert.Equal(shown(dialog.Bounds.Height - dialog.ScaledOffsetY - dialog.BottomMargin), dialog.ErrorLabel.Text)
+            Assert.Equal(shown(dialog.PictureLeft), dialog.WarningLabel.Text)
+            Assert.Equal(shown(dialog.PictureTop), dialog.NoteLabel.Text)
+            Assert.Equal(shown(dialog.Bounds.Width - dialog.PictureLeft - dialog.PictureWidth), dialog.InfoLabel.Text)
+            Assert.Equal(shown(dialog.Bounds.Height - dialog.PictureTop - dialog.PictureHeight), dialog.ErrorLabel.Text)
             Assert.Equal(dialog.HostControl.Width, dialog.MarginPanel.Width)
             Assert.Equal(dialog.HostControl.Height, dialog.FirstPanel.Height)
             ' The picture's size shows under the sheet.
-            Assert.Equal(shown(dialog.RightMargin) & " x " & shown(dialog.BottomMargin), dialog.HintLabel.Text)
+            Assert.Equal(shown(dialog.PictureWidth) & " x " & shown(dialog.PictureHeight), dialog.HintLabel.Text)
         Finally
             CloseDialog()
         End Try
@@ -200,19 +200,19 @@ Public Class PrintLayoutTests
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
             ' The default picture fills the allowed width with the board's 400 x 300.
-            Assert.Equal(dialog._lastIndex, dialog.RightMargin)
-            Assert.Equal(CInt(dialog._lastIndex * 3 / 4), dialog.BottomMargin)
+            Assert.Equal(dialog._lastIndex, dialog.PictureWidth)
+            Assert.Equal(CInt(dialog._lastIndex * 3 / 4), dialog.PictureHeight)
             HoldButton(dialog, dialog.NextButton, 0)
-            Dim width As Integer = dialog.RightMargin
-            Dim height As Integer = dialog.BottomMargin
+            Dim width As Integer = dialog.PictureWidth
+            Dim height As Integer = dialog.PictureHeight
             HoldButton(dialog, dialog.NextButton, 0)
             HoldButton(dialog, dialog.FitButton, 0)
-            Assert.Equal(width, dialog.RightMargin)
-            Assert.Equal(height, dialog.BottomMargin)
+            Assert.Equal(width, dialog.PictureWidth)
+            Assert.Equal(height, dialog.PictureHeight)
             HoldButton(dialog, dialog.CloseButton2, 0)
             dialog.SettingsButton_Click(dialog.SettingsButton, EventArgs.Empty)
-            Assert.InRange(dialog.LeftMargin + dialog.RightMargin \ 2 - (dialog._handledCount + dialog._lastIndex \ 2), -1, 1)
-            Assert.InRange(dialog.ScaledOffsetY + dialog.BottomMargin \ 2 - (dialog._startIndex + dialog._pendingCount \ 2), -1, 1)
+            Assert.InRange(dialog.PictureLeft + dialog.PictureWidth \ 2 - (dialog._handledCount + dialog._lastIndex \ 2), -1, 1)
+            Assert.InRange(dialog.PictureTop + dialog.PictureHeight \ 2 - (dialog._startIndex + dialog._pendingCount \ 2), -1, 1)
         Finally
             CloseDialog()
         End Try
@@ -225,15 +225,15 @@ Public Class PrintLayoutTests
             Dim dialog As PrintPreviewForm = OpenDialog()
             HoldButton(dialog, dialog.NextButton, 0)
             dialog.SettingsButton_Click(dialog.SettingsButton, EventArgs.Empty)
-            Dim left As Integer = dialog.LeftMargin
+            Dim left As Integer = dialog.PictureLeft
             HoldButton(dialog, dialog.PreviousButton, 0)
-            Assert.Equal(left + 4, dialog.LeftMargin)
+            Assert.Equal(left + 4, dialog.PictureLeft)
             HoldButton(dialog, dialog.NextButton, 600)
-            Dim width As Integer = dialog.RightMargin
+            Dim width As Integer = dialog.PictureWidth
             Assert.True(width < dialog._lastIndex - 8 - 24, "held 'smaller' made one step only")
             System.Threading.Thread.Sleep(100)
             Application.DoEvents()
-            Assert.Equal(width, dialog.RightMargin)
+            Assert.Equal(width, dialog.PictureWidth)
         Finally
             CloseDialog()
         End Try
@@ -248,7 +248,7 @@ Public Class PrintLayoutTests
             HoldButton(dialog, dialog.NextButton, 0)
             HoldButton(dialog, dialog.NextButton, 0)
             HoldButton(dialog, dialog.PrintButton, 0)
-            Dim kept As Integer() = {dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin}
+            Dim kept As Integer() = {dialog.PictureLeft, dialog.PictureTop, dialog.PictureWidth, dialog.PictureHeight}
             Assert.Same(dialog.PreviewImage, GameBoard.BoardImage)
             dialog.OnFormClosing(dialog, New CancelEventArgs())
             Assert.Null(GameBoard.BoardImage)
@@ -261,7 +261,7 @@ Public Class PrintLayoutTests
             dialog = OpenDialog()
             Assert.Equal("US Letter", dialog.PrimaryComboBox.Text)
             Assert.Equal(New Size(850, 1100), dialog.Bounds.Size)
-            Assert.Equal(kept, New Integer() {dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin})
+            Assert.Equal(kept, New Integer() {dialog.PictureLeft, dialog.PictureTop, dialog.PictureWidth, dialog.PictureHeight})
             ' A kept printer no longer installed gives way to the default printer.
             dialog.OnFormClosing(dialog, New CancelEventArgs())
             dialog.Dispose()
@@ -312,14 +312,14 @@ Public Class PrintLayoutTests
             Assert.False(dialog._isVisible)
             Mouse(dialog.HostControl, "OnMouseDown", x, y)
             Assert.True(dialog._isVisible)
-            Assert.Equal(New Integer() {x, y, dialog.LeftMargin, dialog.ScaledOffsetY}, New Integer() {dialog._dragOriginX, dialog._x, dialog._printCopies, dialog._tabOrder})
+            Assert.Equal(New Integer() {x, y, dialog.PictureLeft, dialog.PictureTop}, New Integer() {dialog._dragOriginX, dialog._x, dialog._printCopies, dialog._tabOrder})
             Mouse(dialog.HostControl, "OnMouseMove", x + 1, y + 1)
-            Assert.True(dialog.LeftMargin > dialog._printCopies AndAlso dialog.ScaledOffsetY > dialog._tabOrder)
+            Assert.True(dialog.PictureLeft > dialog._printCopies AndAlso dialog.PictureTop > dialog._tabOrder)
             Mouse(dialog.HostControl, "OnMouseUp", x + 1, y + 1)
             Assert.False(dialog._isVisible)
-            Dim placed As Integer() = {dialog.LeftMargin, dialog.ScaledOffsetY}
+            Dim placed As Integer() = {dialog.PictureLeft, dialog.PictureTop}
             Mouse(dialog.HostControl, "OnMouseMove", x, y)
-            Assert.Equal(placed, New Integer() {dialog.LeftMargin, dialog.ScaledOffsetY})
+            Assert.Equal(placed, New Integer() {dialog.PictureLeft, dialog.PictureTop})
         Finally
             CloseDialog()
         End Try
@@ -384,7 +384,7 @@ Public Class PrintLayoutTests
             Dim pages As PreviewPageInfo() = controller.GetPreviewPageInfo()
             Assert.Equal(2, pages.Length)
             Dim picture As Rectangle = DarkBounds(CType(pages(1).Image, Bitmap))
-            Assert.Equal(New Rectangle(dialog.LeftMargin, dialog.ScaledOffsetY, dialog.RightMargin, dialog.BottomMargin), picture)
+            Assert.Equal(New Rectangle(dialog.PictureLeft, dialog.PictureTop, dialog.PictureWidth, dialog.PictureHeight), picture)
             Assert.True(picture.Left >= dialog.HardMarginX AndAlso picture.Top >= dialog.HardMarginY)
             Assert.True(picture.Right <= dialog.Bounds.Width - dialog.RightMarginRounded AndAlso picture.Bottom <= dialog.Bounds.Height - dialog.BottomMarginRounded)
             Assert.Equal(1, GameBoard.CurrentLayer)
