@@ -197,10 +197,10 @@ Partial Class PrintPreviewForm
     End Sub
 
     Friend Sub ClampBounds()
-        Dim minX As Integer = _handledCount
-        Dim minY As Integer = _startIndex
-        Dim maxWidth As Integer = _lastIndex
-        Dim maxHeight As Integer = _pendingCount
+        Dim minX As Integer = _areaLeft
+        Dim minY As Integer = _areaTop
+        Dim maxWidth As Integer = _areaWidth
+        Dim maxHeight As Integer = _areaHeight
         If PictureLeft < minX Then
             PictureLeft = minX
         End If
@@ -283,10 +283,10 @@ Partial Class PrintPreviewForm
             _columnWidth = clientWidth - _copiesRemaining - _endIndex
             _visibleCount = clientHeight - _retries - _selectedIndex
         End If
-        _offsetX = CInt(_handledCount * clientWidth / boxWidth)
-        _totalPages = CInt(_startIndex * clientHeight / boxHeight)
-        _scrollPosition = CInt(_width * clientWidth / boxWidth)
-        _scaledItemsHeight = CInt(_itemsPerPage * clientHeight / boxHeight)
+        _offsetX = CInt(_areaLeft * clientWidth / boxWidth)
+        _totalPages = CInt(_areaTop * clientHeight / boxHeight)
+        _scrollPosition = CInt(_areaRightMargin * clientWidth / boxWidth)
+        _scaledItemsHeight = CInt(_areaBottomMargin * clientHeight / boxHeight)
         _height = clientWidth - _offsetX - _scrollPosition
         _rowEnd = clientHeight - _totalPages - _scaledItemsHeight
     End Sub

@@ -296,8 +296,8 @@ Partial Friend Class PrintPreviewForm
     ''' Centres the picture in the allowed area.
     ''' </summary>
     Friend Sub CenterPage()
-        PictureLeft = _handledCount + (_lastIndex - PictureWidth) \ 2
-        PictureTop = _startIndex + (_pendingCount - PictureHeight) \ 2
+        PictureLeft = _areaLeft + (_areaWidth - PictureWidth) \ 2
+        PictureTop = _areaTop + (_areaHeight - PictureHeight) \ 2
     End Sub
 
     ''' <summary>
@@ -307,8 +307,8 @@ Partial Friend Class PrintPreviewForm
     Friend Sub ResizeMargin(ByVal deltaWidth As Integer, ByVal deltaHeight As Integer)
         PictureWidth += deltaWidth
         PictureHeight += deltaHeight
-        If PictureWidth > _lastIndex Then PictureWidth = _lastIndex
-        If PictureHeight > _pendingCount Then PictureHeight = _pendingCount
+        If PictureWidth > _areaWidth Then PictureWidth = _areaWidth
+        If PictureHeight > _areaHeight Then PictureHeight = _areaHeight
         If PictureWidth < MinPictureWidth Then PictureWidth = MinPictureWidth
         If PictureHeight < MinPictureHeight Then PictureHeight = MinPictureHeight
         ClampBounds()
@@ -363,12 +363,12 @@ Partial Friend Class PrintPreviewForm
         PrimaryComboBox.Enabled = idle
         FourthComboBox.Enabled = idle
         SecondaryComboBox.Enabled = idle
-        CloseButton2.Enabled = idle AndAlso PictureLeft > _handledCount
-        PreviousButton.Enabled = idle AndAlso PictureLeft + PictureWidth < _handledCount + _lastIndex
-        ZoomButton.Enabled = idle AndAlso PictureTop > _startIndex
-        PrintButton.Enabled = idle AndAlso PictureTop + PictureHeight < _startIndex + _pendingCount
+        CloseButton2.Enabled = idle AndAlso PictureLeft > _areaLeft
+        PreviousButton.Enabled = idle AndAlso PictureLeft + PictureWidth < _areaLeft + _areaWidth
+        ZoomButton.Enabled = idle AndAlso PictureTop > _areaTop
+        PrintButton.Enabled = idle AndAlso PictureTop + PictureHeight < _areaTop + _areaHeight
         NextButton.Enabled = idle AndAlso PictureWidth > MinPictureWidth AndAlso PictureHeight > MinPictureHeight
-        FitButton.Enabled = idle AndAlso PictureWidth < _lastIndex AndAlso PictureHeight < _pendingCount
+        FitButton.Enabled = idle AndAlso PictureWidth < _areaWidth AndAlso PictureHeight < _areaHeight
         SettingsButton.Enabled = idle
         ActionButton.Enabled = idle AndAlso IsReady
     End Sub

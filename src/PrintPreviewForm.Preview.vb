@@ -185,11 +185,11 @@ Partial Friend Class PrintPreviewForm
 		CreateBackBuffer()
 		LayoutPageMargins()
 		ComputeScaledBounds()
-		ScaleMargins(_lastIndex, _pendingCount, _dragOffset, _gridRows)
+		ScaleMargins(_areaWidth, _areaHeight, _defaultPictureWidth, _defaultPictureHeight)
 		' The scaled right and bottom values become the margins only when defaults are requested.
 		If applyDefaults Then
-			PictureWidth = _dragOffset
-			PictureHeight = _gridRows
+			PictureWidth = _defaultPictureWidth
+			PictureHeight = _defaultPictureHeight
 			ApplyMargins()
 		End If
 		ResizeMargin(0, 0)

@@ -258,12 +258,12 @@ Partial Friend Class PrintPreviewForm
             _elapsed = 0
             _selectionEnd = 0
             _remainingCount = 0
-            _handledCount = HardMarginX
-            _startIndex = HardMarginY
-            _width = RightMarginRounded
-            _itemsPerPage = BottomMarginRounded
-            _lastIndex = areaWidth - _handledCount - _width
-            _pendingCount = areaHeight - _startIndex - _itemsPerPage
+            _areaLeft = HardMarginX
+            _areaTop = HardMarginY
+            _areaRightMargin = RightMarginRounded
+            _areaBottomMargin = BottomMarginRounded
+            _areaWidth = areaWidth - _areaLeft - _areaRightMargin
+            _areaHeight = areaHeight - _areaTop - _areaBottomMargin
         End If
         If large And Not landscape Then
             _dpi = HardMarginX
@@ -272,12 +272,12 @@ Partial Friend Class PrintPreviewForm
             _selectionEnd = areaWidth - _dpi - _pageWidth
             _remainingCount = CInt(areaHeight * 0.08F)
             _totalCount = areaHeight - BottomMarginRounded - _remainingCount
-            _handledCount = HardMarginX
-            _startIndex = HardMarginY
-            _width = RightMarginRounded
-            _itemsPerPage = BottomMarginRounded + _remainingCount
-            _lastIndex = areaWidth - _handledCount - _width
-            _pendingCount = areaHeight - _startIndex - _itemsPerPage
+            _areaLeft = HardMarginX
+            _areaTop = HardMarginY
+            _areaRightMargin = RightMarginRounded
+            _areaBottomMargin = BottomMarginRounded + _remainingCount
+            _areaWidth = areaWidth - _areaLeft - _areaRightMargin
+            _areaHeight = areaHeight - _areaTop - _areaBottomMargin
         End If
         If large And landscape Then
             _totalCount = HardMarginY
@@ -286,12 +286,12 @@ Partial Friend Class PrintPreviewForm
             _selectionEnd = CInt(areaWidth * 0.08F)
             _dpi = areaWidth - RightMarginRounded - _selectionEnd
             _remainingCount = areaHeight - _totalCount - _elapsed
-            _handledCount = HardMarginX
-            _startIndex = HardMarginY
-            _width = RightMarginRounded + _selectionEnd
-            _itemsPerPage = BottomMarginRounded
-            _lastIndex = areaWidth - _handledCount - _width
-            _pendingCount = areaHeight - _startIndex - _itemsPerPage
+            _areaLeft = HardMarginX
+            _areaTop = HardMarginY
+            _areaRightMargin = RightMarginRounded + _selectionEnd
+            _areaBottomMargin = BottomMarginRounded
+            _areaWidth = areaWidth - _areaLeft - _areaRightMargin
+            _areaHeight = areaHeight - _areaTop - _areaBottomMargin
         End If
     End Sub
 

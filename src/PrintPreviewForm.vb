@@ -90,9 +90,9 @@ Partial Friend Class PrintPreviewForm
     Friend Const PolygonalCapsIndex As Integer = 32
     Friend RightMarginRounded As Integer
     Friend _totalPages As Integer
-    Friend _itemsPerPage As Integer
+    Friend _areaBottomMargin As Integer
     Friend _retryCount As Integer
-    Friend _lastIndex As Integer
+    Friend _areaWidth As Integer
     Friend WithEvents PreviousButton As ComponentHolder
     Friend IsPrinting As Boolean
     Friend Const NumMarkersIndex As Integer = 20
@@ -110,10 +110,10 @@ Partial Friend Class PrintPreviewForm
     Friend _footerText As String
     Friend Const Padding As Integer = 18
     Friend Const MaxLength As Integer = 111
-    Friend _startIndex As Integer
+    Friend _areaTop As Integer
     Friend _endIndex As Integer
-    Friend _pendingCount As Integer
-    Friend _handledCount As Integer
+    Friend _areaHeight As Integer
+    Friend _areaLeft As Integer
     ''' <summary>
     ''' This names the same GDI index as VertResIndex, so the two must stay equal.
     ''' </summary>
@@ -177,7 +177,7 @@ Partial Friend Class PrintPreviewForm
     Friend _isSelected As Boolean
     Friend _hoverCursor As System.Windows.Forms.Cursor
     Friend WithEvents ZoomButton As ComponentHolder
-    Friend _width As Integer
+    Friend _areaRightMargin As Integer
     Friend _height As Integer
     Friend _x As Integer
     Friend Const BitsPixelIndex As Integer = 12
@@ -212,7 +212,7 @@ Partial Friend Class PrintPreviewForm
     ''' pixel-based indices without converting.
     ''' </summary>
     Friend Const HorzSizeIndex As Integer = 4
-    Friend _gridRows As Integer
+    Friend _defaultPictureHeight As Integer
     Friend _fileExtension As String
     Friend _scrollPosition As Integer
     Friend Const UnitStep2 As Integer = 1
@@ -251,7 +251,7 @@ Partial Friend Class PrintPreviewForm
     Friend MarginPercentLabel As Integer
     Friend _pixelHeight As Integer
     Friend Const ExtraOffset As Integer = 46
-    Friend _dragOffset As Integer
+    Friend _defaultPictureWidth As Integer
     Friend Const CurveCapsIndex As Integer = 28
     Friend Const NumBrushesIndex As Integer = 16
     Friend _overlayCanvas As System.Drawing.Graphics

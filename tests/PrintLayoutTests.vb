@@ -153,10 +153,10 @@ Public Class PrintLayoutTests
             Dim dialog As PrintPreviewForm = OpenDialog()
             dialog.PrimaryComboBox.SelectedIndex = PaperIndex(dialog, "A4")
             ' The stand-in printer's 150 of 600 dots per inch, plus 6 hundredths.
-            Assert.Equal(31, dialog._handledCount)
-            Assert.Equal(31, dialog._startIndex)
-            Assert.Equal(827 - 31 - 31, dialog._lastIndex)
-            Assert.Equal(1169 - 31 - 31 - CInt(1169 * 0.08F), dialog._pendingCount)
+            Assert.Equal(31, dialog._areaLeft)
+            Assert.Equal(31, dialog._areaTop)
+            Assert.Equal(827 - 31 - 31, dialog._areaWidth)
+            Assert.Equal(1169 - 31 - 31 - CInt(1169 * 0.08F), dialog._areaHeight)
             Dim height As Integer = dialog.HostControl.ClientSize.Height
             Dim bandTop As Integer = CInt((1169 - 31 - CInt(1169 * 0.08F)) * height / 1169)
             Dim bandBottom As Integer = CInt((1169 - 31) * height / 1169)
@@ -200,8 +200,8 @@ Public Class PrintLayoutTests
             LoadLesson(1)
             Dim dialog As PrintPreviewForm = OpenDialog()
             ' The default picture fills the allowed width with the board's 400 x 300.
-            Assert.Equal(dialog._lastIndex, dialog.PictureWidth)
-            Assert.Equal(CInt(dialog._lastIndex * 3 / 4), dialog.PictureHeight)
+            Assert.Equal(dialog._areaWidth, dialog.PictureWidth)
+            Assert.Equal(CInt(dialog._areaWidth * 3 / 4), dialog.PictureHeight)
             HoldButton(dialog, dialog.NextButton, 0)
             Dim width As Integer = dialog.PictureWidth
             Dim height As Integer = dialog.PictureHeight
@@ -211,8 +211,8 @@ Public Class PrintLayoutTests
             Assert.Equal(height, dialog.PictureHeight)
             HoldButton(dialog, dialog.CloseButton2, 0)
             dialog.SettingsButton_Click(dialog.SettingsButton, EventArgs.Empty)
-            Assert.InRange(dialog.PictureLeft + dialog.PictureWidth \ 2 - (dialog._handledCount + dialog._lastIndex \ 2), -1, 1)
-            Assert.InRange(dialog.PictureTop + dialog.PictureHeight \ 2 - (dialog._startIndex + dialog._pendingCount \ 2), -1, 1)
+            Assert.InRange(dialog.PictureLeft + dialog.PictureWidth \ 2 - (dialog._areaLeft + dialog._areaWidth \ 2), -1, 1)
+            Assert.InRange(dialog.PictureTop + dialog.PictureHeight \ 2 - (dialog._areaTop + dialog._areaHeight \ 2), -1, 1)
         Finally
             CloseDialog()
         End Try
@@ -230,7 +230,7 @@ Public Class PrintLayoutTests
             Assert.Equal(left + 4, dialog.PictureLeft)
             HoldButton(dialog, dialog.NextButton, 600)
             Dim width As Integer = dialog.PictureWidth
-            Assert.True(width < dialog._lastIndex - 8 - 24, "held 'smaller' made one step only")
+            Assert.True(width < dialog._areaWidth - 8 - 24, "held 'smaller' made one step only")
             System.Threading.Thread.Sleep(100)
             Application.DoEvents()
             Assert.Equal(width, dialog.PictureWidth)
