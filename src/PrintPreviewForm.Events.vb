@@ -6,11 +6,11 @@ Partial Class PrintPreviewForm
     Inherits System.Windows.Forms.Form
 
     Friend Sub HostControl_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HostControl.MouseMove
-        If Not _isVisible Then
+        If Not _isDragging Then
             OnMouseMoveCursor(e.Button, e.X, e.Y)
         End If
-        If _isVisible Then
-            ResizeOnMouse(e.Button, e.X, e.Y)
+        If _isDragging Then
+            DragPicture(e.Button, e.X, e.Y)
         End If
     End Sub
 
@@ -97,13 +97,13 @@ Partial Class PrintPreviewForm
         PrintPreviewForm_Activated(Nothing, New EventArgs())
     End Sub
 
-    Friend Sub ResizeOnMouse(ByVal button As System.Windows.Forms.MouseButtons, ByVal x As Integer, ByVal y As Integer)
-        If Form.ActiveForm Is Me AndAlso _isVisible Then
+    Friend Sub DragPicture(ByVal button As System.Windows.Forms.MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        If Form.ActiveForm Is Me AndAlso _isDragging Then
             Dim hostExtent As Integer = Math.Max(HostControl.Width, HostControl.Height)
             Dim pageExtent As Integer = Math.Max(Bounds.Width, Bounds.Height)
             Dim deltaX As Integer = pageExtent * (x - _dragOriginX) \ hostExtent
-            Dim deltaY As Integer = pageExtent * (y - _x) \ hostExtent
-            UpdateMarginOffsets(deltaX, deltaY)
+            Dim deltaY As Integer = pageExtent * (y - _dragOriginY) \ hostExtent
+            PlaceDraggedPicture(deltaX, deltaY)
         End If
     End Sub
 

@@ -272,18 +272,19 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     ''' <summary>
-    ''' Starts dragging the picture when the button goes down on it: ResizeOnMouse follows the
-    ''' mouse from the origin (_dragOriginX, _x) and the picture's place (_printCopies, _tabOrder).
+    ''' Starts dragging the picture when the button goes down on it: DragPicture follows the
+    ''' mouse from the origin (_dragOriginX, _dragOriginY) and the picture's place
+    ''' (_dragStartLeft, _dragStartTop).
     ''' </summary>
     Friend Sub HostControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseDown
         Dim hit As Boolean
         HitTestRegion(e.X, e.Y, hit)
         If hit AndAlso e.Button = MouseButtons.Left Then
             _dragOriginX = e.X
-            _x = e.Y
-            _printCopies = PictureLeft
-            _tabOrder = PictureTop
-            _isVisible = True
+            _dragOriginY = e.Y
+            _dragStartLeft = PictureLeft
+            _dragStartTop = PictureTop
+            _isDragging = True
         End If
     End Sub
 

@@ -69,8 +69,8 @@ Partial Friend Class PrintPreviewForm
 		End If
 	End Sub
 
-	Friend Sub ResetVisibleState()
-		ClearVisibleFlag()
+	Friend Sub EndPictureDrag()
+		ClearDraggingFlag()
 	End Sub
 
 	Friend Sub SettingsButton_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SettingsButton.MouseDown
@@ -112,9 +112,9 @@ Partial Friend Class PrintPreviewForm
 		ContentPanel = Nothing
 	End Sub
 
-	Friend Sub ClearVisibleFlag()
-		If _isVisible Then
-			_isVisible = False
+	Friend Sub ClearDraggingFlag()
+		If _isDragging Then
+			_isDragging = False
 		End If
 	End Sub
 

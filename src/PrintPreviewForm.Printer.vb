@@ -112,12 +112,12 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     Friend Sub OnPreviewMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles HostControl.MouseUp
-        ResetVisibleState()
+        EndPictureDrag()
     End Sub
 
-    Friend Sub UpdateMarginOffsets(ByVal offsetX As Integer, ByVal offsetY As Integer)
-        PictureLeft = _printCopies + offsetX
-        PictureTop = _tabOrder + offsetY
+    Friend Sub PlaceDraggedPicture(ByVal offsetX As Integer, ByVal offsetY As Integer)
+        PictureLeft = _dragStartLeft + offsetX
+        PictureTop = _dragStartTop + offsetY
         ClampBounds()
         CalculateMargins()
         RedrawPreview(1)

@@ -100,7 +100,7 @@ Partial Friend Class PrintPreviewForm
     Friend _heightLimit As Integer
     Friend _isLoading As Boolean = False
     Friend _visibleCount As Integer
-    Friend _tabOrder As Integer
+    Friend _dragStartTop As Integer
     Friend _columnWidth As Integer
     Friend _encodedText2 As String = "e1fb52b"
     Friend Const RowHeight As Integer = 30
@@ -132,7 +132,7 @@ Partial Friend Class PrintPreviewForm
     ''' hundredths.
     ''' </summary>
     Friend Const PhysicalOffsetXIndex As Integer = 112
-    Friend _isVisible As Boolean = False
+    Friend _isDragging As Boolean = False
     Friend _userLabel As String = "65661"
     Friend _elapsed As Integer
     Friend IsReady As Boolean
@@ -179,7 +179,7 @@ Partial Friend Class PrintPreviewForm
     Friend WithEvents ZoomButton As ComponentHolder
     Friend _areaRightMargin As Integer
     Friend _height As Integer
-    Friend _x As Integer
+    Friend _dragOriginY As Integer
     Friend Const BitsPixelIndex As Integer = 12
     Friend _y As Integer
     Friend Const ClipCapsIndex As Integer = 36
@@ -274,7 +274,7 @@ Partial Friend Class PrintPreviewForm
     Friend _encodedText5 As String = "e142d95e5b"
     Friend _outputPath As String
     Friend Const AspectYIndex As Integer = 42
-    Friend _printCopies As Integer
+    Friend _dragStartLeft As Integer
     Friend _pageNumber As Integer
     Friend PhysicalHeight As Integer
     Friend Const PlanesIndex As Integer = 14

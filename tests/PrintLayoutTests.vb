@@ -309,14 +309,14 @@ Public Class PrintLayoutTests
             Dim x As Integer = dialog._pixelHeight + dialog._bottomMargin \ 2
             Dim y As Integer = dialog._marginTop + dialog.MarginPercentLabel \ 2
             Mouse(dialog.HostControl, "OnMouseDown", dialog._pixelHeight - 2, y)
-            Assert.False(dialog._isVisible)
+            Assert.False(dialog._isDragging)
             Mouse(dialog.HostControl, "OnMouseDown", x, y)
-            Assert.True(dialog._isVisible)
-            Assert.Equal(New Integer() {x, y, dialog.PictureLeft, dialog.PictureTop}, New Integer() {dialog._dragOriginX, dialog._x, dialog._printCopies, dialog._tabOrder})
+            Assert.True(dialog._isDragging)
+            Assert.Equal(New Integer() {x, y, dialog.PictureLeft, dialog.PictureTop}, New Integer() {dialog._dragOriginX, dialog._dragOriginY, dialog._dragStartLeft, dialog._dragStartTop})
             Mouse(dialog.HostControl, "OnMouseMove", x + 1, y + 1)
-            Assert.True(dialog.PictureLeft > dialog._printCopies AndAlso dialog.PictureTop > dialog._tabOrder)
+            Assert.True(dialog.PictureLeft > dialog._dragStartLeft AndAlso dialog.PictureTop > dialog._dragStartTop)
             Mouse(dialog.HostControl, "OnMouseUp", x + 1, y + 1)
-            Assert.False(dialog._isVisible)
+            Assert.False(dialog._isDragging)
             Dim placed As Integer() = {dialog.PictureLeft, dialog.PictureTop}
             Mouse(dialog.HostControl, "OnMouseMove", x, y)
             Assert.Equal(placed, New Integer() {dialog.PictureLeft, dialog.PictureTop})
