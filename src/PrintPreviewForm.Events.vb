@@ -236,7 +236,7 @@ Partial Class PrintPreviewForm
         ConfirmButton.BackColor = AppState.ButtonColor
         ScreenFitter.FitToScreen(2, 2, Me, BorderStyles.Current)
         _zoomLevel = 1
-        _isCompleted = RegionInfo.CurrentRegion.IsMetric
+        _isMetric = RegionInfo.CurrentRegion.IsMetric
         _isReadOnly = True
         _isEnabled = True
         _isSelected = True
@@ -339,7 +339,7 @@ Partial Class PrintPreviewForm
     End Sub
 
     Friend Sub FormatMeasure(ByVal value As Single, ByRef text As String)
-        If Not _isCompleted Then
+        If Not _isMetric Then
             text = Format(value / 100.0, "##0.00")
         Else
             text = Format(value * 0.0254, "##0.0")

@@ -23,10 +23,10 @@ Partial Friend Class PrintPreviewForm
 		Dim sMeasureText As String = Nothing
 		FormatMeasure(Bounds.Height, sMeasureText)
 
-		If Not _isCompleted Then
-			sMeasureText = sMeasureText & _pathPrefix
+		If Not _isMetric Then
+			sMeasureText = sMeasureText & _inchSuffix
 		Else
-			sMeasureText = sMeasureText & _keyword
+			sMeasureText = sMeasureText & _cmSuffix
 		End If
 
 		lTextWidth = CInt(g.MeasureString(sMeasureText, textFont, MarginPanel.ClientRectangle.Width).Width)
@@ -347,10 +347,10 @@ L4:
 		Dim sMeasureText As String = Nothing
 		FormatMeasure(Bounds.Width, sMeasureText)
 
-		If Not _isCompleted Then
-			sMeasureText = sMeasureText & _pathPrefix
+		If Not _isMetric Then
+			sMeasureText = sMeasureText & _inchSuffix
 		Else
-			sMeasureText = sMeasureText & _keyword
+			sMeasureText = sMeasureText & _cmSuffix
 		End If
 
 		lTextWidth = CInt(g.MeasureString(sMeasureText, textFont, lPanelWidth).Width)

@@ -200,9 +200,9 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     Friend Sub UpdateUnits()
-        _isCompleted = RegionInfo.CurrentRegion.IsMetric
+        _isMetric = RegionInfo.CurrentRegion.IsMetric
         Dim unitLabel As String
-        If Not _isCompleted Then
+        If Not _isMetric Then
             unitLabel = InchLabel
         Else
             unitLabel = CmLabel

@@ -155,7 +155,7 @@ Partial Friend Class PrintPreviewForm
     ''' context.
     ''' </summary>
     Friend Const TechnologyIndex As Integer = 2
-    Friend _pathPrefix As String
+    Friend _inchSuffix As String
     Friend Const RasterCapsIndex As Integer = 38
     Friend _fileFilter As String
     Friend _remainingCount As Integer
@@ -172,7 +172,7 @@ Partial Friend Class PrintPreviewForm
     Friend _iconBitmap As System.Drawing.Bitmap
     Friend _noteText As String = "80ea210"
     Friend SelectedControl As System.Windows.Forms.Control
-    Friend _keyword As String
+    Friend _cmSuffix As String
     Friend HardMarginY As Integer
     Friend _isSelected As Boolean
     Friend _hoverCursor As System.Windows.Forms.Cursor
@@ -219,7 +219,7 @@ Partial Friend Class PrintPreviewForm
     Friend BottomMarginRounded As Integer
     Friend WithEvents FitButton As ComponentHolder
     Friend _printerName As String
-    Friend _isCompleted As Boolean
+    Friend _isMetric As Boolean
     Friend _versionText As String
     Friend Const TechnologyIndex2 As Integer = 2
     Friend _tooltipText As String = "752771d9"
