@@ -429,7 +429,7 @@ Module General
 				Do
 					DialogHost.Preview = New PrintPreviewForm()
 					DialogHost.Preview.ShowDialog()
-					menuChoice = DialogHost.Preview._retryCount
+					menuChoice = DialogHost.Preview._dialogOutcome
 					DialogHost.Preview.Dispose()
 					DialogHost.Preview = Nothing
 				Loop While menuChoice = 2

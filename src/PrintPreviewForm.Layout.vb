@@ -163,9 +163,9 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Private Sub AskRetry()
         If MsgBox(ErrorText.Describe(_helpText, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
-            _retryCount = 2
+            _dialogOutcome = 2
         Else
-            _retryCount = 3
+            _dialogOutcome = 3
         End If
     End Sub
 

@@ -170,7 +170,7 @@ Partial Friend Class PrintPreviewForm
 
 	''' <summary>
 	''' Any runtime error jumps to L2, which resets LineBuffer and resumes at L1 to leave the error
-	''' state. Retry and Cancel both report failure and differ only in _retryCount, 2 or 3.
+	''' state. Retry and Cancel both report failure and differ only in _dialogOutcome, 2 or 3.
 	''' </summary>
 	Friend Sub RebuildPreview(ByVal applyDefaults As Boolean, ByRef failed As Boolean)
 		Dim message As String
@@ -206,11 +206,11 @@ L1:
 		message = ErrorText.Describe(_helpText, True)
 		answer = MsgBox(message, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation)
 		If answer = MsgBoxResult.Retry Then
-			_retryCount = 2
+			_dialogOutcome = 2
 			GoTo L0
 		End If
 		If answer = MsgBoxResult.Cancel Then
-			_retryCount = 3
+			_dialogOutcome = 3
 			GoTo L0
 		End If
 L2:
@@ -265,11 +265,11 @@ L3:
 		message = ErrorText.Describe(_helpText, True)
 		answer = MsgBox(message, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation)
 		If answer = MsgBoxResult.Retry Then
-			_retryCount = 2
+			_dialogOutcome = 2
 			GoTo L2
 		End If
 		If answer = MsgBoxResult.Cancel Then
-			_retryCount = 3
+			_dialogOutcome = 3
 			GoTo L2
 		End If
 L4:

@@ -8,7 +8,7 @@ Imports System.Globalization
 Partial Friend Class PrintPreviewForm
     Inherits System.Windows.Forms.Form
 
-    Friend SetPreviewScale As Integer
+    Friend PreviewScale As Integer
     Friend _selectionEnd As Integer
     Friend _totalCount As Integer
     Friend RightMargin2 As Single
@@ -137,7 +137,7 @@ Partial Friend Class PrintPreviewForm
             LayoutConfig.ResolutionName = .DefaultPageSettings.PrinterResolution.ToString()
             ColorModeStore.UseColor = .DefaultPageSettings.Color
             OrientationStore.Landscape = .DefaultPageSettings.Landscape
-            RegionPainter.PreviewScale = SetPreviewScale
+            RegionPainter.PreviewScale = PreviewScale
             ReadPrinterMetrics()
             HardMarginStore.LeftOffset = LeftMargin2
             EncodingOptions.TopOffset = TopMargin
@@ -334,7 +334,7 @@ Partial Friend Class PrintPreviewForm
                 Next
                 .DefaultPageSettings.Color = .PrinterSettings.SupportsColor And ColorModeStore.UseColor
                 .DefaultPageSettings.Landscape = OrientationStore.Landscape
-                SetPreviewScale = RegionPainter.PreviewScale
+                PreviewScale = RegionPainter.PreviewScale
                 ReadPrinterMetrics()
                 LeftMargin2 = HardMarginStore.LeftOffset
                 TopMargin = EncodingOptions.TopOffset

@@ -91,7 +91,7 @@ Partial Friend Class PrintPreviewForm
     Friend RightMarginRounded As Integer
     Friend _totalPages As Integer
     Friend _areaBottomMargin As Integer
-    Friend _retryCount As Integer
+    Friend _dialogOutcome As Integer
     Friend _areaWidth As Integer
     Friend WithEvents PreviousButton As ComponentHolder
     Friend IsPrinting As Boolean

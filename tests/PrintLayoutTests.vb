@@ -348,7 +348,7 @@ Public Class PrintLayoutTests
                 dialog.ShowDialog()
             End Using
             Assert.False(stuck)
-            Assert.Equal(3, dialog._retryCount)
+            Assert.Equal(3, dialog._dialogOutcome)
         Finally
             CloseDialog()
         End Try
