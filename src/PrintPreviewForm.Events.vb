@@ -49,7 +49,7 @@ Partial Class PrintPreviewForm
         RefreshTimer.Enabled = True
     End Sub
 
-    Friend Sub StopTimer()
+    Friend Sub DisposeDocument()
         If Document IsNot Nothing Then
             Document.Dispose()
             Document = Nothing
@@ -87,7 +87,7 @@ Partial Class PrintPreviewForm
         ReplaceButton(FitButton, "ButtonDimensioniPiù", ApplyButton)
         InitializeLayout(cancel)
         If cancel Then
-            StopTimer()
+            DisposeDocument()
             ' Under Mono a disabled form does not close.
             Me.Enabled = True
             Close()

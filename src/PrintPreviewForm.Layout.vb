@@ -305,7 +305,7 @@ Partial Friend Class PrintPreviewForm
     ''' Changes the picture's width and height, keeping them between the smallest picture and the
     ''' allowed area.
     ''' </summary>
-    Friend Sub ResizeMargin(ByVal deltaWidth As Integer, ByVal deltaHeight As Integer)
+    Friend Sub ResizePicture(ByVal deltaWidth As Integer, ByVal deltaHeight As Integer)
         PictureWidth += deltaWidth
         PictureHeight += deltaHeight
         If PictureWidth > _areaWidth Then PictureWidth = _areaWidth

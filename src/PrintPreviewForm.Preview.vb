@@ -192,7 +192,7 @@ Partial Friend Class PrintPreviewForm
 			PictureHeight = _defaultPictureHeight
 			ApplyMargins()
 		End If
-		ResizeMargin(0, 0)
+		ResizePicture(0, 0)
 		PageRegionPrinter.RepaintPreviewPage()
 		UpdateControlsState()
 		failed = False
@@ -299,13 +299,13 @@ L4:
 			SetBusyState(1)
 			PreparePrinter(False, False, True, failed)
 			If failed Then
-				StopTimer()
+				DisposeDocument()
 				Close()
 				Exit Sub
 			End If
 			RebuildPreview(False, failed)
 			If failed Then
-				StopTimer()
+				DisposeDocument()
 				Close()
 				Exit Sub
 			End If
@@ -443,16 +443,16 @@ L4:
 		Dim lStepY As Integer, lStepX As Integer
 		If activeButton.Enabled Then
 			If activeButton Is CloseButton2 Then
-				MoveMargin(-4, 0)
+				MovePicture(-4, 0)
 			End If
 			If activeButton Is PreviousButton Then
-				MoveMargin(4, 0)
+				MovePicture(4, 0)
 			End If
 			If activeButton Is ZoomButton Then
-				MoveMargin(0, -4)
+				MovePicture(0, -4)
 			End If
 			If activeButton Is PrintButton Then
-				MoveMargin(0, 4)
+				MovePicture(0, 4)
 			End If
 			If Not largeStep Then
 				lStepX = 8
@@ -463,15 +463,15 @@ L4:
 				lStepY = Padding
 			End If
 			If activeButton Is NextButton Then
-				ResizeMargin(-lStepX, -lStepY)
+				ResizePicture(-lStepX, -lStepY)
 			End If
 			If activeButton Is FitButton Then
-				ResizeMargin(lStepX, lStepY)
+				ResizePicture(lStepX, lStepY)
 			End If
 		End If
 	End Sub
 
-	Friend Sub MoveMargin(ByVal deltaX As Integer, ByVal deltaY As Integer)
+	Friend Sub MovePicture(ByVal deltaX As Integer, ByVal deltaY As Integer)
 		PictureLeft += deltaX
 		PictureTop += deltaY
 		' The offsets are clamped before the margins are recalculated from them.

@@ -54,13 +54,13 @@ Partial Friend Class PrintPreviewForm
             SetBusyState(1)
             PreparePrinter(False, True, True, abort)
             If abort Then
-                StopTimer()
+                DisposeDocument()
                 Close()
                 Return
             End If
             RebuildPreview(False, abort)
             If abort Then
-                StopTimer()
+                DisposeDocument()
                 Close()
                 Return
             End If
@@ -75,7 +75,7 @@ Partial Friend Class PrintPreviewForm
         Dim abort As Boolean
         FillPrinterList(abort)
         If abort Then
-            StopTimer()
+            DisposeDocument()
             Close()
             Return
         End If
@@ -107,7 +107,7 @@ Partial Friend Class PrintPreviewForm
         StateMap.SettingsWindow.Dispose()
         StateMap.SettingsWindow = Nothing
         SavePrinterSettings()
-        StopTimer()
+        DisposeDocument()
         DisposeImages()
     End Sub
 
@@ -193,7 +193,7 @@ Partial Friend Class PrintPreviewForm
         Dim abort As Boolean
         PrintAllPages(abort)
         If abort Then
-            StopTimer()
+            DisposeDocument()
             Close()
             Return
         End If
