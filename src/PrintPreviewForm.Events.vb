@@ -315,7 +315,7 @@ Partial Class PrintPreviewForm
             hit = False
             Return
         End If
-        Dim region As Rectangle = New Rectangle(_pixelHeight, _marginTop, _bottomMargin, MarginPercentLabel)
+        Dim region As Rectangle = New Rectangle(_previewPictureLeft, _previewPictureTop, _previewPictureWidth, _previewPictureHeight)
         hit = region.Contains(x, y)
     End Sub
 
@@ -325,7 +325,7 @@ Partial Class PrintPreviewForm
 
     Friend Sub SettingsButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SettingsButton.Click
         CenterPage()
-        CalculateMargins()
+        ScalePictureToPreview()
         RedrawPreview(1)
     End Sub
 

@@ -290,7 +290,7 @@ Partial Friend Class PrintPreviewForm
 
     Friend Sub ApplyMargins()
         CenterPage()
-        CalculateMargins()
+        ScalePictureToPreview()
     End Sub
 
     ''' <summary>
@@ -313,7 +313,7 @@ Partial Friend Class PrintPreviewForm
         If PictureWidth < MinPictureWidth Then PictureWidth = MinPictureWidth
         If PictureHeight < MinPictureHeight Then PictureHeight = MinPictureHeight
         ClampBounds()
-        CalculateMargins()
+        ScalePictureToPreview()
         RedrawPreview(1)
     End Sub
 
@@ -323,7 +323,7 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Friend Sub RedrawPreview(ByVal mode As Integer)
         If _canvas Is Nothing Then Exit Sub
-        Dim picture As New Rectangle(_pixelHeight, _marginTop, _bottomMargin, MarginPercentLabel)
+        Dim picture As New Rectangle(_previewPictureLeft, _previewPictureTop, _previewPictureWidth, _previewPictureHeight)
         _canvas.Clear(Color.White)
         _canvas.FillRectangle(Brushes.Gainsboro, _copiesRemaining, _retries, _columnWidth, _visibleCount)
         If PreviewImage IsNot Nothing Then

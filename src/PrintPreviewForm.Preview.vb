@@ -389,7 +389,7 @@ L4:
 	''' </summary>
 	Friend Sub CreatePreviewImage()
 		Using screen As Graphics = HostControl.CreateGraphics()
-			PreviewImage = New Bitmap(_bottomMargin, MarginPercentLabel, screen)
+			PreviewImage = New Bitmap(_previewPictureWidth, _previewPictureHeight, screen)
 		End Using
 		_backgroundCanvas = Graphics.FromImage(PreviewImage)
 		With _backgroundCanvas
@@ -474,9 +474,9 @@ L4:
 	Friend Sub MovePicture(ByVal deltaX As Integer, ByVal deltaY As Integer)
 		PictureLeft += deltaX
 		PictureTop += deltaY
-		' The offsets are clamped before the margins are recalculated from them.
+		' The place is clamped before ScalePictureToPreview scales it to the preview.
 		ClampBounds()
-		CalculateMargins()
+		ScalePictureToPreview()
 		RedrawPreview(1)
 	End Sub
 

@@ -119,7 +119,7 @@ Partial Friend Class PrintPreviewForm
         PictureLeft = _dragStartLeft + offsetX
         PictureTop = _dragStartTop + offsetY
         ClampBounds()
-        CalculateMargins()
+        ScalePictureToPreview()
         RedrawPreview(1)
     End Sub
 
@@ -175,7 +175,7 @@ Partial Friend Class PrintPreviewForm
         End If
     End Sub
 
-    Friend Sub CalculateMargins()
+    Friend Sub ScalePictureToPreview()
         Dim clientWidth, boundsWidth As Integer
         Dim clientHeight As Integer
         boundsWidth = Bounds.Width
@@ -183,10 +183,10 @@ Partial Friend Class PrintPreviewForm
         Dim client As Rectangle = HostControl.ClientRectangle
         clientWidth = client.Width
         clientHeight = client.Height
-        _pixelHeight = CInt(PictureLeft * clientWidth / boundsWidth)
-        _marginTop = CInt(PictureTop * clientHeight / boundsHeight)
-        _bottomMargin = CInt(PictureWidth * clientWidth / boundsWidth)
-        MarginPercentLabel = CInt(PictureHeight * clientHeight / boundsHeight)
+        _previewPictureLeft = CInt(PictureLeft * clientWidth / boundsWidth)
+        _previewPictureTop = CInt(PictureTop * clientHeight / boundsHeight)
+        _previewPictureWidth = CInt(PictureWidth * clientWidth / boundsWidth)
+        _previewPictureHeight = CInt(PictureHeight * clientHeight / boundsHeight)
     End Sub
 
     Friend Sub OnActionButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles ActionButton.Click

@@ -228,7 +228,7 @@ Partial Friend Class PrintPreviewForm
     Friend _dpi As Integer
     Friend PhysicalOffsetY As Integer
     Friend Const DriverVersionIndex As Integer = 0
-    Friend _bottomMargin As Integer
+    Friend _previewPictureWidth As Integer
     Friend _scaleFactor As Single
     Friend _encodedText3 As String = "2578380b1e5c58"
     Friend _cultureName As String = "f070da1beea56"
@@ -248,8 +248,8 @@ Partial Friend Class PrintPreviewForm
     Friend _rowStart As Integer
     Friend _rowEnd As Integer
     Friend HeightLabelPrefix As String
-    Friend MarginPercentLabel As Integer
-    Friend _pixelHeight As Integer
+    Friend _previewPictureHeight As Integer
+    Friend _previewPictureLeft As Integer
     Friend Const ExtraOffset As Integer = 46
     Friend _defaultPictureWidth As Integer
     Friend Const CurveCapsIndex As Integer = 28
@@ -289,7 +289,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const TechnologyIndex3 As Integer = 2
     Friend ShowPageNumbers As Boolean
     Friend PageOffsetX As Integer
-    Friend _marginTop As Integer
+    Friend _previewPictureTop As Integer
     Friend _zoomFactor As Single
     Friend _backgroundCanvas As System.Drawing.Graphics
     Friend IsPreviewInitialized As Boolean = False

@@ -306,9 +306,9 @@ Public Class PrintLayoutTests
             RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
             PlayerWindowTests.ShowActive(dialog)
             Assert.Same(dialog, Form.ActiveForm)
-            Dim x As Integer = dialog._pixelHeight + dialog._bottomMargin \ 2
-            Dim y As Integer = dialog._marginTop + dialog.MarginPercentLabel \ 2
-            Mouse(dialog.HostControl, "OnMouseDown", dialog._pixelHeight - 2, y)
+            Dim x As Integer = dialog._previewPictureLeft + dialog._previewPictureWidth \ 2
+            Dim y As Integer = dialog._previewPictureTop + dialog._previewPictureHeight \ 2
+            Mouse(dialog.HostControl, "OnMouseDown", dialog._previewPictureLeft - 2, y)
             Assert.False(dialog._isDragging)
             Mouse(dialog.HostControl, "OnMouseDown", x, y)
             Assert.True(dialog._isDragging)
