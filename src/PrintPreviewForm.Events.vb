@@ -241,10 +241,10 @@ Partial Class PrintPreviewForm
         _isEnabled = True
         _isSelected = True
         IsReady = True
-        _selectionStart = FirstPanel.Width
-        _heightLimit = MarginPanel.Height
-        _yOffset = HostControl.Width
-        _totalLines = HostControl.Height
+        _heightRulerWidth = FirstPanel.Width
+        _widthRulerHeight = MarginPanel.Height
+        _maxPreviewWidth = HostControl.Width
+        _maxPreviewHeight = HostControl.Height
         _isPrinting = False
         CountTargetControls()
         PrepareDocument(cancel)

@@ -487,33 +487,33 @@ L4:
 		Dim lTop As Integer
 		Dim lPageHeight As Integer = Bounds.Height
 		' Previews are scaled against 1169 page units and capped at full size. For example, a
-		' landscape width of 800 with _yOffset 400 gives 273. The other side keeps the page's
-		' aspect ratio. A square page takes the landscape branch.
+		' landscape width of 800 with _maxPreviewWidth 400 gives 273. The other side keeps the
+		' page's aspect ratio. A square page takes the landscape branch.
 		If lPageWidth >= lPageHeight Then
-			lPreviewWidth = _yOffset * lPageWidth \ A4HeightHundredths
-			If lPreviewWidth > _yOffset Then
-				lPreviewWidth = _yOffset
+			lPreviewWidth = _maxPreviewWidth * lPageWidth \ A4HeightHundredths
+			If lPreviewWidth > _maxPreviewWidth Then
+				lPreviewWidth = _maxPreviewWidth
 			End If
 			lPreviewHeight = lPageHeight * lPreviewWidth \ lPageWidth
 		End If
 		If lPageWidth < lPageHeight Then
-			lPreviewHeight = _totalLines * lPageHeight \ A4HeightHundredths
-			If lPreviewHeight > _totalLines Then
-				lPreviewHeight = _totalLines
+			lPreviewHeight = _maxPreviewHeight * lPageHeight \ A4HeightHundredths
+			If lPreviewHeight > _maxPreviewHeight Then
+				lPreviewHeight = _maxPreviewHeight
 			End If
 			lPreviewWidth = lPageWidth * lPreviewHeight \ lPageHeight
 		End If
 		Dim area As Rectangle = FooterPanel.ClientRectangle
 		' The preview and both ruler strips are centred together in FooterPanel.
-		lLeft = (area.Width - (_selectionStart + lPreviewWidth)) \ 2
-		lTop = (area.Height - (_heightLimit + lPreviewHeight)) \ 2
+		lLeft = (area.Width - (_heightRulerWidth + lPreviewWidth)) \ 2
+		lTop = (area.Height - (_widthRulerHeight + lPreviewHeight)) \ 2
 		' Panels are hidden while they are moved and shown again afterwards.
 		FirstPanel.Visible = False
 		MarginPanel.Visible = False
 		HostControl.Visible = False
-		FirstPanel.Bounds = New Rectangle(lLeft, lTop + _heightLimit, _selectionStart, lPreviewHeight)
-		MarginPanel.Bounds = New Rectangle(lLeft + _selectionStart, lTop, lPreviewWidth, _heightLimit)
-		HostControl.Bounds = New Rectangle(lLeft + _selectionStart, lTop + _heightLimit, lPreviewWidth, lPreviewHeight)
+		FirstPanel.Bounds = New Rectangle(lLeft, lTop + _widthRulerHeight, _heightRulerWidth, lPreviewHeight)
+		MarginPanel.Bounds = New Rectangle(lLeft + _heightRulerWidth, lTop, lPreviewWidth, _widthRulerHeight)
+		HostControl.Bounds = New Rectangle(lLeft + _heightRulerWidth, lTop + _widthRulerHeight, lPreviewWidth, lPreviewHeight)
 		' The rulers are shifted 4 px outward, away from the preview.
 		FirstPanel.Left = FirstPanel.Left - 4
 		MarginPanel.Top = MarginPanel.Top - 4

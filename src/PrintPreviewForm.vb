@@ -97,7 +97,7 @@ Partial Friend Class PrintPreviewForm
     Friend IsPrinting As Boolean
     Friend Const NumMarkersIndex As Integer = 20
     Friend HardMarginX As Integer
-    Friend _heightLimit As Integer
+    Friend _widthRulerHeight As Integer
     Friend _isLoading As Boolean = False
     Friend _visibleCount As Integer
     Friend _dragStartTop As Integer
@@ -167,7 +167,7 @@ Partial Friend Class PrintPreviewForm
     Friend _pageIndex As Integer
     Friend WithEvents CloseButton2 As ComponentHolder
     Friend WithEvents RefreshTimer As System.Windows.Forms.Timer
-    Friend _yOffset As Integer
+    Friend _maxPreviewWidth As Integer
     Friend _isExpanded As Boolean
     Friend _iconBitmap As System.Drawing.Bitmap
     Friend _noteText As String = "80ea210"
@@ -188,7 +188,7 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Friend Const PhysicalOffsetYIndex As Integer = 113
     Friend Const NumColorsIndex As Integer = 24
-    Friend _selectionStart As Integer
+    Friend _heightRulerWidth As Integer
     Friend Const AspectXYIndex As Integer = 44
     ''' <summary>
     ''' This holds the same value as A4HeightHundredths and must be kept in step with it.
@@ -300,7 +300,7 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Friend Const VertSizeIndex As Integer = 6
     Friend _summaryText As String
-    Friend _totalLines As Integer
+    Friend _maxPreviewHeight As Integer
     Friend _copiesRemaining As Integer
     Friend _currentLine As Integer
 
