@@ -11,10 +11,10 @@ Partial Friend Class PrintPreviewForm
     Friend PreviewScale As Integer
     Friend _selectionEnd As Integer
     Friend _totalCount As Integer
-    Friend RightMargin2 As Single
+    Friend UnprintableRight As Single
     Friend InchLabel As String
     Friend _pageWidth As Integer
-    Friend TopMargin As Single
+    Friend UnprintableTop As Single
 
     Friend Sub ReadPrinterMetrics()
         Dim g As Graphics
@@ -24,22 +24,22 @@ Partial Friend Class PrintPreviewForm
         Dim dpiX As Integer = CInt(g.DpiX)
         dpiY = CInt(g.DpiY)
         hdc = g.GetHdc()
-        LeftMarginPixels = GetDeviceCaps(hdc, PhysicalWidthIndex)
-        PhysicalHeight = GetDeviceCaps(hdc, MaxLength)
-        PageOffsetX = GetDeviceCaps(hdc, PhysicalOffsetXIndex)
+        PhysicalWidth = GetDeviceCaps(hdc, PhysicalWidthIndex)
+        PhysicalHeight = GetDeviceCaps(hdc, PhysicalHeightIndex)
+        PhysicalOffsetX = GetDeviceCaps(hdc, PhysicalOffsetXIndex)
         PhysicalOffsetY = GetDeviceCaps(hdc, PhysicalOffsetYIndex)
         HorizontalResolution = GetDeviceCaps(hdc, HorzResIndex)
         VerticalResolution = GetDeviceCaps(hdc, VertResIndex)
-        PageOffsetY = LeftMarginPixels - HorizontalResolution - PageOffsetX
-        PrintableHeight = PhysicalHeight - VerticalResolution - PhysicalOffsetY
-        LeftMargin2 = CSng(PageOffsetX * PercentScale / dpiX)
-        TopMargin = CSng(PhysicalOffsetY * PercentScale / dpiY)
-        RightMargin2 = CSng(PageOffsetY * PercentScale / dpiX)
-        BottomMargin2 = CSng(PrintableHeight * PercentScale / dpiY)
-        HardMarginX = CInt(Fix(LeftMargin2)) + 6
-        HardMarginY = CInt(Fix(TopMargin)) + 6
-        RightMarginRounded = CInt(Fix(RightMargin2)) + 6
-        BottomMarginRounded = CInt(Fix(BottomMargin2)) + 6
+        UnprintableRightPixels = PhysicalWidth - HorizontalResolution - PhysicalOffsetX
+        UnprintableBottomPixels = PhysicalHeight - VerticalResolution - PhysicalOffsetY
+        UnprintableLeft = CSng(PhysicalOffsetX * PercentScale / dpiX)
+        UnprintableTop = CSng(PhysicalOffsetY * PercentScale / dpiY)
+        UnprintableRight = CSng(UnprintableRightPixels * PercentScale / dpiX)
+        UnprintableBottom = CSng(UnprintableBottomPixels * PercentScale / dpiY)
+        HardMarginX = CInt(Fix(UnprintableLeft)) + 6
+        HardMarginY = CInt(Fix(UnprintableTop)) + 6
+        RightMarginRounded = CInt(Fix(UnprintableRight)) + 6
+        BottomMarginRounded = CInt(Fix(UnprintableBottom)) + 6
         g.ReleaseHdc(hdc)
         g.Dispose()
         g = Nothing
@@ -139,10 +139,10 @@ Partial Friend Class PrintPreviewForm
             OrientationStore.Landscape = .DefaultPageSettings.Landscape
             RegionPainter.PreviewScale = PreviewScale
             ReadPrinterMetrics()
-            HardMarginStore.LeftOffset = LeftMargin2
-            EncodingOptions.TopOffset = TopMargin
-            RightMarginStore.RightOffset = RightMargin2
-            RefreshOverlay.BottomOffset = BottomMargin2
+            HardMarginStore.LeftOffset = UnprintableLeft
+            EncodingOptions.TopOffset = UnprintableTop
+            RightMarginStore.RightOffset = UnprintableRight
+            RefreshOverlay.BottomOffset = UnprintableBottom
             CryptoSettings2.HardMarginX = HardMarginX
             VerticalMarginStore.HardMarginY = HardMarginY
             RightMarginStore.RightMarginRounded = RightMarginRounded
@@ -336,10 +336,10 @@ Partial Friend Class PrintPreviewForm
                 .DefaultPageSettings.Landscape = OrientationStore.Landscape
                 PreviewScale = RegionPainter.PreviewScale
                 ReadPrinterMetrics()
-                LeftMargin2 = HardMarginStore.LeftOffset
-                TopMargin = EncodingOptions.TopOffset
-                RightMargin2 = RightMarginStore.RightOffset
-                BottomMargin2 = RefreshOverlay.BottomOffset
+                UnprintableLeft = HardMarginStore.LeftOffset
+                UnprintableTop = EncodingOptions.TopOffset
+                UnprintableRight = RightMarginStore.RightOffset
+                UnprintableBottom = RefreshOverlay.BottomOffset
                 HardMarginX = CryptoSettings2.HardMarginX
                 HardMarginY = VerticalMarginStore.HardMarginY
                 RightMarginRounded = RightMarginStore.RightMarginRounded

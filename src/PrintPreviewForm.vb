@@ -109,7 +109,7 @@ Partial Friend Class PrintPreviewForm
     Friend _pageButton As System.Windows.Forms.Button
     Friend _footerText As String
     Friend Const Padding As Integer = 18
-    Friend Const MaxLength As Integer = 111
+    Friend Const PhysicalHeightIndex As Integer = 111
     Friend _areaTop As Integer
     Friend _endIndex As Integer
     Friend _areaHeight As Integer
@@ -238,7 +238,7 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Friend Const HorzResIndex As Integer = 8
     Friend _formatString As String = "990282ce9a6"
-    Friend PrintableHeight As Integer
+    Friend UnprintableBottomPixels As Integer
     Friend _connectionName As String = "0ef910d9"
     ''' <summary>
     ''' This names the same GDI index as HorzResIndex, so changing only one makes the two disagree.
@@ -256,7 +256,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const NumBrushesIndex As Integer = 16
     Friend _overlayCanvas As System.Drawing.Graphics
     Friend Const NumFontsIndex As Integer = 22
-    Friend BottomMargin2 As Single
+    Friend UnprintableBottom As Single
     Friend WidthLabelPrefix As String
     Friend _localeCode As String
     ''' <summary>
@@ -284,16 +284,16 @@ Partial Friend Class PrintPreviewForm
     Friend _sourcePath As String
     Friend _printGraphics As System.Drawing.Graphics
     Friend _marginLeft As Integer
-    Friend LeftMarginPixels As Integer
-    Friend PageOffsetY As Integer
+    Friend PhysicalWidth As Integer
+    Friend UnprintableRightPixels As Integer
     Friend Const TechnologyIndex3 As Integer = 2
     Friend ShowPageNumbers As Boolean
-    Friend PageOffsetX As Integer
+    Friend PhysicalOffsetX As Integer
     Friend _previewPictureTop As Integer
     Friend _zoomFactor As Single
     Friend _backgroundCanvas As System.Drawing.Graphics
     Friend IsPreviewInitialized As Boolean = False
-    Friend LeftMargin2 As Single
+    Friend UnprintableLeft As Single
     Friend WithEvents SettingsButton As ComponentHolder
     ''' <summary>
     ''' VERTSIZE is the printable height in millimetres.
