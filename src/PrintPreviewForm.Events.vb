@@ -268,20 +268,20 @@ Partial Class PrintPreviewForm
         Dim clientRect As Rectangle = HostControl.ClientRectangle
         Dim clientWidth As Integer = clientRect.Width
         Dim clientHeight As Integer = clientRect.Height
-        If _selectionEnd = 0 OrElse _remainingCount = 0 Then
-            _copiesRemaining = 0
-            _retries = 0
-            _endIndex = 0
-            _selectedIndex = 0
-            _columnWidth = 0
-            _visibleCount = 0
+        If _bandWidth = 0 OrElse _bandHeight = 0 Then
+            _previewBandLeft = 0
+            _previewBandTop = 0
+            _previewBandRightMargin = 0
+            _previewBandBottomMargin = 0
+            _previewBandWidth = 0
+            _previewBandHeight = 0
         Else
-            _copiesRemaining = CInt(_dpi * clientWidth / boxWidth)
-            _retries = CInt(_totalCount * clientHeight / boxHeight)
-            _endIndex = CInt(_pageWidth * clientWidth / boxWidth)
-            _selectedIndex = CInt(_elapsed * clientHeight / boxHeight)
-            _columnWidth = clientWidth - _copiesRemaining - _endIndex
-            _visibleCount = clientHeight - _retries - _selectedIndex
+            _previewBandLeft = CInt(_bandLeft * clientWidth / boxWidth)
+            _previewBandTop = CInt(_bandTop * clientHeight / boxHeight)
+            _previewBandRightMargin = CInt(_bandRightMargin * clientWidth / boxWidth)
+            _previewBandBottomMargin = CInt(_bandBottomMargin * clientHeight / boxHeight)
+            _previewBandWidth = clientWidth - _previewBandLeft - _previewBandRightMargin
+            _previewBandHeight = clientHeight - _previewBandTop - _previewBandBottomMargin
         End If
         _offsetX = CInt(_areaLeft * clientWidth / boxWidth)
         _totalPages = CInt(_areaTop * clientHeight / boxHeight)

@@ -325,7 +325,7 @@ Partial Friend Class PrintPreviewForm
         If _canvas Is Nothing Then Exit Sub
         Dim picture As New Rectangle(_previewPictureLeft, _previewPictureTop, _previewPictureWidth, _previewPictureHeight)
         _canvas.Clear(Color.White)
-        _canvas.FillRectangle(Brushes.Gainsboro, _copiesRemaining, _retries, _columnWidth, _visibleCount)
+        _canvas.FillRectangle(Brushes.Gainsboro, _previewBandLeft, _previewBandTop, _previewBandWidth, _previewBandHeight)
         If PreviewImage IsNot Nothing Then
             ' Clipped to the picture: with SourceCopy, Mono's drawing clears all it may reach.
             _canvas.SetClip(picture)

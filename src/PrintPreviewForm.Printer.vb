@@ -9,11 +9,11 @@ Partial Friend Class PrintPreviewForm
     Inherits System.Windows.Forms.Form
 
     Friend PreviewScale As Integer
-    Friend _selectionEnd As Integer
-    Friend _totalCount As Integer
+    Friend _bandWidth As Integer
+    Friend _bandTop As Integer
     Friend UnprintableRight As Single
     Friend InchLabel As String
-    Friend _pageWidth As Integer
+    Friend _bandRightMargin As Integer
     Friend UnprintableTop As Single
 
     Friend Sub ReadPrinterMetrics()
@@ -252,12 +252,12 @@ Partial Friend Class PrintPreviewForm
         large = areaWidth >= 787 And areaHeight >= 787
         landscape = Document.DefaultPageSettings.Landscape
         If Not large Then
-            _dpi = 0
-            _totalCount = 0
-            _pageWidth = 0
-            _elapsed = 0
-            _selectionEnd = 0
-            _remainingCount = 0
+            _bandLeft = 0
+            _bandTop = 0
+            _bandRightMargin = 0
+            _bandBottomMargin = 0
+            _bandWidth = 0
+            _bandHeight = 0
             _areaLeft = HardMarginX
             _areaTop = HardMarginY
             _areaRightMargin = RightMarginRounded
@@ -266,29 +266,29 @@ Partial Friend Class PrintPreviewForm
             _areaHeight = areaHeight - _areaTop - _areaBottomMargin
         End If
         If large And Not landscape Then
-            _dpi = HardMarginX
-            _pageWidth = RightMarginRounded
-            _elapsed = BottomMarginRounded
-            _selectionEnd = areaWidth - _dpi - _pageWidth
-            _remainingCount = CInt(areaHeight * 0.08F)
-            _totalCount = areaHeight - BottomMarginRounded - _remainingCount
+            _bandLeft = HardMarginX
+            _bandRightMargin = RightMarginRounded
+            _bandBottomMargin = BottomMarginRounded
+            _bandWidth = areaWidth - _bandLeft - _bandRightMargin
+            _bandHeight = CInt(areaHeight * 0.08F)
+            _bandTop = areaHeight - BottomMarginRounded - _bandHeight
             _areaLeft = HardMarginX
             _areaTop = HardMarginY
             _areaRightMargin = RightMarginRounded
-            _areaBottomMargin = BottomMarginRounded + _remainingCount
+            _areaBottomMargin = BottomMarginRounded + _bandHeight
             _areaWidth = areaWidth - _areaLeft - _areaRightMargin
             _areaHeight = areaHeight - _areaTop - _areaBottomMargin
         End If
         If large And landscape Then
-            _totalCount = HardMarginY
-            _pageWidth = RightMarginRounded
-            _elapsed = BottomMarginRounded
-            _selectionEnd = CInt(areaWidth * 0.08F)
-            _dpi = areaWidth - RightMarginRounded - _selectionEnd
-            _remainingCount = areaHeight - _totalCount - _elapsed
+            _bandTop = HardMarginY
+            _bandRightMargin = RightMarginRounded
+            _bandBottomMargin = BottomMarginRounded
+            _bandWidth = CInt(areaWidth * 0.08F)
+            _bandLeft = areaWidth - RightMarginRounded - _bandWidth
+            _bandHeight = areaHeight - _bandTop - _bandBottomMargin
             _areaLeft = HardMarginX
             _areaTop = HardMarginY
-            _areaRightMargin = RightMarginRounded + _selectionEnd
+            _areaRightMargin = RightMarginRounded + _bandWidth
             _areaBottomMargin = BottomMarginRounded
             _areaWidth = areaWidth - _areaLeft - _areaRightMargin
             _areaHeight = areaHeight - _areaTop - _areaBottomMargin

@@ -78,7 +78,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const AspectXIndex As Integer = 40
     Friend PictureTop As Integer
     Friend PictureWidth As Integer
-    Friend _selectedIndex As Integer
+    Friend _previewBandBottomMargin As Integer
     Friend Const HeaderOffset As Integer = 52
     Friend _activeControl As System.Windows.Forms.Control
     ''' <summary>
@@ -99,9 +99,9 @@ Partial Friend Class PrintPreviewForm
     Friend HardMarginX As Integer
     Friend _widthRulerHeight As Integer
     Friend _isLoading As Boolean = False
-    Friend _visibleCount As Integer
+    Friend _previewBandHeight As Integer
     Friend _dragStartTop As Integer
-    Friend _columnWidth As Integer
+    Friend _previewBandWidth As Integer
     Friend _encodedText2 As String = "e1fb52b"
     Friend Const RowHeight As Integer = 30
     Friend _rowIndex As Integer
@@ -111,7 +111,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const Padding As Integer = 18
     Friend Const PhysicalHeightIndex As Integer = 111
     Friend _areaTop As Integer
-    Friend _endIndex As Integer
+    Friend _previewBandRightMargin As Integer
     Friend _areaHeight As Integer
     Friend _areaLeft As Integer
     ''' <summary>
@@ -134,7 +134,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const PhysicalOffsetXIndex As Integer = 112
     Friend _isDragging As Boolean = False
     Friend _userLabel As String = "65661"
-    Friend _elapsed As Integer
+    Friend _bandBottomMargin As Integer
     Friend IsReady As Boolean
     Friend WithEvents NextButton As ComponentHolder
     Friend Const MaxAttempts As Integer = 3
@@ -158,10 +158,10 @@ Partial Friend Class PrintPreviewForm
     Friend _inchSuffix As String
     Friend Const RasterCapsIndex As Integer = 38
     Friend _fileFilter As String
-    Friend _remainingCount As Integer
+    Friend _bandHeight As Integer
     Friend Const PercentScale As Integer = 100
     Friend _logMessage As String = "d2846"
-    Friend _retries As Integer
+    Friend _previewBandTop As Integer
     Friend _caption As String
     Friend PreviewImage As System.Drawing.Bitmap
     Friend _pageIndex As Integer
@@ -225,7 +225,7 @@ Partial Friend Class PrintPreviewForm
     Friend _tooltipText As String = "752771d9"
     Friend VerticalResolution As Integer
     Friend PictureLeft As Integer
-    Friend _dpi As Integer
+    Friend _bandLeft As Integer
     Friend PhysicalOffsetY As Integer
     Friend Const DriverVersionIndex As Integer = 0
     Friend _previewPictureWidth As Integer
@@ -301,7 +301,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const VertSizeIndex As Integer = 6
     Friend _summaryText As String
     Friend _maxPreviewHeight As Integer
-    Friend _copiesRemaining As Integer
+    Friend _previewBandLeft As Integer
     Friend _currentLine As Integer
 
     ''' <summary>
