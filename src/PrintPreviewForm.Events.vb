@@ -283,12 +283,12 @@ Partial Class PrintPreviewForm
             _previewBandWidth = clientWidth - _previewBandLeft - _previewBandRightMargin
             _previewBandHeight = clientHeight - _previewBandTop - _previewBandBottomMargin
         End If
-        _offsetX = CInt(_areaLeft * clientWidth / boxWidth)
-        _totalPages = CInt(_areaTop * clientHeight / boxHeight)
-        _scrollPosition = CInt(_areaRightMargin * clientWidth / boxWidth)
-        _scaledItemsHeight = CInt(_areaBottomMargin * clientHeight / boxHeight)
-        _height = clientWidth - _offsetX - _scrollPosition
-        _rowEnd = clientHeight - _totalPages - _scaledItemsHeight
+        _previewAreaLeft = CInt(_areaLeft * clientWidth / boxWidth)
+        _previewAreaTop = CInt(_areaTop * clientHeight / boxHeight)
+        _previewAreaRightMargin = CInt(_areaRightMargin * clientWidth / boxWidth)
+        _previewAreaBottomMargin = CInt(_areaBottomMargin * clientHeight / boxHeight)
+        _previewAreaWidth = clientWidth - _previewAreaLeft - _previewAreaRightMargin
+        _previewAreaHeight = clientHeight - _previewAreaTop - _previewAreaBottomMargin
     End Sub
 
     Friend Sub CreateBackBuffer()

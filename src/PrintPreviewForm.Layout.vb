@@ -43,7 +43,7 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Friend _stepWidth As Integer = 24
     Friend _zoomLevel As Integer
-    Friend _scaledItemsHeight As Integer
+    Friend _previewAreaBottomMargin As Integer
     Friend _canvasOwner As Integer
     Friend _layerSlotCount As Integer
     Friend _pressedButton As System.Windows.Forms.Button

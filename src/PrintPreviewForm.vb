@@ -89,7 +89,7 @@ Partial Friend Class PrintPreviewForm
     Friend HorizontalResolution As Integer
     Friend Const PolygonalCapsIndex As Integer = 32
     Friend RightMarginRounded As Integer
-    Friend _totalPages As Integer
+    Friend _previewAreaTop As Integer
     Friend _areaBottomMargin As Integer
     Friend _dialogOutcome As Integer
     Friend _areaWidth As Integer
@@ -144,7 +144,7 @@ Partial Friend Class PrintPreviewForm
     ''' and 297 / 25.4 ≈ 11.69 in, which gives 1169.
     ''' </summary>
     Friend Const A4HeightHundredths As Integer = 1169
-    Friend _offsetX As Integer
+    Friend _previewAreaLeft As Integer
     Friend _searchTerm As String = "ee34d72dea"
     Friend CmLabel As String
     Friend _activeButton As System.Windows.Forms.Button
@@ -178,7 +178,7 @@ Partial Friend Class PrintPreviewForm
     Friend _hoverCursor As System.Windows.Forms.Cursor
     Friend WithEvents ZoomButton As ComponentHolder
     Friend _areaRightMargin As Integer
-    Friend _height As Integer
+    Friend _previewAreaWidth As Integer
     Friend _dragOriginY As Integer
     Friend Const BitsPixelIndex As Integer = 12
     Friend _y As Integer
@@ -214,7 +214,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const HorzSizeIndex As Integer = 4
     Friend _defaultPictureHeight As Integer
     Friend _fileExtension As String
-    Friend _scrollPosition As Integer
+    Friend _previewAreaRightMargin As Integer
     Friend Const UnitStep2 As Integer = 1
     Friend BottomMarginRounded As Integer
     Friend WithEvents FitButton As ComponentHolder
@@ -246,7 +246,7 @@ Partial Friend Class PrintPreviewForm
     Friend Const HorzResIndex2 As Integer = 8
     Friend _canvas As System.Drawing.Graphics
     Friend _rowStart As Integer
-    Friend _rowEnd As Integer
+    Friend _previewAreaHeight As Integer
     Friend HeightLabelPrefix As String
     Friend _previewPictureHeight As Integer
     Friend _previewPictureLeft As Integer
