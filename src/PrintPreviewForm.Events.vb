@@ -72,7 +72,7 @@ Partial Class PrintPreviewForm
         ClientSize = LayoutClientSize
         WidthLabelPrefix = DetailsGroupBox.Text
         HeightLabelPrefix = HoverGroup.Text
-        _versionText = SecondaryButton.Text
+        _secondaryButtonBaseText = SecondaryButton.Text
         StateMap.SettingsWindow = New SettingsDialog()
         StateMap.SettingsWindow.Show()
         Dim cancel As Boolean = False
@@ -113,12 +113,12 @@ Partial Class PrintPreviewForm
             suffix = ""
         End If
         If _targetCount = 1 Then
-            suffix = _warningText
+            suffix = _onePageSuffix
         End If
         If _targetCount > 1 Then
-            suffix = TextFormatter.FormatMessage(_errorText, _targetCount.ToString(), False)
+            suffix = TextFormatter.FormatMessage(_pagesSuffixFormat, _targetCount.ToString(), False)
         End If
-        SecondaryButton.Text = _versionText & suffix
+        SecondaryButton.Text = _secondaryButtonBaseText & suffix
     End Sub
 
     Friend Sub SetControlState(ByVal ctl As System.Windows.Forms.Control)

@@ -48,9 +48,9 @@ Partial Friend Class PrintPreviewForm
     Friend _layerSlotCount As Integer
     Friend _pressedButton As System.Windows.Forms.Button
     Friend _unitText As String
-    Friend _warningText As String
-    Friend _errorText As String
-    Friend _helpText As String
+    Friend _onePageSuffix As String
+    Friend _pagesSuffixFormat As String
+    Friend _failureMessage As String
     ''' <summary>
     ''' The board's current layer while the pages are printed.
     ''' </summary>
@@ -162,7 +162,7 @@ Partial Friend Class PrintPreviewForm
     ''' As in RebuildPreview, an error offers Retry (the dialog opens again) or Cancel (it ends).
     ''' </summary>
     Private Sub AskRetry()
-        If MsgBox(ErrorText.Describe(_helpText, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
+        If MsgBox(ErrorText.Describe(_failureMessage, True), MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation) = MsgBoxResult.Retry Then
             _dialogOutcome = 2
         Else
             _dialogOutcome = 3

@@ -203,7 +203,7 @@ L0:
 		Exit Sub
 L1:
 		On Error Resume Next
-		message = ErrorText.Describe(_helpText, True)
+		message = ErrorText.Describe(_failureMessage, True)
 		answer = MsgBox(message, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation)
 		If answer = MsgBoxResult.Retry Then
 			_dialogOutcome = 2
@@ -241,7 +241,7 @@ L2:
 				PrinterCombo.Items.Add(PrinterSettings.InstalledPrinters(index))
 			Next
 			If PrinterCombo.Items.Count = 0 Then
-				answer = MsgBox(_footerText, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation)
+				answer = MsgBox(_noPrinterMessage, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation)
 			Else
 				GoTo L0
 			End If
@@ -262,7 +262,7 @@ L2:
 L3:
 		On Error Resume Next
 		PrinterCombo.Items.Clear()
-		message = ErrorText.Describe(_helpText, True)
+		message = ErrorText.Describe(_failureMessage, True)
 		answer = MsgBox(message, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation)
 		If answer = MsgBoxResult.Retry Then
 			_dialogOutcome = 2

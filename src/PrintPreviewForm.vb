@@ -107,7 +107,7 @@ Partial Friend Class PrintPreviewForm
     Friend _rowIndex As Integer
     Friend _sourceName As String = "6957"
     Friend _pageButton As System.Windows.Forms.Button
-    Friend _footerText As String
+    Friend _noPrinterMessage As String
     Friend Const Padding As Integer = 18
     Friend Const PhysicalHeightIndex As Integer = 111
     Friend _areaTop As Integer
@@ -220,7 +220,7 @@ Partial Friend Class PrintPreviewForm
     Friend WithEvents FitButton As ComponentHolder
     Friend _printerName As String
     Friend _isMetric As Boolean
-    Friend _versionText As String
+    Friend _secondaryButtonBaseText As String
     Friend Const TechnologyIndex2 As Integer = 2
     Friend _tooltipText As String = "752771d9"
     Friend VerticalResolution As Integer

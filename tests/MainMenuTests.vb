@@ -209,7 +209,7 @@ Public Class MainMenuTests
                 page = GameBoard.CurrentPage
                 ' What Load runs after the language step, with the text that step leaves; the
                 ' lesson's board, as the loader leaves it, is laid out with no Retry/Cancel box.
-                DialogHost.Preview._errorText = " (HHH1 pages)"
+                DialogHost.Preview._pagesSuffixFormat = " (HHH1 pages)"
                 DialogHost.Preview.PrepareDialog()
                 Assert.True(dialog.Enabled)
                 Dim controller As New Printing.PreviewPrintController

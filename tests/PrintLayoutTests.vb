@@ -41,7 +41,7 @@ Public Class PrintLayoutTests
         StartUp.CreateWindows()
         DialogHost.Preview = New PrintPreviewForm()
         DialogHost.Preview.IsPreviewInitialized = True
-        DialogHost.Preview._errorText = " (HHH1 pages)"
+        DialogHost.Preview._pagesSuffixFormat = " (HHH1 pages)"
         DialogHost.Preview.PrepareDialog()
         Return DialogHost.Preview
     End Function
@@ -57,7 +57,7 @@ Public Class PrintLayoutTests
         RemoveHandler dialog.Load, AddressOf dialog.HandleFormLoad
         AddHandler dialog.Load, Sub()
                                     languageStep(dialog)
-                                    dialog._errorText = " (HHH1 pages)"
+                                    dialog._pagesSuffixFormat = " (HHH1 pages)"
                                     dialog.PrepareDialog()
                                 End Sub
         Return dialog
