@@ -14,7 +14,7 @@ Partial Class PrintPreviewForm
         End If
     End Sub
 
-    Friend Sub CountTargetControls()
+    Friend Sub CountPages()
         Dim layer As Integer
         _targetCount = 0
         For index As Integer = 1 To LanguageSettings.ItemCount
@@ -23,7 +23,7 @@ Partial Class PrintPreviewForm
                 If LayerTable.Layers(layer).Kind = 4 Then
                     _targetCount += 1
                     If layer = GameBoard.SelectedLayer Then
-                        _rowStart = _targetCount
+                        _selectedLayerPage = _targetCount
                     End If
                 End If
             End If
@@ -246,7 +246,7 @@ Partial Class PrintPreviewForm
         _maxPreviewWidth = HostControl.Width
         _maxPreviewHeight = HostControl.Height
         _isPrinting = False
-        CountTargetControls()
+        CountPages()
         PrepareDocument(cancel)
         If cancel Then
             Return

@@ -33,7 +33,7 @@ Partial Friend Class PrintPreviewForm
 
     Friend _isLoaded As Boolean
     ''' <summary>
-    ''' Pages to print: the lesson's items of kind 5 on a layer of kind 4 (CountTargetControls).
+    ''' Pages to print: the lesson's items of kind 5 on a layer of kind 4 (CountPages).
     ''' </summary>
     Friend _targetCount As Integer
     Friend _dragOriginX As Integer
@@ -247,7 +247,7 @@ Partial Friend Class PrintPreviewForm
     End Sub
 
     ''' <summary>
-    ''' The layer of the page-th page to print (the items CountTargetControls counts).
+    ''' The layer of the page-th page to print (the items CountPages counts).
     ''' </summary>
     Friend Function TargetLayer(ByVal page As Integer) As Integer
         Dim count As Integer

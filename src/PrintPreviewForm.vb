@@ -245,7 +245,7 @@ Partial Friend Class PrintPreviewForm
     ''' </summary>
     Friend Const HorzResIndex2 As Integer = 8
     Friend _canvas As System.Drawing.Graphics
-    Friend _rowStart As Integer
+    Friend _selectedLayerPage As Integer
     Friend _previewAreaHeight As Integer
     Friend HeightLabelPrefix As String
     Friend _previewPictureHeight As Integer
