@@ -288,7 +288,7 @@ Partial Friend Class PagedListForm
         ItemGraphics.DrawImage(img, rect)
     End Sub
 
-    Friend Sub OnFormClosing(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub OnFormClosed(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The pending button gets its image back once, after state is saved. Clearing the
         ' reference keeps a later close from doing it again.
         SaveState()

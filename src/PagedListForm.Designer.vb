@@ -5,10 +5,10 @@ Partial Friend Class PagedListForm
         MyBase.New()
         InitializeComponent()
         AddHandler Me.Load, AddressOf Form_Load
-        AddHandler Me.Activated, AddressOf OnPageChanged
+        AddHandler Me.Activated, AddressOf OnFormActivated
         AddHandler Me.Activated, AddressOf RefreshAll
         AddHandler Me.Closing, AddressOf Form_Closing
-        AddHandler Me.Closed, AddressOf OnFormClosing
+        AddHandler Me.Closed, AddressOf OnFormClosed
         AddHandler Me.Resize, AddressOf Form_Resized
         AddHandler Me.KeyDown, AddressOf Form_KeyDown
         For Each bar As System.Windows.Forms.ToolBar In New System.Windows.Forms.ToolBar() {ToolBar1, ToolBar2, ToolBar3, ToolBar4}

@@ -84,7 +84,7 @@ Partial Friend Class PagedListForm
     ''' window put back where it was closed and the list at the first row shown then
     ''' (Integer.MinValue: none). Each time the scroll range, texts and rows are refreshed.
     ''' </summary>
-    Friend Sub OnPageChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Friend Sub OnFormActivated(ByVal sender As Object, ByVal e As System.EventArgs)
         If Not _isLoaded Then Return
         UpdateScrollBar()
         If _loadStarted Then

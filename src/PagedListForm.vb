@@ -411,7 +411,7 @@ Partial Friend Class PagedListForm
         _isLoaded = True
         IsForwardingFocus = False
         ' Called directly with no sender to draw the first page.
-        OnPageChanged(Nothing, New System.EventArgs)
+        OnFormActivated(Nothing, New System.EventArgs)
     End Sub
 
 End Class
